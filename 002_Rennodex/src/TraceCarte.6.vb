@@ -1,0 +1,857 @@
+Imports System.Math
+
+Partial Module TraceCarte
+
+
+#Region "Tracés des cartes"
+
+
+
+    Public Sub C3d_CerclesTracer(ByVal TypeAffichage As String)
+
+        'tracé des cercles
+        Dim controle As Object
+
+        'couleurs de la carte
+        Dim brBlue As New SolidBrush(Color.Blue)
+        Dim brRed As New SolidBrush(Color.Red)
+        Dim pBlue As New Pen(Color.Blue)
+        Dim pRed As New Pen(Color.Red)
+        Dim brushFond As New SolidBrush(Color.Red)
+        Dim penlimites As New Pen(Color.Black)
+        Dim penFond As New Pen(Color.Black)
+        Dim pVert As New Pen(Color.Green)
+        Dim penRouge As New Pen(Color.Red)
+        Dim pthGrBrush1 As System.Drawing.Drawing2D.PathGradientBrush
+        Dim pGraphicsPath As New System.Drawing.Drawing2D.GraphicsPath
+        Dim colors(0) As Color
+        Dim CenterPoint As PointF
+
+        Dim sCercleCirconference As String
+        Dim sBleu As String
+        Dim sRouge As String
+        Dim sBleuContour As String
+        Dim sRougeContour As String
+        Dim sFond As String
+        Dim sFondContour As String
+        Dim strValeurStat As String
+
+        'valeurs du fichier
+        Dim I As Long      'sert de compteur
+        Dim dblValeurStat As Double
+
+        'sert au calcul de l'étendue
+
+        Dim lCerclesNb As Long
+        Dim lCerclesNbReelNonNuls As Long
+        Dim lcerclehoriz As Integer
+        Dim lcercleverti As Integer
+        Dim ldiam As Integer
+        Dim dblValeur As Double
+
+        Dim lCerclesMinX As Integer
+        Dim lCerclesUnAfficher As Long
+
+        Dim lCerclesMinY As Integer
+        Dim lCerclesSignesNb As Long
+        Dim lCerclesSignesTour As Long
+
+        Dim txt As String
+
+        Dim newleft As Integer
+        Dim newtop As Integer
+
+        'graphismes
+        Dim RectNom As Rect
+
+        Dim l1 As Integer, r1 As Integer
+        Dim hWidth As Integer, hheight As Integer
+
+
+        'PARAMETRES COULEUR
+        For Each controle In Fform1.Panel8.Controls
+            ' The first checked control in Panel8 sets the fill colour and the ring pen. If none
+            ' is checked, the red and black defaults above stay.
+            If controle.checked = True Then
+                brushFond.Color = controle.backcolor
+                penFond.Color = controle.backcolor
+                Exit For
+            End If
+        Next controle
+        For Each controle In Fform1.Panel9.Controls
+            If controle.checked = True Then
+                penlimites.Color = controle.backcolor
+                Exit For
+            End If
+        Next controle
+
+
+        'ajouté pour empêcher que le cercle soit noir
+        If penlimites.Color = brushFond.Color And TypeCarteEnCours <> "CerclesColores" Then
+            penlimites.Color = Color.White
+        End If
+
+        'transformation en postscript
+        sCercleCirconference = Postscript.CouleurGdiToPostscriptContours(penlimites.Color)
+
+        Negatif_Positif = C3f_Negatif_Positif()
+
+        ' When both colours are black and Negatif_Positif is False, the outline turns white. When
+        ' it is True, the fills are red or blue, so a black outline still shows.
+        If penlimites.Color = Color.Black And brushFond.Color = Color.Black Then
+            Select Case Negatif_Positif
+                Case True
+                Case False
+                    penlimites.Color = Color.White
+            End Select
+
+        End If
+
+        'bleu
+        sBleu = Postscript.CouleurGdiToPostscriptSurface(brBlue.Color)
+
+        'rouge
+        sRouge = Postscript.CouleurGdiToPostscriptSurface(brRed.Color)
+
+        sBleuContour = Postscript.CouleurGdiToPostscriptContours(pBlue.Color)
+        sRougeContour = Postscript.CouleurGdiToPostscriptContours(pRed.Color)
+
+        'fond
+        sFond = Postscript.CouleurGdiToPostscriptSurface(brushFond.Color)
+        ' This must come after the black-on-black adjustment above, so the PostScript outline
+        ' colour matches the pen that is actually drawn.
+        sCercleCirconference = Postscript.CouleurGdiToPostscriptContours(penlimites.Color)
+
+        sFondContour = Postscript.CouleurGdiToPostscriptContours(penFond.Color)
+
+        penlimites.Width = 1
+        penFond.Width = 2
+
+        strValeurStat = ""
+
+        ' For "Choro+Cercles" the graphics space is not redefined here, so the circles are drawn
+        ' on the existing AffichageCarte.
+        Select Case TypeCarteEnCours
+
+            'autres que cartes cercles+choro en superposition
+            Case Is <> "Choro+Cercles"
+
+                Select Case TypeAffichage
+
+                    ' The metafile name is chosen by priority: multiple display first, then a
+                    ' non-empty macro file name, then the default name.
+                    Case "MetaFile"
+                        If YaAffichageMultiple = True Then
+                            strValeurStat = FichierMetaFileAffichageMultiple()
+                        ElseIf Len(FichierCarteMacro) > 0 Then
+                            strValeurStat = FichierCarteMacro
+                        Else
+                            strValeurStat = FichierMetaFile()
+                        End If
+
+                    Case "Ecran"
+                        strValeurStat = ""
+
+                End Select
+                DefinirEspaceGraphique(CarteBitmap, AffichageCarte, MetaFichier, strValeurStat)
+        End Select
+
+        'les deux tracés suivants ne sont pas postscriptés
+        C0_CadreTracer()
+        C0_HabillageTracer(TypeAffichage)
+
+        'valeurs dans le tableau des cercles
+        lCerclesNb = UBound(CarteEnCercles)
+
+        CerclesGestionOptions()
+
+        'proportionnalité
+        If Not (Fform1.CheckBox27.Checked = True Or Fform1.CheckBox28.Checked = True Or Fform1.CheckBox29.Checked = True Or Fform1.CheckBox34.Checked = True) Then
+            'on a coché pour ne pas afficher, et pas de taille pour cercle de valeur nulle
+
+            lCerclesNbReelNonNuls = UBound(CarteEnCercles)
+            'trier le tableau par proportions
+            Dim PlaceCercles(lCerclesNbReelNonNuls) As Double
+            For I = 1 To lCerclesNbReelNonNuls
+                PlaceCercles(I) = CarteEnCercles(I).ValeurStatCercleAbs
+            Next
+            ' Keys and circles are sorted together over indices 1 to UBound, so index 0 is left
+            ' out and CarteEnCercles ends up in ascending order of absolute value. For example,
+            ' values 5, 20 and 10 become 5, 10, 20.
+            Array.Sort(PlaceCercles, CarteEnCercles, 1, lCerclesNbReelNonNuls)
+
+            'va de la fin vers le début pour que le cercle du dessus soit petit
+            For I = lCerclesNb To 1 Step -1
+
+                With CarteEnCercles(I)
+
+                    ' Circles with a zero value are neither drawn nor given Disque or PostScript
+                    ' colours in this pass.
+                    If .ValeurStatCercleAbs <> 0 Then
+
+                        ' lcerclehoriz holds the top edge (Y) and lcercleverti the left edge (X)
+                        ' of the bounding square. For centre (100, 50) and radius 7.6, left is 92,
+                        ' top is 42 and the diameter is 15.
+                        lcerclehoriz = CInt(.CoordCercleEcran.Y - .RayonCercleEcran)
+                        lcercleverti = CInt(.CoordCercleEcran.X - .RayonCercleEcran)
+                        ldiam = CInt(.RayonCercleEcran * 2)
+
+                        ' On a point grid a diameter of 1 is raised to 2, so the circle does not
+                        ' vanish. A diameter of 0 stays 0.
+                        If YaGrillePoints = True Then
+                            If ldiam < 2 And ldiam <> 0 Then
+                                ldiam = 2
+                            End If
+                        End If
+
+                        dblValeur = Val(Fform1.TextBox12.Text)
+                        ' A circle is filled when its absolute value is below the threshold in
+                        ' TextBox12, or when the threshold is negative. Otherwise it is drawn
+                        ' hollow. With threshold 10, a value of 4 gives a disk and a value of 10
+                        ' gives a ring. A threshold of 0 makes every drawn circle hollow, because
+                        ' zero values never reach this test.
+                        If dblValeur > .ValeurStatCercleAbs Or dblValeur < 0 Then
+
+                            'cercles hors seuil mini
+                            '---------------------------------------------------
+                            .Disque = True
+
+                            If Negatif_Positif = True Then
+
+                                'le cercle positif ou négatif
+                                If .ValeurStatPositive Then
+
+                                    'TRANSPARENCE
+                                    If Fform1.RadioButton52.Checked = True Then
+
+                                        ' The path is cleared and a new brush is created for each
+                                        ' circle, so each gradient fits its own ellipse. The brush
+                                        ' is disposed right after use.
+                                        pGraphicsPath.Reset()
+                                        pGraphicsPath.AddEllipse(lcercleverti, lcerclehoriz, ldiam, ldiam)
+
+                                        pthGrBrush1 = New _
+                                         System.Drawing.Drawing2D.PathGradientBrush( _
+                                         pGraphicsPath)
+
+                                        CenterPoint.X = lcercleverti
+                                        CenterPoint.Y = lcerclehoriz
+
+                                        'centre blanc, pourtour de la couleur du cercle
+                                        pthGrBrush1.CenterPoint = CenterPoint
+                                        pthGrBrush1.CenterColor = Color.White
+
+                                        ' With a single surround colour, the whole edge of the
+                                        ' ellipse takes that colour.
+                                        colors(0) = brRed.Color
+                                        pthGrBrush1.SurroundColors = colors
+                                        AffichageCarte.FillEllipse(pthGrBrush1, lcercleverti, lcerclehoriz, ldiam, ldiam)
+
+                                        pthGrBrush1.Dispose()
+
+                                    Else
+                                        AffichageCarte.FillEllipse(brRed, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        .CouleurDisquePost = sRouge
+                                    End If
+                                Else
+                                    If Fform1.RadioButton52.Checked = True Then
+
+                                        pGraphicsPath.Reset()
+                                        pGraphicsPath.AddEllipse(lcercleverti, lcerclehoriz, ldiam, ldiam)
+
+                                        pthGrBrush1 = New _
+                                         System.Drawing.Drawing2D.PathGradientBrush( _
+                                         pGraphicsPath)
+
+                                        CenterPoint.X = lcercleverti
+                                        CenterPoint.Y = lcerclehoriz
+
+                                        'centre blanc, pourtour de la couleur du cercle
+                                        pthGrBrush1.CenterPoint = CenterPoint
+                                        pthGrBrush1.CenterColor = Color.White
+
+                                        colors(0) = brBlue.Color
+                                        pthGrBrush1.SurroundColors = colors
+                                        AffichageCarte.FillEllipse(pthGrBrush1, lcercleverti, lcerclehoriz, ldiam, ldiam)
+
+                                        pthGrBrush1.Dispose()
+
+                                    Else
+                                        AffichageCarte.FillEllipse(brBlue, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        .CouleurDisquePost = sBleu
+                                    End If
+                                End If
+
+                            Else
+
+                                If Fform1.RadioButton52.Checked = True Then
+
+                                    pGraphicsPath.Reset()
+                                    pGraphicsPath.AddEllipse(lcercleverti, lcerclehoriz, ldiam, ldiam)
+
+                                    pthGrBrush1 = New _
+                                       System.Drawing.Drawing2D.PathGradientBrush( _
+                                       pGraphicsPath)
+
+                                    CenterPoint.X = lcercleverti
+                                    CenterPoint.Y = lcerclehoriz
+
+                                    'centre blanc, pourtour de la couleur du cercle
+                                    pthGrBrush1.CenterPoint = CenterPoint
+                                    pthGrBrush1.CenterColor = Color.White
+
+                                    colors(0) = brushFond.Color
+                                    pthGrBrush1.SurroundColors = colors
+                                    AffichageCarte.FillEllipse(pthGrBrush1, lcercleverti, lcerclehoriz, ldiam, ldiam)
+
+                                    pthGrBrush1.Dispose()
+
+                                Else
+                                    'les cercles ont la couleur de fond choisie
+                                    AffichageCarte.FillEllipse(brushFond, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    .CouleurDisquePost = sFond
+
+                                End If
+
+                            End If
+                            'pour tous, les cercles ont la même couleur de contour
+                            AffichageCarte.DrawEllipse(penlimites, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                            .CouleurCirconferencePost = sCercleCirconference
+
+                        Else
+
+                            'c'est un cercle evide, on ne fait qu'un trait
+                            '---------------------------------------------------------
+                            .Disque = False
+
+                            ' Ring line width is 4 on a single map and 2 when several maps are
+                            ' shown. The width stays on the pens for the remaining circles.
+                            If YaAffichageMultiple = False Then
+                                pRed.Width = 4
+                                pBlue.Width = 4
+                                penFond.Width = 4
+                            Else
+                                pRed.Width = 2
+                                pBlue.Width = 2
+                                penFond.Width = 2
+                            End If
+
+                            If Negatif_Positif = True Then
+
+                                If .ValeurStatPositive Then
+                                    AffichageCarte.DrawEllipse(pRed, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    .CouleurCirconferencePost = sRougeContour
+                                Else
+                                    AffichageCarte.DrawEllipse(pBlue, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    .CouleurCirconferencePost = sBleuContour
+                                End If
+
+                            Else
+
+                                AffichageCarte.DrawEllipse(penFond, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                .CouleurCirconferencePost = sFondContour
+
+                            End If
+
+                        End If
+
+                    End If
+
+                End With
+
+            Next I
+
+            '----------LA CARTE EST TRACEE---------------
+
+            'on remet dans l'ordre le tableau des cercles
+            lCerclesNbReelNonNuls = UBound(CarteEnCercles)
+            'trier le tableau par proportions
+            ReDim PlaceCercles(lCerclesNbReelNonNuls)
+            For I = 1 To lCerclesNbReelNonNuls
+                PlaceCercles(I) = CarteEnCercles(I).ValeurStatCercleSignee
+
+            Next
+            ' The array is sorted again by signed value, so code that runs after this Sub,
+            ' including the legend, sees the circles from most negative to most positive, for
+            ' example -30, 5, 12. The drawing order is not kept.
+            Array.Sort(PlaceCercles, CarteEnCercles, 1, lCerclesNbReelNonNuls)
+
+            '--------------------
+
+            'maintenant il faut juste tracer la légende
+            If EMFsansLegende = True Then Exit Sub
+            Call C3e_CerclesLegende(lCerclesMinX, lCerclesMinY, TypeAffichage)
+
+        Else
+
+            'on affiche les noms
+
+            lCerclesUnAfficher = (SizeNom)
+            If lCerclesUnAfficher = 6 Then
+                lCerclesUnAfficher = 7
+            End If
+
+            Dim policenom As New Font("Arial Narrow", lCerclesUnAfficher, FontStyle.Regular, _
+                    GraphicsUnit.Pixel)
+
+            Dim rectnoms As Rectangle()
+            Dim rectnomcourant As Rectangle
+
+            ' rectnoms, LocIdentifiant and TousLesNoms are indexed like CarteEnCercles, 1 to
+            ' lCerclesNb.
+            ReDim rectnoms(lCerclesNb)
+
+            'préparation d'un tableau pour les identifiants
+            ReDim LocIdentifiant(lCerclesNb)
+            ReDim TousLesNoms(lCerclesNb)
+
+            '------------------------
+            'procédure spéciale pour affichage des noms
+
+            Dim indicenomsvus As Long
+            indicenomsvus = 0
+
+            Dim lrectangleActuel As Integer
+            Dim bIntersect As Object
+            Dim lrJ As Long
+
+            Dim lPositionEssai As Integer
+            Dim rectnomfixe As Rectangle
+            Dim rectnomvoisin As Rectangle
+            Dim rectnomessai As Rectangle
+            Dim rectnomretenu As Rectangle
+
+
+            Dim lnompositionreel As Long    'si chevauchement
+            Dim irectacomparer As Rectangle
+
+            'faute de mieux, prend la première position
+            lnompositionreel = 1
+
+            lCerclesSignesTour = 0
+
+            'COULEUR DES CERCLES
+            sFond = Postscript.CouleurGdiToPostscriptSurface(Color.Red)      'rouge
+            sFondContour = Postscript.CouleurGdiToPostscriptContours(Color.Red)
+
+            'Déterminer les positions possibles d'affichage
+
+            lPositionEssai = 1
+            lCerclesSignesTour = lCerclesNb + 1  'pour position des noms dans l'index'
+            For I = 1 To lCerclesNb
+
+                lCerclesSignesTour -= 1
+
+                With CarteEnCercles(I)
+
+                    l1 = CInt(.CoordCercleEcran.Y - 1)
+                    r1 = CInt(.CoordCercleEcran.X - 1)
+
+                    '***************      NOTER L'IDENTIFIANT DE DESTINATION
+                    LocIdentifiant(I).IdenLoc = .IdenCercle
+                    LocIdentifiant(I).IdenPos = "droite"
+
+                    txt = ""
+
+                    'on accumule d'abord le numéro puis l'ID puis le nom puis la stat
+                    If txt = "" Then
+                        If Fform1.CheckBox34.Checked = True Then
+                            txt = txt & Trim(lCerclesSignesTour.ToString)
+                        End If
+                    Else
+                        If Fform1.CheckBox34.Checked = True Then
+                            txt = txt & Trim(lCerclesSignesTour.ToString)
+                        End If
+                    End If
+
+                    If txt = "" Then
+                        If Fform1.CheckBox27.Checked = True Then
+                            txt = txt & .IdenCercle
+                        End If
+                    Else
+                        If Fform1.CheckBox27.Checked = True Then
+                            txt = txt & " " & .IdenCercle
+                        End If
+                    End If
+
+                    If txt = "" Then
+                        If Fform1.CheckBox28.Checked = True Then
+                            txt = txt & .NomCercle
+                        End If
+                    Else
+                        If Fform1.CheckBox28.Checked = True Then
+                            txt = txt & " " & .NomCercle
+                        End If
+                    End If
+
+                    ' The value is rounded to two decimals, so -3.14159 is shown as -3.14.
+                    dblValeurStat = Math.Round(.ValeurStatCercleSignee, 2)
+
+                    If txt = "" Then
+                        If Fform1.CheckBox29.Checked = True Then
+                            txt = txt & Trim(dblValeurStat.ToString)
+                        End If
+                    Else
+                        If Fform1.CheckBox29.Checked = True Then
+                            txt = txt & " " & Trim(dblValeurStat.ToString)
+                        End If
+                    End If
+
+                    TousLesNoms(I) = RTrim(txt)
+
+
+                    ' First-pass labels are anchored one pixel right of and three pixels above the
+                    ' centre. The second pass below uses the exact centre.
+                    newleft = CInt(.CoordCercleEcran.X + 1)
+
+                    newtop = CInt(.CoordCercleEcran.Y - 3)
+
+
+                    'taille de l'étiquette
+                    Dim wordsize As Object = AffichageCarte.MeasureString(txt, policenom)
+
+                    ' hMore and wdMore are half the rounded text size. A measured 37.6 × 12.4
+                    ' gives wdTexte 38, wdMore 19, hTexte 12 and hMore 6.
+                    Dim hTexte As Integer = CInt(Round(wordsize.Height, 0))
+
+                    Dim hMore As Integer = CInt(Round(hTexte / 2, 0))
+
+                    Dim wdTexte As Integer = CInt(Round(wordsize.Width))
+
+                    Dim wdMore As Integer = CInt(Round(wdTexte / 2, 0))
+
+                    ' on en essaie 4 possibilités +++++++++++++++++
+
+                    'droite adaptée
+                    If lPositionEssai = 1 Then
+
+                        BoxTextDroite(SizeNom, newleft, newtop, hMore, _
+                            hTexte, wdMore, wdTexte, _
+                            hheight, hWidth, RectNom)
+
+                        LocIdentifiant(I).IdenPos = "droite"
+
+                        'gauche adaptée
+                    ElseIf lPositionEssai = 2 Then
+
+                        BoxTextGauche(SizeNom, newleft, newtop, hMore, _
+                                 hTexte, wdMore, wdTexte, _
+                                 hheight, hWidth, RectNom)
+
+                        LocIdentifiant(I).IdenPos = "gauche"
+
+                        'dessous
+                    ElseIf lPositionEssai = 3 Then
+
+                        BoxTextDessous(SizeNom, newleft, newtop, hMore, _
+                                 hTexte, wdMore, wdTexte, _
+                                 hheight, hWidth, RectNom)
+
+                        LocIdentifiant(I).IdenPos = "dessous"
+
+                        'dessus
+                    ElseIf lPositionEssai = 4 Then
+
+                        BoxTextDessus(SizeNom, newleft, newtop, hMore, _
+                                 hTexte, wdMore, wdTexte, _
+                                 hheight, hWidth, RectNom)
+
+                        LocIdentifiant(I).IdenPos = "dessus"
+
+                    End If
+
+                    'on teste si le rect actuel touche un des rectangles précédents
+
+                    indicenomsvus += 1
+
+                    rectnomcourant = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                    rectnoms(indicenomsvus) = rectnomcourant
+
+                    lrectangleActuel = 0
+
+' Every overlap found restarts the scan over all earlier labels after moving the label to the next
+' side: right, left, below, above. On the fifth overlap a side is picked in rotation, kept even if
+' it still overlaps, and the scan ends. Each label therefore gets at most five scans.
+lautredessus:
+                    For lrJ = 1 To indicenomsvus - 1
+
+                        irectacomparer = rectnoms(lrJ)
+
+                        bIntersect = False
+
+                        If irectacomparer.IntersectsWith(rectnomcourant) Then
+                            bIntersect = True
+                            lrectangleActuel += 1
+
+                            If lrectangleActuel = 1 Then
+
+
+                                BoxTextDroite(SizeNom, newleft, newtop, hMore, _
+                                    hTexte, wdMore, wdTexte, _
+                                     hheight, hWidth, RectNom)
+
+                                'on reteste bintersect
+                                rectnomcourant = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                                rectnoms(indicenomsvus) = rectnomcourant
+
+                                LocIdentifiant(I).IdenPos = "droite"
+                                GoTo lautredessus
+
+                            ElseIf lrectangleActuel = 2 Then
+
+                                BoxTextGauche(SizeNom, newleft, newtop, hMore, _
+                                     hTexte, wdMore, wdTexte, _
+                                     hheight, hWidth, RectNom)
+
+                                'on reteste bintersect
+                                rectnomcourant = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                                rectnoms(indicenomsvus) = rectnomcourant
+                                LocIdentifiant(I).IdenPos = "gauche"
+                                GoTo lautredessus
+
+                            ElseIf lrectangleActuel = 3 Then
+
+                                BoxTextDessous(SizeNom, newleft, newtop, hMore, _
+                                     hTexte, wdMore, wdTexte, _
+                                     hheight, hWidth, RectNom)
+                                'on reteste bintersect
+                                rectnomcourant = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                                rectnoms(indicenomsvus) = rectnomcourant
+                                LocIdentifiant(I).IdenPos = "dessous"
+                                GoTo lautredessus
+
+                            ElseIf lrectangleActuel = 4 Then
+
+                                BoxTextDessus(SizeNom, newleft, newtop, hMore, _
+                                     hTexte, wdMore, wdTexte, _
+                                     hheight, hWidth, RectNom)
+                                'on reteste bintersect
+                                rectnomcourant = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                                rectnoms(indicenomsvus) = rectnomcourant
+                                LocIdentifiant(I).IdenPos = "dessus"
+                                GoTo lautredessus
+
+                            ElseIf lrectangleActuel = 5 Then
+
+                                ' 1 nouvelle position à tour de rôle
+                                lCerclesSignesNb += 1
+
+                                ' lnompositionreel is shared by all circles and cycles 1 to 4, so
+                                ' forced placements take turns among the four sides.
+                                Select Case lnompositionreel - 1
+                                    Case 0
+
+                                        BoxTextDroite(SizeNom, newleft, newtop, hMore, _
+                                         hTexte, wdMore, wdTexte, _
+                                         hheight, hWidth, RectNom)
+
+                                        LocIdentifiant(I).IdenPos = "droite"
+                                        lnompositionreel += 1
+                                    Case 1
+
+                                        BoxTextGauche(SizeNom, newleft, newtop, hMore, _
+                                     hTexte, wdMore, wdTexte, _
+                                     hheight, hWidth, RectNom)
+                                        LocIdentifiant(I).IdenPos = "gauche"
+
+                                        lnompositionreel += 1
+
+                                    Case 2
+                                        BoxTextDessous(SizeNom, newleft, newtop, hMore, _
+                                         hTexte, wdMore, wdTexte, _
+                                         hheight, hWidth, RectNom)
+                                        LocIdentifiant(I).IdenPos = "dessous"
+                                        lnompositionreel += 1
+
+                                    Case 3
+
+                                        BoxTextDessus(SizeNom, newleft, newtop, hMore, _
+                                         hTexte, wdMore, wdTexte, _
+                                         hheight, hWidth, RectNom)
+                                        LocIdentifiant(I).IdenPos = "dessus"
+                                        lnompositionreel = 1
+
+                                End Select
+                            End If
+
+                            ' Only the fifth-overlap case reaches this point. The cases above jump
+                            ' back to lautredessus.
+                            rectnomcourant = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                            rectnoms(indicenomsvus) = rectnomcourant
+
+                            bIntersect = False
+
+                            Exit For
+
+                        End If
+
+                    Next lrJ
+                End With
+
+                ' In label mode every circle gets red PostScript fill and outline colours.
+                CarteEnCercles(I).CouleurDisquePost = sFond
+                CarteEnCercles(I).CouleurCirconferencePost = sFondContour
+
+                lPositionEssai += 1
+                If lPositionEssai > 4 Then
+                    lPositionEssai = 1
+                End If
+
+            Next I
+
+            'on essaie les 4 positions autour de chaque nom qui chevauche un nom précédent
+            For I = 1 To lCerclesNb
+
+                rectnomfixe = rectnoms(I)
+
+lachevauchementresolu:
+                For lrJ = I + 1 To lCerclesNb
+
+                    rectnomvoisin = rectnoms(lrJ)
+
+                    If rectnomfixe.IntersectsWith(rectnomvoisin) Then
+
+                        With CarteEnCercles(lrJ)
+
+                            newleft = CInt(.CoordCercleEcran.X)
+
+                            newtop = CInt(.CoordCercleEcran.Y)
+
+                        End With
+
+                        'taille de l'étiquette
+                        Dim wordsize As Object = AffichageCarte.MeasureString(TousLesNoms(lrJ), policenom)
+
+                        Dim hTexte As Integer = CInt(Round(wordsize.Height, 0))
+
+                        Dim hMore As Integer = CInt(Round(hTexte / 2, 0))
+
+                        Dim wdTexte As Integer = CInt(Round(wordsize.Width))
+
+                        Dim wdMore As Integer = CInt(Round(wdTexte / 2, 0))
+
+                        'a droite
+                        BoxTextDroite(SizeNom, newleft, newtop, hMore, _
+                                hTexte, wdMore, wdTexte, _
+                                hheight, hWidth, RectNom)
+
+                        'teste si la présente comparée l'intersecte, étendue d'un pixel
+                        rectnomessai = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                        rectnomretenu = rectnomessai
+                        ' Inflating by 1 requires at least a one-pixel gap. A rectangle at (10,
+                        ' 20) of 30 × 12 is tested as (9, 19) of 32 × 14, while the uninflated
+                        ' copy is the one stored.
+                        rectnomessai.Inflate(1, 1)
+
+                        If Not rectnomfixe.IntersectsWith(rectnomessai) Then
+                            rectnoms(lrJ) = rectnomretenu
+                            LocIdentifiant(lrJ).IdenPos = "droite"
+                            GoTo lachevauchementresolu
+                        End If
+
+                        'on retente à gauche
+                        BoxTextGauche(SizeNom, newleft, newtop, hMore, _
+                           hTexte, wdMore, wdTexte, _
+                           hheight, hWidth, RectNom)
+
+                        rectnomessai = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                        rectnomretenu = rectnomessai
+                        rectnomessai.Inflate(1, 1)
+
+                        If Not rectnomfixe.IntersectsWith(rectnomessai) Then
+                            rectnoms(lrJ) = rectnomretenu
+                            LocIdentifiant(lrJ).IdenPos = "gauche"
+                            GoTo lachevauchementresolu
+                        End If
+
+                        'en bas
+                        BoxTextDessous(SizeNom, newleft, newtop, hMore, _
+                           hTexte, wdMore, wdTexte, _
+                           hheight, hWidth, RectNom)
+
+                        rectnomessai = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                        rectnomretenu = rectnomessai
+                        rectnomessai.Inflate(1, 1)
+
+                        If Not rectnomfixe.IntersectsWith(rectnomessai) Then
+                            rectnoms(lrJ) = rectnomretenu
+                            LocIdentifiant(lrJ).IdenPos = "dessous"
+                            GoTo lachevauchementresolu
+                        End If
+
+                        'en haut
+                        BoxTextDessus(SizeNom, newleft, newtop, hMore, _
+                            hTexte, wdMore, wdTexte, _
+                            hheight, hWidth, RectNom)
+
+                        rectnomessai = New Rectangle(RectNom.Left, RectNom.Top, hWidth, hheight)
+                        rectnomretenu = rectnomessai
+                        rectnomessai.Inflate(1, 1)
+
+                        If Not rectnomfixe.IntersectsWith(rectnomessai) Then
+                            rectnoms(lrJ) = rectnomretenu
+                            LocIdentifiant(lrJ).IdenPos = "dessus"
+                        End If
+
+                    End If
+
+                Next lrJ
+
+            Next I
+
+            'écriture des noms
+            AffichageCarte.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
+
+            lCerclesSignesTour = lCerclesNb + 1  'pour position des noms dans l'index'
+            For I = 1 To lCerclesNb
+
+                With CarteEnCercles(I)
+
+                    txt = TousLesNoms(I)
+
+                    RectNom.Top = rectnoms(I).Top
+                    RectNom.Bottom = rectnoms(I).Bottom
+                    RectNom.Left = rectnoms(I).Left
+                    RectNom.Right = rectnoms(I).Right
+
+                    ' The pale green box is filled before the text, so the text sits on top of it.
+                    AffichageCarte.FillRectangle(Brushes.PaleGreen, rectnoms(I))
+                    AffichageCarte.DrawString(txt, policenom, Brushes.Black, _
+                            CInt(RectNom.Left - 1), _
+                            CInt(RectNom.Top - 1))
+
+                End With
+
+            Next I
+
+            'dessin des points au-dessus
+            For I = 1 To lCerclesNb
+
+                With CarteEnCercles(I)
+
+                    l1 = CInt(.CoordCercleEcran.Y - 1)
+                    r1 = CInt(.CoordCercleEcran.X - 1)
+
+                    AffichageCarte.DrawEllipse(penRouge, r1, l1, 2, 2)
+                    AffichageCarte.FillEllipse(Brushes.Red, r1, l1, 2, 2)
+
+                End With
+
+            Next I
+
+        End If
+
+        ' The bitmap is transferred before the metafile is released and before the dialog opens.
+        TransfererGraphicsVersPictureBox(CarteBitmap)
+
+        Call LibererFichierMetafile(MetaFichier)
+
+        Call DialogueCercle()
+
+    End Sub
+
+
+
+#End Region
+
+End Module

@@ -1,0 +1,20 @@
+<System.Runtime.InteropServices.ProgId("cFace_NET.cFace")> _
+Public Class cFace
+    ''' <summary>
+    ''' The constructor creates this as an empty Collection, so callers can add items immediately.
+    ''' </summary>
+    Public Indexes As Collection
+    Public UnPlanarFace As Boolean
+
+#Region "ClassConstructorDestructor"
+    Private Sub Class_Initialize_Renamed()
+        Indexes = New Collection
+    End Sub
+    Public Sub New()
+        MyBase.New()
+        Class_Initialize_Renamed()
+    End Sub
+#End Region
+
+    Public GroupID As Integer
+End Class
