@@ -17,5 +17,9 @@ namespace Terrain5
         [DispIdAttribute(1610809345)]
         [MethodImplAttribute(MethodImplOptions.InternalCall)]
         public virtual extern void SendEvents([In][Out] ref int PercentComplete, [In][Out] [Optional] [DefaultParameterValueAttribute(true)] ref bool CheckTimer);
+
+        public virtual extern event __Status_ProgressEventHandler Progress;
+
+        public virtual extern event __Status_EscKeyPressedEventHandler EscKeyPressed;
     }
 }

@@ -13,7 +13,7 @@ namespace Terrain5
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[ClassInterface(ClassInterfaceType.None)]
 	[Guid("1D5FBBF0-2E1D-4807-B846-2C8F3D88DB2C")]
-	public class TriangleMeshClass : _TriangleMesh, TriangleMesh
+	public partial class TriangleMeshClass : _TriangleMesh, TriangleMesh
 	{
 		/// <summary>
 		/// Tag has a get, a let and a set accessor that all share one DispId, which is how a

@@ -11,7 +11,7 @@ namespace Terrain5 {
     [TypeLibType(((short)(4304)))]
     [System.Runtime.InteropServices.GuidAttribute("CD1A006C-6DB9-4A9C-AEEC-3D715B4680EB")]
     [ComImport()]
-    public interface _TriangleMesh {
+    public partial interface _TriangleMesh {
         
         /// <summary>
         /// Tag is a property, so its three accessors share one DISPID. get_, let_ and set_ map to
