@@ -932,7 +932,7 @@ Imports DirectCadDataProvider
             ' If the centre encroaches any segment, those segments are split instead, and the
             ' centre is recomputed in the next round.
             If (encroachedSegment = False) Then
-                v = NewVertex()
+                v = Me.NewVertex()
                 If v = 0 Then Exit Sub
                 vertexArray(v) = newVertex
                 InsertVertex(v)

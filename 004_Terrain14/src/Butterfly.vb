@@ -142,6 +142,7 @@ Module Butterfly
 
             ' Even with nSub = 0, every point is replaced by its merged Vert entry, so
             ' near-duplicates collapse to one position.
+            MarchingCubeGeneration.Triangles(i).Initialize()
             MarchingCubeGeneration.Triangles(i).P(0) = Vert(vCorners(cc).v)
             MarchingCubeGeneration.Triangles(i).P(0).t = vCorners(cc).v
 

@@ -190,6 +190,7 @@ Pokracuj:
 
         ' P stays Nothing until MC_Triangle.Initialize runs, so each element written here needs it
         ' first.
+        Triangles(CType(NumberOfTriangles, Integer)).Initialize()
         Triangles(CType(NumberOfTriangles, Integer)).P(0) = Pruseciky(CType(b1, Integer))
         Triangles(CType(NumberOfTriangles, Integer)).P(1) = Pruseciky(CType(b2, Integer))
         Triangles(CType(NumberOfTriangles, Integer)).P(2) = Pruseciky(CType(b3, Integer))

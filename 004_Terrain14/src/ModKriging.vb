@@ -1171,4 +1171,37 @@ Optional ByVal est As Double = 0)
         Return VB6.CopyArray(lV)
     End Function
 
+    ''' <summary>
+    ''' Kriges the points of Source (a PointList, or a TriangleMesh through its vertices) onto a grid
+    ''' of xCells by yCells nodes with the current parameters, and returns the quad mesh, or Nothing
+    ''' when the kriging fails or gives a flat result.
+    ''' </summary>
+    Public Function K_GetKriging(ByVal Source As TriangleMesh) As QuadMesh
+        Return K_GetKriging(Source.GetPointList())
+    End Function
+
+    Public Function K_GetKriging(ByVal Source As PointList) As QuadMesh
+        Dim i As Integer
+        ND = Source.Count
+        ReDim xd(ND)
+        ReDim yd(ND)
+        ReDim zd(ND)
+        For i = 1 To ND
+            Source.GetPoint(i, xd(i), yd(i), zd(i))
+        Next
+        ' KTB2D reads 1 to ND; slot 0 repeats the first point so the extents scan of
+        ' GrigliaDiInterpolazione, which starts at 0, sees only data.
+        If ND > 0 Then
+            xd(0) = xd(1)
+            yd(0) = yd(1)
+            zd(0) = zd(1)
+        End If
+        Par.Initialize()
+        NXI = Par.xCells
+        NYI = Par.yCells
+        RetQuad = Nothing
+        Do_KTB2D()
+        Return RetQuad
+    End Function
+
 End Module

@@ -1616,7 +1616,14 @@ EG:
     'Premuta al tasto <esc> restituisce vero
     Function EscKey() As Boolean
         ' The high bit (&H8000) is set while the key is down at the moment of the call.
-        EscKey = (GetAsyncKeyState(Keys.Escape) And &H8000) <> 0
+        Try
+            EscKey = (GetAsyncKeyState(Keys.Escape) And &H8000) <> 0
+        Catch ex As EntryPointNotFoundException
+            ' No user32 outside Windows (Mono): the key reads as up.
+            EscKey = False
+        Catch ex As DllNotFoundException
+            EscKey = False
+        End Try
     End Function
 
 

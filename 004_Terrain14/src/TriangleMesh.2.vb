@@ -298,17 +298,17 @@ Partial Public Class TriangleMesh
             If In1 > 1 And In2 > 1 Then
                 R1 = P1
                 R2 = P2
-                R1.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
-                R2.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                R1.z = TerrModule.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                R2.z = TerrModule.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                 c.Add(m_AddLinea(R1, R2))
             ElseIf In1 > 1 And In2 < 2 Then
                 R1 = P1
-                R1.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                R1.z = TerrModule.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                 J = 0
                 Do While J <= 2
                     If TerrModule.SEGMENT_INTERSECT(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y) Then
                         Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y, R2.x, R2.y)
-                        R2.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                        R2.z = TerrModule.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                         c.Add(m_AddLinea(R1, R2))
                         Exit Do
                     End If
@@ -316,12 +316,12 @@ Partial Public Class TriangleMesh
                 Loop
             ElseIf In1 < 2 And In2 > 1 Then
                 R2 = P2
-                R2.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                R2.z = TerrModule.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                 J = 0
                 Do While J <= 2
                     If TerrModule.SEGMENT_INTERSECT(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y) Then
                         Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y, R1.x, R1.y)
-                        R1.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                        R1.z = TerrModule.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                         c.Add(m_AddLinea(R1, R2))
                         Exit Do
                     End If
@@ -336,10 +336,10 @@ Partial Public Class TriangleMesh
                         Select Case i
                             Case 1
                                 Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y, R1.x, R1.y)
-                                R1.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                                R1.z = TerrModule.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                             Case 2
                                 Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y, R2.x, R2.y)
-                                R2.z = UpgradeSupport.Triangulator_definst.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+                                R2.z = TerrModule.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                                 Exit Do
                         End Select
                     End If

@@ -414,7 +414,7 @@ Partial Public Class TriangleMesh
         End If
 
         'strutture di estrusione superficie (lato perimetrale)
-        Dim nr = ExtPerimeter.Count()
+        Dim nr = ExtPerimeter.Count
         For i = 1 To nr
             ExtPerimeter.GetPoint(i, P1.x, P1.y, P1.z, 0)
             smI.AddVertex(P1.x, P1.y, P1.z)

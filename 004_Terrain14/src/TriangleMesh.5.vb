@@ -233,7 +233,8 @@ Partial Public Class TriangleMesh
 		
 	End Sub
 	
-	Public Function GetSquareQuadMesh(ByRef NumCells As Integer, ByRef BaseQuote As Double) As QuadMesh
+	' Description: the label the program passes with its call (the text of its method choice); the grid does not use it.
+	Public Function GetSquareQuadMesh(ByRef NumCells As Integer, ByRef BaseQuote As Double, Optional ByVal Description As String = "") As QuadMesh
 		
 		Dim QuickIndex As Integer
 		Dim NextPointIdx As Integer
@@ -485,7 +486,7 @@ Partial Public Class TriangleMesh
 			
 			Application.DoEvents()
 			
-		Loop While C3T + 1 < OriginalQuoteArray
+		Loop While C3T < OriginalQuoteArray
 		
 		Return Qm
 		

@@ -241,6 +241,7 @@ Partial Public Class TriangleMesh
     Public Enum clCurveMode
         CL_PLAIN = 1
         CL_BSPLINE = 2
+        swConvex = 3
     End Enum
 
 End Class

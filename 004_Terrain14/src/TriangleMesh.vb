@@ -161,7 +161,7 @@ Partial Public Class TriangleMesh
         For iOrd = 1 To TriangleCount
             With TemplateProperties
                 .Initialize()
-                .oType = csShapes.e2dPolyLine
+                .oType = csShapes.Polyline
                 .Closed = 1
                 .DrawWidth = 1
             End With
@@ -184,7 +184,7 @@ Partial Public Class TriangleMesh
                 py(4) = py(1)
                 If oldColor <> icolor Then
                     bCol = ColorBrightNess(icolor, -10)
-                    Call CreateGradateColors(Color.Black.ToArgb, bCol, OutColors)
+                    Call CreateGradateColors(System.Drawing.Color.Black.ToArgb, bCol, OutColors)
                     oldColor = bCol
                 End If
                 GetTriangleNormal(i, Nx, Ny, Nz)
@@ -208,6 +208,7 @@ Partial Public Class TriangleMesh
        MarchingCubeGeneration.NumberOfTriangles = triangleCount        
         Dim i As Integer 
         For i = 1 To TriangleCount
+            MarchingCubeGeneration.Triangles(i).Initialize()
             MarchingCubeGeneration.Triangles(i).P(0) = Tr(i).A
             MarchingCubeGeneration.Triangles(i).P(1) = Tr(i).b
             MarchingCubeGeneration.Triangles(i).P(2) = Tr(i).C
@@ -296,6 +297,7 @@ Dim smGauss As New mSmoothGauss
     'Pass the values of the triangle mesh vertices to be smoothed
     MarchingCubeGeneration.NumberOfTriangles = TriangleCount
     For i = 1 To TriangleCount
+        MarchingCubeGeneration.Triangles(i).Initialize()
         MarchingCubeGeneration.Triangles(i).P(0) = Tr(i).A
         MarchingCubeGeneration.Triangles(i).P(1) = Tr(i).b
         MarchingCubeGeneration.Triangles(i).P(2) = Tr(i).C
@@ -340,6 +342,12 @@ Dim smGauss As New mSmoothGauss
         redim Vert(0 to PointCount)
         For i = 1 To PointCount
             tmpPointsList.GetPoint(i, Vert(i).x, Vert(i).y, Vert(i).z, 0)
+        Next
+        ' Each triangle corner takes its smoothed point, found by its point index t.
+        For i = 1 To TriangleCount
+            tmpPointsList.GetPoint(CInt(Tr(i).A.t), Tr(i).A.x, Tr(i).A.y, Tr(i).A.z)
+            tmpPointsList.GetPoint(CInt(Tr(i).b.t), Tr(i).b.x, Tr(i).b.y, Tr(i).b.z)
+            tmpPointsList.GetPoint(CInt(Tr(i).C.t), Tr(i).C.x, Tr(i).C.y, Tr(i).C.z)
         Next
     End With
     smGauss = Nothing

@@ -448,7 +448,7 @@ Termine:
 
         Next
     End Sub
-    Public Sub Initialise(ByVal Points As PointList, cCon As Collection)
+    Public Sub Initialise(ByVal Points As PointList, Optional cCon As Collection = Nothing)
         Dim j As Integer
         Dim V As Integer
         Dim i As Integer

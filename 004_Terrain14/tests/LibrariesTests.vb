@@ -1,0 +1,216 @@
+Imports Rec = DirectCadDataProvider.DataProvider.Record
+
+''' <summary>
+''' One test a job of Terrain14 and DirectCadDataProvider, on points made here, then the rules and
+''' error paths those jobs rest on. The licence check stays as it is (no licence file here).
+''' </summary>
+Public Class LibrariesTests
+
+    ' n x n points, spacing 10, on the plane z = x + 2y.
+    Private Shared Function PlanPoints(Optional n As Integer = 3) As PointList
+        Dim pl As New PointList
+        For j = 0 To n - 1
+            For i = 0 To n - 1
+                pl.AddVertex(i * 10, j * 10, i * 10 + 2 * j * 10)
+            Next
+        Next
+        Return pl
+    End Function
+
+    ' 5 x 5 points, spacing 10, flat at 0 but for a spike of 100 at (20, 20).
+    Private Shared Function SpikePoints() As PointList
+        Dim pl As New PointList
+        For j = 0 To 4
+            For i = 0 To 4
+                pl.AddVertex(i * 10, j * 10, If(i = 2 And j = 2, 100, 0))
+            Next
+        Next
+        Return pl
+    End Function
+
+    ' As the program does it: Initialise without constraints, then GetTriangleMesh.
+    Private Shared Function Triangulate(pl As PointList) As TriangleMesh
+        Dim t As New Triangulator
+        t.Initialise(pl)
+        Return t.GetTriangleMesh()
+    End Function
+
+    Private Shared Function Record(source As String, x As Double, y As Double) As Rec
+        Dim r As New Rec
+        r.Initialize()
+        r.AddVertex(x, y)
+        r.Source = source
+        Return r
+    End Function
+
+    <Fact>
+    Public Sub Triangulates_a_point_grid()
+        Dim m = Triangulate(PlanPoints())
+        Assert.Equal(9, m.PointCount)
+        Assert.Equal(8, m.TriangleCount)
+    End Sub
+
+    <Fact>
+    Public Sub Interpolates_height_inside_and_default_outside()
+        Dim m = Triangulate(PlanPoints())
+        Assert.Equal(15.0, m.InterpolateZ(5, 5), 6)
+        Assert.Equal(-5.0, m.InterpolateZ(100, 100, -5), 6)
+    End Sub
+
+    <Fact>
+    Public Sub Grids_a_mesh_into_square_quads()
+        ' Three arguments, as the program calls it.
+        Dim q = Triangulate(PlanPoints()).GetSquareQuadMesh(4, -1, "")
+        Assert.Equal(16, q.QuadCount)
+        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3, x4, y4, z4 As Double
+        For i = 1 To q.QuadCount
+            q.GetQuad(i, x1, y1, z1, x2, y2, z2, x3, y3, z3, x4, y4, z4)
+            For Each c In {(x1, y1, z1), (x2, y2, z2), (x3, y3, z3), (x4, y4, z4)}
+                If c.Item1 >= 0 And c.Item1 <= 20 And c.Item2 >= 0 And c.Item2 <= 20 Then
+                    Assert.Equal(c.Item1 + 2 * c.Item2, c.Item3, 6)
+                Else
+                    Assert.Equal(-1.0, c.Item3)
+                End If
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Traces_contour_levels_on_the_plane()
+        Dim lv = Triangulate(PlanPoints()).InterpolateCurveLevel(10, 0, 1, TriangleMesh.clCurveMode.CL_PLAIN)
+        Assert.Equal(5, lv.Count)
+        Dim x, y, z As Double
+        Dim k = 0
+        For Each p As PointList In lv
+            k += 1
+            Assert.Equal(k * 10.0, p.Elevation)
+            For i = 1 To p.Count
+                p.GetPoint(i, x, y, z)
+                Assert.Equal(p.Elevation, x + 2 * y, 6)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Contour_mode_of_the_program_gives_smoothed_levels()
+        Dim lv = Triangulate(PlanPoints()).InterpolateCurveLevel(10, 0, 1, TriangleMesh.clCurveMode.swConvex)
+        Assert.Equal(5, lv.Count)
+        Assert.True(CType(lv(1), PointList).Count > 1)
+    End Sub
+
+    <Fact>
+    Public Sub No_contour_above_the_highest_point()
+        Assert.Null(Triangulate(PlanPoints()).InterpolateCurveLevel(10, 100))
+    End Sub
+
+    <Fact>
+    Public Sub Kriging_returns_the_data_at_data_points()
+        Dim pl = PlanPoints()
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_DEFAULT, Triangulator.cKrigingConstants.KG_Spherical)
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_Nugget, 0)
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_TotalVariograms, 1)
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_Scale1, 10)
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_Coeff1, 30)
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_Aniso1, 30)
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_xCells, 3)
+        pl.KrigeSet(Triangulator.cKrigingConstants.KG_yCells, 3)
+        Dim q = pl.GetKriging()
+        Assert.Equal(4, q.QuadCount)
+        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3, x4, y4, z4 As Double
+        For i = 1 To q.QuadCount
+            q.GetQuad(i, x1, y1, z1, x2, y2, z2, x3, y3, z3, x4, y4, z4)
+            Assert.Equal(x1 + 2 * y1, z1, 6)
+            Assert.Equal(x3 + 2 * y3, z3, 6)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Smoothing_lowers_a_spike_in_the_triangles()
+        Dim m = Triangulate(SpikePoints())
+        Assert.Equal(100.0, m.InterpolateZ(20, 20))
+        m.SmoothGauss(1)
+        Dim z = m.InterpolateZ(20, 20)
+        Assert.InRange(z, 1.0, 99.0)
+        Assert.Equal(32, m.TriangleCount)
+    End Sub
+
+    <Fact>
+    Public Sub MultiPass_adds_a_centre_per_triangle()
+        Dim m = Triangulate(SpikePoints())
+        ' As the program calls it, with no constraints.
+        Dim m2 = m.MultiPass(Nothing)
+        Assert.Equal(25 + 32, m2.PointCount)
+        Assert.True(m2.TriangleCount > m.TriangleCount)
+    End Sub
+
+    <Fact>
+    Public Sub DirectCad_buffer_saves_and_loads()
+        Dim b As New ObjectsBuffer
+        b.Add(Record("Courbes", 1, 2))
+        b.Add(Record("Points", 3, 4))
+        Dim f = Path.GetTempFileName()
+        Try
+            Dim dp As New DataProvider
+            dp.SaveToFile(f, b)
+            Dim b2 = dp.LoadFromFile(f)
+            Assert.Equal(2, b2.nObj)
+            Assert.Equal(4.0, b2.Obj(2).Vert(1).y)
+            Assert.Equal("Courbes", b2.Obj(1).Source)
+        Finally
+            File.Delete(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DirectCad_load_and_save_error_paths()
+        Dim dp As New DataProvider
+        Assert.Null(dp.LoadFromFile(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())))
+        Assert.Throws(Of ApplicationException)(Sub() dp.SaveToFile(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString(), "x.bin"), New ObjectsBuffer))
+    End Sub
+
+    <Fact>
+    Public Sub Clear_by_source_then_add_again()
+        Dim b As New ObjectsBuffer
+        b.Add(Record("A", 1, 1))
+        b.Add(Record("B", 2, 2))
+        b.Add(Record("a", 3, 3))
+        ' Source codes compare without case.
+        b.Clear("A")
+        Assert.Equal(1, b.nObj)
+        Assert.Equal("B", b.Obj(1).Source)
+        ' No match leaves the buffer as it is.
+        b.Clear("Z")
+        Assert.Equal(1, b.nObj)
+        ' Removing everything leaves no room; the next Add must grow the array.
+        b.Clear("B")
+        Assert.Equal(0, b.nObj)
+        Assert.Equal(1, b.Add(Record("C", 4, 4)))
+        Assert.Equal(2, b.Add(Record("D", 5, 5)))
+        Assert.Equal("D", b.Obj(2).Source)
+    End Sub
+
+    <Fact>
+    Public Sub AddRange_keeps_positions_and_grows_on_next_add()
+        Dim a As New ObjectsBuffer
+        a.Add(Record("A", 1, 1))
+        Dim b As New ObjectsBuffer
+        b.Add(Record("B", 2, 2))
+        b.Add(Record("C", 3, 3))
+        a.AddRange(b)
+        Assert.Equal(3, a.nObj)
+        Assert.Equal({"A", "B", "C"}, {a.Obj(1).Source, a.Obj(2).Source, a.Obj(3).Source})
+        Assert.Equal(4, a.Add(Record("D", 4, 4)))
+        Assert.Equal("D", a.Obj(4).Source)
+    End Sub
+
+    <Fact>
+    Public Sub Triangle_intersection_stays_behind_the_licence()
+        Dim t As New Triangulator
+        Dim x1, y1, z1, x2, y2, z2 As Double
+        ' Two triangles that cross; without a registered licence the answer is 0.
+        Dim r = t.TriangleIntersectTriangle(0, 0, 0, 10, 0, 0, 0, 10, 0,
+                                            2, 2, -5, 2, 2, 5, 8, 2, 0, x1, y1, z1, x2, y2, z2)
+        Assert.Equal(0, r)
+    End Sub
+
+End Class
