@@ -3,15 +3,15 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-BUILD="001_Terrain5/src/Terrain5.csproj 004_Terrain14/tests/Libraries.Tests.vbproj"
-TESTS="004_Terrain14/tests/bin/Debug/net48/Libraries.Tests.dll"
+BUILD="001_Terrain5/src/Terrain5.csproj 004_Terrain14/tests/Libraries.Tests.vbproj 002_Rennodex/tests/Rennodex.Tests.vbproj"
+TESTS="004_Terrain14/tests/bin/Debug/net48/Libraries.Tests.dll 002_Rennodex/tests/bin/Debug/net48/Rennodex.Tests.dll"
 for p in $BUILD; do
   dotnet build "$p" -nologo -v:q -clp:NoSummary || { echo "build failed: $p"; echo "0 passed, 1 failed"; exit 1; }
 done
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0
 for t in $TESTS; do
-  out=$(xvfb-run -a mono "$runner" "$t" -noappdomain 2>&1); echo "$out"
+  out=$(xvfb-run -a mono "$runner" "$t" -noappdomain -parallel none 2>&1); echo "$out"
   line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -n 1)
   if [ -z "$line" ]; then failed=$((failed + 1)); continue; fi
   total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')

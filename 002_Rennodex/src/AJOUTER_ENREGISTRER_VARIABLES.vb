@@ -214,7 +214,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                 ' Item i-1 of ListView2 stands for variable i, because ListerVariableAEnregistrer
                 ' adds one item per variable in index order. Statut is always True, so only
                 ' checked variables are written.
-                Dim decocher As Boolean = Fform1.ListView2.Items.Item(i - 1).Checked
+                Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(i - 1)).Checked
                 If decocher = Statut Then
                     extension = ""
                     Select Case TypeStat(i)
@@ -240,7 +240,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                     If okVariableNom = True Then LigneSortieStat = LigneSortieStat & vbTab & .Nom
                     Dim ValeurStatStr As String
                     For i = 1 To NumColonnes
-                        Dim decocher As Boolean = Fform1.ListView2.Items.Item(i - 1).Checked
+                        Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(i - 1)).Checked
                         If decocher = Statut Then
                             ValeurStatStr = .ValeurStat(i)
                             If ValeurStatStr = StringManquant Then ValeurStatStr = "X"
@@ -318,7 +318,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                 Case "TypeRapport" : extension = "_R_"
                 Case "TypeNominal" : extension = "_N_"
             End Select
-            Dim decocher As Boolean = Fform1.ListView2.Items.Item(NumVar - 1).Checked
+            Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
             If decocher = Statut Then
                 NomColStr = NomVarStatSansType(NumVar) & extension
                 NomColStr = SQL.NettoyerNomVar(NomColStr)
@@ -401,7 +401,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                         ' RechercheVariableNom allows it, then each checked variable by rising
                         ' index. A change to either loop must be made in both.
                         For NumVar = 1 To NumVarStat
-                            Dim decocher As Boolean = Fform1.ListView2.Items.Item(NumVar - 1).Checked
+                            Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
                             If decocher = Statut Then
                                 NomColStr = CStr(TabloStat(NumLigne).ValeurStat(NumVar))
                                 ' Replace changes every X in the text, so a nominal value such as

@@ -17,6 +17,7 @@ Partial Module Calculateur
         Fform2.RadioButton6.Checked = False
         Fform2.RadioButton7.Checked = False
         Fform2.RadioButton8.Checked = False
+        Fform2.RadioButton9.Checked = False
         Fform2.RadioButton10.Checked = False
         Fform2.RadioButton11.Checked = False
 
@@ -178,6 +179,22 @@ Partial Module Calculateur
 
                 '//10 - Formules personnelles ??
                 '//---------------------------
+            ElseIf Fform2.RadioButton9.Checked Then
+                ' Every specialisation index in turn. Each index overwrites the copies and leaves a
+                ' single column, so the data are gathered again before each one. The option buttons
+                ' are left alone: checking one lists the variables again and clears the selection.
+                For Each Indice As String In {"_SPE", "_ISARD", "_EUCL", "_KHI2", "_ENTROPIE"}
+                    RassemblerDonnees(i, VariablesCalculees, CopieIdenFIJ, CopieFIJ, CopieFI, j, n)
+                    Select Case Indice
+                        Case "_SPE" : CalculerIndiceSpécialisation(CopieFIJ, CopieFI, j, n)
+                        Case "_ISARD" : CalculerIndiceIsard(CopieFIJ, CopieFI, j, n)
+                        Case "_EUCL" : CalculerIndiceEuclidien(CopieFIJ, CopieFI, j, n)
+                        Case "_KHI2" : CalculerIndiceKhi2(CopieFIJ, CopieFI, j, n)
+                        Case "_ENTROPIE" : CalculerIndiceEntropie(CopieFIJ, CopieFI, j, n)
+                    End Select
+                    AjouterNouvellesVariablesDuCalculateur(i, VariablesCalculees, CopieIdenFIJ, CopieFIJ, j, n, Indice)
+                Next Indice
+
             ElseIf Fform2.RadioButton11.Checked Then
                 ' This option computes nothing.
                 Exit Sub
@@ -899,6 +916,105 @@ VoirSuite:
             Msg += RechercheResource("T0354")
             MsgBox(Msg, MsgBoxStyle.Exclamation, "Rennodex")
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Adds the columns computed by the calculator to the statistics table, one variable per column
+    ''' of FIJ, named after the selected variable (or the base variable for one-column indices)
+    ''' and the option checked in Form2, or SuffixeIndice when given. Rows left out of the
+    ''' calculation get the missing value.
+    ''' </summary>
+    Public Sub AjouterNouvellesVariablesDuCalculateur(NomVariableBasePourcentage As String, NomsVariablesSelectionnees() As String, IdenFIJ() As String, FIJ(,) As Double, nLignesFIJ As Long, nColonnesFIJ As Long, Optional SuffixeIndice As String = "")
+        Dim Suffixe As String = ""
+        Dim kColonne, kLigne As Long
+        Dim Valeurs() As String
+        Dim NomVariable As String
+
+        If Fform2.RadioButton1.Checked Then Suffixe = "_PCT"
+        If Fform2.RadioButton10.Checked Then Suffixe = "_DPM"
+        If Fform2.RadioButton2.Checked Then Suffixe = "_TVAM" : nColonnesFIJ = 1
+        If Fform2.RadioButton3.Checked Then Suffixe = "_GINI"
+        If Fform2.RadioButton4.Checked Then Suffixe = "_SPE"
+        If Fform2.RadioButton5.Checked Then Suffixe = "_ISARD"
+        If Fform2.RadioButton6.Checked Then Suffixe = "_EUCL"
+        If Fform2.RadioButton7.Checked Then Suffixe = "_KHI2"
+        If Fform2.RadioButton8.Checked Then Suffixe = "_ENTROPIE"
+        If SuffixeIndice <> "" Then Suffixe = SuffixeIndice
+
+        For kColonne = 1 To nColonnesFIJ
+            ' The indices leave a single column that describes the whole selection, so it takes the
+            ' base variable's name when there is one.
+            If nColonnesFIJ = 1 And NomVariableBasePourcentage <> "" And Not Fform2.RadioButton1.Checked And Not Fform2.RadioButton2.Checked Then
+                NomVariable = NomVariableBasePourcentage & Suffixe
+            Else
+                NomVariable = NomsVariablesSelectionnees(kColonne) & Suffixe
+            End If
+            ReDim Valeurs(nLignesFIJ)
+            For kLigne = 1 To nLignesFIJ
+                If FIJ(kLigne, kColonne) = -1.0E+99 Then
+                    Valeurs(kLigne) = StringManquant
+                Else
+                    Valeurs(kLigne) = Str(FIJ(kLigne, kColonne))
+                End If
+            Next kLigne
+            AjouterVariableCalculee(NomVariable, "TypeRapport", IdenFIJ, Valeurs, nLignesFIJ)
+            nNouvellesVariablesCalculateur += 1
+        Next kColonne
+    End Sub
+
+    ''' <summary>
+    ''' Writes one variable into TabloStat and into the statistics carried by the map layers, by
+    ''' identifier. A variable of the same name and type is overwritten; otherwise it is added at
+    ''' the end of the list. Identifiers absent from Iden() get StringManquant.
+    ''' </summary>
+    Public Sub AjouterVariableCalculee(NomVariable As String, TypeVariable As String, Iden() As String, Valeurs() As String, nValeurs As Long)
+        Dim NumVar, i, k, NumCalque As Long
+        Dim Extension As String = "_R_"
+        Dim Table As New Dictionary(Of String, String)
+
+        Select Case TypeVariable
+            Case "TypeQuantité" : Extension = "_Q_"
+            Case "TypeNominal" : Extension = "_N_"
+        End Select
+        For i = 1 To nValeurs
+            If Not Table.ContainsKey(Iden(i)) Then Table.Add(Iden(i), Valeurs(i))
+        Next i
+
+        NumVar = 0
+        For i = 1 To NumVarStat
+            If NomVarStatSansType(i) = NomVariable And TypeStat(i) = TypeVariable Then NumVar = i : Exit For
+        Next i
+        If NumVar = 0 Then
+            NumVarStat += 1
+            NumVar = NumVarStat
+            NumColFichierStat += 1
+            ReDim Preserve NomColFichierStat(NumColFichierStat)
+            ReDim Preserve NomVarStat(NumVarStat)
+            ReDim Preserve NomVarStatSansType(NumVarStat)
+            ReDim Preserve TypeStat(NumVarStat)
+            ReDim Preserve NouvelleVariable(NumVarStat)
+            NomColFichierStat(NumColFichierStat) = NomVariable
+            NomVarStat(NumVar) = NomVariable & Extension
+            NomVarStatSansType(NumVar) = NomVariable
+            TypeStat(NumVar) = TypeVariable
+            NouvelleVariable(NumVar) = True
+        End If
+
+        For i = 1 To UBound(TabloStat)
+            If UBound(TabloStat(i).ValeurStat) < NumVar Then ReDim Preserve TabloStat(i).ValeurStat(CInt(NumVar))
+            If Not Table.TryGetValue(TabloStat(i).Iden, TabloStat(i).ValeurStat(NumVar)) Then TabloStat(i).ValeurStat(NumVar) = StringManquant
+        Next i
+        For NumCalque = 1 To NumCalquesAI
+            With FondAI(NumCalque)
+                For k = 1 To .NumUnitesCalqueAI
+                    If .DataCalque(k).Stat.ValeurStat IsNot Nothing Then
+                        If UBound(.DataCalque(k).Stat.ValeurStat) < NumVar Then ReDim Preserve .DataCalque(k).Stat.ValeurStat(CInt(NumVar))
+                        If Not Table.TryGetValue(.DataCalque(k).Iden, .DataCalque(k).Stat.ValeurStat(NumVar)) Then .DataCalque(k).Stat.ValeurStat(NumVar) = StringManquant
+                    End If
+                Next k
+            End With
+        Next NumCalque
+        NouvellesVariablesAjoutees = True
     End Sub
 
 End Module

@@ -1063,6 +1063,7 @@ caro:
         Dim moy, ect, v, val, d As Double
         Dim e, e1, een, een1, ez, j, k, jj, jjj, jjjj, ic, ject1, mAcum As Double
         Dim jfin, ifin As Long
+        Dim io As Long
 
         ' Jenks needs at least one more value than classes. The user's class count is lowered to n
         ' − 1, and Nclas is changed along with it.

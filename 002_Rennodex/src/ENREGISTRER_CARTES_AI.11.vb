@@ -11,7 +11,6 @@ Partial Module ENREGISTRER_CARTES_AI
 
         Dim folderSelect As FolderBrowserDialog
         folderSelect = New FolderBrowserDialog
-        folderSelect.AutoUpgradeEnabled = False
 
         folderSelect.RootFolder = System.Environment.SpecialFolder.Desktop
         folderSelect.Description = RechercheResource("T0810")

@@ -358,7 +358,7 @@ FinIdentiteCercle2:
         Dim TailleTitreLegende As Integer = 18 : If Fform1.RadioButton11.Checked Then TailleTitreLegende = 12
         Dim CarteFont1 As New Font("Arial Narrow", TailleTitreLegende)
         Dim Y3, X3 As Double
-        Dim Taille3 As Single = SizeTexte
+        Dim Taille3 As Single = SizeNom
         ' Décomposition de la légende 
         Select Case TypeCarteEnCours
             Case "CerclesColores", "Choro+Cercles"
@@ -387,7 +387,7 @@ FinIdentiteCercle2:
         Dim NumRadio As Long
         For NumeroCercle = 0 To 5
             NumRadio = -1
-            For Each ctrl As RadioButton In LesParams
+            For Each ctrl As Object In LesParams
                 NumRadio = NumRadio + 1
                 ' NumRadio / 3 is a floating division, so it equals NumeroCercle only at NumRadio
                 ' 0, 3, 6 … 15. That makes every third button in Panel7 the switch for one legend
@@ -450,6 +450,13 @@ Pas_Positif_Negatif:
         FileStreamAI.WriteLine(LigneEcrire)
     End Sub
     ' 
+    ''' <summary>
+    ''' Name of the circle variable, without its type, as the circle legend shows it.
+    ''' </summary>
+    Public Function NomVarCerclePourLeg() As String
+        Return NomVarStatSansType(NumVarSelectCercle)
+    End Function
+
     Public Function CouleurSurfacesGdiToAI(ByVal couleur As System.Drawing.Color) As String
         ' Convertir la couleur GDI+ en couleur Postscript pour les surfaces
         Dim CouleurPostscript As String

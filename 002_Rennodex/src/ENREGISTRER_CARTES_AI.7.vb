@@ -539,4 +539,65 @@ Partial Module ENREGISTRER_CARTES_AI
 		EcrireTexteAI(xxPost, yy, TexteIdentite, FileStreamAI, 8)
 	End Sub
 #End Region
+	''' <summary>
+	''' Writes the 3D view of a smoothing as an AI file: each drawn cell of the grid (points,
+	''' projected by PERSPECTIVE into trans(1), trans(2)) is filled with the pen of its class
+	''' (Klasses), outlined when ContourCarreau is 1, in the order the screen draws them (from back
+	''' to front); then the smoothing legend.
+	''' </summary>
+	Private Sub C10a_Lissages3DTracerAI(ByRef FichierCarteEnregistree As String)
+
+		FichierCarteEnregistree = NommerFichierAI()
+		If FichierCarteEnregistree = "" Then Exit Sub
+		FileStreamAI = New StreamWriter(FichierCarteEnregistree)
+		EcrirePrologueAI()
+
+		Dim NomVarActive As String = ""
+		Select Case TypeCarteEnCoursOld
+			Case "Lissages" : NomVarActive = NomVarStatSansType(NumVarSelectCouleur)
+			Case "Huff" : NomVarActive = NomVarStatSansType(NumVarSelectCercle)
+		End Select
+		FileStreamAI.WriteLine(RecoderTexteAI("%AI5_BeginLayer" & vbCrLf & "1 1 1 1 0 0 2 79 255 79 Lb" & vbCrLf & "(" & NomVarActive & ")" & " Ln"))
+
+		For Each Carreau As Point In Carreaux3DOrdonnes()
+			Dim i As Integer = Carreau.X, j As Integer = Carreau.Y
+			FileStreamAI.WriteLine(PinceauxChoroPost(Math.Min(Klasses(i, j), UBound(PinceauxChoroPost))))
+			FileStreamAI.WriteLine(CouleurContoursGdiToAI(Color.Black))
+			FileStreamAI.WriteLine("0.2 w")
+			Dim Coins() As Point = {New Point(i, j), New Point(i + 1, j), New Point(i + 1, j + 1), New Point(i, j + 1)}
+			For k As Integer = 0 To 3
+				With points(Coins(k).X, Coins(k).Y)
+					FileStreamAI.WriteLine(Str(Math.Round(XminTousCalques + .trans(1), 4)) & " " & Str(Math.Round(YmaxTousCalques - .trans(2), 4)) & IIf(k = 0, " m", " l"))
+				End With
+			Next
+			' "b" fills and strokes the cell, "f" only fills it.
+			FileStreamAI.WriteLine(IIf(ContourCarreau = 1, "b", "f"))
+		Next
+		FileStreamAI.WriteLine("LB" & vbCrLf & "%AI5_EndLayer--")
+
+		C8b_LissageLegendeAI()
+		EcrireTrailerAI()
+		FileStreamAI.Close()
+	End Sub
+
+	''' <summary>
+	''' Cells of the 3D grid to draw (DoitTracer), each named by its first corner in points, from
+	''' back to front: in the order of the summed depth trans(3) of their corners, as on screen.
+	''' </summary>
+	Public Function Carreaux3DOrdonnes() As List(Of Point)
+		Dim Carreaux As New List(Of Point)
+		Dim Cles As New List(Of Double)
+		For i As Integer = 1 To UBound(points, 1) - 1
+			For j As Integer = 1 To UBound(points, 2) - 1
+				If DoitTracer(i, j) Then
+					Carreaux.Add(New Point(i, j))
+					Cles.Add(points(i, j).trans(3) + points(i + 1, j).trans(3) + points(i + 1, j + 1).trans(3) + points(i, j + 1).trans(3))
+				End If
+			Next
+		Next
+		Dim Ordre() As Point = Carreaux.ToArray
+		Array.Sort(Cles.ToArray, Ordre)
+		Return New List(Of Point)(Ordre)
+	End Function
+
 End Module

@@ -274,7 +274,7 @@ SuivantLigneFiltrer:
             xDepartLigneAI = Round(XmaxTousCalques + 20, 4)
             ' Worked positions: with XmaxTousCalques = 500, the title is at x 520, samples run
             ' from 520 to 560, values end at 600 and names start at 610.
-            EcrireTexteAI(xDepartLigneAI, yDepartLigneAI, RecoderTexteAI(SauvNomVarLigne), FileStreamAI)
+            EcrireTexteAI(xDepartLigneAI, yDepartLigneAI, RecoderTexteAI(SauvNomVarLigne), FileStreamAI, 10)
             'Descendre texte
             yDepartLigneAI -= 15
             xFinLigneAI = xDepartLigneAI + 45
@@ -327,9 +327,9 @@ SuivantLigneFiltrer:
                     ' Assigning the Double to a String converts with the current culture, unlike
                     ' Str elsewhere, so the legend value may show a comma as decimal separator.
                     ValeurLegende = ValeurStat
-                    EcrireTexteJustifDroiteAI(xFinLigneAI + 35, yDepartLigneAI, ValeurLegende, FileStreamAI)
+                    EcrireTexteJustifDroiteAI(xFinLigneAI + 35, yDepartLigneAI, ValeurLegende, FileStreamAI, 8)
                     'Write Name
-                    EcrireTexteAI(xFinLigneAI + 45, yDepartLigneAI, NomCercleLegende, FileStreamAI)
+                    EcrireTexteAI(xFinLigneAI + 45, yDepartLigneAI, NomCercleLegende, FileStreamAI, 8)
                     ' The next entry goes down by this entry's thickness plus 12, so a width of 4
                     ' moves y down 16.
                     yDepartLigneAI = yDepartLigneAI - .RayonCercleAI - 12
@@ -379,7 +379,7 @@ SuivantTracer:
                     FileStreamAI.WriteLine(EcritureNomCercleLegende)
                 End If
                 EcritureNomCercleLegende = RechercheResource("T0282")
-                EcrireTexteAI(xFinLigneAI + 10, yDepartLigneAI, EcritureNomCercleLegende, FileStreamAI)
+                EcrireTexteAI(xFinLigneAI + 10, yDepartLigneAI, EcritureNomCercleLegende, FileStreamAI, 8)
             End If
 
             'Titre: Oubli
@@ -409,7 +409,7 @@ SuivantTracer:
                     FileStreamAI.WriteLine(EcritureNomCercleLegende)
                 End If
                 EcritureNomCercleLegende = RechercheResource("T0283")
-                EcrireTexteAI(xFinLigneAI + 10, yDepartLigneAI, EcritureNomCercleLegende, FileStreamAI)
+                EcrireTexteAI(xFinLigneAI + 10, yDepartLigneAI, EcritureNomCercleLegende, FileStreamAI, 8)
             End If
 
 
@@ -667,5 +667,12 @@ SuivantTracer:
         FileStreamAI.Close()
 
     End Sub
+
+    ''' <summary>
+    ''' Reads a number written with a dot (English) or with the local decimal comma.
+    ''' </summary>
+    Public Function RennodexEnglishToLocal(ByVal Valeur As String) As Double
+        Return Val(Replace(Valeur, ",", "."))
+    End Function
 
 End Module

@@ -38,13 +38,13 @@ Module ENREGISTRER_CARTES_KML
             Try
                 ' A leftover Temp.kml is removed first, so that the existence check in
                 ' AfficherCarteDansGoogleEarthPro can only find a file written by this export.
-                System.IO.File.Delete(MonDocumentDirectory + "\Rennodex Alias\Temp.kml")
+                System.IO.File.Delete(MonDocumentDirectory + "\Rennodex alias\Temp.kml")
             Catch
             End Try
         End If
 
         If YaGoogleEarthPro = True Then
-            NomFichier = MonDocumentDirectory + "\Rennodex Alias\Temp.kml"
+            NomFichier = MonDocumentDirectory + "\Rennodex alias\Temp.kml"
         End If
 
         CheminFichierKmz = ""
@@ -54,7 +54,7 @@ Module ENREGISTRER_CARTES_KML
             CheminFichierKmz = NomFichier
             ' For KMZ the KML is first written to Temp.kml, then zipped to the chosen path, and
             ' the temporary file is deleted.
-            NomFichier = MonDocumentDirectory + "\Rennodex Alias\Temp.kml"
+            NomFichier = MonDocumentDirectory + "\Rennodex alias\Temp.kml"
         End If
 
         FileStreamAI = New StreamWriter(NomFichier)
@@ -67,16 +67,13 @@ Module ENREGISTRER_CARTES_KML
         TracerCalqueHabillageKML(FileStreamAI)
 
         ' In the combined map the still-open stream goes to C3aCerclesKML, which appends the
-        ' circles, writes the closing tags and closes the file. Returning here keeps the closing
-        ' tags from being written twice and the stream from being closed before the circles are
-        ' added.
+        ' circles, writes the closing tags and closes the file; the KMZ is then made here.
         If TypeCarteEnCours = "Choro+Cercles" Then
             C3aCerclesKML(FileStreamAI)
-            Exit Sub
+        Else
+            EcrireFermerKML(FileStreamAI)
+            FileStreamAI.Close()
         End If
-
-        EcrireFermerKML(FileStreamAI)
-        FileStreamAI.Close()
 
         If CheminFichierKmz <> "" Then
             ConvertKmlToKmz(NomFichier, CheminFichierKmz)
@@ -114,13 +111,13 @@ Module ENREGISTRER_CARTES_KML
                 Fform1.Text = RechercheResource("T0825")
             Else
                 Try
-                    System.IO.File.Delete(MonDocumentDirectory + "\Rennodex Alias\Temp.kml")
+                    System.IO.File.Delete(MonDocumentDirectory + "\Rennodex alias\Temp.kml")
                 Catch
 
                 End Try
             End If
             If YaGoogleEarthPro = True Then
-                NomFichier = MonDocumentDirectory + "\Rennodex Alias\Temp.kml"
+                NomFichier = MonDocumentDirectory + "\Rennodex alias\Temp.kml"
             End If
 
             CheminFichierKmz = ""
@@ -128,7 +125,7 @@ Module ENREGISTRER_CARTES_KML
             'on a le kmz, on traite le kml
             If Path.GetExtension(NomFichier) = ".kmz" Then
                 CheminFichierKmz = NomFichier
-                NomFichier = MonDocumentDirectory + "\Rennodex Alias\Temp.kml"
+                NomFichier = MonDocumentDirectory + "\Rennodex alias\Temp.kml"
             End If
 
             FileStreamAI = New StreamWriter(NomFichier)
@@ -639,12 +636,10 @@ Module ENREGISTRER_CARTES_KML
         Try
             YaGoogleEarthPro = True
             ' With YaGoogleEarthPro set, the export skips the save dialog and writes Temp.kml to
-            ' the Rennodex Alias folder.
+            ' the Rennodex alias folder.
             EnregistrerCarteKML()
 
             Dim MonDocumentDirectory As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-            ' Windows paths ignore case, so "Rennodex alias" is the same folder as the "Rennodex
-            ' Alias" used by the export routines.
             path = MonDocumentDirectory + "\Rennodex alias\Temp.kml"
 
             'Verify file existence
@@ -681,6 +676,200 @@ Module ENREGISTRER_CARTES_KML
         Application.DoEvents()
 
     End Sub
+
+    ''' <summary>
+    ''' Writes the areas of one layer in geographic coordinates (FondCoordGeo) as KML placemarks.
+    ''' "CarteChoro" writes the choropleth areas filled with their colour and with their balloon
+    ''' data, "Habillage" the outlines of a dressing layer in the colour RgbHabillage (KML
+    ''' aabbggrr), as the AI export strokes them. Tessellate drapes the areas over the relief.
+    ''' PositionCalque returns the layer's index in FondCoordGeo, 0 when the layer is not in it.
+    ''' </summary>
+    Public Sub TracerPolygonesKML(ByVal FileStreamAI As StreamWriter, ByRef PositionCalque As Long,
+                                  ByVal Tessellate As Boolean, ByVal TracerContours As Boolean,
+                                  ByVal FonctionCalque As String, ByVal NomCalqueHabillage As String,
+                                  ByVal RgbHabillage As String)
+
+        Dim CouleurSurface, CouleurContour, IdenCarteKML, NomKML, ValeurKML, ClasseKML, ModaliteKML As String
+        Dim NomDossier As String
+
+        PositionCalque = RecherchePositionCalqueKML(FonctionCalque, NomCalqueHabillage)
+        If PositionCalque = 0 Then Exit Sub
+
+        NomDossier = FondCoordGeo(PositionCalque).NomCalque
+        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + NomDossier + "</name>" + vbCrLf)
+
+        For p As Long = 1 To FondCoordGeo(PositionCalque).nPolygones
+            With FondCoordGeo(PositionCalque).FondPolygone(p)
+                If FonctionCalque = "CarteChoro" Then
+                    CouleurSurface = "" : CouleurContour = "" : IdenCarteKML = "" : NomKML = ""
+                    ValeurKML = "" : ClasseKML = "" : ModaliteKML = ""
+                    RechercherCouleurChoroKML(.Iden, CouleurSurface, CouleurContour, IdenCarteKML, NomKML, ValeurKML, ClasseKML, ModaliteKML)
+                    ' An area that is not on the map has no entry in CarteChoro.
+                    If IdenCarteKML = "" Then Continue For
+                    FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + NomKML + "</name>" + vbCrLf)
+                    EcrireValeursBulleChoroKML(FileStreamAI, IdenCarteKML, NomKML, ValeurKML, ClasseKML, ModaliteKML)
+                    ' "none" means the areas are drawn without outline.
+                    If CouleurContour = "none" Then
+                        EcrireStylePolygoneKML(FileStreamAI, TransparenceKMLSurface() + CouleurSurface, "FF000000", True, False)
+                    Else
+                        EcrireStylePolygoneKML(FileStreamAI, TransparenceKMLSurface() + CouleurSurface, "FF" + CouleurContour, True, TracerContours)
+                    End If
+                Else
+                    FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + .Iden + "</name>" + vbCrLf)
+                    EcrireStylePolygoneKML(FileStreamAI, RgbHabillage, RgbHabillage, False, TracerContours)
+                End If
+                EcrirePolygoneKML(FileStreamAI, .Coord, .nPointsPoly, Tessellate)
+                FileStreamAI.Write("  </Placemark>" + vbCrLf)
+            End With
+        Next
+
+        FileStreamAI.Write("</Folder>" + vbCrLf)
+
+    End Sub
+
+    ''' <summary>
+    ''' Writes the areas of a dressing layer under a circle map: outlines only, in the colour
+    ''' RgbHabillage, so that the circles stay visible.
+    ''' </summary>
+    Public Sub TracerHabillageCerclesKML(ByVal FileStreamAI As StreamWriter, ByVal PositionCalque As Long,
+                                         ByVal NomCalqueHabillage As String, ByVal RgbHabillage As String)
+
+        If PositionCalque = 0 Then Exit Sub
+
+        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + NomCalqueHabillage + "</name>" + vbCrLf)
+        For p As Long = 1 To FondCoordGeo(PositionCalque).nPolygones
+            With FondCoordGeo(PositionCalque).FondPolygone(p)
+                FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + .Iden + "</name>" + vbCrLf)
+                EcrireStylePolygoneKML(FileStreamAI, RgbHabillage, RgbHabillage, False, True)
+                EcrirePolygoneKML(FileStreamAI, .Coord, .nPointsPoly, True)
+                FileStreamAI.Write("  </Placemark>" + vbCrLf)
+            End With
+        Next
+        FileStreamAI.Write("</Folder>" + vbCrLf)
+
+    End Sub
+
+    ''' <summary>
+    ''' Writes the circles of CarteEnCercles as round polygons with their balloon data. The centre
+    ''' of each circle is the mean of its unit's points in FondCoordGeo; its radius goes from map
+    ''' units to degrees by the ratio of the latitude span of FondCoordGeo to the Y span of all
+    ''' layers, and is widened east-west by CalculerCorrectionLatitude.
+    ''' </summary>
+    Public Sub TracerCerclesKML(ByVal FileStreamAI As StreamWriter, ByRef PositionCalque As Long,
+                                ByVal Tessellate As Boolean, ByVal TracerContours As Boolean,
+                                ByVal FonctionCalque As String, ByVal NomCalqueHabillage As String,
+                                ByVal RgbHabillage As String)
+
+        Const nCotes As Integer = 36
+        Dim LatMin As Double = 1.0E+99, LatMax As Double = -1.0E+99
+        Dim DegresParUnite, Lon0, Lat0, Rayon, Correction As Double
+        Dim CouleurSurface, CouleurContour, ValeurKML As String
+        Dim Contour(nCotes) As PointF
+
+        PositionCalque = RecherchePositionCalqueKML(FonctionCalque, NomCalqueHabillage)
+        If PositionCalque = 0 Then Exit Sub
+
+        ' Latitude span of the geographic layers, against the Y span of the map.
+        For c As Long = 1 To UBound(FondCoordGeo)
+            For p As Long = 1 To FondCoordGeo(c).nPolygones
+                With FondCoordGeo(c).FondPolygone(p)
+                    For k As Long = 1 To .nPointsPoly
+                        LatMin = Math.Min(LatMin, .Coord(k).Y)
+                        LatMax = Math.Max(LatMax, .Coord(k).Y)
+                    Next
+                End With
+            Next
+        Next
+        DegresParUnite = 0
+        If YmaxTousCalques > YminTousCalques And LatMax > LatMin Then DegresParUnite = (LatMax - LatMin) / (YmaxTousCalques - YminTousCalques)
+
+        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + FondCoordGeo(PositionCalque).NomCalque + "</name>" + vbCrLf)
+
+        For i As Long = 1 To UBound(CarteEnCercles)
+            With CarteEnCercles(i)
+                ' Centre of the unit in geographic coordinates.
+                Dim Trouve As Boolean = False
+                For p As Long = 1 To FondCoordGeo(PositionCalque).nPolygones
+                    If FondCoordGeo(PositionCalque).FondPolygone(p).Iden = .IdenCercle Then
+                        Dim Poly As Polygone = FondCoordGeo(PositionCalque).FondPolygone(p)
+                        If Poly.nPointsPoly < 1 Then Exit For
+                        Lon0 = 0 : Lat0 = 0
+                        For k As Long = 1 To Poly.nPointsPoly
+                            Lon0 += Poly.Coord(k).X
+                            Lat0 += Poly.Coord(k).Y
+                        Next
+                        Lon0 /= Poly.nPointsPoly
+                        Lat0 /= Poly.nPointsPoly
+                        Trouve = True
+                        Exit For
+                    End If
+                Next
+                If Not Trouve Then Continue For
+
+                Rayon = .RayonCercleAI * DegresParUnite
+                Correction = CalculerCorrectionLatitude(Math.Abs(Lat0))
+                For k As Integer = 0 To nCotes - 1
+                    Contour(k + 1) = New PointF(CSng(Lon0 + Rayon * Math.Cos(2 * Math.PI * k / nCotes) / Correction),
+                                                CSng(Lat0 + Rayon * Math.Sin(2 * Math.PI * k / nCotes)))
+                Next
+
+                ' Post colours are "r g b" fractions; KML wants aabbggrr.
+                CouleurSurface = CouleurHexaSVG(.CouleurDisquePost)
+                CouleurSurface = Mid(CouleurSurface, 5, 2) + Mid(CouleurSurface, 3, 2) + Mid(CouleurSurface, 1, 2)
+                CouleurContour = CouleurHexaSVG(.CouleurCirconferencePost)
+                CouleurContour = Mid(CouleurContour, 5, 2) + Mid(CouleurContour, 3, 2) + Mid(CouleurContour, 1, 2)
+
+                ValeurKML = Math.Round(.ValeurStatCercleSignee, 3).ToString
+                FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + .NomCercle + "</name>" + vbCrLf)
+                EcrireValeursBulleCerclesKML(FileStreamAI, .IdenCercle, .NomCercle, ValeurKML, .ClasseStatCouleur.ToString, .ValeurStatCouleur)
+                EcrireStylePolygoneKML(FileStreamAI, TransparenceKMLSurface() + CouleurSurface, "FF" + CouleurContour, .Disque, TracerContours)
+                EcrirePolygoneKML(FileStreamAI, Contour, nCotes, Tessellate)
+                FileStreamAI.Write("  </Placemark>" + vbCrLf)
+            End With
+        Next
+
+        FileStreamAI.Write("</Folder>" + vbCrLf)
+
+    End Sub
+
+    ''' <summary>
+    ''' Alpha of the area colours: TransparenceKML when it is set, else opaque.
+    ''' </summary>
+    Private Function TransparenceKMLSurface() As String
+        If Len(TransparenceKML) = 2 Then Return TransparenceKML
+        Return "FF"
+    End Function
+
+    Private Sub EcrireStylePolygoneKML(ByVal FileStreamAI As StreamWriter, ByVal CouleurSurface As String, ByVal CouleurContour As String,
+                                       ByVal Remplir As Boolean, ByVal Contourner As Boolean)
+        Dim ChaineKML As String
+        ChaineKML = "      <Style>"
+        ChaineKML = ChaineKML + vbCrLf + "        <LineStyle><color>" + CouleurContour + "</color><width>1</width></LineStyle>"
+        ChaineKML = ChaineKML + vbCrLf + "        <PolyStyle><color>" + CouleurSurface + "</color><fill>" + IIf(Remplir, "1", "0") + "</fill><outline>" + IIf(Contourner, "1", "0") + "</outline></PolyStyle>"
+        ChaineKML = ChaineKML + vbCrLf + "      </Style>" + vbCrLf
+        FileStreamAI.Write(ChaineKML)
+    End Sub
+
+    ''' <summary>
+    ''' Writes one closed ring of points 1 to nPoints (longitude, latitude) as a KML Polygon.
+    ''' </summary>
+    Private Sub EcrirePolygoneKML(ByVal FileStreamAI As StreamWriter, ByVal Coord() As PointF, ByVal nPoints As Long, ByVal Tessellate As Boolean)
+        If nPoints < 1 Then Exit Sub
+        Dim Sb As New System.Text.StringBuilder
+        Sb.Append("      <Polygon><tessellate>" + IIf(Tessellate, "1", "0") + "</tessellate><outerBoundaryIs><LinearRing><coordinates>")
+        For k As Long = 1 To nPoints
+            Sb.Append(CoordonneeKML(Coord(k)) + " ")
+        Next
+        ' A KML ring ends on its first point.
+        If Coord(nPoints) <> Coord(1) Then Sb.Append(CoordonneeKML(Coord(1)))
+        Sb.Append("</coordinates></LinearRing></outerBoundaryIs></Polygon>" + vbCrLf)
+        FileStreamAI.Write(Sb.ToString)
+    End Sub
+
+    Private Function CoordonneeKML(ByVal Point As PointF) As String
+        ' Str always writes a dot; KML wants "longitude,latitude,altitude" without spaces.
+        Return Trim(Str(Math.Round(Point.X, 6))) + "," + Trim(Str(Math.Round(Point.Y, 6))) + ",0"
+    End Function
 
     Sub ConvertKmlToKmz(kmlFilePath As String, kmzFilePath As String)
         'Convertir Kml to Kmz

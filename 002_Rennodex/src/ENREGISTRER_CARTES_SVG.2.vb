@@ -31,7 +31,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                   Texte & "</tspan></text>")
     End Sub
 
-    Private Sub C1d_ChoroRapportHistogrammeSVG()
+    Public Sub C1d_ChoroRapportHistogrammeSVG()
 
         Dim NomVar As String = NomVarStatSansType(NumVarSelectCouleur)
         Dim Titre As String = RechercheResource("T0207") & " " & NomVar
@@ -67,7 +67,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim DensiteAUtiliser(Nclas) As Double
         Dim coul(0, 0) As Integer
 
-        Call SelectionnerGammeCouleur(coul)
+        Call GAMMES_COULEURS.SelectionnerGammeCouleur(coul)
 
         '............................................
         '   Recherche de l'effectif maxi
@@ -357,7 +357,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         FileStreamAI.WriteLine("</g>") 'description
     End Sub
 
-    Private Sub C2d_ChoroNominaleDiagramBatonsSVG()
+    Public Sub C2d_ChoroNominaleDiagramBatonsSVG()
 
         Dim NomVar As String = NomVarStatSansType(NumVarSelectCouleur)
         Dim Titre As String = RechercheResource("T1102") & " " & NomVar

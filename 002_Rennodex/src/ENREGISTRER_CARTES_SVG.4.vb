@@ -4,7 +4,7 @@ Partial Module ENREGISTRER_CARTES_SVG
     ''' Writes one Inkscape layer group per Panel4 entry to be exported, with one path per object of
     ''' the matching FondAI layer.
     ''' </summary>
-    Private Sub CarteHabillageSVG()
+    Public Sub CarteHabillageSVG()
 
         Dim Nom As String = "", NumCalqueCarreaux As Long = 0, CalquePoly As Integer
         Dim Codage As String, Ligne As String, NomCalquePoly As String, NomCalqueLit As String, FichierPoly As String

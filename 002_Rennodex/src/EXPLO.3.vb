@@ -297,6 +297,20 @@ Partial Module EXPLO
             End If
         Next i
 
+        ' The colouring list: entry 0 for no variable, then the nominal variables.
+        Form4.ListBox4.Items.Clear()
+        Form4.ListBox4.Items.Add(RechercheResource("R334"))
+        ReDim RangVariablesColoriageDiagTriExplo(0)
+        NumVar = 0
+        For i = 1 To NumVarStat
+            If TypeStat(CInt(i)) = "TypeNominal" Then
+                Form4.ListBox4.Items.Add(NomVarStatSansType(CInt(i)))
+                NumVar += 1
+                ReDim Preserve RangVariablesColoriageDiagTriExplo(NumVar)
+                RangVariablesColoriageDiagTriExplo(NumVar) = i
+            End If
+        Next i
+
         ' Lets the form repaint the refilled lists before the caller continues.
         System.Windows.Forms.Application.DoEvents()
 

@@ -634,4 +634,149 @@ Partial Module EXPLO
 
     End Sub
 
+    ''' <summary>
+    ''' Prepares the surface the ternary diagram is drawn on: a bitmap the size of Form4.PictureBox1
+    ''' (at least the 320 pixels the triangle needs), recorded into the metafile FichierDiagTriExplo
+    ''' instead when a file name is given.
+    ''' </summary>
+    Sub DiagTriExploDefinirEspaceGraphique(ByVal FichierDiagTriExplo As String)
+        Try
+            Dim LargeurGraph As Integer = Math.Max(Form4.PictureBox1.Width, 320)
+            Dim HauteurGraph As Integer = Math.Max(Form4.PictureBox1.Height, 320)
+
+            BitmapDiagTriExplo = New Bitmap(LargeurGraph, HauteurGraph)
+            AffichageDiagTriExplo = Graphics.FromImage(BitmapDiagTriExplo)
+
+            If FichierDiagTriExplo <> "" Then
+                Dim HdcGraph As IntPtr = AffichageDiagTriExplo.GetHdc
+                Dim MonFichier As New System.IO.FileInfo(FichierDiagTriExplo)
+                If MonFichier.Exists Then MonFichier.Delete()
+                MetaFichierGraphiqueDiagTriExplo = New System.Drawing.Imaging.Metafile(FichierDiagTriExplo, HdcGraph, System.Drawing.Imaging.EmfType.EmfPlusDual)
+                AffichageDiagTriExplo.ReleaseHdc(HdcGraph)
+                AffichageDiagTriExplo.Dispose()
+                AffichageDiagTriExplo = Graphics.FromImage(MetaFichierGraphiqueDiagTriExplo)
+            End If
+
+            AffichageDiagTriExplo.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
+
+        Catch ex As Exception
+            MsgBox(ex.Message & vbCrLf & vbCrLf & RechercheResource("T0808") _
+                   & vbCrLf & vbCrLf & "DiagTriExploDefinirEspaceGraphique" & vbCrLf & vbCrLf & RechercheResource("T0139") & vbCrLf,
+                   MsgBoxStyle.Exclamation, "Rennodex")
+            End
+        End Try
+
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Shows in Form4.Label7 the identifier, name and three shares of the first area drawn within 2
+    ''' pixels of the pointer; hides the label when there is none.
+    ''' </summary>
+    Public Sub DiagTriExploClic(PointClic As Point)
+        Dim RayonClic As Long = 2
+        Dim N As Long
+
+        If PointExploClic Is Nothing Then Exit Sub
+        N = UBound(PointExploClic)
+        For i As Long = 1 To N
+            Dim PointSelection As Point = PointExploClic(i)
+            If PointSelection.IsEmpty Or X_DiagTri(i) = -1.0E+99 Then Continue For
+            If PointClic.X - RayonClic <= PointSelection.X And PointClic.X + RayonClic >= PointSelection.X And PointClic.Y - RayonClic <= PointSelection.Y And PointClic.Y + RayonClic >= PointSelection.Y Then
+                Dim Texte As String = RTrim(IdenDiagTri(i)) & " " & RTrim(NomExplo(i))
+                Texte = Texte & vbCrLf & "[" & RTrim(Form4.ListBox1.SelectedItem) & " = " & Math.Round(X_DiagTri(i), 2).ToString & "%]"
+                Texte = Texte & vbCrLf & "[" & RTrim(Form4.ListBox2.SelectedItem) & " = " & Math.Round(Y_DiagTri(i), 2).ToString & "%]"
+                Texte = Texte & vbCrLf & "[" & RTrim(Form4.ListBox3.SelectedItem) & " = " & Math.Round(Z_DiagTri(i), 2).ToString & "%]"
+                Form4.Label7.Text = Texte
+                Form4.Label7.Left = PointSelection.X + Form4.PictureBox1.Left + 5
+                Form4.Label7.Top = PointSelection.Y + Form4.PictureBox1.Top + 5
+                Form4.Label7.Show()
+                Form4.PictureBox1.Cursor = Cursors.Cross
+                Application.DoEvents()
+                Exit Sub
+            End If
+        Next i
+        Form4.Label7.Hide()
+        Form4.PictureBox1.Cursor = Cursors.Arrow
+    End Sub
+
+    ''' <summary>
+    ''' Colours the areas, on the maps and in the diagram, by the categories of the nominal variable
+    ''' chosen in Form4.ListBox4 (entry 0: no variable). Categories are sorted, numerically when they
+    ''' all are numbers, and coded "001", "002"... in that order; a variable named "MGO_..." holds
+    ''' colour names, which become the colours of those codes.
+    ''' </summary>
+    Friend Sub DiagTriExploColorierAvecVariableNominale()
+        Dim RangSel As Long = Form4.ListBox4.SelectedIndex
+        Dim i, ptr, NumModalite As Long
+        Dim ValVariable, Code As String
+        Dim Numerique As Boolean = True
+
+        YaNouvelleGammeCouleursDiscretes = False
+        nbNouvellesCouleursDiscretes = 0
+        If RangSel < 0 Then Exit Sub
+
+        nPolygones = UBound(TabloStat)
+        nModalites = 0
+        ReDim Modalites(0)
+        ReDim ModalDiagTri(CInt(nPolygones))
+        For i = 1 To nPolygones
+            If RangSel > 0 Then
+                ValVariable = TabloStat(i).ValeurStat(RangVariablesColoriageDiagTriExplo(RangSel))
+            Else
+                ValVariable = "000"
+            End If
+            ModalDiagTri(i) = ValVariable
+            If ValVariable <> StringManquant AndAlso Array.IndexOf(Modalites, ValVariable, 1) < 0 Then
+                nModalites += 1
+                ReDim Preserve Modalites(CInt(nModalites))
+                Modalites(nModalites) = ValVariable
+                If Not IsNumeric(ValVariable) Then Numerique = False
+            End If
+        Next i
+
+        If nModalites > 138 Then
+            MsgBox(RechercheResource("T0377") + vbCrLf + " « " + Form4.ListBox4.SelectedItem + " » " + RechercheResource("T0378") + Str(nModalites) + " " + RechercheResource("T0379") + vbCrLf + RechercheResource("T0380") + vbCrLf + vbCrLf + RechercheResource("T0381"), MsgBoxStyle.Exclamation, "Rennodex")
+            Form4.ListBox4.ClearSelected()
+            Exit Sub
+        End If
+        If Numerique Then
+            Dim Cles(CInt(nModalites)) As Double
+            For ptr = 1 To nModalites : Cles(ptr) = Val(Modalites(ptr)) : Next ptr
+            Array.Sort(Of Double, String)(Cles, Modalites, 1, CInt(nModalites))
+        Else
+            Array.Sort(Of String)(Modalites, 1, CInt(nModalites))
+        End If
+
+        Dim Nom As String = CStr(Form4.ListBox4.SelectedItem)
+        If InStr(1, Nom, "MGO_") = 1 Or InStr(1, Nom, "OGM_") = 1 Then
+            For ptr = 1 To nModalites
+                TabloCouleursDiscretes(ptr).IdenCouleurDiscrete = Format(ptr, "000")
+                TabloCouleursDiscretes(ptr).RGBCouleurDiscrete = Color.FromName(Modalites(ptr))
+                If Modalites(ptr) = "Black" Then TabloCouleursDiscretes(ptr).RGBCouleurDiscrete = Color.FromName("Silver")
+            Next ptr
+            YaNouvelleGammeCouleursDiscretes = True
+            nbNouvellesCouleursDiscretes = nModalites
+        End If
+
+        For i = 1 To nPolygones
+            NumModalite = Array.IndexOf(Modalites, ModalDiagTri(i), 1)
+            If ModalDiagTri(i) = "000" Then
+                Code = "000"
+            ElseIf NumModalite < 0 Then
+                Code = StringManquant
+            Else
+                Code = Format(NumModalite, "000")
+            End If
+            MettreAJourVariableExplo(IdenDiagTri(i), Code)
+        Next i
+
+        DistribuerCartes("Ecran", 1)
+        DiagTriExploTracer("Ecran", "")
+        DiagTriExploManquantSelections()
+        YaNouvelleGammeCouleursDiscretes = False
+        nbNouvellesCouleursDiscretes = 0
+        Application.DoEvents()
+    End Sub
+
 End Module

@@ -7,7 +7,7 @@ Partial Module ENREGISTRER_CARTES_SVG
     ''' one per selected variable, each with its own radius. The legend follows and the file is
     ''' closed. Nothing is opened or written when no file name is obtained.
     ''' </summary>
-    Private Sub C20a_CerclesMultiplesTracerSVG()
+    Public Sub C20a_CerclesMultiplesTracerSVG()
         '*****************************
         '
         '   carte 20 : tracer s.v.g.
@@ -435,7 +435,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
             Case Else
                 YTexteDepart# = System.Math.Round(_INITIALISATIONS.YmaxTousCalques, 4)
-                ENREGISTRER_CARTES_AI.IdentiteEcrireTexteAI(_INITIALISATIONS.FileStreamAI)
+                IdentiteEcrireTexteSVG(_INITIALISATIONS.FileStreamAI)
 
         End Select
 
@@ -618,7 +618,7 @@ SuiteLegendePostscript:
     ''' Writes a smoothed-grid or Huff map as SVG. The path used is returned in
     ''' FichierCarteEnregistree, and is empty when no file name was obtained.
     ''' </summary>
-    Private Sub C8a_LissagesTracerSVG(ByRef FichierCarteEnregistree As String)
+    Public Sub C8a_LissagesTracerSVG(ByRef FichierCarteEnregistree As String)
         '*****************************
         '
         '   carte 8 : tracer s.v.g.
@@ -939,6 +939,54 @@ SuitePrologue:
         _INITIALISATIONS.FileStreamAI.WriteLine("</svg>")
         _INITIALISATIONS.FileStreamAI.Close()
 
+
+    End Sub
+
+    ''' <summary>
+    ''' Writes the 3D view of a smoothing as an SVG file, cell by cell in the order of
+    ''' ENREGISTRER_CARTES_AI.Carreaux3DOrdonnes, each filled with the colour of its class, then
+    ''' the smoothing legend.
+    ''' </summary>
+    Public Sub C10a_Lissages3DTracerSVG(ByRef FichierCarteEnregistree As String)
+
+        If _INITIALISATIONS.YaInkscape Then
+            FichierCarteEnregistree = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\Rennodex alias\Temp.svg"
+        Else
+            FichierCarteEnregistree = NommerFichierSVG()
+            If FichierCarteEnregistree = "" Then Exit Sub
+        End If
+        _INITIALISATIONS.FileStreamAI = New StreamWriter(FichierCarteEnregistree)
+        EcrirePrologueSVG()
+
+        Dim NomCarte As String = ""
+        Select Case _INITIALISATIONS.TypeCarteEnCoursOld
+            Case "Lissages" : NomCarte = NomVarStatSansType(NumVarSelectCouleur)
+            Case "Huff" : NomCarte = NomVarStatSansType(NumVarSelectCercle)
+        End Select
+        FileStreamAI.WriteLine("<g")
+        FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & NomCarte & Chr(34))
+        FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
+        FileStreamAI.WriteLine("id=" & Chr(34) & "3D" & Chr(34) & ">")
+
+        Dim Contour As String = IIf(ContourCarreau = 1, "#000000", "none")
+        For Each Carreau As Point In ENREGISTRER_CARTES_AI.Carreaux3DOrdonnes()
+            Dim i As Integer = Carreau.X, j As Integer = Carreau.Y
+            Dim Coins() As Point = {New Point(i, j), New Point(i + 1, j), New Point(i + 1, j + 1), New Point(i, j + 1)}
+            Dim Ligne As String = "<path d=" & Chr(34)
+            For k As Integer = 0 To 3
+                With points(Coins(k).X, Coins(k).Y)
+                    ' The SVG y axis runs down like the screen, so the projected y is kept.
+                    Ligne = Ligne & IIf(k = 0, "M ", "L ") & Str(Math.Round(XminTousCalques + .trans(1), 4)) & "," & Str(Math.Round(YminTousCalques + .trans(2), 4)) & " "
+                End With
+            Next
+            Ligne = Ligne & "z" & Chr(34) & " style=" & Chr(34) & "fill:#" & CouleurHexaSVG(PinceauxChoroPost(Math.Min(Klasses(i, j), UBound(PinceauxChoroPost)))) & ";stroke:" & Contour & ";stroke-width:0.2" & Chr(34) & " />"
+            FileStreamAI.WriteLine(Ligne)
+        Next
+        FileStreamAI.WriteLine("</g>")
+
+        C8b_LissageLegendeSVG()
+        FileStreamAI.WriteLine("</svg>")
+        FileStreamAI.Close()
 
     End Sub
 

@@ -55,6 +55,51 @@ Module FICHIER_FUSION
         End If
 
     End Sub
+    ''' <summary>
+    ''' Ajoute au tableau chargé (TabloStat, NumVarStat variables) les FusionNumVarStat variables du
+    ''' tableau fusionné : chaque ligne reçoit les valeurs de la ligne de même identifiant
+    ''' (StringManquant sans elle) ; une ligne du seul tableau fusionné s'ajoute avec les anciennes
+    ''' variables manquantes. Noms et types suivent ; NouvelleVariable est déjà prolongé par
+    ''' FusionStatTyperVariable.
+    ''' </summary>
+    Private Sub FusionnerTabloStat()
+        Dim NumVarTotal As Integer = NumVarStat + FusionNumVarStat
+        ReDim Preserve NomVarStat(NumVarTotal), NomVarStatSansType(NumVarTotal), TypeStat(NumVarTotal)
+        For v As Integer = 1 To FusionNumVarStat
+            NomVarStat(NumVarStat + v) = FusionNomVarStat(v)
+            NomVarStatSansType(NumVarStat + v) = FusionNomVarStatSansType(v)
+            TypeStat(NumVarStat + v) = FusionTypeStat(v)
+        Next v
+
+        Dim Lignes As New Dictionary(Of String, Long)
+        For n As Long = 1 To NumLignesFichierStat
+            If Not Lignes.ContainsKey(TabloStat(n).Iden) Then Lignes.Add(TabloStat(n).Iden, n)
+            ReDim Preserve TabloStat(n).ValeurStat(NumVarTotal)
+            For v As Integer = NumVarStat + 1 To NumVarTotal
+                TabloStat(n).ValeurStat(v) = StringManquant
+            Next v
+        Next n
+
+        For f As Long = 1 To FusionNumLignesFichierStat
+            Dim Ligne As Long
+            If Not Lignes.TryGetValue(FusionTabloStat(f).Iden, Ligne) Then
+                NumLignesFichierStat += 1
+                Ligne = NumLignesFichierStat
+                ReDim Preserve TabloStat(Ligne)
+                TabloStat(Ligne).Iden = FusionTabloStat(f).Iden
+                TabloStat(Ligne).Nom = FusionTabloStat(f).Nom
+                ReDim TabloStat(Ligne).ValeurStat(NumVarTotal)
+                For v As Integer = 1 To NumVarTotal
+                    TabloStat(Ligne).ValeurStat(v) = StringManquant
+                Next v
+                Lignes.Add(TabloStat(Ligne).Iden, Ligne)
+            End If
+            For v As Integer = 1 To FusionNumVarStat
+                TabloStat(Ligne).ValeurStat(NumVarStat + v) = FusionTabloStat(f).ValeurStat(v)
+            Next v
+        Next f
+        NumVarStat = NumVarTotal
+    End Sub
     '############################################################################################
     '############################################################################################
     '############################################################################################
@@ -524,7 +569,7 @@ ProchaineVariable:
                     value = StatVerifierValeurLue(value)
                     If Not value = StringManquant Then
                         'Si c'est DENSI ou DICHT
-                        varname2 = NomVarStat(scan - OffsetDebutStat)
+                        varname2 = FusionNomVarStat(scan - OffsetDebutStat)
                         ' Any variable whose upper-case name contains DENSI or DICHT is stored as
                         ' its natural logarithm: a density of 100 becomes about 4.605.
                         a = InStr(1, UCase(varname2), "DENSI")
@@ -564,7 +609,7 @@ ProchaineVariable:
                     value = StatVerifierValeurLue(value)
                     If Not value = StringManquant Then
                         'Si c'est DENSI ou DICHT
-                        varname2 = NomVarStat(scan - OffsetDebutStat)
+                        varname2 = FusionNomVarStat(scan - OffsetDebutStat)
                         a = InStr(1, UCase(varname2), "DENSI")
                         If a = 0 Then a = InStr(1, UCase(varname2), "DICHT")
                         If a > 0 Then

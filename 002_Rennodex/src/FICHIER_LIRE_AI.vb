@@ -58,6 +58,242 @@ Module FICHIER_LIRE_AI
             Next i
         End If
     End Function
+    ''' <summary>
+    ''' Lit un fond de carte AI (Illustrator en texte PostScript, tel que l'écrivent aussi
+    ''' IMPORTER_SHP et ENREGISTRER_CARTES_AI) dans FondAI et NumCalquesAI : chaque calque
+    ''' "%AI5_BeginLayer" ... "(Nom) Ln" ... "%AI5_EndLayer" en est un, chaque tracé commencé par
+    ''' "x y m" une unité (points "x y l|L", "... c|C|v|V|y|Y"), dont l'identifiant est le premier
+    ''' mot de la note "/AdobeNoteAttribute (...) XT" qui suit le tracé, ou le tracé composé
+    ''' "*u" ... "*U". Un fichier sans calque ou compressé arrête le programme (AI_AlerteZeroCalque).
+    ''' </summary>
+    Public Sub AI_LireFichier(ByVal FichierFondCarte As String)
+        Dim ChaineFichier As String = ""
+        Try
+            ChaineFichier = IO.File.ReadAllText(FichierFondCarte, System.Text.Encoding.GetEncoding(28591))
+        Catch ex As Exception
+            ErreurOuvertureFichierFinRennodex(ex.Message, FichierFondCarte)
+        End Try
+        ' AI_LireLigne découpe sur vbCrLf et s'arrête sur "%%EOF" : fins de ligne Mac ou Unix ramenées
+        ' à vbCrLf, et une dernière ligne "%%EOF" assurée.
+        ChaineFichier = Replace(Replace(Replace(ChaineFichier, vbCrLf, vbLf), vbCr, vbLf), vbLf, vbCrLf)
+        ChaineFichier = ChaineFichier & vbCrLf & "%%EOF" & vbCrLf
+
+        AI_InitialiserMinMaxTousCalques()
+        NumCalquesAI = 0
+        ReDim FondAI(0)
+        Fform1.GroupBox2.Text = RechercheResource("T0484") & " : " & IO.Path.GetFileName(FichierFondCarte)
+        BarreInitialiser_Form1(Len(ChaineFichier))
+
+        Dim DebutLigne As Integer = 1, FinLigne As Integer, NumLigne As Long = 0
+        Dim Ligne, CoordX, CoordY As String
+        Dim ValX, ValY As Double
+        Dim PosEspaces() As Integer = Nothing, kPos As Long
+        Dim DansCalque As Boolean = False, DansComposite As Boolean = False
+        Dim PremiereUniteNote As Long = 1     'première unité du tracé (ou tracé composé) qui attend sa note
+        Dim n As Long = 0                     'unités du calque en cours
+        Do
+            Ligne = AI_LireLigne(DebutLigne, FinLigne, ChaineFichier)
+            If Ligne = "%%EOF" Then Exit Do
+            NumLigne += 1
+            If NumLigne Mod 2000 = 0 Then BarreMAJ_Form1(DebutLigne)
+            Ligne = Replace(Ligne, vbTab, " ")
+            Do While InStr(1, Ligne, "  ") > 0
+                Ligne = Replace(Ligne, "  ", " ")
+            Loop
+
+            If Left(Ligne, 15) = "%AI5_BeginLayer" Then
+                AI_FermerCalque(n)
+                NumCalquesAI += 1
+                ReDim Preserve FondAI(NumCalquesAI)
+                FondAI(NumCalquesAI).NomCalqueAI = ""
+                FondAI(NumCalquesAI).TypeCalque = ""
+                ReDim FondAI(NumCalquesAI).DataCalque(16)
+                n = 0
+                PremiereUniteNote = 1
+                DansCalque = True
+                DansComposite = False
+            ElseIf Left(Ligne, 13) = "%AI5_EndLayer" Then
+                DansCalque = False
+            ElseIf DansCalque Then
+                If Right(Ligne, 3) = " Ln" Or Right(Ligne, 3) = ")Ln" Then
+                    With FondAI(NumCalquesAI)
+                        .NomCalqueAI = AI_TexteEntreParentheses(Ligne)
+                        .TypeCalque = UCase(Right(.NomCalqueAI, 2))
+                        If .TypeCalque <> ".S" And .TypeCalque <> ".P" And .TypeCalque <> ".L" Then .TypeCalque = ""
+                    End With
+                ElseIf Ligne = "*u" Then
+                    DansComposite = True
+                    PremiereUniteNote = n + 1
+                ElseIf Ligne = "*U" Then
+                    DansComposite = False
+                ElseIf InStr(1, Ligne, "AdobeNoteAttribute") > 0 Then
+                    Dim Iden As String = AI_TexteEntreParentheses(Ligne)
+                    If InStr(1, Iden, " ") > 0 Then Iden = Left(Iden, InStr(1, Iden, " ") - 1)
+                    For u As Long = PremiereUniteNote To n
+                        FondAI(NumCalquesAI).DataCalque(u).Iden = Iden
+                    Next u
+                    PremiereUniteNote = n + 1
+                Else
+                    AI_RechercheEspaces(Ligne, kPos, PosEspaces)
+                    ' Le point final du segment est toujours formé des deux nombres qui précèdent
+                    ' l'opérateur : "x y m", "x y l", "x1 y1 x2 y2 x y c", "x2 y2 x y v", "x1 y1 x y y".
+                    If kPos >= 2 Then
+                        Dim Operateur As String = Mid(Ligne, PosEspaces(kPos) + 1)
+                        Select Case Operateur
+                            Case "m", "l", "L", "c", "C", "v", "V", "y", "Y"
+                                If Operateur <> "m" AndAlso n = 0 Then Continue Do
+                                If kPos = 2 Then
+                                    CoordX = Left(Ligne, PosEspaces(1) - 1)
+                                Else
+                                    CoordX = Mid(Ligne, PosEspaces(kPos - 2) + 1, PosEspaces(kPos - 1) - PosEspaces(kPos - 2) - 1)
+                                End If
+                                CoordY = Mid(Ligne, PosEspaces(kPos - 1) + 1, PosEspaces(kPos) - PosEspaces(kPos - 1) - 1)
+                                AI_MinMaxTousCalques(CoordX, CoordY, ValX, ValY)
+                                With FondAI(NumCalquesAI)
+                                    If Operateur = "m" Then
+                                        n += 1
+                                        If n > UBound(.DataCalque) Then ReDim Preserve .DataCalque(2 * n)
+                                        .DataCalque(n).Iden = ""
+                                        .DataCalque(n).Nom = ""
+                                        .DataCalque(n).NumCoordAI = 0
+                                        ReDim .DataCalque(n).CoordAI(16)
+                                        If Not DansComposite Then PremiereUniteNote = n
+                                    End If
+                                    With .DataCalque(n)
+                                        .NumCoordAI += 1
+                                        If .NumCoordAI > UBound(.CoordAI) Then ReDim Preserve .CoordAI(2 * .NumCoordAI)
+                                        .CoordAI(.NumCoordAI) = New PointF(CSng(ValX), CSng(ValY))
+                                    End With
+                                End With
+                        End Select
+                    End If
+                End If
+            End If
+        Loop
+        AI_FermerCalque(n)
+        BarreFermer_Form1()
+
+        ' Les calques sans tracé (textes, légendes) ne sont pas gardés.
+        Dim NumCalquesGardes As Integer = 0
+        For k As Integer = 1 To NumCalquesAI
+            If FondAI(k).NumUnitesCalqueAI > 0 Then
+                NumCalquesGardes += 1
+                FondAI(NumCalquesGardes) = FondAI(k)
+            End If
+        Next k
+        NumCalquesAI = NumCalquesGardes
+        ReDim Preserve FondAI(NumCalquesAI)
+        If NumCalquesAI = 0 Then AI_AlerteZeroCalque()
+
+        AI_CalculCoordEcran()
+    End Sub
+    ''' <summary>
+    ''' Arrête le calque en cours à ses n unités : tableaux ramenés à leur taille, et pour chaque
+    ''' unité le nombre d'unités de même identifiant (Segment : parties d'une même unité).
+    ''' </summary>
+    Private Sub AI_FermerCalque(ByVal n As Long)
+        If NumCalquesAI = 0 Then Exit Sub
+        With FondAI(NumCalquesAI)
+            .NumUnitesCalqueAI = n
+            .NumManquantes = 0
+            .MatchData = 0
+            ReDim Preserve .DataCalque(n)
+            Dim Segments As New Dictionary(Of String, Long)
+            For u As Long = 1 To n
+                With .DataCalque(u)
+                    ReDim Preserve .CoordAI(.NumCoordAI)
+                    ReDim .CoordEcran(.NumCoordAI)
+                    If Segments.ContainsKey(.Iden) Then Segments(.Iden) += 1 Else Segments.Add(.Iden, 1)
+                End With
+            Next u
+            For u As Long = 1 To n
+                .DataCalque(u).Segment = Segments(.DataCalque(u).Iden)
+            Next u
+        End With
+    End Sub
+    ''' <summary>
+    ''' Texte d'une chaîne PostScript "(...)" de la ligne, échappements décodés : "\351" (octal, voir
+    ''' ENREGISTRER_CARTES_AI.RecoderTexteAI), "\(", "\)", "\\".
+    ''' </summary>
+    Private Function AI_TexteEntreParentheses(ByVal Ligne As String) As String
+        Dim Debut As Long = InStr(1, Ligne, "("), Fin As Long = InStrRev(Ligne, ")")
+        If Debut = 0 Or Fin <= Debut Then Return ""
+        Dim Texte As String = Mid(Ligne, Debut + 1, Fin - Debut - 1)
+        Dim Resultat As String = ""
+        Dim i As Long = 1
+        Do While i <= Len(Texte)
+            Dim c As String = Mid(Texte, i, 1)
+            If c = "\" And i < Len(Texte) Then
+                Dim Octal As Long = 0, k As Long = 0
+                Do While k < 3 AndAlso i + 1 + k <= Len(Texte) AndAlso Mid(Texte, i + 1 + k, 1) Like "[0-7]"
+                    Octal = Octal * 8 + CLng(Mid(Texte, i + 1 + k, 1))
+                    k += 1
+                Loop
+                If k > 0 Then
+                    c = ChrW(CInt(Octal))
+                    i += k
+                Else
+                    c = Mid(Texte, i + 1, 1)
+                    i += 1
+                End If
+            End If
+            Resultat &= c
+            i += 1
+        Loop
+        Return Trim(Resultat)
+    End Function
+    ''' <summary>
+    ''' Mode liens (en-têtes PointA / PointB) : chaque ligne du tableau, d'identifiant "A:B", devient
+    ''' une unité d'un calque de lignes "&lt;tableau&gt;.L" qui joint le point A au point B des calques
+    ''' de points ".P". Jointure relie ensuite ces liens aux lignes du tableau.
+    ''' </summary>
+    Public Sub AI_Liens()
+        Dim Points As New Dictionary(Of String, Long())
+        For k As Long = 1 To NumCalquesAI
+            If FondAI(k).TypeCalque = ".P" Then
+                For u As Long = 1 To FondAI(k).NumUnitesCalqueAI
+                    Dim Iden As String = FondAI(k).DataCalque(u).Iden
+                    If Iden <> "" AndAlso Not Points.ContainsKey(Iden) Then Points.Add(Iden, New Long() {k, u})
+                Next u
+            End If
+        Next k
+
+        Dim Liens(NumLignesFichierStat) As DataAI, n As Long = 0
+        For i As Long = 1 To NumLignesFichierStat
+            Dim Iden As String = TabloStat(i).Iden
+            Dim Sep As Long = InStr(1, Iden, ":")
+            If Sep = 0 Then Continue For
+            Dim A As String = Left(Iden, Sep - 1), B As String = Mid(Iden, Sep + 1)
+            If Not (Points.ContainsKey(A) And Points.ContainsKey(B)) Then Continue For
+            n += 1
+            With Liens(n)
+                .Iden = Iden
+                .Nom = ""
+                .Segment = 1
+                .NumCoordAI = 2
+                ReDim .CoordAI(2), .CoordEcran(2)
+                Dim j As Long = 1
+                For Each Extremite As Long() In {Points(A), Points(B)}
+                    .CoordAI(j) = FondAI(Extremite(0)).DataCalque(Extremite(1)).CoordAI(1)
+                    .CoordEcran(j) = FondAI(Extremite(0)).DataCalque(Extremite(1)).CoordEcran(1)
+                    j += 1
+                Next
+            End With
+        Next i
+        If n = 0 Then Exit Sub
+
+        NumCalquesAI += 1
+        ReDim Preserve FondAI(NumCalquesAI)
+        ReDim Preserve Liens(n)
+        With FondAI(NumCalquesAI)
+            .NomCalqueAI = IO.Path.GetFileNameWithoutExtension(FichierStat) & ".L"
+            .TypeCalque = ".L"
+            .NumUnitesCalqueAI = n
+            .NumManquantes = 0
+            .MatchData = 0
+            .DataCalque = Liens
+        End With
+    End Sub
     Public Sub AI_CalculCoordEcran()
         Dim CarteLargeur, CarteHauteur As Integer
 

@@ -317,6 +317,63 @@ Module FICHIER_UTILITAIRES
     End Sub
 
     ''' <summary>
+    ''' Centres des unités du fond en coordonnées géographiques (FondCoordGeo, rempli par
+    ''' l'importation SHP quand YaFondCoordGeo) : CentresGeo(k)(i) est le centre de gravité du
+    ''' polygone i du calque k, ramené dans le polygone (IMPORTER_SHP.CalculCentre) ; pour un point,
+    ''' le point lui-même. Sans fond géographique, CentresGeo reste vide.
+    ''' </summary>
+    Public CentresGeo()() As PointF
+    Public Sub CalculerCentresGeo()
+        If Not YaFondCoordGeo OrElse FondCoordGeo Is Nothing Then
+            CentresGeo = Nothing
+            Exit Sub
+        End If
+        ReDim CentresGeo(UBound(FondCoordGeo))
+        For k As Long = 1 To UBound(FondCoordGeo)
+            With FondCoordGeo(k)
+                ReDim CentresGeo(k)(.nPolygones)
+                For i As Long = 1 To .nPolygones
+                    With .FondPolygone(i)
+                        If .nPointsPoly >= 3 Then
+                            CentresGeo(k)(i) = CalculCentre(.Coord, .nPointsPoly)
+                        ElseIf .nPointsPoly > 0 Then
+                            CentresGeo(k)(i) = .Coord(1)
+                        End If
+                    End With
+                Next i
+            End With
+        Next k
+    End Sub
+
+    ''' <summary>
+    ''' Identifiants des unités du calque de surfaces (CalqueCarteSurface) et du calque de points
+    ''' (CalqueCarteCercle) triés avec leurs rangs, comme TrierIdentifiantsDonnees pour TabloStat :
+    ''' Array.BinarySearch(TabIdentifiantsCalqueSurfaceEnCours, Iden) donne une position dont
+    ''' TabRangsIdentifiantsCalqueSurfaceEnCours est le rang de l'unité dans DataCalque.
+    ''' </summary>
+    Public Sub TrierIdentifiantsCalqueEnCours()
+        Dim NB As Long = 0
+        If CalqueCarteSurface > 0 Then NB = FondAI(CalqueCarteSurface).NumUnitesCalqueAI
+        ReDim TabIdentifiantsCalqueSurfaceEnCours(NB)
+        ReDim TabRangsIdentifiantsCalqueSurfaceEnCours(NB)
+        For M As Long = 1 To NB
+            TabIdentifiantsCalqueSurfaceEnCours(M) = FondAI(CalqueCarteSurface).DataCalque(M).Iden
+            TabRangsIdentifiantsCalqueSurfaceEnCours(M) = M
+        Next M
+        Array.Sort(TabIdentifiantsCalqueSurfaceEnCours, TabRangsIdentifiantsCalqueSurfaceEnCours)
+
+        NB = 0
+        If CalqueCarteCercle > 0 Then NB = FondAI(CalqueCarteCercle).NumUnitesCalqueAI
+        ReDim TabIdentifiantsCalquePointEnCours(NB)
+        ReDim TabRangsIdentifiantsCalquePointEnCours(NB)
+        For M As Long = 1 To NB
+            TabIdentifiantsCalquePointEnCours(M) = FondAI(CalqueCarteCercle).DataCalque(M).Iden
+            TabRangsIdentifiantsCalquePointEnCours(M) = M
+        Next M
+        Array.Sort(TabIdentifiantsCalquePointEnCours, TabRangsIdentifiantsCalquePointEnCours)
+    End Sub
+
+    ''' <summary>
     ''' Joins each map unit to its table row by identifier, fills the unit values and flags matched
     ''' layers and rows. The progress bar and the variable lists are shown here too.
     ''' </summary>
@@ -917,7 +974,7 @@ Module FICHIER_UTILITAIRES
                 ' then the source file. Every path is quoted so spaces are allowed.
                 Param2 = " -f " + """" + "ESRI Shapefile" + """ """ + CheminFichier2 + """" + " """ + FichierGPKG + """"
 
-                .StartInfo.FileName = Application.StartupPath + "ogr2ogr\ogr2ogr.exe"
+                .StartInfo.FileName = Application.StartupPath + "\ogr2ogr\ogr2ogr.exe"
                 .StartInfo.UseShellExecute = False
                 .StartInfo.CreateNoWindow = True
                 .StartInfo.Arguments = Param2
@@ -1006,7 +1063,7 @@ Module FICHIER_UTILITAIRES
                             With MyProcess2
                                 Dim Param22 As String
                                 Param22 = " -f " + """" + "ESRI Shapefile" + """ """ + s6 + """" + " """ + s2 + """"
-                                .StartInfo.FileName = Application.StartupPath + "ogr2ogr\ogr2ogr.exe"
+                                .StartInfo.FileName = Application.StartupPath + "\ogr2ogr\ogr2ogr.exe"
                                 .StartInfo.UseShellExecute = False
                                 .StartInfo.CreateNoWindow = True
                                 .StartInfo.Arguments = Param22

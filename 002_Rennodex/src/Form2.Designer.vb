@@ -44,6 +44,7 @@ Partial Class Form2
         NumericUpDown1 = New NumericUpDown()
         RadioButton11 = New RadioButton()
         RadioButton10 = New RadioButton()
+        RadioButton9 = New RadioButton()
         RadioButton8 = New RadioButton()
         RadioButton7 = New RadioButton()
         RadioButton6 = New RadioButton()
@@ -264,6 +265,7 @@ Partial Class Form2
         GroupBox2.Controls.Add(NumericUpDown1)
         GroupBox2.Controls.Add(RadioButton11)
         GroupBox2.Controls.Add(RadioButton10)
+        GroupBox2.Controls.Add(RadioButton9)
         GroupBox2.Controls.Add(RadioButton8)
         GroupBox2.Controls.Add(RadioButton7)
         GroupBox2.Controls.Add(RadioButton6)
@@ -277,7 +279,7 @@ Partial Class Form2
         GroupBox2.Controls.Add(Label7)
         GroupBox2.Location = New Point(234, 14)
         GroupBox2.Name = "GroupBox2"
-        GroupBox2.Size = New Size(209, 261)
+        GroupBox2.Size = New Size(209, 270)
         GroupBox2.TabIndex = 7
         GroupBox2.TabStop = False
         GroupBox2.Text = "Calculer..."
@@ -336,6 +338,17 @@ Partial Class Form2
         RadioButton8.TabStop = True
         RadioButton8.Text = "Diversification selon l'entropie"
         RadioButton8.UseVisualStyleBackColor = True
+        ' 
+        ' RadioButton9
+        ' 
+        RadioButton9.AutoSize = True
+        RadioButton9.Location = New Point(8, 244)
+        RadioButton9.Name = "RadioButton9"
+        RadioButton9.Size = New Size(49, 21)
+        RadioButton9.TabIndex = 5
+        RadioButton9.TabStop = True
+        RadioButton9.Text = "Tous"
+        RadioButton9.UseVisualStyleBackColor = True
         ' 
         ' RadioButton7
         ' 
@@ -509,6 +522,7 @@ Partial Class Form2
     Friend WithEvents RadioButton6 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton7 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton8 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton9 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton10 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton11 As RadioButton
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox

@@ -85,7 +85,7 @@ Public Class Form2
         End If
         If Fform2.RadioButton4.Checked = True Or Fform2.RadioButton5.Checked = True _
          Or Fform2.RadioButton6.Checked = True Or Fform2.RadioButton7.Checked = True _
-         Or Fform2.RadioButton8.Checked = True Then
+         Or Fform2.RadioButton8.Checked = True Or Fform2.RadioButton9.Checked = True Then
             If Fform2.CheckedListBox1.CheckedItems.Count <= 0 Then
                 MsgBox(RechercheResource("T0328") & vbCr & vbCr & RechercheResource("T0329"), vbExclamation, "Rennodex")
                 Exit Sub
@@ -523,6 +523,23 @@ Public Class Form2
 
     End Sub
 
+    ''' <summary>
+    ''' "All the indices": the quantity variables are listed, as for each specialisation index.
+    ''' </summary>
+    Private Sub RadioButton9_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton9.CheckedChanged
+        If Fform2.RadioButton9.Checked = True Then
+            ListerVariablesDansCalculateur("TypeQuantité")
+            Fform2.Button1.Top = 180
+            Fform2.Button2.Top = 180
+            Fform2.Button2.Left = 183
+            Fform2.Label1.Text = RechercheResource("R178")
+            Fform2.Label1.Refresh()
+            Fform2.Panel2.Hide()
+            Fform2.Button1.Show()
+        End If
+        System.Windows.Forms.Application.DoEvents()
+    End Sub
+
     Private Sub TextBox1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TextBox1.MouseClick
         ' Selects the whole period so that typing after a click replaces it.
         sender.SelectAll()
@@ -567,6 +584,7 @@ Public Class Form2
         RadioButton8.Text = RechercheResource("T0327") ' "diversification selon l'entropie"
         RadioButton10.Text = RechercheResource("T0320") ' distances à un pourcentage moyen
         RadioButton11.Text = RechercheResource("T0556")
+        RadioButton9.Text = RechercheResource("R268") ' tous les indices de spécialisation
 
         ' Covers the map window exactly, replacing the full-screen bounds set in New.
         Me.SetDesktopLocation(Fform1.Left, Fform1.Top)

@@ -86,12 +86,12 @@ Partial Public Class FormMGO
         End Try
 
         Try
-            TracerMgoAI(HauteurCarreMGO)
+            TracerPostMGO(HauteurCarreMGO)
         Catch ex As Exception
         End Try
 
         Try
-            TracerMgoSVG(HauteurCarreMGO)
+            TracerSvgMGO(HauteurCarreMGO)
         Catch ex As Exception
         End Try
 

@@ -1,4 +1,4 @@
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     ''' <summary>
     ''' Builds the two-sided palette for the class count currently set on the form. Classes with a
@@ -10,7 +10,7 @@ Partial Module GammeCouleurs
         Dim NclassesTotale As Integer
         ' When GroupBox38 is enabled, the class boxes in Panel64 decide how many classes are cold.
         ' Otherwise the total comes from NumericUpDown5 and the cold count is left as it is.
-        If LireDonnees.Fform1.GroupBox38.Enabled = True Then
+        If Fform1.GroupBox38.Enabled = True Then
             ' This is the total number of classes to colour, and it is also the palette row that
             ' will be written.
             NclassesTotale = Fform1.NumericUpDown22.Value

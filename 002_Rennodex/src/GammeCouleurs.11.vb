@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     Public Sub GammeHuffCouleursOpposeesVertRouge()
 

@@ -1,4 +1,4 @@
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     ''' <summary>
     ''' Writes the brown scale for the current class count Ncol into row Ncol of CouleurLissage_R,
@@ -15,7 +15,7 @@ Partial Module GammeCouleurs
                 ' NumericUpDown5 otherwise. NumericUpDown.Value is a Decimal, and assigning it to
                 ' an Integer converts it implicitly. Any fraction is rounded to the nearest
                 ' integer with ties to even, so 2.5 becomes 2.
-                If LireDonnees.Fform1.GroupBox38.Enabled Then Ncol = LireDonnees.Fform1.NumericUpDown22.Value Else Ncol = LireDonnees.Fform1.NumericUpDown5.Value
+                If Fform1.GroupBox38.Enabled Then Ncol = Fform1.NumericUpDown22.Value Else Ncol = Fform1.NumericUpDown5.Value
             ' Every map type other than the two above takes its class count from Nclas, whatever
             ' the form controls hold.
             Case Else

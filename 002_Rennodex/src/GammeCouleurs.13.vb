@@ -2,7 +2,7 @@ Imports System.Data.OleDb
 Imports System.Drawing.Imaging
 Imports System.Drawing.Drawing2D
 
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
  
     ''' <summary>
     ''' Writes the 20-step brown scale into row 20 of the shared R, G and B tables. Slot 1 is the

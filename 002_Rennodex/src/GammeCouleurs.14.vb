@@ -1,4 +1,4 @@
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
 
     ''' <summary>

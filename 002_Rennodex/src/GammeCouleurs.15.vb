@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 	
     ''' <summary>
     ''' Fills row n of the CouleurLissage_R/G/B tables with a pink-to-red ramp for n classes. Only
@@ -20,7 +20,7 @@ Partial Module GammeCouleurs
             Case "Lissages", "Huff"
                 ' NumericUpDown.Value is a Decimal, and Convert.ToInt32 rounds it to the nearest
                 ' integer with ties to even, so 2.5 would give 2 and 3.5 would give 4.
-                n = Convert.ToInt32(LireDonnees.Fform1.NumericUpDown5.Value)
+                n = Convert.ToInt32(Fform1.NumericUpDown5.Value)
             Case Else
                 n = Nclas
         End Select
@@ -291,7 +291,7 @@ Partial Module GammeCouleurs
 		Dim n As Integer
         Select Case TypeCarteEnCours
             Case "Lissages", "Huff"
-                n = Convert.ToInt32(LireDonnees.Fform1.NumericUpDown5.Value)
+                n = Convert.ToInt32(Fform1.NumericUpDown5.Value)
             Case Else
                 n = Nclas
         End Select

@@ -3,7 +3,7 @@
 ''' sequential shades. Each class count has its own row, so filling one count never touches the rows
 ''' for other counts.
 ''' </summary>
-Module GammeCouleurs
+Module GAMMES_COULEURS
 
     ''' <summary>
     ''' Writes the blue shades for the current class count into row n. Class 0 is white, and classes

@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
 
 	''' <summary>
@@ -13,7 +13,7 @@ Partial Module GammeCouleurs
 		' use Nclas.
 		Select Case TypeCarteEnCours
 			Case "Lissages", "Huff"
-				Classes = LireDonnees.Fform1.NumericUpDown5.Value
+				Classes = Fform1.NumericUpDown5.Value
 			Case Else
 				Classes = Nclas
 		End Select
@@ -112,7 +112,7 @@ Partial Module GammeCouleurs
 	Public Sub CouleurLissagesOpposeesMarronVert()
 		' With Option Strict Off, the Decimal value of the NumericUpDown is converted to Integer
 		' implicitly.
-		Dim Classes As Integer = LireDonnees.Fform1.NumericUpDown5.Value
+		Dim Classes As Integer = Fform1.NumericUpDown5.Value
 		Dim NCF As Integer = NclassesFroides
 		Dim NCC As Integer = Classes - NCF
 		Dim Nclassesmax As Integer

@@ -5,7 +5,7 @@
 ''' before loading the second. The tables must be sized to at least (20, 20), or the first
 ''' assignment throws IndexOutOfRangeException. Every literal lies in 0 to 255.
 ''' </summary>
-Module GammeCouleurs
+Module GAMMES_COULEURS
 
 #Region "Gammes de lissage (suite)"
 
@@ -597,6 +597,39 @@ Module GammeCouleurs
         CouleurLissage_R(20, 20) = 70
         CouleurLissage_G(20, 20) = 70
         CouleurLissage_B(20, 20) = 20
+    End Sub
+
+    ''' <summary>
+    ''' Gamme Blanc - Olive des lissages : la ligne ns prend ns couleurs réparties le long des 20
+    ''' couleurs de GammeHuffOlive, de la plus claire (classe 1) à la plus foncée (classe ns).
+    ''' </summary>
+    Public Sub CouleurLissagesOlive()
+        Dim ns As Integer
+        Select Case TypeCarteEnCours
+            Case "Lissages", "Huff"
+                If Fform1.GroupBox38.Enabled = True Then
+                    ns = Fform1.NumericUpDown22.Value
+                Else
+                    ns = Fform1.NumericUpDown5.Value
+                End If
+            Case Else
+                ns = Nclas
+        End Select
+        Dim R(20), G(20), B(20) As Integer
+        GammeHuffOlive()
+        For k As Integer = 0 To 20
+            R(k) = CouleurLissage_R(20, k) : G(k) = CouleurLissage_G(20, k) : B(k) = CouleurLissage_B(20, k)
+        Next
+        CouleurLissage_R(ns, 0) = 255
+        CouleurLissage_G(ns, 0) = 255
+        CouleurLissage_B(ns, 0) = 255
+        If ns < 1 Or ns > 20 Then Exit Sub
+        For k As Integer = 1 To ns
+            Dim j As Integer = If(ns = 1, 11, CInt(1 + Math.Round((k - 1) * 19 / (ns - 1))))
+            CouleurLissage_R(ns, k) = R(j)
+            CouleurLissage_G(ns, k) = G(j)
+            CouleurLissage_B(ns, k) = B(j)
+        Next
     End Sub
 
 #End Region

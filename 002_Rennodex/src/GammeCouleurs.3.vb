@@ -1,4 +1,4 @@
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     ''' <summary>
     ''' Fills only ramp 20 of the three smoothing colour tables and leaves other rows untouched.

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     '############   GAMME DE COULEUR LISSAGE = BLEUS   ####################
 

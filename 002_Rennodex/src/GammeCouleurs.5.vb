@@ -8,7 +8,7 @@ Imports System.Drawing.Imaging
 Imports System.Math
 Imports VB2PHP
 
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     ''' <summary>
     ''' Fills row L of CouleurLissage_R, CouleurLissage_G and CouleurLissage_B with one colour per

@@ -1,4 +1,4 @@
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 	
 	''' <summary>
 	''' Fills row ns of CouleurLissage_R, CouleurLissage_G and CouleurLissage_B with a mauve ramp
@@ -15,12 +15,12 @@ Partial Module GammeCouleurs
 				' Only the Enabled state of GroupBox38 decides which control supplies the count.
 				' NumericUpDown22 is read when the group is enabled and NumericUpDown5 otherwise,
 				' whichever one the user last changed.
-				If LireDonnees.Fform1.GroupBox38.Enabled = True Then
+				If Fform1.GroupBox38.Enabled = True Then
 					' NumericUpDown.Value is a Decimal, and assigning it to an Integer rounds any
 					' fraction away. For example, a control showing 7.6 would give a count of 8.
-					ns = LireDonnees.Fform1.NumericUpDown22.Value
+					ns = Fform1.NumericUpDown22.Value
 				Else
-					ns = LireDonnees.Fform1.NumericUpDown5.Value
+					ns = Fform1.NumericUpDown5.Value
 				End If
 			Case Else
 				' Nclas is used as it stands, with no range check here, so the rule at the Select

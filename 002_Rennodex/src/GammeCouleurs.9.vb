@@ -1,7 +1,7 @@
 Imports System.DirectoryServices
 Imports System.Math
 
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     '------------------------------------------------------------------------------------------
     'COULEURS

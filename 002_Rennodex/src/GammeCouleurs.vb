@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
     '==> Composition des gammes de couleurs (couleur par classe)
     Sub CouleurLissagesRouge()
@@ -16,16 +16,16 @@ Partial Module GammeCouleurs
                 ' The Enabled state of GroupBox38, not its visibility, decides which spinner
                 ' supplies the count. While the group box is disabled, NumericUpDown5 is read even
                 ' if NumericUpDown22 holds another value.
-                If LireDonnees.Fform1.GroupBox38.Enabled = True Then
+                If Fform1.GroupBox38.Enabled = True Then
                     ' Value is a Decimal. With Option Strict Off it is converted to Integer
                     ' implicitly, rounding to the nearest whole number with ties to even: 12.5
                     ' becomes 12 and 13.5 becomes 14. A value outside the Integer range raises an
                     ' OverflowException here.
-                    nclasses = LireDonnees.Fform1.NumericUpDown22.Value
+                    nclasses = Fform1.NumericUpDown22.Value
                 Else
                     ' The same Decimal-to-Integer conversion and rounding apply here as for
                     ' NumericUpDown22.
-                    nclasses = LireDonnees.Fform1.NumericUpDown5.Value
+                    nclasses = Fform1.NumericUpDown5.Value
                 End If
             Case Else
                 ' Nclas is used as it stands, with no range check here. A value outside 1 to 20

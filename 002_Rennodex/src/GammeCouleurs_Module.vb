@@ -8,7 +8,7 @@ Imports System.Reflection
 #End Region
 
 
-Partial Module GammeCouleurs
+Partial Module GAMMES_COULEURS
 
 #Region "Variables Module"
 #End Region
@@ -25,103 +25,103 @@ Partial Module GammeCouleurs
             ' button matching NouveauBoutonCouleur is left as it is. A new ramp button must be
             ' added both here and in SelectionnerGammeCouleur.
             If NouveauBoutonCouleur <> 27 Then
-                If LireDonnees.Fform1.RadioButton27.Checked = True Then
-                    LireDonnees.Fform1.RadioButton27.Checked = False
+                If Fform1.RadioButton27.Checked = True Then
+                    Fform1.RadioButton27.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 28 Then
-                If LireDonnees.Fform1.RadioButton28.Checked = True Then
-                    LireDonnees.Fform1.RadioButton28.Checked = False
+                If Fform1.RadioButton28.Checked = True Then
+                    Fform1.RadioButton28.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 29 Then
-                If LireDonnees.Fform1.RadioButton29.Checked = True Then
-                    LireDonnees.Fform1.RadioButton29.Checked = False
+                If Fform1.RadioButton29.Checked = True Then
+                    Fform1.RadioButton29.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 30 Then
-                If LireDonnees.Fform1.RadioButton30.Checked = True Then
-                    LireDonnees.Fform1.RadioButton30.Checked = False
+                If Fform1.RadioButton30.Checked = True Then
+                    Fform1.RadioButton30.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 31 Then
-                If LireDonnees.Fform1.RadioButton31.Checked = True Then
-                    LireDonnees.Fform1.RadioButton31.Checked = False
+                If Fform1.RadioButton31.Checked = True Then
+                    Fform1.RadioButton31.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 32 Then
-                If LireDonnees.Fform1.RadioButton32.Checked = True Then
-                    LireDonnees.Fform1.RadioButton32.Checked = False
+                If Fform1.RadioButton32.Checked = True Then
+                    Fform1.RadioButton32.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 33 Then
-                If LireDonnees.Fform1.RadioButton33.Checked = True Then
-                    LireDonnees.Fform1.RadioButton33.Checked = False
+                If Fform1.RadioButton33.Checked = True Then
+                    Fform1.RadioButton33.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 34 Then
-                If LireDonnees.Fform1.RadioButton34.Checked = True Then
-                    LireDonnees.Fform1.RadioButton34.Checked = False
+                If Fform1.RadioButton34.Checked = True Then
+                    Fform1.RadioButton34.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 35 Then
-                If LireDonnees.Fform1.RadioButton35.Checked = True Then
-                    LireDonnees.Fform1.RadioButton35.Checked = False
+                If Fform1.RadioButton35.Checked = True Then
+                    Fform1.RadioButton35.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 36 Then
-                If LireDonnees.Fform1.RadioButton36.Checked = True Then
-                    LireDonnees.Fform1.RadioButton36.Checked = False
+                If Fform1.RadioButton36.Checked = True Then
+                    Fform1.RadioButton36.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 55 Then
-                If LireDonnees.Fform1.RadioButton55.Checked = True Then
-                    LireDonnees.Fform1.RadioButton55.Checked = False
+                If Fform1.RadioButton55.Checked = True Then
+                    Fform1.RadioButton55.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 56 Then
-                If LireDonnees.Fform1.RadioButton56.Checked = True Then
-                    LireDonnees.Fform1.RadioButton56.Checked = False
+                If Fform1.RadioButton56.Checked = True Then
+                    Fform1.RadioButton56.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 57 Then
-                If LireDonnees.Fform1.RadioButton57.Checked = True Then
-                    LireDonnees.Fform1.RadioButton57.Checked = False
+                If Fform1.RadioButton57.Checked = True Then
+                    Fform1.RadioButton57.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 58 Then
-                If LireDonnees.Fform1.RadioButton58.Checked = True Then
-                    LireDonnees.Fform1.RadioButton58.Checked = False
+                If Fform1.RadioButton58.Checked = True Then
+                    Fform1.RadioButton58.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 59 Then
-                If LireDonnees.Fform1.RadioButton59.Checked = True Then
-                    LireDonnees.Fform1.RadioButton59.Checked = False
+                If Fform1.RadioButton59.Checked = True Then
+                    Fform1.RadioButton59.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 60 Then
-                If LireDonnees.Fform1.RadioButton60.Checked = True Then
-                    LireDonnees.Fform1.RadioButton60.Checked = False
+                If Fform1.RadioButton60.Checked = True Then
+                    Fform1.RadioButton60.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 61 Then
-                If LireDonnees.Fform1.RadioButton61.Checked = True Then
-                    LireDonnees.Fform1.RadioButton61.Checked = False
+                If Fform1.RadioButton61.Checked = True Then
+                    Fform1.RadioButton61.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 62 Then
-                If LireDonnees.Fform1.RadioButton62.Checked = True Then
-                    LireDonnees.Fform1.RadioButton62.Checked = False
+                If Fform1.RadioButton62.Checked = True Then
+                    Fform1.RadioButton62.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 63 Then
-                If LireDonnees.Fform1.RadioButton63.Checked = True Then
-                    LireDonnees.Fform1.RadioButton63.Checked = False
+                If Fform1.RadioButton63.Checked = True Then
+                    Fform1.RadioButton63.Checked = False
                 End If
             End If
             If NouveauBoutonCouleur <> 64 Then
-                If LireDonnees.Fform1.RadioButton64.Checked = True Then
-                    LireDonnees.Fform1.RadioButton64.Checked = False
+                If Fform1.RadioButton64.Checked = True Then
+                    Fform1.RadioButton64.Checked = False
                 End If
             End If
         End If
@@ -147,7 +147,7 @@ Partial Module GammeCouleurs
 
 
         ' gestion des couleurs proportionnelles par rapport à la densité
-        Dim MethodeCouleur As String = LireDonnees.Fform1.ListBox1.SelectedItem.ToString()
+        Dim MethodeCouleur As String = Fform1.ListBox1.SelectedItem.ToString()
         Dim Tmp_Fac As Long
         Tmp_Fac = InStr(1, UCase(MethodeCouleur), UCase("Densi"))
         ' Density methods ("Densi" or "Dicht", in any case) discard the count, so they never get
@@ -163,7 +163,7 @@ Partial Module GammeCouleurs
         End If
 
         ' gestion des couleurs básicos
-        Dim ch As String = LireDonnees.Fform1.ListBox1.SelectedItem
+        Dim ch As String = Fform1.ListBox1.SelectedItem
         Dim Fac As Long = InStr(1, ch, "FAC")
         Dim Coord As Long = InStr(1, ch, "Coordonnées")
         ' The match is case sensitive and has no "CP" fallback, unlike CompterClassesNegatives. A
@@ -171,59 +171,59 @@ Partial Module GammeCouleurs
         If Fac <> 0 And Coord <> 0 AndAlso NclasNegatives > 0 And ToutesNegatives = 0 Then
             NclassesFroides = NclasNegatives
             CouleurLissagesOpposeesBleuRouge()
-        ElseIf NclasNegatives > 0 And ToutesNegatives = 0 AndAlso Not (LireDonnees.Fform1.RadioButton27.Checked) And Not (LireDonnees.Fform1.RadioButton30.Checked) And Not (LireDonnees.Fform1.RadioButton64.Checked) Then   ' on force la couleur de lissage des classes négatives
+        ElseIf NclasNegatives > 0 And ToutesNegatives = 0 AndAlso Not (Fform1.RadioButton27.Checked) And Not (Fform1.RadioButton30.Checked) And Not (Fform1.RadioButton64.Checked) Then   ' on force la couleur de lissage des classes négatives
             NclassesFroides = NclasNegatives
             CouleurLissagesOpposeesBleuRouge()
-        ElseIf LireDonnees.Fform1.RadioButton27.Checked Then
+        ElseIf Fform1.RadioButton27.Checked Then
             ' NclassesFroides is only updated when some bounds are below the limit; otherwise it
             ' keeps its previous value.
             If NclasNegatives <> 0 Then
                 NclassesFroides = NclasNegatives
             End If
             CouleurLissagesOpposeesVertRouge()
-        ElseIf LireDonnees.Fform1.RadioButton30.Checked Then
+        ElseIf Fform1.RadioButton30.Checked Then
             If NclasNegatives <> 0 Then
                 NclassesFroides = NclasNegatives
             End If
             CouleurLissagesOpposeesBleuRouge()
-        ElseIf LireDonnees.Fform1.RadioButton64.Checked Then
+        ElseIf Fform1.RadioButton64.Checked Then
             If NclasNegatives <> 0 Then
                 NclassesFroides = NclasNegatives
             End If
             CouleurLissagesOpposeesMarronVert()
-        ElseIf LireDonnees.Fform1.RadioButton28.Checked Then
+        ElseIf Fform1.RadioButton28.Checked Then
             CouleurLissagesOlive()
-        ElseIf LireDonnees.Fform1.RadioButton29.Checked Then
+        ElseIf Fform1.RadioButton29.Checked Then
             CouleurLissagesMauve()
-        ElseIf LireDonnees.Fform1.RadioButton31.Checked Then
+        ElseIf Fform1.RadioButton31.Checked Then
             CouleurLissagesViolet()
-        ElseIf LireDonnees.Fform1.RadioButton32.Checked Then
+        ElseIf Fform1.RadioButton32.Checked Then
             CouleurLissagesGris()
-        ElseIf LireDonnees.Fform1.RadioButton33.Checked Then
+        ElseIf Fform1.RadioButton33.Checked Then
             CouleurLissagesBleu()
-        ElseIf LireDonnees.Fform1.RadioButton34.Checked Then
+        ElseIf Fform1.RadioButton34.Checked Then
             CouleurLissagesVert()
-        ElseIf LireDonnees.Fform1.RadioButton35.Checked Then
+        ElseIf Fform1.RadioButton35.Checked Then
             CouleurLissagesRouge()
-        ElseIf LireDonnees.Fform1.RadioButton36.Checked Then
+        ElseIf Fform1.RadioButton36.Checked Then
             CouleurLissagesMarron()
-        ElseIf LireDonnees.Fform1.RadioButton55.Checked Then
+        ElseIf Fform1.RadioButton55.Checked Then
             CouleurRose2()
-        ElseIf LireDonnees.Fform1.RadioButton56.Checked Then
+        ElseIf Fform1.RadioButton56.Checked Then
             CouleurRouge2()
-        ElseIf LireDonnees.Fform1.RadioButton57.Checked Then
+        ElseIf Fform1.RadioButton57.Checked Then
             CouleurBleu4()
-        ElseIf LireDonnees.Fform1.RadioButton58.Checked Then
+        ElseIf Fform1.RadioButton58.Checked Then
             CouleurBleu2()
-        ElseIf LireDonnees.Fform1.RadioButton59.Checked Then
+        ElseIf Fform1.RadioButton59.Checked Then
             CouleurRose1()
-        ElseIf LireDonnees.Fform1.RadioButton60.Checked Then
+        ElseIf Fform1.RadioButton60.Checked Then
             CouleurMarron1()
-        ElseIf LireDonnees.Fform1.RadioButton61.Checked Then
+        ElseIf Fform1.RadioButton61.Checked Then
             CouleurBleu3()
-        ElseIf LireDonnees.Fform1.RadioButton62.Checked Then
+        ElseIf Fform1.RadioButton62.Checked Then
             CouleurVert2()
-        ElseIf LireDonnees.Fform1.RadioButton63.Checked Then
+        ElseIf Fform1.RadioButton63.Checked Then
             ' If no button is checked and no forced case applies, no ramp procedure runs here, and
             ' the colours are read from whatever CouleurLissage_R, _G and _B already hold.
             CouleurVert3()
@@ -237,7 +237,7 @@ Partial Module GammeCouleurs
         Dim NumCouleur As Long
         ' CheckState converts to Boolean as Unchecked = False, while both Checked and
         ' Indeterminate give True.
-        Dim Inverser As Boolean = LireDonnees.Fform1.CheckBox1.CheckState
+        Dim Inverser As Boolean = Fform1.CheckBox1.CheckState
         ' When every bound is below the limit, the checkbox choice is flipped, so an unchecked box
         ' gives the reversed order and a checked one gives the normal order.
         If ToutesNegatives Then
@@ -268,26 +268,26 @@ Partial Module GammeCouleurs
 
 
     Private Sub CompterClassesNegatives(ByRef NclasNegatives As Integer, ByRef ToutesNegatives As Integer)
-        Dim ch As String = LireDonnees.Fform1.ListBox1.SelectedItem
+        Dim ch As String = Fform1.ListBox1.SelectedItem
         Dim Fac As Long = InStr(1, ch, "FAC")
         Dim Coord As Long = InStr(1, ch, "Coordonnées")
         ' If "FAC" is absent but "Coordonnées" is present, "CP" is tested instead, so "CP"
         ' coordinate maps also use a limit of 0.
         If Fac = 0 And Coord <> 0 Then
-            ch = LireDonnees.Fform1.ListBox1.SelectedItem
+            ch = Fform1.ListBox1.SelectedItem
             Fac = InStr(1, ch, "CP")
             Coord = InStr(1, ch, "Coordonnées")
         End If
         ' Outside coordinate maps, bounds are counted only when CheckBox2 is checked. Otherwise
         ' both counts stay as the caller passed them.
-        If (Fac <> 0 And Coord <> 0) OrElse LireDonnees.Fform1.CheckBox2.Checked = True Then
+        If (Fac <> 0 And Coord <> 0) OrElse Fform1.CheckBox2.Checked = True Then
             Dim Limite As Double
             If Fac <> 0 And Coord <> 0 Then
                 Limite = 0
             Else
                 ' Val reads only a period as the decimal separator, so "1,5" gives 1 and
                 ' non-numeric text gives 0.
-                Limite = Val(LireDonnees.Fform1.TextBox6.Text)
+                Limite = Val(Fform1.TextBox6.Text)
             End If
             ' Born is read from index 0 to Nclas, which is Nclas + 1 bounds for Nclas classes.
             For j As Long = 0 To Nclas
@@ -298,7 +298,7 @@ Partial Module GammeCouleurs
             If NclasNegatives = Nclas + 1 Then ToutesNegatives = 1
             ' This assignment throws ArgumentOutOfRangeException if Nclas is outside the control's
             ' Minimum and Maximum. It runs only when the counting above ran.
-            LireDonnees.Fform1.NumericUpDown5.Value = Nclas
+            Fform1.NumericUpDown5.Value = Nclas
         End If
     End Sub
     ''' <summary>

@@ -557,4 +557,195 @@ Partial Module IMPORTER_SHP
 
     End Sub
     '==============================================================
+    ' Lit le contenu d'un enregistrement .shp (le lecteur est placé après son en-tête de 8 octets) :
+    ' chaque partie (anneau, ligne) ou le point devient un polygone d'identifiant "identifiant",
+    ' copié dans FondAI (coordonnées à projeter) et dans FondCoordGeo (coordonnées lues).
+    Private Sub LireElementSHP(BinaryReaderSHP As IO.BinaryReader, SHP_ShapeType As Long, ByRef np As Long, identifiant As String, NumCalquesAI As Integer, ByRef FondAI() As Calque, ByRef FondCoordGeo() As Calque, ByRef nptsPolygone As Long)
+
+        ' Forme nulle (type 0) : pas de géométrie.
+        If BinaryReaderSHP.ReadInt32() = 0 Then Exit Sub
+
+        Dim nParties, nPoints As Long
+        Dim Parties() As Long
+        If SHP_ShapeType = 1 Then
+            nParties = 1
+            nPoints = 1
+            Parties = New Long() {0, 1}
+        Else
+            ' Rectangle englobant (4 doubles), nombre de parties, nombre de points, index de début des parties.
+            BinaryReaderSHP.ReadBytes(32)
+            nParties = BinaryReaderSHP.ReadInt32()
+            nPoints = BinaryReaderSHP.ReadInt32()
+            ReDim Parties(nParties)
+            For p As Long = 0 To nParties - 1
+                Parties(p) = BinaryReaderSHP.ReadInt32()
+            Next p
+            Parties(nParties) = nPoints
+        End If
+
+        Dim Points(nPoints) As PointF
+        For k As Long = 0 To nPoints - 1
+            Points(k).X = CSng(BinaryReaderSHP.ReadDouble())
+            Points(k).Y = CSng(BinaryReaderSHP.ReadDouble())
+        Next k
+
+        For p As Long = 0 To nParties - 1
+            Dim nPointsPoly As Long = Parties(p + 1) - Parties(p)
+            ' Un anneau de polygone se referme sur son premier sommet : la répétition n'est pas gardée.
+            Select Case SHP_ShapeType
+                Case 5, 15, 25
+                    If nPointsPoly > 1 AndAlso Points(Parties(p + 1) - 1) = Points(Parties(p)) Then nPointsPoly -= 1
+            End Select
+            If nPointsPoly <= 0 Then Continue For
+
+            np += 1
+            If np > nptsPolygone Then
+                nptsPolygone = nptsPolygone * 2
+                ReDim Preserve FondAI(NumCalquesAI).FondPolygone(nptsPolygone), FondCoordGeo(NumCalquesAI).FondPolygone(nptsPolygone)
+            End If
+
+            Dim Poly As Polygone = Nothing
+            Poly.Iden = identifiant
+            Poly.nPointsPoly = nPointsPoly
+            ReDim Poly.Coord(nPointsPoly)
+            For k As Long = 1 To nPointsPoly
+                Poly.Coord(k) = Points(Parties(p) + k - 1)
+            Next k
+            FondAI(NumCalquesAI).FondPolygone(np) = Poly
+            ' Copie des coordonnées, que Projeter ne modifie pas.
+            Poly.Coord = CType(Poly.Coord.Clone(), PointF())
+            FondCoordGeo(NumCalquesAI).FondPolygone(np) = Poly
+        Next p
+
+    End Sub
+    '==============================================================
+    ' Des longitudes et latitudes en degrés (toutes dans [-180, 180] x [-90, 90]) font un fond en
+    ' coordonnées géographiques (YaFondCoordGeo) : CalqueTemp passe alors en projection de Mercator,
+    ' FondCoordGeo garde les degrés. Les autres coordonnées (déjà projetées) restent telles quelles.
+    Private Sub Projeter(NumCalquesAI As Integer, ByRef CalqueTemp() As Calque, ByRef FondCoordGeo() As Calque)
+
+        YaFondCoordGeo = (NumCalquesAI > 0)
+        For k As Long = 1 To NumCalquesAI
+            For i As Long = 1 To CalqueTemp(k).nPolygones
+                With CalqueTemp(k).FondPolygone(i)
+                    For m As Long = 1 To .nPointsPoly
+                        If Math.Abs(.Coord(m).X) > 180 Or Math.Abs(.Coord(m).Y) > 90 Then
+                            YaFondCoordGeo = False
+                            GoTo FinTest
+                        End If
+                    Next m
+                End With
+            Next i
+        Next k
+FinTest:
+        Dim ValX, ValY As Double
+        For k As Long = 1 To NumCalquesAI
+            For i As Long = 1 To CalqueTemp(k).nPolygones
+                With CalqueTemp(k).FondPolygone(i)
+                    For m As Long = 1 To .nPointsPoly
+                        If YaFondCoordGeo Then
+                            .Coord(m).X = CSng(MERCATOR_merc_x(.Coord(m).X))
+                            .Coord(m).Y = CSng(MERCATOR_merc_y(.Coord(m).Y))
+                        End If
+                        MinMaxTousCalques(ChaineNombre(.Coord(m).X), ChaineNombre(.Coord(m).Y), ValX, ValY)
+                    Next m
+                End With
+            Next i
+        Next k
+
+    End Sub
+    '==============================================================
+    ' Une unité peut compter plusieurs polygones (segments : îles, parties) de même identifiant.
+    ' Chaque polygone reçoit le nombre de segments de son unité (NumSegment) ; un polygone qui a
+    ' trop peu de sommets pour son type de calque (.S : 3, .L : 2, .P : 1) est inactif.
+    Private Sub AffecterSegment(NumCalquesAI As Integer, ByRef CalqueTemp() As Calque)
+
+        For k As Long = 1 To NumCalquesAI
+            With CalqueTemp(k)
+                Dim nSommetsMin As Long = 1
+                Select Case UCase(Right(.NomCalque, 2))
+                    Case ".S" : nSommetsMin = 3
+                    Case ".L" : nSommetsMin = 2
+                End Select
+                Dim Segments As New Dictionary(Of String, Long)
+                For i As Long = 1 To .nPolygones
+                    .FondPolygone(i).Inactif = (.FondPolygone(i).nPointsPoly < nSommetsMin)
+                    If Not .FondPolygone(i).Inactif Then
+                        If Segments.ContainsKey(.FondPolygone(i).Iden) Then
+                            Segments(.FondPolygone(i).Iden) += 1
+                        Else
+                            Segments.Add(.FondPolygone(i).Iden, 1)
+                        End If
+                    End If
+                Next i
+                For i As Long = 1 To .nPolygones
+                    If Not .FondPolygone(i).Inactif Then .FondPolygone(i).NumSegment = Segments(.FondPolygone(i).Iden)
+                Next i
+            End With
+        Next k
+
+    End Sub
+    '==============================================================
+    ' Écrit, pour chaque calque, DataImport\<couche>[NbPolygones].txt (TabNomFichiersSegments) :
+    ' un tableau statistique "Iden <tab> NbPolygones", une ligne par unité.
+    Private Sub EnregistrerSegmentsTexte(NumCalquesAI As Integer, ByRef CalqueTemp() As Calque)
+
+        For k As Long = 1 To NumCalquesAI
+            Dim Ecrits As New HashSet(Of String)
+            Using Fichier As New IO.StreamWriter(TabNomFichiersSegments(k))
+                Fichier.WriteLine("Iden" & vbTab & "NbPolygones")
+                For i As Long = 1 To CalqueTemp(k).nPolygones
+                    With CalqueTemp(k).FondPolygone(i)
+                        If Not .Inactif AndAlso Ecrits.Add(.Iden) Then Fichier.WriteLine(.Iden & vbTab & Trim(Str(.NumSegment)))
+                    End With
+                Next i
+            End Using
+        Next k
+
+    End Sub
+    '==============================================================
+    ' Écrit le fond de carte AI des calques importés, <dossier>\<dossier>_Rennodex.AI (le nom que
+    ' reprennent les macros, MACRO_ENREGISTRER.EcrireEnTetesMacro) : un calque "(nom.S|.P|.L) Ln" par
+    ' couche, chaque polygone actif en "x y m" / "x y l" suivi de sa note "/AdobeNoteAttribute (Iden) XT".
+    ' Ce fichier devient le fond (FichierFond) que lit ensuite AI_LireFichier.
+    Private Sub CreerFichierAIApresImportation(NumCalquesAI As Integer, ByRef CalqueTemp() As Calque, RepDateImport As String)
+
+        Dim FichierAI As String = RepDateImport & "\" & IO.Path.GetFileName(RepDateImport) & "_Rennodex.AI"
+        Dim FileStreamAI As New IO.StreamWriter(FichierAI, False, System.Text.Encoding.GetEncoding(28591))
+        FileStreamAI.NewLine = vbCrLf
+        EcrirePrologueAI(FileStreamAI, "Import")
+
+        For k As Long = 1 To NumCalquesAI
+            With CalqueTemp(k)
+                Dim Fermeture As String = "s"
+                If UCase(Right(.NomCalque, 2)) <> ".S" Then Fermeture = "S"
+                FileStreamAI.WriteLine("%AI5_BeginLayer")
+                FileStreamAI.WriteLine("1 1 1 1 0 0 1 255 79 79 Lb")
+                FileStreamAI.WriteLine("(" & RecoderTexteAI(.NomCalque) & ") Ln")
+                FileStreamAI.WriteLine("0 A")
+                FileStreamAI.WriteLine("0 G")
+                FileStreamAI.WriteLine("0.2 w")
+                For i As Long = 1 To .nPolygones
+                    With .FondPolygone(i)
+                        If .Inactif Then Continue For
+                        FileStreamAI.WriteLine(ChaineNombre(.Coord(1).X) & " " & ChaineNombre(.Coord(1).Y) & " m")
+                        ' Un point est écrit comme un tracé de longueur nulle.
+                        For m As Long = Math.Min(2, .nPointsPoly) To .nPointsPoly
+                            FileStreamAI.WriteLine(ChaineNombre(.Coord(m).X) & " " & ChaineNombre(.Coord(m).Y) & " l")
+                        Next m
+                        FileStreamAI.WriteLine(Fermeture)
+                        FileStreamAI.WriteLine("/AdobeNoteAttribute (" & RecoderTexteAI(.Iden) & ") XT")
+                    End With
+                Next i
+                FileStreamAI.WriteLine("LB")
+                FileStreamAI.WriteLine("%AI5_EndLayer--")
+            End With
+        Next k
+
+        EcrireTrailerAI(FileStreamAI)
+        FileStreamAI.Close()
+        FichierFond = FichierAI
+
+    End Sub
+    '==============================================================
 End Module

@@ -128,19 +128,19 @@ Partial Module KML
           ClasseKML = .ClasseStatCouleur.ToString   'Classe choro
           ModaliteKML = .ValeurModalChoro    'Modalité de la variable nominale
           CouleurSurface = .CouleurChoroSurfacePost  'Couleur de la surface
-          CouleurSurface = CouleurHexa(CouleurSurface)
+          CouleurSurface = CouleurHexaSVG(CouleurSurface)
           ' The three byte pairs are swapped end for end, so "112233" becomes "332211". This gives
           ' the blue-green-red order KML uses.
           CouleurSurface = Mid(CouleurSurface, 5, 2) & Mid(CouleurSurface, 3, 2) & Mid(CouleurSurface, 1, 2)
 
           'Choix de la couleur du contour
           CouleurContour = .CouleurChoroContourPost   'Couleur du contour
-          CouleurContour = CouleurHexa(CouleurContour)
+          CouleurContour = CouleurHexaSVG(CouleurContour)
           CouleurContour = Mid(CouleurContour, 5, 2) & Mid(CouleurContour, 3, 2) & Mid(CouleurContour, 1, 2)   'aabbgg
 
           If Fform1.CheckBox3.Checked Then
             CouleurContour = .CouleurChoroContourPost   'Couleur du contour
-            CouleurContour = CouleurHexa(CouleurContour)
+            CouleurContour = CouleurHexaSVG(CouleurContour)
             Exit Sub
           End If
           ' When CheckBox3 is not checked, "none" is returned in place of a colour, so the caller

@@ -1,5 +1,17 @@
 Module KOROSCKOP
     ''' <summary>
+    ''' One unit of the Koroskop table: its identifier, its class on each of the two crossed
+    ''' variables, and the crossed category kept when its box is ticked in Form11 ("" otherwise).
+    ''' </summary>
+    Structure LigneKoroskop
+        Dim Iden As String
+        Dim KoroDiscret1 As String
+        Dim KoroDiscret2 As String
+        Dim ModaliteCroiseeKoroskop As String
+    End Structure
+    Public TabKoroskop() As LigneKoroskop
+    Public CollectionCheckBoxKoroskop As Control.ControlCollection
+    ''' <summary>
     ''' Rebuilds the crossed categories in TabKoroskop from the ticked boxes in Form11.Panel2, then
     ''' redraws the map on screen.
     ''' </summary>
@@ -128,6 +140,22 @@ Module KOROSCKOP
         Fform1.PictureBox21.Tag = ""
         Application.DoEvents()
 
+    End Sub
+
+    ''' <summary>
+    ''' Writes the crossed categories of TabKoroskop as the nominal variable KOROSKOP; units whose
+    ''' category is not ticked get the missing value.
+    ''' </summary>
+    Private Sub AjouterVariableKoroskop()
+        Dim n As Long
+        If TabKoroskop Is Nothing Then Exit Sub
+        n = UBound(TabKoroskop)
+        Dim Iden(CInt(n)), Valeurs(CInt(n)) As String
+        For i As Long = 1 To n
+            Iden(i) = TabKoroskop(i).Iden
+            If TabKoroskop(i).ModaliteCroiseeKoroskop = "" Then Valeurs(i) = StringManquant Else Valeurs(i) = TabKoroskop(i).ModaliteCroiseeKoroskop
+        Next i
+        AjouterVariableCalculee("KOROSKOP", "TypeNominal", Iden, Valeurs, n)
     End Sub
 
 End Module

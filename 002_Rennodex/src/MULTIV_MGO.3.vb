@@ -211,9 +211,9 @@ CONT:
                         ' Keys and Modalites are sorted together from index 1 for nModalites
                         ' items, which leaves index 0 in place. Both arrays have upper bound
                         ' nModalites.
-                        Array.Sort(tableauDouble, Modalites, 1, nModalites)
+                        Array.Sort(tableauDouble, Modalites, 1, CInt(nModalites))
                     Case > 0
-                        Array.Sort(tableauString, Modalites, 1, nModalites)
+                        Array.Sort(tableauString, Modalites, 1, CInt(nModalites))
                 End Select
 
                 'NON Mise à jour du rangTri

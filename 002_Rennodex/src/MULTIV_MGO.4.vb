@@ -329,4 +329,52 @@ AddColor:
 
     End Sub
 
+    ''' <summary>
+    ''' Saves the matrix as it stands (rows and columns in their current order, with the class
+    ''' colour of each row) into the workbook "R1000.xls" of the save folder DossierElementsMGO.
+    ''' </summary>
+    Public Sub EnregistrerExcelMGO()
+        Dim Classeur As New Global.NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim Feuille As Global.NPOI.SS.UserModel.ISheet = Classeur.CreateSheet("MGO")
+        Dim Ligne As Global.NPOI.SS.UserModel.IRow = Feuille.CreateRow(0)
+        Dim Colonne As Integer
+
+        Ligne.CreateCell(0).SetCellValue(NomColFichierStat(1))
+        Ligne.CreateCell(1).SetCellValue(RechercheResource("T0602"))
+        For Colonne = 1 To CInt(NumVarMGO)
+            Ligne.CreateCell(Colonne + 1).SetCellValue(IdenVariablesMGO(Colonne))
+        Next Colonne
+        Ligne.CreateCell(CInt(NumVarMGO) + 2).SetCellValue("MGO")
+        For NumLigne As Integer = 1 To CInt(NumLignesMGO)
+            Ligne = Feuille.CreateRow(NumLigne)
+            Ligne.CreateCell(0).SetCellValue(IdenMGO(NumLigne))
+            Ligne.CreateCell(1).SetCellValue(NnomsMGO(NumLigne))
+            For Colonne = 1 To CInt(NumVarMGO)
+                Ligne.CreateCell(Colonne + 1).SetCellValue(MatInitialeMGO(NumLigne, Colonne))
+            Next Colonne
+            Dim Couleur As String = JointureCouleurClasseMGO(IdenMGO(NumLigne))
+            If Couleur = "" Then Couleur = "Black"
+            Ligne.CreateCell(CInt(NumVarMGO) + 2).SetCellValue(Couleur)
+        Next NumLigne
+        Using Flux As New FileStream(DossierElementsMGO & "\" & RechercheResource("R1000") & ".xls", FileMode.Create, FileAccess.Write)
+            Classeur.Write(Flux)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Adds, or updates, the nominal variable MGO_COULEURS: the class colour given to each row of
+    ''' the matrix ("Black" when none). Its "MGO_" prefix makes the exploration windows read its
+    ''' categories as colour names.
+    ''' </summary>
+    Public Sub AjouterVariableMGO()
+        If NumLignesMGO <= 0 Then Exit Sub
+        Dim Valeurs(CInt(NumLignesMGO)) As String
+        For NumLigne As Long = 1 To NumLignesMGO
+            Valeurs(NumLigne) = JointureCouleurClasseMGO(IdenMGO(NumLigne))
+            If Valeurs(NumLigne) = "" Then Valeurs(NumLigne) = "Black"
+        Next NumLigne
+        AjouterVariableCalculee("MGO_COULEURS", "TypeNominal", IdenMGO, Valeurs, NumLignesMGO)
+        StatListerVariables()
+    End Sub
+
 End Module

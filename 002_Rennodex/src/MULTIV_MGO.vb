@@ -24,21 +24,12 @@ Partial Module MULTIV_MGO
     Public BitmapMGO As System.Drawing.Bitmap = Nothing
     Public AffichageMGO As System.Drawing.Graphics = Nothing
     Public MetaFichierMGO As System.Drawing.Imaging.Metafile = Nothing
-    Public IndexLigneFinSelect As Long
-    Public IndexLigneTransfertSelect As Long
-    Public IndexColonneDebutSelect As Long
-    Public IndexColonneFinSelect As Long
-    Public IndexColonneTransfertSelect As Long
 
     Public UndoMatInitialeMGO(,,) As Double
     Public UndoIdenMGO(,) As String
     Public UndoNnomsMGO(,) As String
     Public UndoIdenVariablesMGO(,) As String
     Public UndoCouleursClassesMGO(,,) As String
-    Public nAnnulationsMax As Long
-    Public kUndos As Long
-    Public NumUndo As Long
-    Public TypePermutation As String
     Public YaResizeBeginMGO As Boolean
 
     ' Taille des cellules
@@ -62,13 +53,8 @@ Partial Module MULTIV_MGO
 
     Public AcpCoordVarMGO(,) As Double ' coordonnées pour afficher les vecteurs des variables
 
-    Public TexteJournal As String
-    Public FileStreamSortieMGO As StreamWriter
-    Public YaJournalEnCours As Boolean
-    Public DossierEnregistrerMGO As String
     Public DossierElementsMGO As String
     ' Chercher-----------------------------------------------------------------
-    Public nTrouverChaine As Long
 
     ' Formulaire
     Public LargeurFenetreMGO As Integer

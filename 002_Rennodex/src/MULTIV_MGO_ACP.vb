@@ -217,7 +217,7 @@ Module MULTIV_MGO_ACP
     ''' reading only its lower triangle. On exit AcpWork1 holds the diagonal, AcpWork2(L) the entry
     ''' between L - 1 and L, and AcpZed the accumulated orthogonal transform.
     ''' </summary>
-    Private Sub AcpReduc_MGO(ByVal CARDI As Long, ByVal CARDJ As Long, ByRef AcpOut(,) As Double, ByRef AcpWork1() As Double, ByRef AcpWork2() As Double, ByRef AcpZed(,) As Double, ByRef ErreurTraitement As Boolean)
+    Friend Sub AcpReduc_MGO(ByVal CARDI As Long, ByVal CARDJ As Long, ByRef AcpOut(,) As Double, ByRef AcpWork1() As Double, ByRef AcpWork2() As Double, ByRef AcpZed(,) As Double, ByRef ErreurTraitement As Boolean)
 
         Dim I, J, K, II As Long
         Dim SignH, H, T, F1, F2, G As Double
@@ -347,7 +347,7 @@ Module MULTIV_MGO_ACP
     ''' for AcpWork1(K). With one variable the iterations are skipped and the single eigenvalue is
     ''' 1.
     ''' </summary>
-    Private Sub Diagonalisation_MGO(ByVal CARDI As Long, ByVal CARDJ As Long, ByRef AcpOut(,) As Double, ByRef AcpWork1() As Double, ByRef AcpWork2() As Double, _
+    Friend Sub Diagonalisation_MGO(ByVal CARDI As Long, ByVal CARDJ As Long, ByRef AcpOut(,) As Double, ByRef AcpWork1() As Double, ByRef AcpWork2() As Double, _
                                ByRef AcpZed(,) As Double, ByRef NFacteursPossibles As Integer, ByRef InertieTotale As Double, ByRef ErreurTraitement As Boolean)
 
         Dim Epsilon As Double = 1.0E-12

@@ -6,7 +6,7 @@ Imports System.Drawing.Imaging
 Imports CG = System.Drawing.Drawing2D
 Imports System.Drawing.Printing
 
-Partial Module ModuleMGO
+Partial Module MULTIV_MGO
 
     Public Sub TracerMGO(HauteurCarre As Integer(,), TypeAffichage As String)
 
@@ -351,7 +351,7 @@ Partial Module ModuleMGO
 
         ' Snapshots are taken only for live edits, not while the journal is being replayed; the
         ' sound at the top follows the same rule.
-        If YaJournalEnCours = False Then UndoEnregistrer()
+        If YaJournalEnCours = False Then UndoEnregistrerMGO()
 
         IndexLigneDebutSelect = 0
         IndexLigneFinSelect = 0
@@ -513,7 +513,7 @@ Termine:
         Chaine = "PermLig" & vbCrLf & IndexLigneDebutSelect.ToString & "," & IndexLigneFinSelect.ToString & "," & IndexLigneTransfertSelect.ToString & vbCrLf & vbCrLf
         TexteJournal = TexteJournal & Chaine
 
-        If YaJournalEnCours = False Then UndoEnregistrer()
+        If YaJournalEnCours = False Then UndoEnregistrerMGO()
 
         IndexLigneDebutSelect = 0
         IndexLigneFinSelect = 0
@@ -574,55 +574,5 @@ Termine:
         ReCalculerReAfficherMGO()
 
     End Sub
-
-    Public Sub RejouerPermutation()
-
-        Dim ligne, variable As Long
-
-        nAnnulations = nAnnulations + 1
-
-        ' Past the newest snapshot the counter is stepped back, but the method goes on and reloads
-        ' that newest snapshot.
-        If nAnnulations > nAnnulationsMax Then
-            Beep()
-            nAnnulations = nAnnulations - 1
-        End If
-
-        FormMGO.Label4.Text = RechercheResource("R959") & nAnnulations.ToString
-
-
-        'revenir a un état posterieur
-        For variable = 1 To NumVarMGO
-            IdenVariablesMGO(variable) = UndoIdenVariablesMGO(variable, nAnnulations)
-        Next
-
-        For ligne = 1 To NumLignesMGO
-            IdenMGO(ligne) = UndoIdenMGO(ligne, nAnnulations)
-            NnomsMGO(ligne) = UndoNnomsMGO(ligne, nAnnulations)
-            IdenCouleurClasse(ligne, 1) = UndoCouleursClassesMGO(ligne, 1, nAnnulations)
-            IdenCouleurClasse(ligne, 2) = UndoCouleursClassesMGO(ligne, 2, nAnnulations)
-            IdenCouleurClasse(ligne, 3) = UndoCouleursClassesMGO(ligne, 3, nAnnulations)
-            For variable = 1 To NumVarMGO
-                IdenVariablesMGO(variable) = UndoIdenVariablesMGO(variable, nAnnulations)
-                MatInitialeMGO(ligne, variable) = UndoMatInitialeMGO(ligne, variable, nAnnulations)
-            Next
-        Next ligne
-
-        ReCalculerReAfficherMGO()
-
-    End Sub
-
-    Public Sub JouerSonMGO(ByVal SonMGO As String)
-
-        ' Sounds play only when CheckBox1 is checked; the file is Sons\<name>.WAV under the
-        ' startup folder.
-        If FormMGO.CheckBox1.Checked Then
-            Dim chemin As String = Application.StartupPath & "\Sons\" & SonMGO & ".WAV"
-            ' Background mode returns at once and plays the file asynchronously.
-            My.Computer.Audio.Play(chemin, AudioPlayMode.Background)
-        End If
-
-    End Sub
-
 
 End Module

@@ -22,14 +22,14 @@ Partial Module Multiv
         RassemblerDonneesMultiv(NomsVariablesSelectionnees, IdenFIJ, FIJprim, FI, FJ, NumLigneEnCours, kVariableSelectionnee, NomFI, UniteSupSelection, ErreurTraitement)
         ' CheckBox20 is only shown for ACP and CAHmesures. Ranks are taken over the rows and
         ' variables already filtered by RassemblerDonneesMultiv, using the reduced counts.
-        If LireDonnees.Fform1.CheckBox20.Checked = True Then TransformerRangsMultiv(FIJprim, NumLigneEnCours, kVariableSelectionnee, ErreurTraitement, NomsVariablesSelectionnees)
+        If Fform1.CheckBox20.Checked = True Then TransformerRangsMultiv(FIJprim, NumLigneEnCours, kVariableSelectionnee, ErreurTraitement, NomsVariablesSelectionnees)
         ' This is checked before dispatch so that a failed gathering or rank step never reaches
         ' the analysis routines.
         If ErreurTraitement = True Then
             MessMulti = "" : MessMulti = RechercheResource("R253") & vbCrLf & vbCrLf & RechercheResource("R443")
             MsgBox(MessMulti, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
             MenuForm1Enabled()
-            LireDonnees.Fform1.MenuItem10.Enabled = False
+            Fform1.ToolStripMenuItem10.Enabled = False
             Exit Sub
         End If
         Select Case TypeAnalyseDesDonnees
@@ -51,7 +51,7 @@ Partial Module Multiv
             MessMulti = "" : MessMulti = RechercheResource("R253") & vbCrLf & vbCrLf & RechercheResource("R443")
             MsgBox(MessMulti, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
             MenuForm1Enabled()
-            LireDonnees.Fform1.MenuItem10.Enabled = False
+            Fform1.ToolStripMenuItem10.Enabled = False
             Exit Sub
         End If
 
@@ -67,23 +67,23 @@ L0:
             ' The flag is reset so that the next run shows its messages again.
             ErreurMemoireCAH = False
             MenuForm1Enabled()
-            LireDonnees.Fform1.MenuItem10.Enabled = False
+            Fform1.ToolStripMenuItem10.Enabled = False
             Exit Sub
         End If
     End Sub
 
     Public Sub AfficherCadreAnalyseMultivariee()
-        LireDonnees.Fform1.GroupBox23.Left = LireDonnees.Fform1.GroupBox9.Left
-        LireDonnees.Fform1.GroupBox23.Top = LireDonnees.Fform1.GroupBox9.Top
-        LireDonnees.Fform1.Button1.Enabled = True
-        LireDonnees.Fform1.Button8.Enabled = False
-        LireDonnees.Fform1.Button12.Enabled = True
-        LireDonnees.Fform1.GroupBox5.Hide()
-        LireDonnees.Fform1.GroupBox23.Show()
-        LireDonnees.Fform1.CheckBox20.Hide()
-        LireDonnees.Fform1.Label77.Hide()
-        LireDonnees.Fform1.NumericUpDown13.Hide()
-        LireDonnees.Fform1.NumericUpDown13.Visible = False
+        Fform1.GroupBox23.Left = Fform1.GroupBox9.Left
+        Fform1.GroupBox23.Top = Fform1.GroupBox9.Top
+        Fform1.Button1.Enabled = True
+        Fform1.Button8.Enabled = False
+        Fform1.Button12.Enabled = True
+        Fform1.GroupBox5.Hide()
+        Fform1.GroupBox23.Show()
+        Fform1.CheckBox20.Hide()
+        Fform1.Label77.Hide()
+        Fform1.NumericUpDown13.Hide()
+        Fform1.NumericUpDown13.Visible = False
     End Sub
     ''' <summary>
     ''' Fills the variable list for the current analysis type and the supplementary-type list, and
@@ -94,14 +94,14 @@ L0:
         Dim TexteEntier As String
         Dim TexteStat As String
 
-        LireDonnees.Fform1.Panel36.Hide()
-        LireDonnees.Fform1.Panel34.Hide()
-        LireDonnees.Fform1.CheckBox20.Hide()
-        LireDonnees.Fform1.Label77.Hide()
-        LireDonnees.Fform1.NumericUpDown13.Hide()
-        LireDonnees.Fform1.GroupBox24.Hide()
+        Fform1.Panel36.Hide()
+        Fform1.Panel34.Hide()
+        Fform1.CheckBox20.Hide()
+        Fform1.Label77.Hide()
+        Fform1.NumericUpDown13.Hide()
+        Fform1.GroupBox24.Hide()
         'Chargement des variables
-        LireDonnees.Fform1.CheckedListBox1.Items.Clear()
+        Fform1.CheckedListBox1.Items.Clear()
         ' Starting at -1 makes RangVariablesDansAnalyseDesDonnees 0-based, like the positions in
         ' CheckedListBox1.
         nIdenVar = -1
@@ -112,7 +112,7 @@ L0:
                 Case "ACP"
                     TexteStat = "" : TexteStat = TypeStat(ib)
                     If TexteStat = "TypeRapport" Then
-                        LireDonnees.Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
+                        Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
                         nIdenVar = nIdenVar + 1
                         ReDim Preserve RangVariablesDansAnalyseDesDonnees(nIdenVar)
                         RangVariablesDansAnalyseDesDonnees(nIdenVar) = ib
@@ -120,7 +120,7 @@ L0:
                 Case "AFC"
                     TexteStat = "" : TexteStat = TypeStat(ib)
                     If TexteStat = "TypeQuantité" Then
-                        LireDonnees.Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
+                        Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
                         nIdenVar = nIdenVar + 1
                         ReDim Preserve RangVariablesDansAnalyseDesDonnees(nIdenVar)
                         RangVariablesDansAnalyseDesDonnees(nIdenVar) = ib
@@ -128,7 +128,7 @@ L0:
                 Case "CAHmesures"
                     TexteStat = "" : TexteStat = TypeStat(ib)
                     If TexteStat = "TypeRapport" Then
-                        LireDonnees.Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
+                        Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
                         nIdenVar = nIdenVar + 1
                         ReDim Preserve RangVariablesDansAnalyseDesDonnees(nIdenVar)
                         RangVariablesDansAnalyseDesDonnees(nIdenVar) = ib
@@ -136,40 +136,40 @@ L0:
                 Case "CAHcorrespondances"
                     TexteStat = "" : TexteStat = TypeStat(ib)
                     If TexteStat = "TypeQuantité" Then
-                        LireDonnees.Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
+                        Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))
                         nIdenVar = nIdenVar + 1
                         ReDim Preserve RangVariablesDansAnalyseDesDonnees(nIdenVar)
                         RangVariablesDansAnalyseDesDonnees(nIdenVar) = ib
                     End If
             End Select
         Next
-        LireDonnees.Fform1.Panel34.Show()
+        Fform1.Panel34.Show()
         Select Case TypeAnalyseDesDonnees
             Case "ACP", "CAHmesures"
-                LireDonnees.Fform1.CheckBox20.Hide()
-                LireDonnees.Fform1.CheckBox20.Show()
+                Fform1.CheckBox20.Hide()
+                Fform1.CheckBox20.Show()
             Case Else
-                LireDonnees.Fform1.CheckBox20.Hide()
+                Fform1.CheckBox20.Hide()
         End Select
         Select Case TypeAnalyseDesDonnees
             Case "CAHmesures", "CAHcorrespondances"
-                LireDonnees.Fform1.Label77.Show()
-                LireDonnees.Fform1.NumericUpDown13.Show()
+                Fform1.Label77.Show()
+                Fform1.NumericUpDown13.Show()
             Case Else
-                LireDonnees.Fform1.Label77.Hide()
-                LireDonnees.Fform1.NumericUpDown13.Hide()
+                Fform1.Label77.Hide()
+                Fform1.NumericUpDown13.Hide()
         End Select
         'Chargement eventuel des variables binaires pour la variable "Type d'unités supplementaires"
         'dans le cas du CAH
-        LireDonnees.Fform1.ListBox5.Items.Clear()
+        Fform1.ListBox5.Items.Clear()
         TexteEntier = "" : TexteEntier = RechercheResource("R334")
         ' The R334 entry at position 0 means no supplementary type. Binary variables start at
         ' position 1, matching the 1-based RangVariablesObservationsSupplementaires.
-        LireDonnees.Fform1.ListBox5.Items.Add(TexteEntier)
+        Fform1.ListBox5.Items.Add(TexteEntier)
         NumVarQuant = 0
         For ib = 1 To NumVarStat
             If EstBinaire(ib) = True Then
-                LireDonnees.Fform1.ListBox5.Items.Add(NomVarStatSansType(ib))
+                Fform1.ListBox5.Items.Add(NomVarStatSansType(ib))
                 NumVarQuant = NumVarQuant + 1
                 ReDim Preserve RangVariablesObservationsSupplementaires(NumVarQuant)
                 RangVariablesObservationsSupplementaires(NumVarQuant) = ib
@@ -177,20 +177,20 @@ L0:
         Next ib
 
         If NumVarQuant = 0 Then
-            LireDonnees.Fform1.ListBox5.Hide()
-            LireDonnees.Fform1.PictureBox16.Hide()
-            LireDonnees.Fform1.Label56.Hide()
+            Fform1.ListBox5.Hide()
+            Fform1.PictureBox16.Hide()
+            Fform1.Label56.Hide()
         Else
-            LireDonnees.Fform1.ListBox5.Show()
-            LireDonnees.Fform1.PictureBox16.Show()
-            LireDonnees.Fform1.Label56.Show()
+            Fform1.ListBox5.Show()
+            Fform1.PictureBox16.Show()
+            Fform1.Label56.Show()
         End If
-        LireDonnees.Fform1.ListBox5.Refresh()
+        Fform1.ListBox5.Refresh()
         Select Case TypeAnalyseDesDonnees
             Case "ACP", "AFC"
-                LireDonnees.Fform1.Panel36.Show()
+                Fform1.Panel36.Show()
             Case Else
-                LireDonnees.Fform1.Panel36.Hide()
+                Fform1.Panel36.Hide()
         End Select
     End Sub
     ''' <summary>
@@ -245,11 +245,11 @@ L0:
         Dim FIJsvards(,) As Double
         Dim NomsVarsvards() As String
         kVariableSelectionnee = 0
-        For Each ind In LireDonnees.Fform1.CheckedListBox1.CheckedIndices
+        For Each ind In Fform1.CheckedListBox1.CheckedIndices
             kVariableSelectionnee = kVariableSelectionnee + 1
             ReDim Preserve NomsVariablesSelectionnees(kVariableSelectionnee)
             ReDim Preserve VariableSelectionnee(kVariableSelectionnee)
-            NomsVariablesSelectionnees(kVariableSelectionnee) = LireDonnees.Fform1.CheckedListBox1.Items.Item(ind)
+            NomsVariablesSelectionnees(kVariableSelectionnee) = Fform1.CheckedListBox1.Items.Item(ind)
             ' CheckedIndices are 0-based list positions. RangVariablesDansAnalyseDesDonnees is
             ' filled from index 0 in list order by InitialiserMultiv, so ind maps straight to the
             ' TabloStat column.
@@ -264,8 +264,8 @@ L0:
             ReDim UniteSupSelect(NumLignesFichierStat)
             ValeurDeterminante = 0
             ' Recherche de l'indice de la valeur déterminante
-            If LireDonnees.Fform1.ListBox5.SelectedIndex > 0 Then
-                ValeurDeterminante = LireDonnees.Fform1.ListBox5.SelectedIndex
+            If Fform1.ListBox5.SelectedIndex > 0 Then
+                ValeurDeterminante = Fform1.ListBox5.SelectedIndex
                 If ValeurDeterminante > 0 Then ValeurDeterminante = RangVariablesObservationsSupplementaires(ValeurDeterminante)
             End If
             'Dans les lignes suivantes, on sélectionne toutes les lignes du tableau TabloStat satisfaisant les critères (selected, non cancel) et situées dans la page en cours, puis on transfère  la table de valeurs correspondant aux variables et observations sélectionnées à FIJ.
@@ -542,9 +542,9 @@ Etik3:
     ''' position for ClicSurGraphiqueFacteur.
     ''' </summary>
     Public Sub GraphiqueFacteurs(ByVal TypeAffichage As String, ByVal RepertoireSortie As String)
-        'LireDonnees.Fform1.RadioButton39.Checked 	valeurs des variables
-        'LireDonnees.Fform1.RadioButton40.Checked	valeurs des observations
-        ' LireDonnees.Fform1.RadioButton41.Checked	valeurs des unites et variables
+        'Fform1.RadioButton39.Checked 	valeurs des variables
+        'Fform1.RadioButton40.Checked	valeurs des observations
+        ' Fform1.RadioButton41.Checked	valeurs des unites et variables
         Dim LargeurTexte As Long
         Dim VariableEncours, ObsEncours, ListeFacteursVariables, VarSup, ListeFactObserv, ObservSup, Compteur As Long
         Dim ZoneInitiale, ZoneMoins10, ValeurNor, BasGauche, Gauche, Haut, Droite, hauteurCourante As Double
@@ -554,8 +554,8 @@ Etik3:
         Dim Identifiant As String
         Dim NumeroVariableH, NumeroVariableV As Long
 
-        If LireDonnees.Fform1.RadioButton39.Checked = False And LireDonnees.Fform1.RadioButton40.Checked = False And _
-            LireDonnees.Fform1.RadioButton41.Checked = False Then
+        If Fform1.RadioButton39.Checked = False And Fform1.RadioButton40.Checked = False And _
+            Fform1.RadioButton41.Checked = False Then
             Exit Sub
         End If
         ListeFactObserv = 0
@@ -564,7 +564,7 @@ Etik3:
         VarSup = 0
         ObsEncours = 0
         ObservSup = 0
-        If LireDonnees.Fform1.RadioButton39.Checked = True Then ' valeurs des variables
+        If Fform1.RadioButton39.Checked = True Then ' valeurs des variables
             ' Row 0 of TabloFacteursVariables and TabloFacteursObservations holds counts, not a
             ' point. CoordFacVar(1) of row 0 is the number of points.
             ListeFacteursVariables = CLng(TabloFacteursVariables(0).CoordFacVar(1))
@@ -575,7 +575,7 @@ Etik3:
             ReDim IdenFacteur(ListeFacteursVariables)
             ReDim NomFacteurs(ListeFacteursVariables)
         End If
-        If LireDonnees.Fform1.RadioButton40.Checked = True Then ' valeurs des observations
+        If Fform1.RadioButton40.Checked = True Then ' valeurs des observations
             ListeFactObserv = CLng(TabloFacteursObservations(0).CoordFacVar(1))
             ObsEncours = 1
             ObservSup = ListeFactObserv
@@ -584,7 +584,7 @@ Etik3:
             ReDim IdenFacteur(ListeFactObserv)
             ReDim NomFacteurs(ListeFactObserv)
         End If
-        If LireDonnees.Fform1.RadioButton41.Checked = True Then ' valeurs des unites et variables
+        If Fform1.RadioButton41.Checked = True Then ' valeurs des unites et variables
             ListeFacteursVariables = CLng(TabloFacteursVariables(0).CoordFacVar(1))
             VariableEncours = 1
             VarSup = ListeFacteursVariables
@@ -598,14 +598,14 @@ Etik3:
             ReDim IdenFacteur(ListeFacteursVariables + ListeFactObserv)
             ReDim NomFacteurs(ListeFacteursVariables + ListeFactObserv)
         End If
-        NumeroVariableH = LireDonnees.Fform1.ListBox6.SelectedIndex + 1
-        NumeroVariableV = LireDonnees.Fform1.ListBox7.SelectedIndex + 1
+        NumeroVariableH = Fform1.ListBox6.SelectedIndex + 1
+        NumeroVariableV = Fform1.ListBox7.SelectedIndex + 1
         ' Having no selection in either list gives 0 here, and nothing is drawn.
         If NumeroVariableH <= 0 Or NumeroVariableV <= 0 Then
             Exit Sub
         End If ' Fin de la sous procedure en cas d'erreur
         'Construction des coordonnees à partir des valeurs des facteurs
-        If LireDonnees.Fform1.RadioButton39.Checked Or LireDonnees.Fform1.RadioButton41.Checked Then
+        If Fform1.RadioButton39.Checked Or Fform1.RadioButton41.Checked Then
             For Compteur = 1 To ListeFacteursVariables
                 With TabloFacteursVariables(Compteur)
                     AbsFacteur(Compteur, 1) = .CoordFacVar(NumeroVariableH)
@@ -620,7 +620,7 @@ Etik3:
                 End With
             Next Compteur
         End If
-        If LireDonnees.Fform1.RadioButton40.Checked Or LireDonnees.Fform1.RadioButton41.Checked Then
+        If Fform1.RadioButton40.Checked Or Fform1.RadioButton41.Checked Then
             For Compteur = 1 To ListeFactObserv
                 With TabloFacteursObservations(Compteur)
                     AbsFacteur(VarSup + Compteur, 1) = .CoordFacVar(NumeroVariableH)
@@ -632,7 +632,7 @@ Etik3:
                 End With
             Next Compteur
         End If
-        If LireDonnees.Fform1.CheckBox24.Checked = True Then
+        If Fform1.CheckBox24.Checked = True Then
             ' Each bound is ±3 × sqrt(share / 100 × CoordFacVar(3) of row 0) × 1000, where share
             ' is the factor's percentage in CoordFacQLT. Example: share 25 and CoordFacVar(3) = 4
             ' give 3 × 1 × 1000, so points are clamped to [-3000, 3000].
@@ -661,7 +661,7 @@ Etik3:
         OrdHExtreme = 1.0E+99 : OrdBExtreme = -1.0E+99
         Call MinMaxCoordonneesFacteurs(OrdFacteur, ListeFacteursVariables + ListeFactObserv, OrdHExtreme, OrdBExtreme)
         'Fin de recherche des valeurs extremes de la projection des facteurs
-        If LireDonnees.Fform1.RadioButton39.Checked = True Then ' valeurs des variables
+        If Fform1.RadioButton39.Checked = True Then ' valeurs des variables
             ' For ACP with variables alone, exactly that frame is used before the widening below.
             If TypeAnalyseDesDonnees = "ACP" Then
                 AbscHExtreme = -1000
@@ -690,16 +690,16 @@ Etik3:
         ' A single scale, taken from the height, serves both axes so distances keep their
         ' proportions and the circle stays round. Example: a height of 500 px over a range of 2100
         ' gives about 0.238 px per unit.
-        EchOrdH = (LireDonnees.Fform1.PictureBox17.Height) / hauteurCourante
-        LireDonnees.Fform1.PictureBox17.Width = larg * EchOrdH
+        EchOrdH = (Fform1.PictureBox17.Height) / hauteurCourante
+        Fform1.PictureBox17.Width = larg * EchOrdH
         'EchOrdH car la largeur ne peut excéder la hauteur
-        i0 = CDbl(LireDonnees.Fform1.PictureBox17.Width) / CDbl(LireDonnees.Fform1.GroupBox24.Width)
+        i0 = CDbl(Fform1.PictureBox17.Width) / CDbl(Fform1.GroupBox24.Width)
         If i0 > 0.95 Then 'Si la largeur du PictureBox17 occupe 95% de la zone,
             'on la réduit à 95% et sa hauteur est diminuée dans le même rapport.
             EchOrdH = EchOrdH / i0 - EchOrdH * 0.03
-            LireDonnees.Fform1.PictureBox17.Width = larg * EchOrdH
+            Fform1.PictureBox17.Width = larg * EchOrdH
         End If
-        LireDonnees.Fform1.PictureBox17.Left = (LireDonnees.Fform1.GroupBox24.Width - LireDonnees.Fform1.PictureBox17.Width) / 2
+        Fform1.PictureBox17.Left = (Fform1.GroupBox24.Width - Fform1.PictureBox17.Width) / 2
         Dim BmpFacteur As System.Drawing.Bitmap
         Dim GBmpFacteur As System.Drawing.Graphics
         Dim MFFacteur As System.Drawing.Imaging.Metafile
@@ -734,7 +734,7 @@ Etik3:
             StyloFacteur = Pens.White
             FsolidFacteur = Brushes.White
         Else
-            If LireDonnees.Fform1.RadioButton50.Checked = True Then
+            If Fform1.RadioButton50.Checked = True Then
                 ClCourant = Color.White
                 StyloFacteur = Pens.White
                 FsolidFacteur = Brushes.White
@@ -755,12 +755,12 @@ Etik3:
         End Select
         ' StCourant holds the metafile path only for "MetaFile" and is empty otherwise.
         Call DefinirEspaceGraphiqueMultiv(BmpFacteur, GBmpFacteur, MFFacteur, StCourant)
-        LireDonnees.Fform1.PictureBox17.Show()
+        Fform1.PictureBox17.Show()
         GBmpFacteur.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
         Dim r1 As New Rectangle 'rem -obligatoire pour définit une zone de tracé
-        r1.X = 0 : r1.Y = 0 : r1.Width = LireDonnees.Fform1.PictureBox17.Width : r1.Height = LireDonnees.Fform1.PictureBox17.Height
+        r1.X = 0 : r1.Y = 0 : r1.Width = Fform1.PictureBox17.Width : r1.Height = Fform1.PictureBox17.Height
         GBmpFacteur.DrawRectangle(System.Drawing.Pens.Black, r1)
-        If LireDonnees.Fform1.RadioButton50.Checked = True Then GBmpFacteur.FillRectangle(Brushes.Black, r1)
+        If Fform1.RadioButton50.Checked = True Then GBmpFacteur.FillRectangle(Brushes.Black, r1)
         'Lignes pour flèches terminales sur axes
         Dim myPath As New System.Drawing.Drawing2D.GraphicsPath
         ' The arrow head is two 7 px strokes back from the tip at (0, 0). It serves as the end cap
@@ -781,7 +781,7 @@ Etik3:
         ' The axes cross at the point where both coordinates are 0, which is offset by the negated
         ' minimum.
         Ord = -OrdHExtreme
-        X1 = 0 : X2 = LireDonnees.Fform1.PictureBox17.Width
+        X1 = 0 : X2 = Fform1.PictureBox17.Width
         Y1 = CInt(Ord * EchOrdH) : Y2 = Y1
         GBmpFacteur.DrawLine(StyloFacteur, X1, Y1, X2, Y2)
         GBmpFacteur.DrawLine(Fp1, X2 - 1, Y1, X2, Y2)
@@ -817,17 +817,17 @@ Etik3:
         FontIdentifiant = New Font("Arial", 11, FontStyle.Regular, GraphicsUnit.Pixel)
         BrushIdentifiant = New SolidBrush(ClCourant)
         TailleTexte = New SizeF
-        TailleTexte = GBmpFacteur.MeasureString(LireDonnees.Fform1.ListBox6.SelectedItem, FontIdentifiant, LargeurTexte)
+        TailleTexte = GBmpFacteur.MeasureString(Fform1.ListBox6.SelectedItem, FontIdentifiant, LargeurTexte)
         LargeurTexteBis = CLng(TailleTexte.Width)
         UnFormat = New StringFormat(StringFormatFlags.DirectionVertical)
-        GBmpFacteur.DrawString(LireDonnees.Fform1.ListBox6.SelectedItem, FontIdentifiant, BrushIdentifiant, X2 - 15, Y2 - LargeurTexteBis - 8, UnFormat)
+        GBmpFacteur.DrawString(Fform1.ListBox6.SelectedItem, FontIdentifiant, BrushIdentifiant, X2 - 15, Y2 - LargeurTexteBis - 8, UnFormat)
         'Tracé axe ordonnée
         X1 = CInt(Absc * EchOrdH)
         X2 = X1
-        Y1 = 0 : Y2 = LireDonnees.Fform1.PictureBox17.Height
+        Y1 = 0 : Y2 = Fform1.PictureBox17.Height
         GBmpFacteur.DrawLine(StyloFacteur, X1, Y1, X2, Y2)
         GBmpFacteur.DrawLine(Fp2, X1, Y1, X2, Y1 + 1)
-        GBmpFacteur.DrawString(LireDonnees.Fform1.ListBox7.SelectedItem, FontIdentifiant, BrushIdentifiant, X2 + 8, Y1 + 1)
+        GBmpFacteur.DrawString(Fform1.ListBox7.SelectedItem, FontIdentifiant, BrushIdentifiant, X2 + 8, Y1 + 1)
         ' The vertical axis uses the same tick rule, looked for between -100000 and 100000.
         Compteur = -100000
         Do Until Compteur > 100000
@@ -868,7 +868,7 @@ Etik3:
             GBmpFacteur.DrawEllipse(StyloFacteur, CadreFourmi)
         End If
         FontIden = New Font("Arial", 9, FontStyle.Regular, GraphicsUnit.Pixel)
-        If LireDonnees.Fform1.ListBox8.SelectedIndex > 0 Then
+        If Fform1.ListBox8.SelectedIndex > 0 Then
             nModalites = 0
             ReDim Modalites(0)
             ReDim NomStats(0)
@@ -878,7 +878,7 @@ Etik3:
             nvalstatstrto = 0
             ReDim Preserve NomStats(nPolygones)
             For Compteur = 1 To nPolygones
-                VALSTRback = TabloStat(Compteur).ValeurStat(RangVariablesColoriageGraphiqueFacteurs(LireDonnees.Fform1.ListBox8.SelectedIndex))
+                VALSTRback = TabloStat(Compteur).ValeurStat(RangVariablesColoriageGraphiqueFacteurs(Fform1.ListBox8.SelectedIndex))
                 If VALSTRback <> StringManquant Then
                     nvalstatstrto = nvalstatstrto + 1
                     NomStats(nvalstatstrto) = VALSTRback
@@ -902,9 +902,9 @@ Etik3:
             ' sub ends without drawing the points or updating the image.
             If nModalites > 138 Then
                 Identifiant = ""
-                Identifiant = RechercheResource("R416") & vbCrLf & " « " + LireDonnees.Fform1.ListBox8.SelectedItem + " » " + RechercheResource("R321") + Str(nModalites) + " " + RechercheResource("R322") + vbCrLf + RechercheResource("R323") + vbCrLf & vbCrLf + RechercheResource("R324")
+                Identifiant = RechercheResource("R416") & vbCrLf & " « " + Fform1.ListBox8.SelectedItem + " » " + RechercheResource("R321") + Str(nModalites) + " " + RechercheResource("R322") + vbCrLf + RechercheResource("R323") + vbCrLf & vbCrLf + RechercheResource("R324")
                 MsgBox(Identifiant, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)
-                LireDonnees.Fform1.ListBox8.SetSelected(0, True)
+                Fform1.ListBox8.SetSelected(0, True)
                 Exit Sub
             End If
             'classement des modalités par ordre alpha ou numerique
@@ -936,9 +936,9 @@ Etik3:
             Select Case CodeChiffre
                 Case 0
                     ' Modalites is sorted in step with the keys from index 1, leaving index 0 out.
-                    Array.Sort(ValStats, Modalites, 1, nModalites)
+                    Array.Sort(ValStats, Modalites, 1, CInt(nModalites))
                 Case Is > 0
-                    Array.Sort(NomStats, Modalites, 1, nModalites)
+                    Array.Sort(NomStats, Modalites, 1, CInt(nModalites))
             End Select
         End If
         'Tracé des points pour chaque observation
@@ -951,28 +951,28 @@ Etik3:
                 OrdonneeImage = OrdonneeImage - OrdHExtreme
                 AbscisseImage = AbscisseImage * EchOrdH
                 OrdonneeImage = OrdonneeImage * EchOrdH
-                CadreFourmi.Width = Convert.ToInt32(LireDonnees.Fform1.NumericUpDown14.Value)
-                CadreFourmi.Height = Convert.ToInt32(LireDonnees.Fform1.NumericUpDown14.Value)
+                CadreFourmi.Width = Convert.ToInt32(Fform1.NumericUpDown14.Value)
+                CadreFourmi.Height = Convert.ToInt32(Fform1.NumericUpDown14.Value)
                 CadreFourmi.X = CInt(AbscisseImage - CadreFourmi.Width / 2)
                 CadreFourmi.Y = CInt(OrdonneeImage - CadreFourmi.Height / 2)
-                If LireDonnees.Fform1.ListBox8.SelectedIndex <= 0 Then
+                If Fform1.ListBox8.SelectedIndex <= 0 Then
                     'transparence conditionnelle au choix de l'utilisateur
-                    If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(LireDonnees.Fform1.NumericUpDown15.Value) Then
+                    If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(Fform1.NumericUpDown15.Value) Then
                         GBmpFacteur.FillRectangle(Brushes.Cyan, CadreFourmi)
                     Else
                         GBmpFacteur.FillRectangle(FsolidFacteur, CadreFourmi)
                     End If
-                    If LireDonnees.Fform1.CheckBox23.Checked = True Then
+                    If Fform1.CheckBox23.Checked = True Then
                         Identifiant = RTrim(IdenFacteur(Compteur))
                         TailleTexte = GBmpFacteur.MeasureString(Identifiant, FontIden, LargeurTexte)
                         LargeurTexteBis = CLng(TailleTexte.Width)
                         ' The label starts 3 px right of the point and moves to its left if it
                         ' would run past the right edge.
                         AbscisseImage = AbscisseImage + 3
-                        If AbscisseImage + LargeurTexteBis > LireDonnees.Fform1.PictureBox17.Width Then
+                        If AbscisseImage + LargeurTexteBis > Fform1.PictureBox17.Width Then
                             AbscisseImage = AbscisseImage - 3 - LargeurTexteBis
                         End If
-                        If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(LireDonnees.Fform1.NumericUpDown15.Value) Then
+                        If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(Fform1.NumericUpDown15.Value) Then
                             GBmpFacteur.DrawString(Identifiant, FontIden, Brushes.Cyan, AbscisseImage, OrdonneeImage - 5)
                         End If
                     End If
@@ -983,18 +983,18 @@ Etik3:
                         CoulValStat = "000"
                         With TabloStat(nCouleurClass)
                             If .Iden = NomVariableColoriage Then
-                                VALSTRback = .ValeurStat(RangVariablesColoriageGraphiqueFacteurs(LireDonnees.Fform1.ListBox8.SelectedIndex))
+                                VALSTRback = .ValeurStat(RangVariablesColoriageGraphiqueFacteurs(Fform1.ListBox8.SelectedIndex))
                                 Select Case VALSTRback
                                     ' Values "000" to "030" are used directly as the colour index,
                                     ' e.g. "007" gives entry 7, whatever their place in the sorted
                                     ' list. Any other value takes its position in the sorted
                                     ' Modalites.
                                     Case "000", "001", "002", "003", "004", "005", "006", "007", "008", "009"
-                                        CoulValStat = GammeCouleurs.NomCouleurModalitesDansListe(Val(VALSTRback))
+                                        CoulValStat = GAMMES_COULEURS.NomCouleurModalitesDansListe(Val(VALSTRback))
                                     Case "010", "011", "012", "013", "014", "015", "016", "017", "018", "019"
-                                        CoulValStat = GammeCouleurs.NomCouleurModalitesDansListe(Val(VALSTRback))
+                                        CoulValStat = GAMMES_COULEURS.NomCouleurModalitesDansListe(Val(VALSTRback))
                                     Case "020", "021", "022", "023", "024", "025", "026", "027", "028", "029", "030"
-                                        CoulValStat = GammeCouleurs.NomCouleurModalitesDansListe(Val(VALSTRback))
+                                        CoulValStat = GAMMES_COULEURS.NomCouleurModalitesDansListe(Val(VALSTRback))
                                     Case Else
                                         IndiceModalite = -1
                                         For NumCaractere = 0 To nModalites
@@ -1005,7 +1005,7 @@ Etik3:
                                         If IndiceModalite = -1 Then
                                             CoulValStat = StringManquant
                                         Else
-                                            CoulValStat = GammeCouleurs.NomCouleurModalitesDansListe(IndiceModalite)
+                                            CoulValStat = GAMMES_COULEURS.NomCouleurModalitesDansListe(IndiceModalite)
                                         End If
                                 End Select
                                 If CoulValStat <> StringManquant Then
@@ -1015,20 +1015,20 @@ Etik3:
                                     ' BrushIdentifiant is declared as Object, so its colour is set
                                     ' through late binding.
                                     BrushIdentifiant.color = Color.FromName(CoulValStat)
-                                    If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(LireDonnees.Fform1.NumericUpDown15.Value) Then
+                                    If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(Fform1.NumericUpDown15.Value) Then
                                         GBmpFacteur.FillRectangle(BrushIdentifiant, CadreFourmi)
                                     Else
                                         GBmpFacteur.FillRectangle(FsolidFacteur, CadreFourmi)
                                     End If
-                                    If LireDonnees.Fform1.CheckBox23.Checked = True Then
+                                    If Fform1.CheckBox23.Checked = True Then
                                         Identifiant = RTrim(IdenFacteur(Compteur))
                                         TailleTexte = GBmpFacteur.MeasureString(Identifiant, FontIden, LargeurTexte)
                                         LargeurTexteBis = CLng(TailleTexte.Width)
                                         AbscisseImage = AbscisseImage + 3
-                                        If AbscisseImage + LargeurTexteBis > LireDonnees.Fform1.PictureBox17.Width Then
+                                        If AbscisseImage + LargeurTexteBis > Fform1.PictureBox17.Width Then
                                             AbscisseImage = AbscisseImage - 3 - LargeurTexteBis
                                         End If
-                                        If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(LireDonnees.Fform1.NumericUpDown15.Value) Then
+                                        If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(Fform1.NumericUpDown15.Value) Then
                                             GBmpFacteur.DrawString(Identifiant, FontIden, BrushIdentifiant, AbscisseImage, OrdonneeImage - 5)
                                         End If
 
@@ -1054,12 +1054,12 @@ Etik3:
                 OrdonneeImage = OrdonneeImage * EchOrdH
                 ' Variables are drawn as OrangeRed outlines, 2 px larger than the observation
                 ' squares.
-                CadreFourmi.Width = Convert.ToInt32(LireDonnees.Fform1.NumericUpDown14.Value + 2)
-                CadreFourmi.Height = Convert.ToInt32(LireDonnees.Fform1.NumericUpDown14.Value + 2)
+                CadreFourmi.Width = Convert.ToInt32(Fform1.NumericUpDown14.Value + 2)
+                CadreFourmi.Height = Convert.ToInt32(Fform1.NumericUpDown14.Value + 2)
                 CadreFourmi.X = CInt(AbscisseImage - CadreFourmi.Width / 2)
                 CadreFourmi.Y = CInt(OrdonneeImage - CadreFourmi.Height / 2)
 
-                If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(LireDonnees.Fform1.NumericUpDown15.Value) Then
+                If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(Fform1.NumericUpDown15.Value) Then
                     GBmpFacteur.DrawRectangle(Pens.OrangeRed, CadreFourmi)
                 Else
                     GBmpFacteur.DrawRectangle(Pens.OrangeRed, CadreFourmi)
@@ -1068,16 +1068,16 @@ Etik3:
 
                 AbsFacteur(Compteur, 3) = AbscisseImage
                 OrdFacteur(Compteur, 3) = OrdonneeImage
-                If LireDonnees.Fform1.CheckBox23.Checked = True Then
+                If Fform1.CheckBox23.Checked = True Then
                     Identifiant = RTrim(IdenFacteur(Compteur))
                     TailleTexte = GBmpFacteur.MeasureString(Identifiant, FontIden, LargeurTexte)
                     LargeurTexteBis = CLng(TailleTexte.Width)
                     AbscisseImage = AbscisseImage + 3
-                    If AbscisseImage + LargeurTexteBis > LireDonnees.Fform1.PictureBox17.Width Then
+                    If AbscisseImage + LargeurTexteBis > Fform1.PictureBox17.Width Then
                         AbscisseImage = AbscisseImage - 3 - LargeurTexteBis
                     End If
 
-                    If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(LireDonnees.Fform1.NumericUpDown15.Value) Then
+                    If AbsFacteur(Compteur, 2) + OrdFacteur(Compteur, 2) >= Convert.ToDouble(Fform1.NumericUpDown15.Value) Then
                         GBmpFacteur.DrawString(Identifiant, FontIden, Brushes.OrangeRed, AbscisseImage, OrdonneeImage - 5)
                     End If
 
@@ -1088,25 +1088,25 @@ Etik3:
         Dim FongCom As Font
         Dim LegendeX, LegendeY As Long
 
-        If LireDonnees.Fform1.ListBox8.SelectedIndex > 0 Then
+        If Fform1.ListBox8.SelectedIndex > 0 Then
             FongCom = New Font("Arial", 10, FontStyle.Regular, GraphicsUnit.Pixel)
-            Identifiant = "Les couleurs des points correspondent aux modalités de la variable " + LireDonnees.Fform1.ListBox8.SelectedItem
+            Identifiant = "Les couleurs des points correspondent aux modalités de la variable " + Fform1.ListBox8.SelectedItem
             TailleTexte = GBmpFacteur.MeasureString(Identifiant, FongCom, LargeurTexte)
-            LegendeX = CLng(LireDonnees.Fform1.PictureBox17.Width - TailleTexte.Width - 10) : LegendeY = LireDonnees.Fform1.PictureBox17.Height - 12
+            LegendeX = CLng(Fform1.PictureBox17.Width - TailleTexte.Width - 10) : LegendeY = Fform1.PictureBox17.Height - 12
             GBmpFacteur.DrawString(Identifiant, FongCom, FsolidFacteur, LegendeX, LegendeY)
 
         End If
 
 
-        LireDonnees.Fform1.PictureBox17.Image = BmpFacteur
+        Fform1.PictureBox17.Image = BmpFacteur
         If TypeAffichage = "MetaFile" Then
             If StCourant <> "" Then
                 ' Disposing releases the metafile written to StCourant.
                 MFFacteur.Dispose()
             End If
         End If
-        LireDonnees.Fform1.CheckBox23.Show()
-        LireDonnees.Fform1.Panel40.Show()
+        Fform1.CheckBox23.Show()
+        Fform1.Panel40.Show()
     End Sub
 
     ''' <summary>
@@ -1129,39 +1129,39 @@ Etik3:
         Dim posy As String
         Dim l As Double
         Dim k As Long
-        LireDonnees.Fform1.GroupBox24.Hide()
-        LireDonnees.Fform1.Panel38.Hide()
-        LireDonnees.Fform1.Panel40.Hide()
-        LireDonnees.Fform1.GroupBox24.Width = LireDonnees.Fform1.Width
-        LireDonnees.Fform1.GroupBox24.Height = LireDonnees.Fform1.Height - 60
-        LireDonnees.Fform1.GroupBox24.Top = 0 : LireDonnees.Fform1.GroupBox24.Left = 0
-        LireDonnees.Fform1.RichTextBox1.Width = LireDonnees.Fform1.GroupBox24.Width - 18
-        LireDonnees.Fform1.RichTextBox1.Height = LireDonnees.Fform1.GroupBox24.Height * 0.4
-        LireDonnees.Fform1.RichTextBox1.Left = 2
-        LireDonnees.Fform1.Button13.Top = LireDonnees.Fform1.GroupBox24.Height - 50
-        LireDonnees.Fform1.Button13.Left = LireDonnees.Fform1.RichTextBox1.Left
-        LireDonnees.Fform1.Button66.Top = LireDonnees.Fform1.Button13.Top
-        LireDonnees.Fform1.Button66.Left = LireDonnees.Fform1.Button13.Right + 2
-        LireDonnees.Fform1.Button67.Top = LireDonnees.Fform1.Button13.Top
-        LireDonnees.Fform1.Button67.Left = LireDonnees.Fform1.Button66.Right + 2
-        k = (LireDonnees.Fform1.GroupBox24.Width - 294) / 2
-        LireDonnees.Fform1.Button13.Left = LireDonnees.Fform1.Button13.Left + k - 60
-        LireDonnees.Fform1.Button66.Left = LireDonnees.Fform1.Button66.Left + k
-        LireDonnees.Fform1.Button67.Left = LireDonnees.Fform1.Button67.Left + k + 60
-        LireDonnees.Fform1.RadioButton50.Top = LireDonnees.Fform1.Button13.Top + LireDonnees.Fform1.RadioButton13.Height + 2
-        LireDonnees.Fform1.RadioButton50.Left = LireDonnees.Fform1.Button66.Left - 40
-        LireDonnees.Fform1.RadioButton49.Top = LireDonnees.Fform1.Button13.Top + LireDonnees.Fform1.RadioButton13.Height + 2
-        LireDonnees.Fform1.RadioButton49.Left = LireDonnees.Fform1.Button66.Left + LireDonnees.Fform1.Button66.Width - LireDonnees.Fform1.RadioButton49.Width + 40
-        LireDonnees.Fform1.Panel37.Top = LireDonnees.Fform1.Button13.Top - 5 - LireDonnees.Fform1.Panel37.Height
-        k = (LireDonnees.Fform1.Width - LireDonnees.Fform1.Panel37.Width) / 2
+        Fform1.GroupBox24.Hide()
+        Fform1.Panel38.Hide()
+        Fform1.Panel40.Hide()
+        Fform1.GroupBox24.Width = Fform1.Width
+        Fform1.GroupBox24.Height = Fform1.Height - 60
+        Fform1.GroupBox24.Top = 0 : Fform1.GroupBox24.Left = 0
+        Fform1.RichTextBox1.Width = Fform1.GroupBox24.Width - 18
+        Fform1.RichTextBox1.Height = Fform1.GroupBox24.Height * 0.4
+        Fform1.RichTextBox1.Left = 2
+        Fform1.Button13.Top = Fform1.GroupBox24.Height - 50
+        Fform1.Button13.Left = Fform1.RichTextBox1.Left
+        Fform1.Button66.Top = Fform1.Button13.Top
+        Fform1.Button66.Left = Fform1.Button13.Right + 2
+        Fform1.Button67.Top = Fform1.Button13.Top
+        Fform1.Button67.Left = Fform1.Button66.Right + 2
+        k = (Fform1.GroupBox24.Width - 294) / 2
+        Fform1.Button13.Left = Fform1.Button13.Left + k - 60
+        Fform1.Button66.Left = Fform1.Button66.Left + k
+        Fform1.Button67.Left = Fform1.Button67.Left + k + 60
+        Fform1.RadioButton50.Top = Fform1.Button13.Top + Fform1.RadioButton13.Height + 2
+        Fform1.RadioButton50.Left = Fform1.Button66.Left - 40
+        Fform1.RadioButton49.Top = Fform1.Button13.Top + Fform1.RadioButton13.Height + 2
+        Fform1.RadioButton49.Left = Fform1.Button66.Left + Fform1.Button66.Width - Fform1.RadioButton49.Width + 40
+        Fform1.Panel37.Top = Fform1.Button13.Top - 5 - Fform1.Panel37.Height
+        k = (Fform1.Width - Fform1.Panel37.Width) / 2
         If k > 0 Then
-            LireDonnees.Fform1.Panel37.Left = k
+            Fform1.Panel37.Left = k
         Else
-            LireDonnees.Fform1.Panel37.Left = 0
+            Fform1.Panel37.Left = 0
         End If
 
-        LireDonnees.Fform1.ListBox6.Items.Clear()
-        LireDonnees.Fform1.ListBox7.Items.Clear()
+        Fform1.ListBox6.Items.Clear()
+        Fform1.ListBox7.Items.Clear()
         ' CoordFacVar(2) of row 0 is the number of factors, and CoordFacQLT(n) of row 0 is the
         ' percentage shown for factor n.
         For IndexFac = 1 To CInt(TabloFacteursVariables(0).CoordFacVar(2))
@@ -1175,8 +1175,8 @@ Etik3:
                 Case "AFC" : posy = "FAC" & Mid(Str(IndexFac), 2) & " ["
                     posy = posy & Mid(Str(Math.Round(l, 2)), 2) & "%]"
             End Select
-            LireDonnees.Fform1.ListBox6.Items.Add(posy)
-            LireDonnees.Fform1.ListBox7.Items.Add(posy)
+            Fform1.ListBox6.Items.Add(posy)
+            Fform1.ListBox7.Items.Add(posy)
         Next IndexFac
 
         'Chargement des variables de type nominal supplementaires dans le cadre
@@ -1184,49 +1184,49 @@ Etik3:
         Dim ValeurNomi As Long
         Dim TexteEntier, TexteStat As String
         ValeurNomi = 0
-        LireDonnees.Fform1.ListBox8.Items.Clear()
+        Fform1.ListBox8.Items.Clear()
         TexteEntier = "" : TexteEntier = RechercheResource("R334")
         ' Entry 0 means no colouring. RangVariablesColoriageGraphiqueFacteurs is 1-based to match
         ' positions from 1.
-        LireDonnees.Fform1.ListBox8.Items.Add(TexteEntier)
+        Fform1.ListBox8.Items.Add(TexteEntier)
         For IndexFac = 1 To NumVarStat
             TexteStat = "" : TexteStat = TypeStat(IndexFac)
             If TexteStat = "TypeNominal" Then
-                LireDonnees.Fform1.ListBox8.Items.Add(NomVarStatSansType(IndexFac))
+                Fform1.ListBox8.Items.Add(NomVarStatSansType(IndexFac))
                 ValeurNomi = ValeurNomi + 1
                 ReDim Preserve RangVariablesColoriageGraphiqueFacteurs(ValeurNomi)
                 RangVariablesColoriageGraphiqueFacteurs(ValeurNomi) = IndexFac
             End If
         Next IndexFac
-        If LireDonnees.Fform1.ListBox8.Items.Count <= 1 Then
-            LireDonnees.Fform1.ListBox8.Hide()
-            LireDonnees.Fform1.Label63.Hide()
+        If Fform1.ListBox8.Items.Count <= 1 Then
+            Fform1.ListBox8.Hide()
+            Fform1.Label63.Hide()
         Else
-            LireDonnees.Fform1.ListBox8.Show()
-            LireDonnees.Fform1.Label63.Show()
+            Fform1.ListBox8.Show()
+            Fform1.Label63.Show()
         End If
-        If LireDonnees.Fform1.PictureBox17.Image IsNot Nothing Then LireDonnees.Fform1.PictureBox17.Image = Nothing
-        LireDonnees.Fform1.PictureBox17.Top = LireDonnees.Fform1.RichTextBox1.Bottom + 5
-        LireDonnees.Fform1.PictureBox17.Height = LireDonnees.Fform1.Panel37.Top - 5 - (LireDonnees.Fform1.RichTextBox1.Bottom + 5)
-        LireDonnees.Fform1.PictureBox17.Width = LireDonnees.Fform1.RichTextBox1.Width
-        LireDonnees.Fform1.PictureBox17.Left = 2
-        LireDonnees.Fform1.CheckBox24.Checked = False
-        LireDonnees.Fform1.RichTextBox1.Show()
-        LireDonnees.Fform1.Panel37.Show()
-        LireDonnees.Fform1.Panel41.Hide()
-        LireDonnees.Fform1.PictureBox17.Show()
-        LireDonnees.Fform1.GroupBox24.Show()
-        LireDonnees.Fform1.PictureBox3.Hide()
-        LireDonnees.Fform1.Panel36.Hide()
-        LireDonnees.Fform1.Panel34.Hide()
-        LireDonnees.Fform1.Button11.Hide() 'boutton "PAS PERSONNALISES"
-        LireDonnees.Fform1.CheckBox20.Hide()
-        LireDonnees.Fform1.Button1.Enabled = False
+        If Fform1.PictureBox17.Image IsNot Nothing Then Fform1.PictureBox17.Image = Nothing
+        Fform1.PictureBox17.Top = Fform1.RichTextBox1.Bottom + 5
+        Fform1.PictureBox17.Height = Fform1.Panel37.Top - 5 - (Fform1.RichTextBox1.Bottom + 5)
+        Fform1.PictureBox17.Width = Fform1.RichTextBox1.Width
+        Fform1.PictureBox17.Left = 2
+        Fform1.CheckBox24.Checked = False
+        Fform1.RichTextBox1.Show()
+        Fform1.Panel37.Show()
+        Fform1.Panel41.Hide()
+        Fform1.PictureBox17.Show()
+        Fform1.GroupBox24.Show()
+        Fform1.PictureBox3.Hide()
+        Fform1.Panel36.Hide()
+        Fform1.Panel34.Hide()
+        Fform1.Button11.Hide() 'boutton "PAS PERSONNALISES"
+        Fform1.CheckBox20.Hide()
+        Fform1.Button1.Enabled = False
         ' The plot defaults to factor 1 across and factor 2 up. With a single factor ListBox7
         ' stays unselected and GraphiqueFacteurs draws nothing.
-        If LireDonnees.Fform1.ListBox6.Items.Count > 0 Then LireDonnees.Fform1.ListBox6.SetSelected(0, True)
-        If LireDonnees.Fform1.ListBox7.Items.Count > 1 Then LireDonnees.Fform1.ListBox7.SetSelected(1, True)
-        LireDonnees.Fform1.RadioButton40.Checked = True
+        If Fform1.ListBox6.Items.Count > 0 Then Fform1.ListBox6.SetSelected(0, True)
+        If Fform1.ListBox7.Items.Count > 1 Then Fform1.ListBox7.SetSelected(1, True)
+        Fform1.RadioButton40.Checked = True
     End Sub
     ''' <summary>
     ''' Shows in Label62 the details of the first point within 3 px of the click, using the pixel
@@ -1254,12 +1254,12 @@ Etik3:
                 ValeurTexte = ValeurTexte & " [QLT =" & Str(Math.Round(ValeurDouble, 0)) & "]" & vbCrLf
                 ValeurChaine = "" : NomVariableColoriage = ""
                 If TypeAnalyseDesDonnees = "ACP" Then
-                    ValeurChaine = "CP" & Mid(Str(LireDonnees.Fform1.ListBox6.SelectedIndex + 1), 2)
-                    NomVariableColoriage = "CP" & Mid(Str(LireDonnees.Fform1.ListBox7.SelectedIndex + 1), 2)
+                    ValeurChaine = "CP" & Mid(Str(Fform1.ListBox6.SelectedIndex + 1), 2)
+                    NomVariableColoriage = "CP" & Mid(Str(Fform1.ListBox7.SelectedIndex + 1), 2)
                 End If
                 If TypeAnalyseDesDonnees = "AFC" Then
-                    ValeurChaine = "FAC" & Mid(Str(LireDonnees.Fform1.ListBox6.SelectedIndex + 1), 2)
-                    NomVariableColoriage = "FAC" & Mid(Str(LireDonnees.Fform1.ListBox7.SelectedIndex + 1), 2)
+                    ValeurChaine = "FAC" & Mid(Str(Fform1.ListBox6.SelectedIndex + 1), 2)
+                    NomVariableColoriage = "FAC" & Mid(Str(Fform1.ListBox7.SelectedIndex + 1), 2)
                 End If
                 ValeurChaine = RTrim(ValeurChaine)
                 NomVariableColoriage = RTrim(NomVariableColoriage)
@@ -1277,13 +1277,13 @@ Etik3:
                 Else
                     ValeurTexte = ValeurTexte & " " & "[" & NomVariableColoriage & " = " & Str(Math.Round(ValeurDouble, 0)) & "]"
                 End If
-                If LireDonnees.Fform1.ListBox8.SelectedIndex > 0 Then
+                If Fform1.ListBox8.SelectedIndex > 0 Then
                     For ValeurVar = 1 To nPolygones
                         With TabloStat(ValeurVar)
                             ' Shows the nominal value of the first TabloStat row with this Iden
                             ' whose value is neither missing nor empty.
                             If .Iden = ValeurString Then
-                                ValeurCouleur = .ValeurStat(RangVariablesColoriageGraphiqueFacteurs(LireDonnees.Fform1.ListBox8.SelectedIndex))
+                                ValeurCouleur = .ValeurStat(RangVariablesColoriageGraphiqueFacteurs(Fform1.ListBox8.SelectedIndex))
                                 Select Case ValeurCouleur
                                     Case StringManquant, ""
                                     Case Else
@@ -1294,16 +1294,16 @@ Etik3:
                         End With
                     Next ValeurVar
                 End If
-                LireDonnees.Fform1.Label62.Text = ValeurTexte
-                LireDonnees.Fform1.Label62.Top = OrdFacteur(i, 3) + LireDonnees.Fform1.PictureBox17.Top - 7
+                Fform1.Label62.Text = ValeurTexte
+                Fform1.Label62.Top = OrdFacteur(i, 3) + Fform1.PictureBox17.Top - 7
                 ' The label is placed to the left of the point, 5 px clear of it.
-                LireDonnees.Fform1.Label62.Left = AbsFacteur(i, 3) + LireDonnees.Fform1.PictureBox17.Left - LireDonnees.Fform1.Label62.Width - 5
-                LireDonnees.Fform1.Label62.Show()
+                Fform1.Label62.Left = AbsFacteur(i, 3) + Fform1.PictureBox17.Left - Fform1.Label62.Width - 5
+                Fform1.Label62.Show()
                 Exit Sub
             End If
         Next i
-        LireDonnees.Fform1.Text = "Rennodex"
-        LireDonnees.Fform1.Label62.Hide()
+        Fform1.Text = "Rennodex"
+        Fform1.Label62.Hide()
     End Sub
 
     ''' <summary>
@@ -1341,17 +1341,17 @@ Etik3:
                 System.IO.Directory.CreateDirectory(NomRepertoire)
             End If
         End If
-        LireDonnees.Fform1.Refresh()
+        Fform1.Refresh()
         Tarm = NomRepertoire & NomSortieMult
-        LireDonnees.Fform1.RichTextBox1.SaveFile(Tarm, RichTextBoxStreamType.PlainText)
+        Fform1.RichTextBox1.SaveFile(Tarm, RichTextBoxStreamType.PlainText)
         Select Case TypeAnalyseDesDonnees
             Case "CAHmesures", "CAHcorrespondances"
                 Dim ValeurReceveur, CompteurCAH As Long
-                ValeurReceveur = LireDonnees.Fform1.NumericUpDown16.Value
+                ValeurReceveur = Fform1.NumericUpDown16.Value
                 ' The tree and profiles are exported for 2 to 12 classes, and the class count
                 ' chosen before is restored afterwards.
                 CompteurCAH = 2
-Etiket1:        LireDonnees.Fform1.NumericUpDown16.Value = CompteurCAH
+Etiket1:        Fform1.NumericUpDown16.Value = CompteurCAH
                 NClasCah = CompteurCAH
                 ' Counts below 10 get a leading 0 so the files sort in order, from " Arbre 02
                 ' classes.emf" to " Arbre 12 classes.emf"; Str(10) already gives " 10".
@@ -1365,12 +1365,12 @@ Etiket1:        LireDonnees.Fform1.NumericUpDown16.Value = CompteurCAH
                 CompteurCAH = CompteurCAH + 1
                 If CompteurCAH <= 12 Then GoTo Etiket1
                 EnregistrementGraphique = False
-                LireDonnees.Fform1.NumericUpDown16.Value = ValeurReceveur
+                Fform1.NumericUpDown16.Value = ValeurReceveur
                 NClasCah = ValeurReceveur
-                If LireDonnees.Fform1.RadioButton38.Checked = True Then
+                If Fform1.RadioButton38.Checked = True Then
                     Call CAH.TracerArbreCAH("Ecran", "", False)
                 End If
-                If LireDonnees.Fform1.RadioButton37.Checked = True Then
+                If Fform1.RadioButton37.Checked = True Then
                     Call CAH.TracerProfilsCAH("Ecran", "")
                 End If
             Case "ACP", "AFC"
@@ -1378,27 +1378,27 @@ Etiket1:        LireDonnees.Fform1.NumericUpDown16.Value = CompteurCAH
                 Dim TypeSortieDesGraphiques As Long
                 Dim NomMetaFile, TexteMetaFile As String
                 Dim PasEnCours, IndexH, IndexV As Long
-                nTous_les_pas = LireDonnees.Fform1.ListBox6.Items.Count
-                NumLig = LireDonnees.Fform1.ListBox6.SelectedIndex
-                NumCol = LireDonnees.Fform1.ListBox7.SelectedIndex
-                If LireDonnees.Fform1.RadioButton39.Checked = True Then TypeSortieDesGraphiques = 1
-                If LireDonnees.Fform1.RadioButton40.Checked = True Then TypeSortieDesGraphiques = 2
-                If LireDonnees.Fform1.RadioButton41.Checked = True Then TypeSortieDesGraphiques = 3
+                nTous_les_pas = Fform1.ListBox6.Items.Count
+                NumLig = Fform1.ListBox6.SelectedIndex
+                NumCol = Fform1.ListBox7.SelectedIndex
+                If Fform1.RadioButton39.Checked = True Then TypeSortieDesGraphiques = 1
+                If Fform1.RadioButton40.Checked = True Then TypeSortieDesGraphiques = 2
+                If Fform1.RadioButton41.Checked = True Then TypeSortieDesGraphiques = 3
                 NomMetaFile = "" : TexteMetaFile = ""
                 For PasEnCours = 1 To 3
                     Select Case PasEnCours
-                        Case 1 : LireDonnees.Fform1.RadioButton39.Checked = True : TexteMetaFile = "variables"
-                        Case 2 : LireDonnees.Fform1.RadioButton40.Checked = True : TexteMetaFile = "observations"
-                        Case 3 : LireDonnees.Fform1.RadioButton41.Checked = True : TexteMetaFile = "observations et variables"
+                        Case 1 : Fform1.RadioButton39.Checked = True : TexteMetaFile = "variables"
+                        Case 2 : Fform1.RadioButton40.Checked = True : TexteMetaFile = "observations"
+                        Case 3 : Fform1.RadioButton41.Checked = True : TexteMetaFile = "observations et variables"
                     End Select
                     NomMetaFile = NomSortieGraph
                     ' Each factor pair is exported once, with the lower index horizontal, for each
                     ' of the three display modes. E.g. 4 factors give 6 pairs and 18 files, named
                     ' like "1#3 observations.emf".
                     For IndexH = 0L To nTous_les_pas - 1L
-                        LireDonnees.Fform1.ListBox6.SetSelected(IndexH, True)
+                        Fform1.ListBox6.SetSelected(IndexH, True)
                         For IndexV = IndexH + 1L To nTous_les_pas - 1L
-                            LireDonnees.Fform1.ListBox7.SetSelected(IndexV, True)
+                            Fform1.ListBox7.SetSelected(IndexV, True)
                             NomMetaFile = NomSortieGraph & Mid(Str(IndexH + 1), 2) & "#" & NomSortieGraph & Mid(Str(IndexV + 1), 2) & " " & TexteMetaFile & ".emf"
                             NomMetaFile = NomRepertoire & "\" & NomMetaFile
                             Call GraphiqueFacteurs("MetaFile", NomMetaFile)
@@ -1406,12 +1406,12 @@ Etiket1:        LireDonnees.Fform1.NumericUpDown16.Value = CompteurCAH
                     Next IndexH
                 Next PasEnCours
                 ' The user's factors and display mode are restored before the screen is redrawn.
-                LireDonnees.Fform1.ListBox6.SelectedIndex = NumLig
-                LireDonnees.Fform1.ListBox7.SelectedIndex = NumCol
+                Fform1.ListBox6.SelectedIndex = NumLig
+                Fform1.ListBox7.SelectedIndex = NumCol
                 Select Case TypeSortieDesGraphiques
-                    Case 1 : LireDonnees.Fform1.RadioButton39.Checked = True
-                    Case 2 : LireDonnees.Fform1.RadioButton40.Checked = True
-                    Case 3 : LireDonnees.Fform1.RadioButton41.Checked = True
+                    Case 1 : Fform1.RadioButton39.Checked = True
+                    Case 2 : Fform1.RadioButton40.Checked = True
+                    Case 3 : Fform1.RadioButton41.Checked = True
                 End Select
                 EnregistrementGraphique = False
                 ' For "Ecran" the path argument is not used.
@@ -1505,6 +1505,24 @@ Etiket2:
                 Exit Sub
 Etiket:     Next i
         Next j
+    End Sub
+
+    ''' <summary>
+    ''' Prepares the surface of the multivariate graphics: a bitmap the size of Fform1.PictureBox17,
+    ''' recorded into the metafile Fichier instead when a file name is given.
+    ''' </summary>
+    Public Sub DefinirEspaceGraphiqueMultiv(ByRef Bmp As Bitmap, ByRef G As Graphics, ByRef MF As System.Drawing.Imaging.Metafile, ByVal Fichier As String)
+        Bmp = New Bitmap(Math.Max(1, Fform1.PictureBox17.Width), Math.Max(1, Fform1.PictureBox17.Height))
+        G = Graphics.FromImage(Bmp)
+        MF = Nothing
+        If Fichier <> "" Then
+            Dim Hdc As IntPtr = G.GetHdc
+            If System.IO.File.Exists(Fichier) Then System.IO.File.Delete(Fichier)
+            MF = New System.Drawing.Imaging.Metafile(Fichier, Hdc, System.Drawing.Imaging.EmfType.EmfPlusDual)
+            G.ReleaseHdc(Hdc)
+            G.Dispose()
+            G = Graphics.FromImage(MF)
+        End If
     End Sub
 
 End Module

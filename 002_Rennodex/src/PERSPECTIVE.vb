@@ -75,6 +75,46 @@ Partial Module PERSPECTIVE
     End Function
 
     ''' <summary>
+    ''' Construit TheGrid à partir du maillage du lissage en cours : les cellules sont rangées par
+    ''' colonnes de même X (MaillageNombreColonnes cellules chacune) ; chaque cellule donne un point
+    ''' (X, hauteur, Y) centré sur l'origine dans un carré de côté Size3D / 2, la hauteur allant de 0
+    ''' à Size3D / 8 entre la valeur mini et la valeur maxi (une cellule sans valeur, -1E+99, reste
+    ''' à 0), avec sa classe et son état de tracé.
+    ''' </summary>
+    Private Sub CreateData()
+        NumZ = MaillageNombreColonnes()
+        NumX = nCellules \ NumZ
+        ReDim points(CInt(NumX), CInt(NumZ))
+        ReDim Klasses(CInt(NumX), CInt(NumZ))
+        ReDim DoitTracer(CInt(NumX), CInt(NumZ))
+        Dim Xmin, Xmax, Ymin, Ymax, Vmin, Vmax As Double
+        Xmin = INFINITY : Ymin = INFINITY : Vmin = INFINITY
+        Xmax = -INFINITY : Ymax = -INFINITY : Vmax = -INFINITY
+        For i As Long = 1 To NumX * NumZ
+            Xmin = Math.Min(Xmin, MaillageElement(i).X) : Xmax = Math.Max(Xmax, MaillageElement(i).X)
+            Ymin = Math.Min(Ymin, MaillageElement(i).Y) : Ymax = Math.Max(Ymax, MaillageElement(i).Y)
+            If MaillageValeur(i) <> -1.0E+99 Then Vmin = Math.Min(Vmin, MaillageValeur(i)) : Vmax = Math.Max(Vmax, MaillageValeur(i))
+        Next
+        Dim Etendue As Double = Math.Max(Math.Max(Xmax - Xmin, Ymax - Ymin), 1)
+        Dim EtendueV As Double = Vmax - Vmin
+        If EtendueV = 0 Then EtendueV = 1
+        For i1 As Long = 1 To NumX
+            For i2 As Long = 1 To NumZ
+                Dim i As Long = (i1 - 1) * NumZ + i2
+                ReDim points(i1, i2).coord(4)
+                ReDim points(i1, i2).trans(4)
+                points(i1, i2).coord(1) = (MaillageElement(i).X - (Xmin + Xmax) / 2) / Etendue * Size3D / 2
+                points(i1, i2).coord(2) = Math.Max(MaillageValeur(i) - Vmin, 0) / EtendueV * Size3D / 8
+                points(i1, i2).coord(3) = (MaillageElement(i).Y - (Ymin + Ymax) / 2) / Etendue * Size3D / 2
+                points(i1, i2).coord(4) = 1
+                Klasses(i1, i2) = CByte(Math.Max(0, Math.Min(255, MaillageElementClasse(i))))
+                DoitTracer(i1, i2) = MaillageElementDoitTracer(i)
+            Next
+        Next
+        TheGrid = New ValeyGrid3D
+    End Sub
+
+    ''' <summary>
     ''' Only indexes 1 to 4 are filled; index 0 of the (4, 4) arrays is never used. Arrays are
     ''' reference types, so ByVal still writes into the caller's matrix.
     ''' </summary>
@@ -461,6 +501,36 @@ Partial Module PERSPECTIVE
                     m3ApplyFull(points(i1, i2).coord, M, points(i1, i2).trans)
                 Next i2
             Next i1
+        End Sub
+
+        ''' <summary>
+        ''' Dessine à l'écran les facettes de la grille projetée (trans) : chaque carreau prend la
+        ''' couleur de classe de son coin (PinceauxChoro), de l'arrière vers l'avant, avec son contour
+        ''' si ContourCarreau = 1.
+        ''' </summary>
+        Sub Draw()
+            DefinirEspaceGraphique(CarteBitmap, AffichageCarte, MetaFichier, "")
+            C0_CadreTracer()
+            Dim Contour As New Pen(Color.DimGray)
+            Dim Profondeurs As New List(Of Double), Carreaux As New List(Of Point)
+            For i1 As Integer = 1 To CInt(NumX) - 1
+                For i2 As Integer = 1 To CInt(NumZ) - 1
+                    If Not DoitTracer(i1, i2) Then Continue For
+                    Profondeurs.Add(points(i1, i2).trans(3) + points(i1 + 1, i2).trans(3) + points(i1 + 1, i2 + 1).trans(3) + points(i1, i2 + 1).trans(3))
+                    Carreaux.Add(New Point(i1, i2))
+                Next
+            Next
+            Dim Ordre() As Point = Carreaux.ToArray
+            Array.Sort(Profondeurs.ToArray, Ordre)
+            For Each C As Point In Ordre
+                Dim Facette() As PointF = {New PointF(points(C.X, C.Y).trans(1), points(C.X, C.Y).trans(2)),
+                                           New PointF(points(C.X + 1, C.Y).trans(1), points(C.X + 1, C.Y).trans(2)),
+                                           New PointF(points(C.X + 1, C.Y + 1).trans(1), points(C.X + 1, C.Y + 1).trans(2)),
+                                           New PointF(points(C.X, C.Y + 1).trans(1), points(C.X, C.Y + 1).trans(2))}
+                AffichageCarte.FillPolygon(PinceauxChoro(Math.Min(Klasses(C.X, C.Y), UBound(PinceauxChoro))), Facette)
+                If ContourCarreau = 1 Then AffichageCarte.DrawPolygon(Contour, Facette)
+            Next
+            TransfererGraphicsVersPictureBox(CarteBitmap)
         End Sub
 
     End Class

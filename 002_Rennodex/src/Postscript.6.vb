@@ -19,24 +19,24 @@ Partial Module Postscript
         NomVar = NomVarStatSansType(NumVarSelectCouleur)
         ligne = "%AI5_BeginLayer" & vbNewLine
         ligne = ligne & "1 1 1 1 0 0 0 79 128 255 Lb" & vbNewLine
-        ligne = ligne & "( " & TexteAIRecoder(RechercheResource("R996")) & " " & TexteAIRecoder(NomVar) & " ) Ln"
-        ligne = TexteAIRecoder(ligne)
+        ligne = ligne & "( " & RecoderTexteAI(RechercheResource("R996")) & " " & RecoderTexteAI(NomVar) & " ) Ln"
+        ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
         Dim ctl As Object
         Dim ctr As Object
         CouleurPen = New Pen(Color.Goldenrod)
         CouleurCote(1) = New Pen(Color.Black)
-        ctl = LireDonnees.Fform1.Panel68.Controls
+        ctl = Fform1.Panel68.Controls
         ' The first checked swatch in Panel68 gives the single contour colour. Goldenrod stays
         ' when none is checked.
         For Each ctr In ctl
             If ctr.checked = True Then
                 CouleurPen.Color = ctr.backcolor
-                IsolignePlumePost = CouleurGdiToPostscriptSurface(CouleurPen.Color)
+                IsolignePlumePost = CouleurSurfacesGdiToAI(CouleurPen.Color)
                 Exit For
             End If
         Next
-        y = LireDonnees.Fform1.NumericUpDown5.Value
+        y = Fform1.NumericUpDown5.Value
         For i = 0 To ListArrayX.Count - 1
             ' Element 0 of each list is a header, not a point. In the X list it holds the last
             ' point index, and in the Y list it holds the contour level. Drawing therefore starts
@@ -85,7 +85,7 @@ ExitLissage1:
             x = x - 1
             'forcer la largeur de la ligne  c8EditPen
             Dim DeltaMM As Double
-            DeltaMM = 0.4 * LireDonnees.Fform1.NumericUpDown24.Value
+            DeltaMM = 0.4 * Fform1.NumericUpDown24.Value
             largeurligne = DeltaMM.ToString
             ' ToString follows the current culture, but PostScript needs a dot. For example, 0.4 ×
             ' 2 gives "0,8" on a French system and is written "0.8 w".
@@ -94,15 +94,15 @@ ExitLissage1:
             FileStreamAI.WriteLine(largeurligne)
 
             'tracé du contour
-            If LireDonnees.Fform1.CheckBox39.Checked = False Then
+            If Fform1.CheckBox39.Checked = False Then
                 'trace un contour noir
-                ligne = CouleurGdiToPostscriptContours(CouleurCote(1).Color)
+                ligne = CouleurContoursGdiToAI(CouleurCote(1).Color)
                 ' This branch strokes in the class colour of the level from CouleurLissage. The
                 ' other branch uses the single colour picked in Panel68.
                 FileStreamAI.WriteLine(ligne)
             Else
                 'trace un contour coloré
-                ligne = CouleurGdiToPostscriptContours(CouleurPen.Color)
+                ligne = CouleurContoursGdiToAI(CouleurPen.Color)
                 FileStreamAI.WriteLine(ligne)
             End If
             'préambule de la gestion des notes AI
@@ -123,25 +123,25 @@ ExitLissage1:
                 ' inside then opens a new path at its end point, with width and colour set again.
                 If YaRegionHabillage = True Then
                     'tracés gérés par region
-                    If LireDonnees.Fform1.CheckBox8.Checked = True Then
+                    If Fform1.CheckBox8.Checked = True Then
                         'si le segment ne coupe pas la region habillage
                         If RegionHabillage.IsVisible(PointDepartPost) = True And RegionHabillage.IsVisible(PointArriveePost) = True Then
                             'si le suivi réclame une nouvelle ligne
                             If SuiviNotes = True Then
                                 'forcer la largeur de la ligne  c8EditPen
-                                DeltaMM = 0.2 * LireDonnees.Fform1.NumericUpDown24.Value
+                                DeltaMM = 0.2 * Fform1.NumericUpDown24.Value
                                 largeurligne = DeltaMM.ToString
                                 largeurligne = Replace(largeurligne, ",", ".")
                                 largeurligne = largeurligne & " w [0 0 0 0 0 0 ]0 d"
                                 FileStreamAI.WriteLine(largeurligne)
                                 'tracé du contour
-                                If LireDonnees.Fform1.CheckBox39.Checked = False Then
+                                If Fform1.CheckBox39.Checked = False Then
                                     'trace un contour noir
-                                    ligne = CouleurGdiToPostscriptContours(CouleurCote(1).Color)
+                                    ligne = CouleurContoursGdiToAI(CouleurCote(1).Color)
                                     FileStreamAI.WriteLine(ligne)
                                 Else
                                     'trace un contour coloré
-                                    ligne = CouleurGdiToPostscriptContours(CouleurPen.Color)
+                                    ligne = CouleurContoursGdiToAI(CouleurPen.Color)
                                     FileStreamAI.WriteLine(ligne)
                                 End If
                                 ligne = Replace(TableauLissageX(ii).ToString, ",", ".") & " " & Replace(TableauLissageY(ii).ToString, ",", ".") & " m"
@@ -220,10 +220,10 @@ ExitLissage1:
         'titre de l'element
         ligne = "%AI5_BeginLayer" & vbNewLine
         ligne = ligne & "1 1 1 1 0 0 1 255 79 79 Lb" & vbNewLine
-        ligne = ligne & "( " & TexteAIRecoder(RechercheResource("R994")) & " ) Ln"
-        ligne = TexteAIRecoder(ligne)
+        ligne = ligne & "( " & RecoderTexteAI(RechercheResource("R994")) & " ) Ln"
+        ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
-        IdentiteEcrireTextePost(FileStreamAI)
+        IdentiteEcrireTexteAI(FileStreamAI)
 
         ' The legend sits right of the widest layer extent X. Lines run from X + 70 to X + 100,
         ' labels start at X + 105, the title at X + 60, and the first entry is 20 below the top.
@@ -233,17 +233,17 @@ ExitLissage1:
         ' Directive Texte
         AA0 = Math.Round(Xmaxtouscalques + 60, 4)
         ordo = Math.Round(Ymaxtouscalques, 4)
-        TexteAIEcrire(AA0, ordo, TexteAIRecoder(NomVar), FileStreamAI, 10)
+        EcrireTexteAI(AA0, ordo, RecoderTexteAI(NomVar), FileStreamAI, 10)
         XXdebut = Math.Round(Xmaxtouscalques, 4) + 50
         YYdebut = Math.Round(Ymaxtouscalques, 4)
         YYdebut = YYdebut - 20
 
-        If LireDonnees.Fform1.GroupBox38.Enabled = True Then
+        If Fform1.GroupBox38.Enabled = True Then
             ' The class count comes from NumericUpDown22 when GroupBox38 is enabled, otherwise
             ' from NumericUpDown5, the count the contour layer uses.
-            numligne = LireDonnees.Fform1.NumericUpDown22.Value
+            numligne = Fform1.NumericUpDown22.Value
         Else
-            numligne = LireDonnees.Fform1.NumericUpDown5.Value
+            numligne = Fform1.NumericUpDown5.Value
         End If
         ' Entries run from the highest bound down, 20 units apart. Born(0) is never listed.
         For y = numligne - 1 To 1 Step -1
@@ -266,7 +266,7 @@ ExitLissage1:
                 Texte &= ",00"
             End If
             'forcer la largeur de la ligne  c8EditPen
-            DeltaMM = 0.4 * LireDonnees.Fform1.NumericUpDown24.Value
+            DeltaMM = 0.4 * Fform1.NumericUpDown24.Value
             largeurligne = DeltaMM.ToString
             largeurligne = Replace(largeurligne, ",", ".")
             largeurligne = largeurligne & " w [0 0 0 0 0 0 ]0 d"
@@ -274,7 +274,7 @@ ExitLissage1:
             'tracé du contour
             Dim di As Object
             di = New Pen(Color.FromArgb(CByte(CouleurLissage_R(numligne, y)), CByte(CouleurLissage_G(numligne, y)), CByte(CouleurLissage_B(numligne, y))))
-            ligne = CouleurGdiToPostscriptContours(di.Color)
+            ligne = CouleurContoursGdiToAI(di.Color)
             FileStreamAI.WriteLine(ligne)
             C8_TracerLigneLegendePost(XXdebut, YYdebut, Texte, "")
             YYdebut = YYdebut - 20
@@ -325,7 +325,7 @@ ExitLissage1:
         Else
             XX0 = u + 2
         End If
-        TexteAIEcrire(ord + 5, XX0, Borne, FileStreamAI, 8)
+        EcrireTexteAI(ord + 5, XX0, Borne, FileStreamAI, 8)
 
     End Sub
     Public Sub TracerPostMGO(ByVal HauteurCarre(,) As Integer)
@@ -351,7 +351,7 @@ ExitLissage1:
         End Select
 
         'supprimer ancien sortie texte
-        NomVar = TexteAIRecoder(RechercheResource("R1000"))
+        NomVar = RecoderTexteAI(RechercheResource("R1000"))
         Fichier = DossierElementsMGO & "\" & NomVar & ".ai"
         ' Failures deleting the old file are swallowed. The StreamWriter below overwrites an
         ' existing file anyway.
@@ -364,14 +364,14 @@ ExitLissage1:
         ' The module-wide FileStreamAI is replaced here and closed at the end of this routine.
         FileStreamAI = New IO.StreamWriter(Fichier)
         '<==== prologue
-        TexteAIEcrirePrologue()
+        EcrirePrologueAI()
 
         'titre de l'element
-        NomVar = TexteAIRecoder(RechercheResource("R1001"))
+        NomVar = RecoderTexteAI(RechercheResource("R1001"))
         ligne = "%AI5_BeginLayer" & vbNewLine
         ligne = ligne & "1 1 1 1 0 0 1 255 79 79 Lb" & vbNewLine
         ligne = ligne & "(" & NomVar & ") Ln"
-        ligne = TexteAIRecoder(ligne)
+        ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
 
         Dim CplumeCS As System.Drawing.SolidBrush
@@ -379,7 +379,7 @@ ExitLissage1:
         'grille en background
         Dim BackGround As String
         CplumeCS = New SolidBrush(Color.FromName("WhiteSmoke"))
-        BackGround = CouleurGdiToPostscriptSurface(CplumeCS.Color)
+        BackGround = CouleurSurfacesGdiToAI(CplumeCS.Color)
 
         ' Rows start at y 730 and go downward, since PostScript y grows upward.
         PosY = 730
@@ -430,11 +430,11 @@ ExitLissage1:
 
         'carreaux de couleur selon la couleurJoint
         'titre de l'element
-        NomVar = TexteAIRecoder(RechercheResource("R1002"))
+        NomVar = RecoderTexteAI(RechercheResource("R1002"))
         ligne = "%AI5_BeginLayer" & vbNewLine
         ligne = ligne & "1 1 1 1 0 0 1 255 79 79 Lb" & vbNewLine
         ligne = ligne & "(" & NomVar & ") Ln"
-        ligne = TexteAIRecoder(ligne)
+        ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
 
         Dim Couleur As String
@@ -449,7 +449,7 @@ ExitLissage1:
             End If
             CouleurNom = Couleur.ToString
             CplumeCS = New SolidBrush(Color.FromName(CouleurNom))
-            CouleurPlume = CouleurGdiToPostscriptSurface(CplumeCS.Color)
+            CouleurPlume = CouleurSurfacesGdiToAI(CplumeCS.Color)
             FileStreamAI.WriteLine(CouleurPlume)
 
             PosX = MaxLongueurIdenNomsMGO
@@ -489,7 +489,7 @@ ExitLissage1:
                 If VieuxPostscript = False Then
                     'trace annotation pour la vue avec pointeurs de souris
                     ligne = "/AdobeNoteAttribute (" & IdenMGO(I) & " " & NnomsMGO(I) & " " & Math.Round(MatInitialeMGO(I, J), 3).ToString & " [" & IdenVariablesMGO(J) & "]) XT"
-                    ligne = TexteAIRecoder(ligne)
+                    ligne = RecoderTexteAI(ligne)
                     FileStreamAI.WriteLine(ligne)
                 End If
 
@@ -502,11 +502,11 @@ ExitLissage1:
 
         'écriture des indices d'observation
         'titre de l'element
-        NomVar = TexteAIRecoder(RechercheResource("R1003"))
+        NomVar = RecoderTexteAI(RechercheResource("R1003"))
         ligne = "%AI5_BeginLayer" & vbNewLine
         ligne = ligne & "1 1 1 1 0 0 1 255 79 79 Lb" & vbNewLine
         ligne = ligne & "(" & NomVar & ") Ln"
-        ligne = TexteAIRecoder(ligne)
+        ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
 
         PosY = 730
@@ -521,7 +521,7 @@ ExitLissage1:
 
             ' Row labels are right-aligned 5 units left of the grid, with their baseline three
             ' quarters of a row down.
-            TexteAIEcrireJustifDroite(MaxLongueurIdenNomsMGO - 5, PosY - (Hauteur * 0.75), NomVar, FileStreamAI, 7)
+            EcrireTexteJustifDroiteAI(MaxLongueurIdenNomsMGO - 5, PosY - (Hauteur * 0.75), NomVar, FileStreamAI, 7)
             PosY = PosY - Hauteur - 1
         Next
         'ecriture noms des var MGO
@@ -529,14 +529,14 @@ ExitLissage1:
         PosX = MaxLongueurIdenNomsMGO + (Largeur * 0.3)
         For J = 1 To NumVarMGO
             NomVar = IdenVariablesMGO(J)
-            TexteAIEcrire30Degres(PosX, PosY, NomVar, FileStreamAI, 7)
+            EcrireTexte30DegresAI(PosX, PosY, NomVar, FileStreamAI, 7)
             PosX = PosX + Largeur + 1
         Next
         ligne = "LB" & vbNewLine & "%AI5_EndLayer--"
         FileStreamAI.WriteLine(ligne)
 
         '<==== trailer
-        TexteAIEcrireTrailer()
+        EcrireTrailerAI()
         FileStreamAI.Close()
         FileStreamAI.Dispose()
 
@@ -550,19 +550,19 @@ ExitLissage1:
         Dim ctl As Object
         Dim ctr As Object
         Dim CouleurFond As String = ""
-        ctl = LireDonnees.Fform1.Panel69.Controls
+        ctl = Fform1.Panel69.Controls
         ' There is no Exit For, so the last checked swatch in Panel69 gives the border colour. If
         ' none is checked, an empty line is written.
         For Each ctr In ctl
             If ctr.checked = True Then
-                CouleurFond = CouleurGdiToPostscriptContours(ctr.backcolor)
+                CouleurFond = CouleurContoursGdiToAI(ctr.backcolor)
             End If
         Next
         Dim ligne As String
         ligne = "%AI5_BeginLayer" & vbNewLine
         ligne = ligne & "1 1 1 1 0 0 1 255 79 79 Lb" & vbNewLine
         ligne = ligne & "(" & RechercheResource("R1025") & ") Ln"
-        ligne = TexteAIRecoder(ligne)
+        ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
         With FondDisc(0)
             Dim i, XX1, ij As Long
@@ -604,7 +604,7 @@ ExitLissage1:
                             Val1 = Val(Replace(.Stat.ValeurStat(1), ",", "."))
                             Dim ligneN As String
                             ligneN = "/AdobeNoteAttribute (" & .Iden & " : " & Math.Round(Val1, 4).ToString & ") XT"
-                            ligneN = TexteAIRecoder(ligneN)
+                            ligneN = RecoderTexteAI(ligneN)
                             FileStreamAI.WriteLine(ligneN)
                         End If
                     End If

@@ -304,7 +304,7 @@ Partial Module SVG
 
 		FileStreamAI.WriteLine("<path")
 
-		CouleurCaisson = CouleurHexa(CouleurCaisson)
+		CouleurCaisson = CouleurHexaSVG(CouleurCaisson)
 
 		Dim Texte As String
 		Texte = "style=""fill:#" & CouleurCaisson & ";"
@@ -357,7 +357,7 @@ Partial Module SVG
 
 		FileStreamAI.WriteLine("<path")
 
-		CouleurCaisson = CouleurHexa(CouleurCaisson)
+		CouleurCaisson = CouleurHexaSVG(CouleurCaisson)
 
 		Dim Texte As String
 		Texte = "style=""fill:#" & CouleurCaisson & ";"

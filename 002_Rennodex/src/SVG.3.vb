@@ -78,8 +78,8 @@ Partial Module SVG
             ' The stroke width scales with the form setting, e.g. 5 gives 2px.
             R1 = 0.4 * CDbl(Fform1.NumericUpDown24.Value)
             StyleString = R1.ToString
-            CouleurContours = Postscript.CouleurGdiToPostscriptContours(New Pen(Color.FromArgb(CouleurLissage_R(NombreTranches, IndiceTranche), CouleurLissage_G(NombreTranches, IndiceTranche), CouleurLissage_B(NombreTranches, IndiceTranche))).Color)
-            t = CouleurHexa(CouleurContours)
+            CouleurContours = CouleurContoursGdiToAI(New Pen(Color.FromArgb(CouleurLissage_R(NombreTranches, IndiceTranche), CouleurLissage_G(NombreTranches, IndiceTranche), CouleurLissage_B(NombreTranches, IndiceTranche))).Color)
+            t = CouleurHexaSVG(CouleurContours)
 
             FileStreamAI.WriteLine("<path")
             StyleStr = "style=""fill:none;"
@@ -146,7 +146,7 @@ Partial Module SVG
         MaxLongueurNomVarMGO = 100
 
 
-        NomLigne = TexteAIRecoder(RechercheResource("R1000"))
+        NomLigne = RecoderTexteAI(RechercheResource("R1000"))
 
         NomFichierPs = DossierElementsMGO & "\" & NomLigne & ".svg"
 
@@ -163,20 +163,20 @@ Partial Module SVG
 
         FileStreamAI = New StreamWriter(NomFichierPs)
 
-        TexteSVGEcrirePrologue()
+        EcrirePrologueSVG()
 
 
         '*************************************************1ere couche pour le fond
-        NomLigne = TexteAIRecoder(RechercheResource("R1001"))
+        NomLigne = RecoderTexteAI(RechercheResource("R1001"))
         FileStreamAI.WriteLine("<g")
         FileStreamAI.WriteLine("inkscape:Label=""(" & NomLigne & ")""")
         FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
         FileStreamAI.WriteLine("id=""(" & NomLigne & ")"">")
 
         Dim br As New SolidBrush(Color.FromName("WhiteSmoke"))
-        MarkeurOrigine = Postscript.CouleurGdiToPostscriptSurface(br.Color)
+        MarkeurOrigine = CouleurSurfacesGdiToAI(br.Color)
 
-        MarkeurOrigine = CouleurHexa(MarkeurOrigine)
+        MarkeurOrigine = CouleurHexaSVG(MarkeurOrigine)
 
 
             CoorY = 810
@@ -241,7 +241,7 @@ Partial Module SVG
 
 
             '*************************************************2eme couche pour les carres proportionnels
-            NomLigne = TexteAIRecoder(RechercheResource("R1002"))
+            NomLigne = RecoderTexteAI(RechercheResource("R1002"))
             FileStreamAI.WriteLine("<g")
             FileStreamAI.WriteLine("inkscape:Label=""(" & NomLigne & ")""")
             FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
@@ -260,8 +260,8 @@ Partial Module SVG
                 End If
                 MarkeurAI = MarkeurOrigine.ToString
                 Dim br2 As New SolidBrush(Color.FromName(MarkeurAI))
-                MarkeurOrigine = Postscript.CouleurGdiToPostscriptSurface(br2.Color)
-                MarkeurOrigine = CouleurHexa(MarkeurOrigine)
+                MarkeurOrigine = CouleurSurfacesGdiToAI(br2.Color)
+                MarkeurOrigine = CouleurHexaSVG(MarkeurOrigine)
                 CoorX = MaxLongueurIdenNomsMGO
 
                 For jMGO = 1 To NumVarMGO
@@ -330,7 +330,7 @@ Partial Module SVG
 
 
             '*************************************************3eme couche pour IDENTIFIANTS + noms
-            NomLigne = TexteAIRecoder(RechercheResource("R1003"))
+            NomLigne = RecoderTexteAI(RechercheResource("R1003"))
             FileStreamAI.WriteLine("<g")
             FileStreamAI.WriteLine("inkscape:Label=""(" & NomLigne & ")""")
             FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
@@ -392,7 +392,7 @@ Partial Module SVG
         Dim ValStat As Double
         Dim Ident As String
 
-        TraceCarte.DiscontinuitesMinMax(ValMin, ValMax)
+        TRACER_CARTES_ECRAN.DiscontinuitesMinMax(ValMin, ValMax)
 
         NomStat = NomVarStatSansType(NumVarSelectCercle)
         FileStreamAI.WriteLine("<g")
@@ -405,10 +405,10 @@ Partial Module SVG
         ' last one wins.
         For Each ct In Fform1.Panel69.Controls
             If ct.checked = True Then
-                CouleurContours = Postscript.CouleurGdiToPostscriptContours(ct.backcolor)
+                CouleurContours = CouleurContoursGdiToAI(ct.backcolor)
             End If
         Next
-        CouleurContours = CouleurHexa(CouleurContours)
+        CouleurContours = CouleurHexaSVG(CouleurContours)
 
         With FondDisc(0)
             For NumData = 1 To .NumUnitesCalqueAI
@@ -505,7 +505,7 @@ Partial Module SVG
                 espesseurBas = "0.2"
             End If
             Dim CouleurContours As String
-            CouleurContours = Postscript.CouleurGdiToPostscriptContours(ct.BackColor)
+            CouleurContours = CouleurContoursGdiToAI(ct.BackColor)
 
             t = ct.text
 
@@ -536,9 +536,9 @@ Partial Module SVG
             Dim NumCoord As Long
             Dim NumCoord2 As Long
 
-            CouleurBas = CouleurHexa(CouleurContours)
+            CouleurBas = CouleurHexaSVG(CouleurContours)
 
-            vers = CouleurHexa(CouleurHabillageFond)
+            vers = CouleurHexaSVG(CouleurHabillageFond)
 
             ' Outlines are filled only on a smoothing map with RadioButton6 checked and CheckBox39
             ' cleared. In every other case Projection stays "s" and the fill is none.
@@ -554,9 +554,9 @@ Partial Module SVG
 
                             End If
                         Next
-                        vers = Postscript.CouleurGdiToPostscriptSurface(br2.Color)
+                        vers = CouleurSurfacesGdiToAI(br2.Color)
 
-                        vers = CouleurHexa(CouleurHabillageFond)
+                        vers = CouleurHexaSVG(CouleurHabillageFond)
                         Projection = "b"
                     End If
                 End If

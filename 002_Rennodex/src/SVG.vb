@@ -10,17 +10,17 @@ Partial Module SVG
                 If FichierCarteEnregistree = "" Then Exit Sub
                 ' The replay command is written only after the SVG was saved. The automatic macro
                 ' is skipped in Inkscape mode, where the drawing goes to a fixed temporary file.
-                EcrireCMD_CHORO_Rapport() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_CHORO_Rapport() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "Choro_VariableNominale"
                 C2a_ChoroNominaleSVGTracer(NumVarSelectCouleur, FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_CHORO_Nominale() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_CHORO_Nominale() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "Cercles"
-                C3a_CerclesSVGTracer(FichierCarteEnregistree)
+                C3a_CerclesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_CERCLES() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_CERCLES() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
                 ' The names table is saved when either checkbox is ticked.
                 If Fform1.CheckBox34.Checked Or Fform1.CheckBox27.Checked Then EnregistrerTabloNOMS(FichierCarteEnregistree)
 
@@ -36,50 +36,50 @@ Partial Module SVG
                 End If
                 ' The choropleth tracer must run first. It left FileStreamAI open without </svg>,
                 ' and the circles are written into that same file.
-                C3a_CerclesSVGTracer(FichierCarteEnregistree)
+                C3a_CerclesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_CHORO_CERCLES() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_CHORO_CERCLES() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "CerclesColores"
-                C5a_CerclesColoresSVGTracer(FichierCarteEnregistree)
+                C5a_CerclesColoresTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_CERCLES_COLORES() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_CERCLES_COLORES() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "Nuages"
-                C6a_NuagesSVGTracer(FichierCarteEnregistree)
+                C6a_NuagesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_NUAGES() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_NUAGES() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "NuagesColores"
-                C7a_NuagesColoresSVGTracer(FichierCarteEnregistree)
+                C7a_NuagesColoresTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_NUAGES_COLORES() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_NUAGES_COLORES() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "Lignes"
-                C15a_LignesColoresSVGTracer(FichierCarteEnregistree)
+                C15a_LignesColoreesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_LIGNES() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_LIGNES() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "LignesColorees"
-                C15a_LignesColoresSVGTracer(FichierCarteEnregistree)
+                C15a_LignesColoreesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
-                EcrireCMD_LIGNES_COLOREES() : If Not YaInkscape Then Postscript.EnregistrerMacroAuto(FichierCarteEnregistree)
+                EcrireCMD_LIGNES_COLOREES() : If Not YaInkscape Then ENREGISTRER_CARTES_AI.EnregistrerMacroAuto(FichierCarteEnregistree)
 
             ' The form is restored to normal state and set to 1000 by 800 before the smoothing
             ' tracer runs.
             Case "Lissages" : Fform1.WindowState = FormWindowState.Normal : Fform1.Width = 1000 : Fform1.Height = 800
-                C8a_LissagesSVGTracer(FichierCarteEnregistree)
+                C8a_LissagesTracerSVG(FichierCarteEnregistree)
                 ' Smoothing, Huff and 3D maps write no replay command and no automatic macro.
                 If FichierCarteEnregistree = "" Then Exit Sub
 
             Case "Huff" : Fform1.WindowState = FormWindowState.Normal : Fform1.Width = 1000 : Fform1.Height = 800
-                C8a_LissagesSVGTracer(FichierCarteEnregistree)
+                C8a_LissagesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
 
-            Case "3D" : C10a_Lissages3DSVGTracer(FichierCarteEnregistree)
+            Case "3D" : C10a_Lissages3DTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
 
-            Case "CerclesMultiples" : C20a_CerclesMultiplesSVGTracer()
+            Case "CerclesMultiples" : C20a_CerclesMultiplesTracerSVG()
                 If FichierCarteEnregistree = "" Then Exit Sub
 
         End Select
@@ -114,7 +114,7 @@ Partial Module SVG
         End If
         ' StreamWriter replaces any existing file with this name.
         FileStreamAI = New IO.StreamWriter(FichierCarteEnregistree)
-        TexteSVGEcrirePrologue()
+        EcrirePrologueSVG()
         Dim VarTitre As String = NomVarStatSansType(NumVarSelectCouleur)
         ' Each map is one Inkscape layer, named and identified by the variable title.
         FileStreamAI.WriteLine("<g") : FileStreamAI.WriteLine("inkscape:Label=""" & VarTitre & """") : FileStreamAI.WriteLine("inkscape:groupmode=""layer""") : FileStreamAI.WriteLine("id=""" & VarTitre & """>")
@@ -123,8 +123,8 @@ Partial Module SVG
             With CarteChoro(i)
                 Dim NbrePoint As Long = .NumCoordAI
                 FileStreamAI.WriteLine("<path")
-                Dim CouleurPostscriptSurfacehexa As String = .CouleurChoroSurfacePost : CouleurPostscriptSurfacehexa = CouleurHexa(CouleurPostscriptSurfacehexa)
-                Dim CouleurPostscriptContourhexa As String = .CouleurChoroContourPost : CouleurPostscriptContourhexa = CouleurHexa(CouleurPostscriptContourhexa)
+                Dim CouleurPostscriptSurfacehexa As String = .CouleurChoroSurfacePost : CouleurPostscriptSurfacehexa = CouleurHexaSVG(CouleurPostscriptSurfacehexa)
+                Dim CouleurPostscriptContourhexa As String = .CouleurChoroContourPost : CouleurPostscriptContourhexa = CouleurHexaSVG(CouleurPostscriptContourhexa)
                 Dim AA As String
                 ' When unchecked, the stroke uses the fill colour, so region borders take on each
                 ' region's own colour.
@@ -159,10 +159,10 @@ Partial Module SVG
         FileStreamAI.WriteLine("</g>")
         ' Later elements are drawn above earlier ones. Dressing, legend and histogram therefore
         ' sit over the region layer.
-        CarteHabillageSVG() : C1b_ChoroRapportSVGLegende() : C1d_ChoroRapportSVGHistogramme()
+        CarteHabillageSVG() : C1b_ChoroRapportSVGLegende() : C1d_ChoroRapportHistogrammeSVG()
         Select Case TypeCarteEnCours
             ' The skeleton is added only for a pure ratio map, not for "Choro+Cercles".
-            Case "Choro_VariableRapport" : If Fform1.CheckBox25.Checked = True Then C13a_ChoroSqueletteTracerSVG()
+            Case "Choro_VariableRapport" : If Fform1.CheckBox25.Checked = True Then C13a_ChoroGrapheContiguitesTracerSVG()
         End Select
         Select Case TypeCarteEnCours
             ' Discontinuities are drawn for both the ratio map and the ratio map combined with
@@ -181,9 +181,9 @@ Partial Module SVG
         Fform1.Panel1.Refresh() : Dim ContPan As Object = Fform1.Panel1.Controls : Dim Index As Double = 0, CtrPanFond As Long = 0
         For Each c As Object In ContPan
             Index = Index + 1
-            If Index / 2 <> Int(Index / 2) Then CtrPanFond = CtrPanFond + 1 : BrushFillColor.Color = c.backcolor : Resultsurface(CtrPanFond) = CouleurGdiToPostscriptSurface(BrushFillColor.Color)
+            If Index / 2 <> Int(Index / 2) Then CtrPanFond = CtrPanFond + 1 : BrushFillColor.Color = c.backcolor : Resultsurface(CtrPanFond) = CouleurSurfacesGdiToAI(BrushFillColor.Color)
         Next
-        BrushFillColor.Color = Color.White : Resultsurface(0) = CouleurGdiToPostscriptSurface(BrushFillColor.Color)
+        BrushFillColor.Color = Color.White : Resultsurface(0) = CouleurSurfacesGdiToAI(BrushFillColor.Color)
         Dim SubDossier As String
         If YaInkscape = True Then
             SubDossier = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal)
@@ -197,7 +197,7 @@ Partial Module SVG
             End If
         End If
         FileStreamAI = New IO.StreamWriter(FichierCarteEnregistree)
-        TexteSVGEcrirePrologue()
+        EcrirePrologueSVG()
         Dim VarTitre As String = NomVarStatSansType(NumVarSelectCouleur)
         FileStreamAI.WriteLine("<g") : FileStreamAI.WriteLine("inkscape:Label=""" & VarTitre & """") : FileStreamAI.WriteLine("inkscape:groupmode=""layer""") : FileStreamAI.WriteLine("id=""" & VarTitre & """>")
         For i As Long = 1 To UBound(CarteChoro)
@@ -207,8 +207,8 @@ Partial Module SVG
                 If IsFiltrer(Modalite) = True Then
                     Dim NbrePoint As Long = .NumCoordAI
                     FileStreamAI.WriteLine("<path")
-                    Dim CouleurPostscriptSurfacehexa As String = .CouleurChoroSurfacePost : CouleurPostscriptSurfacehexa = CouleurHexa(CouleurPostscriptSurfacehexa)
-                    Dim CouleurPostscriptContourhexa As String = .CouleurChoroContourPost : CouleurPostscriptContourhexa = CouleurHexa(CouleurPostscriptContourhexa)
+                    Dim CouleurPostscriptSurfacehexa As String = .CouleurChoroSurfacePost : CouleurPostscriptSurfacehexa = CouleurHexaSVG(CouleurPostscriptSurfacehexa)
+                    Dim CouleurPostscriptContourhexa As String = .CouleurChoroContourPost : CouleurPostscriptContourhexa = CouleurHexaSVG(CouleurPostscriptContourhexa)
                     Dim AA As String
                     If Fform1.CheckBox3.Checked = True Then
                         AA = "style=""fill:#" & CouleurPostscriptSurfacehexa & ";" : AA = AA & "fill-rule:evenodd;" : AA = AA & "stroke:#" & CouleurPostscriptContourhexa & ";"
@@ -241,9 +241,9 @@ Partial Module SVG
             End With
         Next i
         FileStreamAI.WriteLine("</g>")
-        CarteHabillageSVG() : C2b_ChoroNominaleSVGLegende() : C2d_ChoroNominaleSVGDiagramBatons()
+        CarteHabillageSVG() : C2b_ChoroNominaleSVGLegende() : C2d_ChoroNominaleDiagramBatonsSVG()
         Select Case TypeCarteEnCours
-            Case "Choro_VariableNominale" : If Fform1.CheckBox26.Checked = True Then C13a_ChoroSqueletteTracerSVG()
+            Case "Choro_VariableNominale" : If Fform1.CheckBox26.Checked = True Then C13a_ChoroGrapheContiguitesTracerSVG()
         End Select
         Select Case TypeCarteEnCours
             ' For "Choro+Cercles" the closing </svg> and Close are skipped, so the circle tracer

@@ -376,6 +376,46 @@ SortieParErreur:
 
     End Sub
 
+    ''' <summary>
+    ''' Définit les polygones des nuages : CarteChoro (C1b_ChoroDefinir) plus, pour chaque unité, la
+    ''' valeur de la variable quantité (absolue, signée, signe : 1 positif, 2 négatif, 0 nul ou
+    ''' manquant) et le nombre de polygones de son identifiant ; la somme va dans Label19.
+    ''' </summary>
+    Private Sub C7b_NuagesDefinir(TypeAffichage As String)
+        C1b_ChoroDefinir()
+        Dim Segments As New Dictionary(Of String, Long)
+        For k As Long = 1 To UBound(CarteChoro)
+            If Segments.ContainsKey(CarteChoro(k).IdenChoro) Then
+                Segments(CarteChoro(k).IdenChoro) += 1
+            Else
+                Segments.Add(CarteChoro(k).IdenChoro, 1)
+            End If
+        Next
+        Dim SommeStat As Double = 0
+        Dim k1 As Long = 0
+        With FondAI(CalqueCarteSurface)
+            For NumUnite As Long = 1 To .NumUnitesCalqueAI
+                If .DataCalque(NumUnite).Stat.Matched <> 1 Then Continue For
+                k1 += 1
+                Dim Valeur As Double = Val(.DataCalque(NumUnite).Stat.ValeurStat(NumVarSelectCercle))
+                With CarteChoro(k1)
+                    .NumSegment = Segments(.IdenChoro)
+                    .ValeurStatNuagesSignee = Valeur
+                    .ValeurStatNuagesAbs = Math.Abs(Valeur)
+                    If Valeur = -1.0E+99 Or Valeur = 0 Then
+                        .ValeurStatNuagesPositive = 0
+                    ElseIf Valeur > 0 Then
+                        .ValeurStatNuagesPositive = 1
+                    Else
+                        .ValeurStatNuagesPositive = 2
+                    End If
+                    If Valeur <> -1.0E+99 Then SommeStat += .ValeurStatNuagesAbs / .NumSegment
+                End With
+            Next
+        End With
+        Fform1.Label19.Text = Str(SommeStat)
+    End Sub
+
     Private Sub C7c_NuagesCalibrer()
 
         Dim k As Long

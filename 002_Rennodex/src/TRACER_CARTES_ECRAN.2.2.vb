@@ -164,7 +164,7 @@ Partial Module TRACER_CARTES_ECRAN
                         z1 = Mid(z1, 1, Lmax)
                     Case Is < LmaxNom
                         Dim l1 As Long = (Lmax - z2 - 1)
-                        If l1 > 0 Then z1 = StrDup(l1, " ") & z1
+                        If l1 > 0 Then z1 = StrDup(CInt(l1), " ") & z1
                 End Select
                 NouvelleLigneValeurs(K) = z1
             Next

@@ -78,6 +78,56 @@ Partial Module TRACER_CARTES_ECRAN
     End Sub
 
     ''' <summary>
+    ''' Remplit CarteChoro (à partir de 1) avec les unités appariées du calque surface : identifiant,
+    ''' nom, coordonnées (à partir de 0), rectangle englobant et valeur de la variable couleur.
+    ''' </summary>
+    Sub C1b_ChoroDefinir()
+        Dim NumChoro As Long = 0
+        With FondAI(CalqueCarteSurface)
+            ReDim CarteChoro(.NumUnitesCalqueAI)
+            For NumUnite As Long = 1 To .NumUnitesCalqueAI
+                With .DataCalque(NumUnite)
+                    If .Stat.Matched = 1 Then
+                        NumChoro += 1
+                        CarteChoro(NumChoro).IdenChoro = .Iden
+                        CarteChoro(NumChoro).NomChoro = .Stat.Nom
+                        CarteChoro(NumChoro).NumCoordAI = .NumCoordAI
+                        ReDim CarteChoro(NumChoro).CoordChoroAI(Math.Max(.NumCoordAI - 1, 0))
+                        ReDim CarteChoro(NumChoro).CoordChoroEcran(Math.Max(.NumCoordAI - 1, 0))
+                        For NumCoord As Long = 1 To .NumCoordAI
+                            CarteChoro(NumChoro).CoordChoroAI(NumCoord - 1) = .CoordAI(NumCoord)
+                            CarteChoro(NumChoro).CoordChoroEcran(NumCoord - 1) = .CoordEcran(NumCoord)
+                        Next
+                        With CarteChoro(NumChoro)
+                            .XminPolyEcran = INFINITY : .YminPolyEcran = INFINITY : .XmaxPolyEcran = -INFINITY : .YmaxPolyEcran = -INFINITY
+                            .XminPolyAI = INFINITY : .YminPolyAI = INFINITY : .XmaxPolyAI = -INFINITY : .YmaxPolyAI = -INFINITY
+                            For NumCoord As Long = 0 To .NumCoordAI - 1
+                                .XminPolyEcran = Math.Min(.XminPolyEcran, .CoordChoroEcran(NumCoord).X)
+                                .XmaxPolyEcran = Math.Max(.XmaxPolyEcran, .CoordChoroEcran(NumCoord).X)
+                                .YminPolyEcran = Math.Min(.YminPolyEcran, .CoordChoroEcran(NumCoord).Y)
+                                .YmaxPolyEcran = Math.Max(.YmaxPolyEcran, .CoordChoroEcran(NumCoord).Y)
+                                .XminPolyAI = Math.Min(.XminPolyAI, .CoordChoroAI(NumCoord).X)
+                                .XmaxPolyAI = Math.Max(.XmaxPolyAI, .CoordChoroAI(NumCoord).X)
+                                .YminPolyAI = Math.Min(.YminPolyAI, .CoordChoroAI(NumCoord).Y)
+                                .YmaxPolyAI = Math.Max(.YmaxPolyAI, .CoordChoroAI(NumCoord).Y)
+                            Next
+                        End With
+                        'valeur de la variable couleur : -1E+99 (manquante) tombe en classe 0
+                        If NumVarSelectCouleur > 0 Then
+                            CarteChoro(NumChoro).ValeurModalChoro = .Stat.ValeurStat(NumVarSelectCouleur)
+                            CarteChoro(NumChoro).ValeurStatChoro = Val(.Stat.ValeurStat(NumVarSelectCouleur))
+                        Else
+                            CarteChoro(NumChoro).ValeurModalChoro = ""
+                            CarteChoro(NumChoro).ValeurStatChoro = -1.0E+99
+                        End If
+                    End If
+                End With
+            Next
+        End With
+        ReDim Preserve CarteChoro(NumChoro)
+    End Sub
+
+    ''' <summary>
     ''' Unlike the ratio version, an error from Tabulation returns without drawing and without
     ''' re-enabling the menus.
     ''' </summary>

@@ -165,44 +165,44 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 End If
 
                 If Fform1.RadioButton17.Checked = True Then
-                    CouleursOlive1()
+                    CouleurLissagesOlive()
                 End If
                 If Fform1.RadioButton18.Checked = True Then
-                    CouleurMauve1()
+                    CouleurLissagesMauve()
                 End If
                 If Fform1.RadioButton19.Checked = True Then
-                    CouleurOpposeesBleuRouge()
+                    CouleurLissagesOpposeesBleuRouge()
                 End If
                 If Fform1.RadioButton20.Checked = True Then
-                    CouleurViolet1()
+                    CouleurLissagesViolet()
                 End If
                 If Fform1.RadioButton21.Checked = True Then
-                    CouleurGris1()
+                    CouleurLissagesGris()
                 End If
                 If Fform1.RadioButton22.Checked = True Then
-                    CouleurBleu1()
+                    CouleurLissagesBleu()
                 End If
                 If Fform1.RadioButton23.Checked = True Then
-                    CouleurVert1()
+                    CouleurLissagesVert()
                 End If
                 If Fform1.RadioButton24.Checked = True Then
-                    CouleurRouge1()
+                    CouleurLissagesRouge()
                 End If
                 If Fform1.RadioButton25.Checked = True Then
-                    CouleurOpposeesVertRouge()
+                    CouleurLissagesOpposeesVertRouge()
                 End If
                 If Fform1.RadioButton43.Checked = True Then
-                    CouleurMarron2()
+                    CouleurLissagesMarron()
                 End If
 
 
                 Dim BorneMini, NombreClassesNegatives As Integer
 
-                CompterBornesClassesNegatives(BorneMini, NombreClassesNegatives)
-                ' The palette is reversed when some class bounds are negative or when CheckBox17
+                LissageCompterClassesNegatives(BorneMini, NombreClassesNegatives)
+                ' The palette is reversed when every class bound is negative or when CheckBox17
                 ' asks for it.
                 If NombreClassesNegatives > 0 Or Fform1.CheckBox17.Checked = True Then
-                    InverserGammesCouleurs()
+                    InverserCouleursLissage()
                 End If
 
         End Select

@@ -315,6 +315,41 @@ FinTestTypeDonnees:
 
     End Sub
 
+    'rang, dans les variables statistiques, de la variable qui reçoit l'estimation de Huff
+    Private NumVarEstimHuff As Long
+
+    ''' <summary>
+    ''' Ajoute (ou reprend si elle existe) la variable rapport "Huff Exp.[exposant] [variable]",
+    ''' manquante pour toutes les unités tant que MettreAJourVariableEstimHuff ne l'a pas remplie.
+    ''' </summary>
+    Private Sub AjouterVariableHuff()
+        Dim NomVariable As String = "Huff Exp." & Fform1.ComboBox2.Text & " " & NomVarStatSansType(NumVarSelectCercle)
+        AjouterVariableCalculee(NomVariable, "TypeRapport", New String() {""}, New String() {""}, 0)
+        For i As Long = 1 To NumVarStat
+            If NomVarStatSansType(i) = NomVariable And TypeStat(i) = "TypeRapport" Then NumVarEstimHuff = i
+        Next i
+    End Sub
+
+    ''' <summary>
+    ''' Écrit la valeur estimée de Huff de l'identifiant Iden dans la variable ajoutée par
+    ''' AjouterVariableHuff, dans TabloStat et dans les unités des calques qui portent cet identifiant.
+    ''' </summary>
+    Private Sub MettreAJourVariableEstimHuff(ByVal Iden As String, ByVal Valeur As Double)
+        Dim Texte As String = Str(Valeur)
+        For i As Long = 1 To NumLignesFichierStat
+            If TabloStat(i).Iden = Iden Then TabloStat(i).ValeurStat(NumVarEstimHuff) = Texte
+        Next i
+        For NumCalque As Long = 1 To NumCalquesAI
+            With FondAI(NumCalque)
+                For k As Long = 1 To .NumUnitesCalqueAI
+                    If .DataCalque(k).Iden = Iden AndAlso .DataCalque(k).Stat.ValeurStat IsNot Nothing Then
+                        .DataCalque(k).Stat.ValeurStat(NumVarEstimHuff) = Texte
+                    End If
+                Next k
+            End With
+        Next NumCalque
+    End Sub
+
     ''' <summary>
     ''' Returns the value of the lowest-indexed cell containing the point, or 0 when no cell
     ''' contains it.

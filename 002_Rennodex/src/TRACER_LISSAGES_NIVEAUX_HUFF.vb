@@ -4,6 +4,8 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
     'LISSAGE, INTERPOLATION, CARROYAGE
 
     Public Triangulateur As Triangulator
+    'valeur manquante (-1E+99), aussi cote de base du maillage
+    Private Const VAL1 As Double = -1.0E+99
     ''' <summary>
     ''' kNiveau 3 reuses the existing mesh and only reclassifies. kNiveau 2 rebuilds the mesh
     ''' without reading the units again. Any other value first gathers the units in C8b.
@@ -258,7 +260,7 @@ C8e_debut:
         Next kTemp
 
         'tri croissant
-        Array.Sort(Trier, CarteEnCercles, 1, CptNbCercles)
+        Array.Sort(Trier, CarteEnCercles, 1, CInt(CptNbCercles))
 
         'Définition des amplitudes de valeur, du pas et de la normale
 

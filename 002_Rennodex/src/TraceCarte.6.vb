@@ -1,6 +1,6 @@
 Imports System.Math
 
-Partial Module TraceCarte
+Partial Module TRACER_CARTES_ECRAN
 
 
 #Region "Tracés des cartes"
@@ -92,9 +92,10 @@ Partial Module TraceCarte
         End If
 
         'transformation en postscript
-        sCercleCirconference = Postscript.CouleurGdiToPostscriptContours(penlimites.Color)
+        sCercleCirconference = CouleurContoursGdiToAI(penlimites.Color)
 
-        Negatif_Positif = C3f_Negatif_Positif()
+        Dim Negatif_Positif As Boolean = C3f_Negatif_Positif()
+        Negatif_Positif_Cercles = If(Negatif_Positif, 3, If(CarteEnCercles(1).ValeurStatPositive, 1, 2))
 
         ' When both colours are black and Negatif_Positif is False, the outline turns white. When
         ' it is True, the fills are red or blue, so a black outline still shows.
@@ -108,21 +109,21 @@ Partial Module TraceCarte
         End If
 
         'bleu
-        sBleu = Postscript.CouleurGdiToPostscriptSurface(brBlue.Color)
+        sBleu = CouleurSurfacesGdiToAI(brBlue.Color)
 
         'rouge
-        sRouge = Postscript.CouleurGdiToPostscriptSurface(brRed.Color)
+        sRouge = CouleurSurfacesGdiToAI(brRed.Color)
 
-        sBleuContour = Postscript.CouleurGdiToPostscriptContours(pBlue.Color)
-        sRougeContour = Postscript.CouleurGdiToPostscriptContours(pRed.Color)
+        sBleuContour = CouleurContoursGdiToAI(pBlue.Color)
+        sRougeContour = CouleurContoursGdiToAI(pRed.Color)
 
         'fond
-        sFond = Postscript.CouleurGdiToPostscriptSurface(brushFond.Color)
+        sFond = CouleurSurfacesGdiToAI(brushFond.Color)
         ' This must come after the black-on-black adjustment above, so the PostScript outline
         ' colour matches the pen that is actually drawn.
-        sCercleCirconference = Postscript.CouleurGdiToPostscriptContours(penlimites.Color)
+        sCercleCirconference = CouleurContoursGdiToAI(penlimites.Color)
 
-        sFondContour = Postscript.CouleurGdiToPostscriptContours(penFond.Color)
+        sFondContour = CouleurContoursGdiToAI(penFond.Color)
 
         penlimites.Width = 1
         penFond.Width = 2
@@ -178,7 +179,7 @@ Partial Module TraceCarte
             ' Keys and circles are sorted together over indices 1 to UBound, so index 0 is left
             ' out and CarteEnCercles ends up in ascending order of absolute value. For example,
             ' values 5, 20 and 10 become 5, 10, 20.
-            Array.Sort(PlaceCercles, CarteEnCercles, 1, lCerclesNbReelNonNuls)
+            Array.Sort(PlaceCercles, CarteEnCercles, 1, CInt(lCerclesNbReelNonNuls))
 
             'va de la fin vers le début pour que le cercle du dessus soit petit
             For I = lCerclesNb To 1 Step -1
@@ -374,7 +375,7 @@ Partial Module TraceCarte
             ' The array is sorted again by signed value, so code that runs after this Sub,
             ' including the legend, sees the circles from most negative to most positive, for
             ' example -30, 5, 12. The drawing order is not kept.
-            Array.Sort(PlaceCercles, CarteEnCercles, 1, lCerclesNbReelNonNuls)
+            Array.Sort(PlaceCercles, CarteEnCercles, 1, CInt(lCerclesNbReelNonNuls))
 
             '--------------------
 
@@ -431,8 +432,8 @@ Partial Module TraceCarte
             lCerclesSignesTour = 0
 
             'COULEUR DES CERCLES
-            sFond = Postscript.CouleurGdiToPostscriptSurface(Color.Red)      'rouge
-            sFondContour = Postscript.CouleurGdiToPostscriptContours(Color.Red)
+            sFond = CouleurSurfacesGdiToAI(Color.Red)      'rouge
+            sFondContour = CouleurContoursGdiToAI(Color.Red)
 
             'Déterminer les positions possibles d'affichage
 
@@ -851,6 +852,465 @@ lachevauchementresolu:
     End Sub
 
 
+
+    Public Sub C2b_ChoroNominaleTracer(ByVal TypeAffichage As String)
+        Dim PinceauPaysContour As New Pen(Color.SlateGray)
+        Dim CouleurPsPinceauPaysContour As String = CouleurContoursGdiToAI(PinceauPaysContour.Color)
+
+        PinceauPaysContour.Width = 1
+        ' Bevel joins keep sharp border corners from spiking past the polygon.
+        PinceauPaysContour.LineJoin = Drawing2D.LineJoin.Bevel
+
+        Dim FichierMeta As String = ""
+        Select Case TypeAffichage
+            Case "MetaFile"
+                '...Définir le fichier Metafile
+                If YaAffichageMultiple Then
+                    FichierMeta = FichierMetaFileAffichageMultiple()
+                Else
+                    ' A macro-supplied file name takes precedence over the default metafile name.
+                    If Len(FichierCarteMacro) > 0 Then
+                        FichierMeta = FichierCarteMacro
+                    Else
+                        FichierMeta = FichierMetaFile()
+                    End If
+                End If
+            Case "Ecran"
+                FichierMeta = ""
+        End Select
+        '...Définir l'espace graphique
+        DefinirEspaceGraphique(CarteBitmap, AffichageCarte, MetaFichier, FichierMeta)
+
+        '...Dimensionner la série des couleurs
+        ReDim _
+            PinceauxChoro(138), _
+            PinceauxChoroPost(138)
+        Dim Z As Object
+        Dim j As Double = 0
+        Dim i As Long = 0
+        For Each Z In Fform1.Panel1.Controls
+            j = j + 1
+            ' j counts controls from 1, so only the 1st, 3rd, 5th and so on supply a colour.
+            ' Panel1 alternates swatches with other controls.
+            If j / 2 <> Int(j / 2) Then
+                i = i + 1
+                PinceauxChoro(i) = New SolidBrush(Z.backcolor)
+                PinceauxChoroPost(i) = CouleurSurfacesGdiToAI(PinceauxChoro(i).Color)
+            End If
+        Next
+
+        '...Introduire le blanc pour les valeurs à zéro
+
+        PinceauxChoro(0) = New SolidBrush(Color.White)
+        ' White is set after the loop, and class 0 always maps to it.
+        PinceauxChoroPost(0) = CouleurSurfacesGdiToAI(PinceauxChoro(0).Color)
+
+        '...Effectuer le tracé
+        Dim N As Long
+
+        ' The frame is drawn first, so the units paint over it.
+        C0_CadreTracer()
+
+        '...Tracer
+        For N = 1 To UBound(CarteChoro)
+            With CarteChoro(N)
+                ' Only units whose modality passes the filter are drawn.
+                If IsFiltrer(.ValeurModalChoro) Then
+                    ' Fewer than 3 points cannot form a polygon. Such a unit is neither drawn nor
+                    ' given a PostScript colour.
+                    If .NumCoordAI < 3 Then
+                        '...On ne remplit pas.
+                    Else
+                        AffichageCarte.FillPolygon(PinceauxChoro(.ClasseStatCouleur), .CoordChoroEcran)
+                        .CouleurChoroSurfacePost = PinceauxChoroPost(.ClasseStatCouleur)
+                        ' This flags that at least one drawn unit falls in class 0.
+                        If .ClasseStatCouleur = 0 Then
+                            EffectifModalite(0) = 1
+                        End If
+
+                        If Fform1.CheckBox3.Checked Then
+                            AffichageCarte.DrawPolygon(PinceauPaysContour, .CoordChoroEcran)
+                            .CouleurChoroContourPost = CouleurPsPinceauPaysContour
+                        End If
+                    End If
+                End If
+            End With
+        Next N
+        ' Dressing is drawn after the units so it lies on top.
+        C0_HabillageTracer(TypeAffichage)
+
+        '...Légender
+        If EMFsansLegende = False Then
+            ' Reset so the legend starts from its default position rather than a previous map's.
+            LegendeLastXEcran = 0
+            LegendeLastYEcran = 0
+            C2c_ChoroNominaleLegende(TypeAffichage)
+
+            '...Préparer le tracé des symboles proportionnels
+            C2d_ChoroNominaleDiagramBatons()
+
+            Select Case TypeCarteEnCours
+                Case "Choro_VariableNominale"
+                    If Fform1.CheckBox26.Checked = True Then
+                        C12a_ChoroGrapheContiguitesLancer()
+                    End If
+            End Select
+
+
+            ' For Choro+Cercles, the bitmap and metafile are left open here and are not
+            ' transferred or released.
+            If TypeCarteEnCours <> "Choro+Cercles" Then
+                TransfererGraphicsVersPictureBox(CarteBitmap)
+                LibererFichierMetafile(MetaFichier)
+            End If
+        End If
+    End Sub
+
+#Region "C2c ChoroplethNominaleSurface"
+
+    Private Sub C2c_ChoroNominaleLegende(ByVal TypeAffichage As String)
+        '---------------------------------------------------------
+        'Tracer la legende ds la carte
+        '---------------------------------------------------------
+        Dim texte As String
+        Dim tailleTitre, tailleVar As Long
+        If YaAffichageMultiple = False Then
+            tailleTitre = 11.0#
+            tailleVar = 9.0#
+        Else
+            tailleTitre = 9.0#
+            tailleVar = 6.0#
+        End If
+        Dim fTitre As New Font("Arial", tailleTitre, FontStyle.Bold, GraphicsUnit.Pixel)
+        Dim fTexte As New Font("Arial", tailleVar, FontStyle.Regular, GraphicsUnit.Pixel)
+        Dim unBrush As Object = New SolidBrush(Color.Black)
+        Dim unCrayon As Object = New Pen(Color.Black)
+
+        Dim TopDepartLegende As Integer = CInt(Fform1.Width * 0.5)    'x de départ du carre de la première modalite
+        Dim LeftDepartLegende As Integer = CInt(Fform1.Height - 130)  'y de départ du carre de la première modalite
+        Dim TopLegende, LeftLegende As Integer 'x et y du carre de legende en cours
+        Dim LargeurCarre, HauteurCarre As Double
+        ' The swatch width is 4% of half the form width; its height depends on the category count.
+        ' A 1000 px wide form gives 500, a 20 px width, and a height of 8 for up to 25 categories
+        ' or about 5.7 above.
+        LargeurCarre = TopDepartLegende / 100 * 4
+        If nModalites > 25 Then
+            HauteurCarre = LargeurCarre / 7 * 2
+        Else
+            HauteurCarre = LargeurCarre / 5 * 2
+        End If
+        Dim DecalageTopTexteCarte As Double = Fform1.Width * 0.55 'moitié texte à gauche, carre à droite 
+        Dim DecalageLeftTexteLegende As Double = 15
+
+        ' In the four-map layout every quadrant is half size, so positions and swatch sizes are
+        ' halved and the text margin shrinks.
+        If YaAffichageMultiple = True Then
+            TopDepartLegende = CInt(TopDepartLegende / 2)
+            LeftDepartLegende = CInt(LeftDepartLegende / 2)
+            LargeurCarre /= 2
+            HauteurCarre /= 2
+            DecalageTopTexteCarte /= 2
+            DecalageTopTexteCarte -= 10
+            DecalageLeftTexteLegende = 2
+        End If
+
+        '-----------------------
+        'Titre 
+        TopLegende = CInt(DecalageTopTexteCarte)
+        LeftLegende = CInt(DecalageLeftTexteLegende)
+        ' DrawString takes x then y, so the Top* variables carry horizontal positions and the
+        ' Left* variables vertical ones throughout this routine.
+        AffichageCarte.DrawString(Fform1.ListBox1.SelectedItem, fTitre, unBrush, TopLegende, LeftLegende) 'Titre 
+        '------------------------
+        'Modalites 
+
+        Dim topLegendeCarre As Integer = CInt(LeftLegende + HauteurCarre * 1.2 + 2)
+        Dim leftLegendeCarre As Integer = CInt(DecalageTopTexteCarte + LargeurCarre * 1.2)
+        Dim TopLegendeDecalage As Double = HauteurCarre * 0.5
+        Dim LeftLegendeDecalage As Double
+        If nModalites <= 50 Then
+            LeftLegendeDecalage = HauteurCarre * 0.8
+        Else
+            LeftLegendeDecalage = HauteurCarre * 0.7
+        End If
+        unBrush = New SolidBrush(Color.Black) ' Couleur de la valeur du paramétre
+
+        ' Filtered-out categories are skipped without moving down, so the visible entries stay
+        ' contiguous. Each row steps 0.5 + 0.8 swatch heights, or 0.5 + 0.7 above 50 categories. A
+        ' height of 8 gives about 10 px per row.
+        For i As Long = 1 To nModalites
+            If IsFiltrer(Modalites(i)) = False Then Continue For
+            TopLegende = leftLegendeCarre
+            LeftLegende = CInt(topLegendeCarre + LeftLegendeDecalage)
+            texte = Modalites(i) + " N=" + Str(Effectifs(i))
+            AffichageCarte.DrawString(texte, fTexte, unBrush, TopLegende, LeftLegende - 2)
+            'Couleurs 
+            TopLegende = CInt(DecalageTopTexteCarte)
+            LeftLegende = CInt(topLegendeCarre + TopLegendeDecalage)
+            AffichageCarte.FillRectangle(PinceauxChoro(i), TopLegende, LeftLegende, CInt(LargeurCarre), CInt(HauteurCarre))
+            'bordure 
+            Dim MyRectangle As New Rectangle(TopLegende, LeftLegende, CInt(LargeurCarre), CInt(HauteurCarre))
+            AffichageCarte.DrawRectangle(unCrayon, MyRectangle)
+            '
+            topLegendeCarre = CInt(LeftLegende + LeftLegendeDecalage)
+        Next i
+
+        '5. Vide 
+        If EffectifModalite(0) = 1 Then
+            ' The empty category entry is written only when EffectifModalite(0) is exactly 1. Its
+            ' swatch is outlined but not filled.
+            TopLegende = leftLegendeCarre
+            LeftLegende = CInt(topLegendeCarre + LeftLegendeDecalage)
+            unBrush = New SolidBrush(Color.Black) ' Couleur de la valeur du paramétre 
+            texte = ""
+            texte = RechercheResource("R221") 'Vide*
+            AffichageCarte.DrawString(texte, fTexte, unBrush, TopLegende, LeftLegende - 2)
+            'Couleurs 
+            TopLegende = CInt(DecalageTopTexteCarte)
+            LeftLegende = CInt(topLegendeCarre + TopLegendeDecalage)
+            'bordure 
+            Dim MyRectangle As New Rectangle(TopLegende, LeftLegende, CInt(LargeurCarre), CInt(HauteurCarre))
+            AffichageCarte.DrawRectangle(unCrayon, MyRectangle)
+            '
+            topLegendeCarre = CInt(LeftLegende + LeftLegendeDecalage)
+        End If ' If EffectifModalite(0) = 1
+        '-----------------------
+        'memoriser x et y fin de legende pour ajout discrétisation et lien
+        '----------------------- 
+        LegendeLastXEcran = CInt(DecalageTopTexteCarte)
+        ' The histogram and bar chart routines read this end point to continue below the legend.
+        ' When no category is drawn it is the title's position.
+        LegendeLastYEcran = LeftLegende - 10
+    End Sub
+
+
+#End Region
+
+#Region "C1d Choropleth CarteRapport"
+    Private Sub C1d_ChoroRapportHistogramme()
+        '----------------------------------------------------
+        'Tracer un histogramme dans la legende de Surface 
+        '-----------------------------------------------------
+        Dim unCrayon As New Pen(Color.Black)
+
+        'Recherche l'histogramme qui a l'effectif le plus élevé au quel on va comparer
+        Dim effectifMax As Long = 0
+        Dim iClasseMax As Integer
+        For i As Long = 1 To Nclas
+            ' The strict comparison keeps the first class on ties. The index stays 0 when every
+            ' count is 0.
+            If effectifMax < EffectifsHistogramme(i) Then
+                effectifMax = EffectifsHistogramme(i)
+                iClasseMax = CInt(i)
+            End If
+        Next i
+
+        Dim nomStat As String = NomVarStatSansType(NumVarSelectCouleur)
+        Dim texte As String = RechercheResource("R224") & vbCrLf _
+                            & RechercheResource("R225") & vbCrLf _
+                            & RechercheResource("R226") & vbCrLf _
+                            & "'" & nomStat & "'"
+        texte = texte & vbCrLf & RechercheResource("R145") & Str(effectifMax) & " " & RechercheResource("R229") & Str(iClasseMax)
+        Dim tailleTexte As Long
+
+        If YaAffichageMultiple = False Then
+            tailleTexte = 8
+        Else
+            tailleTexte = 6
+        End If
+
+        Dim fTexte As New Font("Arial", tailleTexte, FontStyle.Regular, GraphicsUnit.Pixel)
+        Dim unBrush As Object = New SolidBrush(Color.Black)
+        If YaAffichageMultiple = False Then
+            LegendeLastYEcran = LegendeLastYEcran + 35
+        Else
+            LegendeLastYEcran = LegendeLastYEcran + 20
+        End If
+        AffichageCarte.DrawString(texte, fTexte, unBrush, LegendeLastXEcran, LegendeLastYEcran) 'Titre 
+        If YaAffichageMultiple = False Then
+            LegendeLastYEcran += 5
+        Else
+            LegendeLastYEcran = LegendeLastYEcran - 15
+        End If
+        Dim maxDensite As Double = -1.0E+99
+        Dim longueurBase As Double
+        Dim topBarre, leftBarre, LargeurBarre, HauteurBarre As Integer
+        Dim densites(Nclas) As Double
+        ' Bar height follows density, count divided by class width, so unequal classes compare
+        ' fairly: 12 in [10, 16] gives 2. Zero-width classes get density 0 and are never divided
+        ' by.
+        For i As Long = 1 To Nclas
+            longueurBase = Abs(Born(i) - Born(i - 1))
+            If longueurBase > 0 Then
+                densites(i) = EffectifsHistogramme(i) / longueurBase
+                maxDensite = Max(maxDensite, densites(i))
+            Else
+                densites(i) = 0
+            End If
+        Next i
+        Dim LongrightMini As Double = Abs(Born(Nclas) - Born(0))
+        ' When the total span is zero or no class has a positive density, the text above stays
+        ' drawn and LegendeLastYEcran stays advanced, but neither bars, the cumulative curve nor
+        ' the final 175 px step are drawn.
+        If LongrightMini = 0 Or maxDensite = 0 Then Exit Sub
+        Dim hauteur As Double = 60
+        For i As Long = 1 To Nclas
+            ' Class bounds map onto a 130 px wide axis starting at Born(0); topBarre briefly holds
+            ' the right edge. With Born 0..100 and a class 20..40: left 26 + 2 = 28, right 52,
+            ' width 52 - 28 + 2 = 26. Each bar ends where the next one starts.
+            leftBarre = CInt(130.0# / LongrightMini * (Born(i - 1) - Born(0)))
+            topBarre = CInt(130 / LongrightMini * (Born(i) - Born(0)))
+            leftBarre = leftBarre + 2
+            LargeurBarre = topBarre - leftBarre + 2
+            leftBarre = CInt(leftBarre + LegendeLastXEcran)
+            If Effectifs(i) > 0 Then
+                ' The densest class is 60 px high. Any class with a count keeps at least 1 px so
+                ' it stays visible.
+                HauteurBarre = CInt(hauteur / maxDensite * densites(i))
+                If HauteurBarre <= 0 Then HauteurBarre = 1
+            Else
+                HauteurBarre = 0 'Pas d'effectif, mais si histogramme plat il faut quand même avoir un trait horizonatl
+            End If
+
+            ' Bars stand on a baseline 120 px below LegendeLastYEcran and grow upward.
+            topBarre = 120 - HauteurBarre
+            topBarre = topBarre + LegendeLastYEcran
+            ' Zero-width classes draw nothing. A class without a count draws only a flat line on
+            ' the baseline.
+            If Not Born(i) = Born(i - 1) Then
+                If Effectifs(i) > 0 Then
+                    AffichageCarte.FillRectangle(PinceauxChoro(i), leftBarre, topBarre, LargeurBarre, HauteurBarre)
+                    AffichageCarte.DrawRectangle(unCrayon, leftBarre, topBarre, LargeurBarre, HauteurBarre)
+                Else
+                    AffichageCarte.DrawLine(unCrayon, leftBarre, topBarre, leftBarre + LargeurBarre, topBarre)
+                End If
+            End If
+        Next i
+        '--------------------------------------------
+        'Tracer la courbe cumulative 
+        '--------------------------------------------
+        HistogrammeCourbeCumulative(AffichageCarte, LegendeLastXEcran, LegendeLastYEcran)
+        LegendeLastYEcran += 175
+    End Sub
+#End Region
+#Region "C2d Choropleth NominaleBatons"
+    Public Sub C2d_ChoroNominaleDiagramBatons()
+        '-------------------------------------
+        'Trace un graph en batons des effectifs par modalite
+        '-------------------------------------
+        Dim unCrayon As New Pen(Color.Black)
+        Dim effectifMax As Long = 0
+        Dim iModaliteMax As Integer
+        For i As Long = 1 To nModalites
+            If effectifMax < EffectifModalite(i) Then
+                effectifMax = EffectifModalite(i)
+                iModaliteMax = CInt(i)
+            End If
+        Next i
+
+        Dim nomStat As String = NomVarStatSansType(NumVarSelectCouleur)
+        Dim texte As String
+        If YaLienNouveau Then
+            texte = RechercheResource("R230") & vbCrLf _
+                & RechercheResource("R231") & vbCrLf _
+                & RechercheResource("R232") & vbCrLf _
+                 & "'" & nomStat & "'" & vbCrLf & RechercheResource("R145") & Str(effectifMax) & " " & RechercheResource("R233") & " '" & Modalites(iModaliteMax) & "'"
+        Else
+            texte = RechercheResource("R230") & vbCrLf _
+                    & RechercheResource("R234") & vbCrLf _
+                    & RechercheResource("R235") & vbCrLf _
+                    & " '" & nomStat & "'"
+            texte = texte & vbCrLf & RechercheResource("R145") & Str(effectifMax) & " " & RechercheResource("R233") & " '" & Modalites(iModaliteMax) & "'"
+        End If
+
+        Dim tailleTexte As Long
+        If YaAffichageMultiple = False Then
+            tailleTexte = 8
+        Else
+            tailleTexte = 6
+        End If
+
+        Dim fTexte As New Font("Arial", tailleTexte, FontStyle.Regular, GraphicsUnit.Pixel)
+        Dim unBrush As Object = New SolidBrush(Color.Black)
+        If YaAffichageMultiple = False Then
+            LegendeLastYEcran = LegendeLastYEcran + 35
+        Else
+            LegendeLastYEcran = LegendeLastYEcran + 20
+        End If
+        AffichageCarte.DrawString(texte, fTexte, unBrush, LegendeLastXEcran, LegendeLastYEcran) 'Titre 
+        If YaAffichageMultiple = False Then
+            LegendeLastYEcran = LegendeLastYEcran + 5
+        Else
+            LegendeLastYEcran = LegendeLastYEcran - 15
+        End If
+
+        Dim largeur As Double
+
+        ' Bar width shrinks with the number of categories. 30 categories give 5 px each, about 150
+        ' px in all.
+        Select Case nModalites
+            Case Is <= 15
+                largeur = 10 * 1
+            Case Is <= 20
+                largeur = 10 * 0.8
+            Case Is <= 35
+                largeur = 10 * 0.5
+            Case Is <= 50
+                largeur = 10 * 0.3
+            Case Is <= 75
+                largeur = 10 * 0.2
+            Case Else
+                largeur = 10 * 0.2 / 2
+        End Select
+        Dim left As Integer
+        Dim leftDep As Integer = LegendeLastXEcran
+        Dim largeurRect As Integer
+        Dim hauteurrect As Integer
+
+        For i As Long = 1 To nModalites
+            left = CInt(leftDep + largeur * (i - 1))
+            largeurRect = CInt(largeur)
+            ' The largest category is 60 px high. Categories with a count of 0 still get a 1 px
+            ' bar.
+            hauteurrect = CInt(60 / effectifMax * EffectifModalite(i))
+            If hauteurrect <= 0 Then hauteurrect = 1
+            Dim top As Integer = 120 - hauteurrect
+            top += LegendeLastYEcran
+            AffichageCarte.FillRectangle(PinceauxChoro(i), left, top, largeurRect, hauteurrect)
+            ' Above 75 categories bars are 1 px wide, so only the fill is drawn.
+            If nModalites <= 75 Then
+                AffichageCarte.DrawRectangle(unCrayon, left, top, largeurRect, hauteurrect)
+            End If
+        Next i
+        LegendeLastYEcran += 150
+    End Sub
+#End Region
+
+    Private Function C3f_Negatif_Positif() As Boolean
+        'teste si il y a des pos et des neg
+        Dim nNeg, nPos As Boolean
+        nNeg = False
+        nPos = False
+        Dim nnc As Long = UBound(CarteEnCercles)
+        Dim totalValeurStat As Double = 0.0#
+        For i As Long = 1 To nnc
+            totalValeurStat += CarteEnCercles(i).ValeurStatCercleAbs
+        Next
+        ' An all-zero total returns False, the default, without testing signs.
+        If totalValeurStat = 0 Then Exit Function
+        nNeg = Nothing
+        nPos = Nothing
+        For i As Long = 1 To nnc
+            If CarteEnCercles(i).ValeurStatPositive = True Then nPos = True
+            If CarteEnCercles(i).ValeurStatPositive = False Then nNeg = True
+        Next i
+        ' True only when the circles carry both signs.
+        If nNeg = True And nPos = True Then
+            C3f_Negatif_Positif = True
+        Else
+            C3f_Negatif_Positif = False
+        End If
+    End Function
 
 #End Region
 

@@ -183,7 +183,7 @@ Partial Module TRACER_CARTES_ECRAN
         End If
         ' Sorts the records together with their keys, in ascending order, over indices 1 to
         ' nUnite. The last record then has the largest key, which the calibration relies on.
-        Array.Sort(Valeurs_a_trier, CarteEnCerclesMultiples, 1, nUnite)
+        Array.Sort(Valeurs_a_trier, CarteEnCerclesMultiples, 1, CInt(nUnite))
 
         ' calcul des points des classes jenks
         Dim topPJenks As Integer

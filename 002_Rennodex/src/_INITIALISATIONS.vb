@@ -50,6 +50,20 @@ Module _INITIALISATIONS
         Dim CoordFacQLT() As Double
     End Structure
 
+    'Personnalisation des analyses de données (ACP, AFC, CAH : Multiv)
+    Public RangVariablesObservationsSupplementaires() As Long
+    Public TypeAnalyseDesDonnees As String
+    Public RangVariablesDansAnalyseDesDonnees() As Long
+    Public RangVariablesColoriageGraphiqueFacteurs() As Long
+    Public AbsFacteur(,) As Double
+    Public OrdFacteur(,) As Double
+    Public IdenFacteur() As String
+    Public NomFacteurs() As String
+    Public TabloFacteursVariables() As LigneFacteursVariables
+    Public TabloFacteursObservations() As LigneFacteursObservations
+    Public NClasCah As Integer
+    Public ErreurMemoireCAH As Boolean
+
 
     Public FichierGPKG As String
     Public OKFichierGPKG As String

@@ -474,32 +474,20 @@ Module _initialisations
     Public ADPositionsNouvellesVariables() As Long
     Public ADNombreNouvellesVariables As Long
     Public YaACP As Boolean
-    Public RangVariablesObservationsSupplementaires() As Long
-    Public TypeAnalyseDesDonnees As String
-    Public RangVariablesDansAnalyseDesDonnees() As Long
-    Public RangVariablesColoriageGraphiqueFacteurs() As Long
-    Public AbsFacteur(,) As Double
-    Public OrdFacteur(,) As Double
-    Public IdenFacteur() As String
-    Public NomFacteurs() As String
 
     '---------------------init des CAH-------------------
     Public RepertoireProfilsCAH As String = CheminMesDocuments & "\ProfilsCAH\"
     Public CAHopt As Long
 
-    Public TabloFacteursVariables() As LigneFacteursVariables
-    Public TabloFacteursObservations() As LigneFacteursObservations
     Public indiceCah(,) As Double, EffectifsCah(,) As Long, Dicot(,) As Long
     Public RangNiveauTotal As Integer, VarianceTotale As Double
     Public Aine() As Long
-    Public NClasCah As Integer
     Public TauxInertieCumul() As Double
     Public ProfilsClasses(,,) As Double
     Public ListeVariablesProfilsClasses() As String
     Public NombreProfils As Long
     Public NomsProfils() As String
     Public YaEnregistrerMultiv As Boolean
-    Public ErreurMemoireCAH As Boolean
     '------------------------------------------------------------------------
     Public YaExplo As Boolean
     Public YaGraphBivarExplo As Boolean

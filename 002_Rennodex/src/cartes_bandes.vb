@@ -402,6 +402,94 @@ Sortir:
         End If
     End Sub
 
+    ''' <summary>
+    ''' Découpe l'étendue écran du calque surface en bandes verticales de LargeurBande pixels
+    ''' (NumericUpDown18) : PilePathBandes et PileRegionBandes 1..NumBandes, de gauche à droite ;
+    ''' LargeursUS et LargeurUSIden (1..nPolygones) donnent la largeur écran de chaque unité.
+    ''' </summary>
+    Private Sub BandesGenererGrille()
+        LargeurBande = CLng(Fform1.NumericUpDown18.Value)
+        If LargeurBande < 1 Then LargeurBande = 1
+        BandesMinMaxTousCalques()
+        nPolygones = FondAI(CalqueCarteSurface).NumUnitesCalqueAI
+        ReDim LargeursUS(nPolygones)
+        ReDim LargeurUSIden(nPolygones)
+        For NumUS As Long = 1 To nPolygones
+            With FondAI(CalqueCarteSurface).DataCalque(NumUS)
+                LargeurUSIden(NumUS) = .Iden
+                If .NumCoordAI < 1 Then Continue For
+                Dim Xs = .CoordEcran.Skip(1).Take(CInt(.NumCoordAI))
+                LargeursUS(NumUS) = Xs.Max(Function(p) p.X) - Xs.Min(Function(p) p.X)
+            End With
+        Next
+        NumBandes = CLng(Math.Ceiling((BandesXmaxEcranTousCalques - BandesXminEcranTousCalques) / LargeurBande))
+        If NumBandes < 1 Then NumBandes = 1
+        ReDim PilePathBandes(NumBandes)
+        ReDim PileRegionBandes(NumBandes)
+        For NumBande As Long = 1 To NumBandes
+            PathBande = New Drawing2D.GraphicsPath
+            PathBande.AddRectangle(New RectangleF(BandesXminEcranTousCalques + (NumBande - 1) * LargeurBande, BandesYminEcranTousCalques,
+                                                  LargeurBande, BandesYmaxEcranTousCalques - BandesYminEcranTousCalques + 1))
+            PilePathBandes(NumBande) = PathBande
+            PileRegionBandes(NumBande) = New Region(PathBande)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Coupe chaque unité du calque surface par les bandes qui la traversent. Les bandes se suivent
+    ''' par modules : en bandes, BandesNvarGrille variables de BandesNombreBandesParVariable bandes ;
+    ''' en rangs, 1+2+…+NumericUpDown21 bandes numérotées dans le module. Remplit PilePathPolyUS et
+    ''' PileUSBandes (1..nUSBandes), sur la grille de BandesGenererGrille.
+    ''' </summary>
+    Private Sub BandesIntersectUS()
+        Dim TailleModule As Long
+        If Fform1.RadioButton86.Checked = True Then
+            TailleModule = 0
+            For i As Long = 1 To CLng(Fform1.NumericUpDown21.Value)
+                TailleModule += i
+            Next
+        Else
+            TailleModule = BandesNvarGrille * BandesNombreBandesParVariable
+        End If
+        If TailleModule < 1 Then TailleModule = 1
+        ReDim PilePathPolyUS(nPolygones)
+        ReDim PileUSBandes(0)
+        nUSBandes = 0
+        For NumUS As Long = 1 To nPolygones
+            PathPolyUS = New Drawing2D.GraphicsPath
+            PilePathPolyUS(NumUS) = PathPolyUS
+            With FondAI(CalqueCarteSurface).DataCalque(NumUS)
+                If .NumCoordAI < 3 Then Continue For
+                Dim Coord(CInt(.NumCoordAI - 1)) As PointF
+                For k As Long = 1 To .NumCoordAI
+                    Coord(k - 1) = .CoordEcran(k)
+                Next
+                PathPolyUS.AddPolygon(Coord)
+                Dim Cadre As RectangleF = PathPolyUS.GetBounds
+                Dim Premiere As Long = Math.Max(1, CLng(Math.Floor((Cadre.Left - BandesXminEcranTousCalques) / LargeurBande)) + 1)
+                Dim Derniere As Long = Math.Min(NumBandes, CLng(Math.Floor((Cadre.Right - BandesXminEcranTousCalques) / LargeurBande)) + 1)
+                For NumBande As Long = Premiere To Derniere
+                    Dim Morceau As New Region(PathPolyUS)
+                    Morceau.Intersect(PileRegionBandes(NumBande))
+                    nUSBandes += 1
+                    ReDim Preserve PileUSBandes(nUSBandes)
+                    Dim Position As Long = (NumBande - 1) Mod TailleModule
+                    With PileUSBandes(nUSBandes)
+                        .PileUSBandesIntersect = Morceau
+                        .PileUSBandesIden = LargeurUSIden(NumUS)
+                        If Fform1.RadioButton86.Checked = True Then
+                            .PileUSBandesNumVar = 1
+                            .PileUSBandesNumBande = Position + 1
+                        Else
+                            .PileUSBandesNumVar = Position \ BandesNombreBandesParVariable + 1
+                            .PileUSBandesNumBande = Position Mod BandesNombreBandesParVariable + 1
+                        End If
+                    End With
+                Next
+            End With
+        Next
+    End Sub
+
     Private Sub BandesCalculerBornesJenks()
         Dim SommeCarre As Double, SommeNumerateur As Double, NumerateurNumVarLue As Double, NumerateurIden As String
 
@@ -2054,6 +2142,20 @@ Sanatise:
         BandesYminEcranTousCalques = Math.Min(YminEcranTousCalques, ValCoordY)
         BandesXmaxEcranTousCalques = Math.Max(XmaxEcranTousCalques, ValCoordX)
         BandesYmaxEcranTousCalques = Math.Max(YmaxEcranTousCalques, ValCoordY)
+    End Sub
+
+    ''' <summary>
+    ''' Étendue écran de la carte bandes : chaque sommet du calque surface passe par
+    ''' BandesEcran_MinMaxTousCalques.
+    ''' </summary>
+    Private Sub BandesMinMaxTousCalques()
+        With FondAI(CalqueCarteSurface)
+            For NumUS As Long = 1 To .NumUnitesCalqueAI
+                For k As Long = 1 To .DataCalque(NumUS).NumCoordAI
+                    BandesEcran_MinMaxTousCalques(.DataCalque(NumUS).CoordEcran(k).X, .DataCalque(NumUS).CoordEcran(k).Y)
+                Next
+            Next
+        End With
     End Sub
 
     ''' <summary>

@@ -282,14 +282,14 @@ Partial Module ENREGISTRER_CARTES_SVG
                 YmaxLegende = LegendeLastYPost
 
             Case Else
-                YmaxLegende = Math.Round(LimitesTousLesCalques.YSupMax, 4)
+                YmaxLegende = Math.Round(YmaxTousCalques, 4)
                 'Marge
-                IdentiteEcrireTexteAI(FileStreamAI)
+                IdentiteEcrireTexteSVG(FileStreamAI)
         End Select
 
         ' The legend sits 20 units right of the right edge of all layers, and the title 30 units
         ' below the starting Y.
-        Dim XmaxLegende As Double = Math.Round(LimitesTousLesCalques.XSupMax + 20.0, 4)
+        Dim XmaxLegende As Double = Math.Round(XmaxTousCalques + 20.0, 4)
         YmaxLegende -= 30.0
         EcrireTexteSVG(XmaxLegende, RetournerCoordYSVG(YmaxLegende), TitreVariable, FileStreamAI, 10)
 

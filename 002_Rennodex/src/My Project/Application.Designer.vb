@@ -1,0 +1,23 @@
+Option Strict On
+Option Explicit On
+
+Namespace My
+
+    ' The main window is Fform1, the instance declared in FICHIER_UTILITAIRES that every module uses.
+    Partial Friend Class MyApplication
+
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()>
+        Public Sub New()
+            MyBase.New(Global.Microsoft.VisualBasic.ApplicationServices.AuthenticationMode.Windows)
+            Me.IsSingleInstance = False
+            Me.EnableVisualStyles = True
+            Me.SaveMySettingsOnExit = True
+            Me.ShutdownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
+        End Sub
+
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()>
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.Rennodex.FICHIER_UTILITAIRES.Fform1
+        End Sub
+    End Class
+End Namespace

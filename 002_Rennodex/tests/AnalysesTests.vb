@@ -1,0 +1,398 @@
+' Analyses and tools: the reorderable matrix (MGO), PCA / correspondence analysis / classification,
+' the triangular diagram, neighbourhoods and autocorrelation, the calculator and the discretisations,
+' run through the program's own routines on tables made here.
+Imports System.Drawing
+Imports System.Windows.Forms
+
+Public Class AnalysesTests
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-an-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Messages As New List(Of String)
+    Private WithEvents Minuteur As New Timer With {.Interval = 50}
+
+    Public Sub New()
+        Directory.CreateDirectory(Dossier)
+        InitialiserDonnées()
+        YaMacroEnCours = False
+        YaAffichageMultiple = False
+        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
+        TypeCarteEnCours = ""
+        CalqueCarteSurface = 0 : CalqueCarteCercle = 0 : CalqueCarteLigne = 0
+        NumCalquesAI = 0
+        Minuteur.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Minuteur.Stop()
+        Try
+            Directory.Delete(Dossier, True)
+        Catch
+        End Try
+    End Sub
+
+    ' Any message box the program opens is recorded and closed.
+    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
+        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Fenetre.Visible AndAlso Fenetre.GetType().Name.Contains("MessageBox") Then
+                Messages.Add(String.Join(" ", Fenetre.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                Fenetre.Close()
+            End If
+        Next
+    End Sub
+
+    ' A statistics table: identifiers "U1".."Un", one column per variable, all units matched.
+    Private Shared Sub Table(ByVal Noms As String(), ByVal Types As String(), ByVal Colonnes As Double()())
+        Dim n As Integer = Colonnes(0).Length
+        NumVarStat = Noms.Length
+        NumColFichierStat = Noms.Length + 1
+        NomColFichierStat = {"", "CODE"}.Concat(Noms).ToArray()
+        NomVarStatSansType = {""}.Concat(Noms).ToArray()
+        TypeStat = {""}.Concat(Types).ToArray()
+        NomVarStat = {""}.Concat(Noms.Select(Function(v, k) v & If(Types(k) = "TypeQuantité", "_Q_", If(Types(k) = "TypeNominal", "_N_", "_R_")))).ToArray()
+        NouvelleVariable = New Boolean(Noms.Length) {}
+        NumLignesFichierStat = n
+        ReDim TabloStat(n)
+        For i As Integer = 1 To n
+            TabloStat(i).Matched = 1
+            TabloStat(i).Iden = "U" & i
+            TabloStat(i).Nom = "Unité " & i
+            TabloStat(i).ValeurStat = New String(Noms.Length) {}
+            For v As Integer = 1 To Noms.Length
+                TabloStat(i).ValeurStat(v) = Str(Colonnes(v - 1)(i - 1))
+            Next
+        Next
+        TabIdentifiantsDonneesEnCours = {""}.Concat(Enumerable.Range(1, n).Select(Function(i) "U" & i)).OrderBy(Function(s) s, StringComparer.Ordinal).ToArray()
+        Fform1.ListView2.Items.Clear()
+    End Sub
+
+    ' The program's default instance of the triangular diagram window.
+    Private Shared ReadOnly Property Formulaire4 As Form4
+        Get
+            Return Rennodex.My.MyProject.Forms.Form4
+        End Get
+    End Property
+
+    Private Shared Function Variable(ByVal Nom As String) As Integer
+        Return Array.IndexOf(NomVarStatSansType, Nom)
+    End Function
+
+    ' --- MGO matrix ---------------------------------------------------------------------------
+
+    <Fact>
+    Public Sub MatriceMGO_LigneDeplaceeEtClasseurEnregistre()
+        Dim FIJ(4, 2) As Double
+        For i As Integer = 1 To 4
+            FIJ(i, 1) = i * 10 : FIJ(i, 2) = 50 - i * 10
+        Next
+        Table({"A", "B"}, {"TypeRapport", "TypeRapport"}, {New Double() {10, 20, 30, 40}, New Double() {40, 30, 20, 10}})
+        Rennodex.My.MyProject.Forms.FormMGO.CheckBox1.Checked = False
+        InitialiserMGO({"", "A", "B"}, {"", "U1", "U2", "U3", "U4"}, FIJ, 4, 2, {"", "n1", "n2", "n3", "n4"})
+
+        ' Row 1 moved in front of row 4, as a click on row 1 then on row 4 does.
+        IndexLigneDebutSelect = 1 : IndexLigneFinSelect = 1 : IndexLigneTransfertSelect = 4
+        IndexColonneDebutSelect = 0 : IndexColonneFinSelect = 0 : IndexColonneTransfertSelect = 0
+        PermutationsLignes()
+        Assert.Equal({"U2", "U3", "U1", "U4"}, IdenMGO.Skip(1).ToArray())
+        Assert.Equal({20.0, 30.0, 10.0, 40.0}, Enumerable.Range(1, 4).Select(Function(i) MatInitialeMGO(i, 1)).ToArray())
+        Assert.Contains("PermLig" & vbCrLf & "1,1,4", TexteJournal)
+
+        DossierElementsMGO = Dossier
+        EnregistrerExcelMGO()
+        Dim Chemin As String = Directory.GetFiles(Dossier, "*.xls").Single()
+        Using Flux As New FileStream(Chemin, FileMode.Open, FileAccess.Read)
+            Dim Feuille = New NPOI.HSSF.UserModel.HSSFWorkbook(Flux).GetSheetAt(0)
+            Assert.Equal("A", Feuille.GetRow(0).GetCell(2).StringCellValue)
+            Assert.Equal("U2", Feuille.GetRow(1).GetCell(0).StringCellValue)
+            Assert.Equal(10.0, Feuille.GetRow(3).GetCell(2).NumericCellValue)
+        End Using
+
+        ' The class colours, kept by identifier, become a nominal variable of the table.
+        IdenCouleurClasse(1, 2) = "Red"
+        AjouterVariableMGO()
+        Dim v As Integer = Variable("MGO_COULEURS")
+        Assert.True(v > 0)
+        Assert.Equal("TypeNominal", TypeStat(v))
+        Assert.Equal({"Red", "Black", "Black", "Black"}, Enumerable.Range(1, 4).Select(Function(i) TabloStat(i).ValeurStat(v)).ToArray())
+        Rennodex.My.MyProject.Forms.FormMGO.Hide()
+    End Sub
+
+    ' --- PCA, correspondence analysis, classification -------------------------------------------
+
+    Private Shared Sub Analyser(ByVal Type As String, ByVal Colonnes As String())
+        TypeAnalyseDesDonnees = Type
+        InitialiserMultiv()
+        For Each Nom In Colonnes
+            Fform1.CheckedListBox1.SetItemChecked(Fform1.CheckedListBox1.Items.IndexOf(Nom), True)
+        Next
+        Fform1.CheckBox20.Checked = False
+        AnalyseMultivariee()
+    End Sub
+
+    <Fact>
+    Public Sub ACP_ValeursPropresEtCorrelationsDesVariables()
+        ' X2 = 2 X1, and X3 is uncorrelated with both: eigenvalues 2, 1 and 0.
+        Table({"X1", "X2", "X3"}, {"TypeRapport", "TypeRapport", "TypeRapport"},
+              {New Double() {1, 2, 3, 4, 5, 6}, New Double() {2, 4, 6, 8, 10, 12}, New Double() {1.5, 0.5, 0.5, 0.5, 0.5, 1.5}})
+        Analyser("ACP", {"X1", "X2", "X3"})
+
+        With TabloFacteursVariables(0)
+            Assert.Equal(3.0, .CoordFacVar(1))
+            Assert.Equal(2.0, .CoordFacVar(2))
+            Assert.Equal(200.0 / 3, .CoordFacQLT(1), 6)
+            Assert.Equal(100.0 / 3, .CoordFacQLT(2), 6)
+        End With
+        Assert.Equal(1000.0, Math.Abs(TabloFacteursVariables(1).CoordFacVar(1)))
+        Assert.Equal(TabloFacteursVariables(1).CoordFacVar(1), TabloFacteursVariables(2).CoordFacVar(1))
+        Assert.Equal(1000.0, Math.Abs(TabloFacteursVariables(3).CoordFacVar(2)))
+        ' The first factor orders the units like X1.
+        Dim F1 = Enumerable.Range(1, 6).Select(Function(i) TabloFacteursObservations(i).CoordFacVar(1) * Math.Sign(TabloFacteursVariables(1).CoordFacVar(1))).ToArray()
+        Assert.Equal(F1.OrderBy(Function(x) x).ToArray(), F1)
+        Assert.Equal({"CP1 [66.67%]", "CP2 [33.33%]"}, Fform1.ListBox6.Items.Cast(Of String).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AFC_InertieTotaleEgaleAuKhiDeuxSurEffectif()
+        ' Two profiles and their mirror: chi-square / N = 0.36 on a single axis.
+        Table({"A", "B"}, {"TypeQuantité", "TypeQuantité"}, {New Double() {8, 2, 8, 2}, New Double() {2, 8, 2, 8}})
+        Analyser("AFC", {"A", "B"})
+
+        With TabloFacteursVariables(0)
+            Assert.Equal(1.0, .CoordFacVar(2))
+            Assert.Equal(0.36, .CoordFacVar(3), 9)
+            Assert.Equal(100.0, .CoordFacQLT(1), 6)
+        End With
+        ' Row coordinates: (profile - mean profile) / sqrt(column mass) on the axis, i.e. +/- 0.6.
+        Assert.Equal(600.0, Math.Abs(TabloFacteursObservations(1).CoordFacVar(1)))
+        Assert.Equal(-TabloFacteursObservations(1).CoordFacVar(1), TabloFacteursObservations(2).CoordFacVar(1))
+        Assert.Equal(100.0, TabloFacteursObservations(1).CoordFacQLT(1), 6)
+    End Sub
+
+    <Fact>
+    Public Sub CAH_DeuxGroupesDevientUneVariableNominale()
+        Table({"X", "Y"}, {"TypeRapport", "TypeRapport"},
+              {New Double() {0, 1, 0, 10, 11, 10}, New Double() {1, 0, 2, 12, 10, 11}})
+        Fform1.NumericUpDown16.Value = 2
+        Analyser("CAHmesures", {"X", "Y"})
+
+        Dim v As Integer = Variable("CAH_2")
+        Assert.True(v > 0)
+        Assert.Equal("TypeNominal", TypeStat(v))
+        Assert.Equal({"01", "01", "01", "02", "02", "02"}, Enumerable.Range(1, 6).Select(Function(i) TabloStat(i).ValeurStat(v)).ToArray())
+        Assert.NotNull(Fform1.PictureBox17.Image)
+    End Sub
+
+    <Fact>
+    Public Sub CAH_UniteSupplementaireRangeeDansLaClasseLaPlusProche()
+        ' The last unit, flagged 1 by the binary variable SUP, does not shape the tree.
+        Table({"X", "Y", "SUP"}, {"TypeRapport", "TypeRapport", "TypeQuantité"},
+              {New Double() {0, 1, 10, 11, 9}, New Double() {1, 2, 12, 10, 8}, New Double() {0, 0, 0, 0, 1}})
+        Fform1.NumericUpDown16.Value = 2
+        TypeAnalyseDesDonnees = "CAHmesures"
+        InitialiserMultiv()
+        Fform1.ListBox5.SelectedIndex = Fform1.ListBox5.Items.IndexOf("SUP")
+        Fform1.CheckedListBox1.SetItemChecked(0, True)
+        Fform1.CheckedListBox1.SetItemChecked(1, True)
+        AnalyseMultivariee()
+
+        Dim v As Integer = Variable("CAH_2")
+        Assert.Equal({"01", "01", "02", "02", "02"}, Enumerable.Range(1, 5).Select(Function(i) TabloStat(i).ValeurStat(v)).ToArray())
+    End Sub
+
+    ' --- Triangular diagram -------------------------------------------------------------------
+
+    <Fact>
+    Public Sub DiagrammeTriangulaire_PartsEtEtiquetteDuPointPointe()
+        Table({"A", "B", "C", "N"}, {"TypeRapport", "TypeRapport", "TypeRapport", "TypeNominal"},
+              {New Double() {20, 50, 10}, New Double() {30, 25, 10}, New Double() {50, 25, 80}, New Double() {1, 2, 1}})
+        NumVarSelectCouleur = Variable("N")
+        DossierDemarrageRennodex = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
+        DiagTriExploListerVariable()
+        Assert.Equal({"A", "B", "C"}, Formulaire4.ListBox1.Items.Cast(Of String).ToArray())
+        Assert.Equal("N", CStr(Formulaire4.ListBox4.Items(1)))
+        Formulaire4.ListBox1.SelectedIndex = 0 : Formulaire4.ListBox2.SelectedIndex = 1 : Formulaire4.ListBox3.SelectedIndex = 2
+        XtriangleMin = 0 : XtriangleMax = 100 : YtriangleMin = 0 : YtriangleMax = 100 : ZtriangleMin = 0 : ZtriangleMax = 100
+        DiagTriExploTracer("Ecran", "")
+
+        Assert.Equal({20.0, 50.0, 10.0, 80.0}, {X_DiagTri(1), X_DiagTri(2), Y_DiagTri(3), Z_DiagTri(3)})
+        Assert.NotNull(Formulaire4.PictureBox1.Image)
+        DiagTriExploClic(PointExploClic(2))
+        Assert.StartsWith("U2 ", Formulaire4.Label7.Text)
+        Assert.Contains("[A = 50%]", Formulaire4.Label7.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DiagrammeTriangulaire_ColoriageParVariableNominale()
+        Table({"A", "B", "C", "N"}, {"TypeRapport", "TypeRapport", "TypeRapport", "TypeNominal"},
+              {New Double() {20, 50, 10}, New Double() {30, 25, 10}, New Double() {50, 25, 80}, New Double() {2, 10, 2}})
+        NumVarSelectCouleur = Variable("N")
+        DossierDemarrageRennodex = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
+        DiagTriExploListerVariable()
+        Formulaire4.ListBox1.SelectedIndex = 0 : Formulaire4.ListBox2.SelectedIndex = 1 : Formulaire4.ListBox3.SelectedIndex = 2
+        Formulaire4.ListBox4.SelectedIndex = 1
+
+        ' Categories sorted as numbers (2 before 10), then coded in that order.
+        Assert.Equal({"001", "002", "001"}, Enumerable.Range(1, 3).Select(Function(i) TabloStat(i).ValeurStat(NumVarSelectCouleur)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub GraphiqueBivarie_PointsEtEtiquetteDuPointPointe()
+        Table({"X", "Y"}, {"TypeRapport", "TypeRapport"}, {New Double() {1, 2, 3, 4}, New Double() {2, 4, 6, 8}})
+        NumVarSelectCouleur = 1
+        GraphBivarExploListerVariables()
+        Dim F3 As Form3 = Rennodex.My.MyProject.Forms.Form3
+        F3.ListBox3.SelectedIndex = 0 : F3.ListBox4.SelectedIndex = 1
+        GraphBivarExploTracer("Ecran", "")
+
+        Assert.Equal({1.0, 2.0, 3.0, 4.0}, AbscissesExplo.Skip(1).Take(4).ToArray())
+        Assert.Equal({2.0, 4.0, 6.0, 8.0}, OrdonneesExplo.Skip(1).Take(4).ToArray())
+        GrafBivarExploClic(PointExploClic(3))
+        Assert.StartsWith("U3 ", F3.Label14.Text)
+    End Sub
+
+    ' --- Neighbourhoods and autocorrelation ---------------------------------------------------
+
+    ' Four unit squares in a row, U1 to U4, on the matched surface layer "ZONES.S".
+    Private Shared Sub CalqueEnLigne()
+        NumCalquesAI = 1
+        ReDim FondAI(1)
+        FondAI(1).NomCalqueAI = "ZONES.S"
+        FondAI(1).MatchData = 1
+        FondAI(1).NumUnitesCalqueAI = 4
+        ReDim FondAI(1).DataCalque(4)
+        For k As Integer = 1 To 4
+            FondAI(1).DataCalque(k).Iden = "U" & k
+            FondAI(1).DataCalque(k).CoordAI = {New PointF(k - 1, 0), New PointF(k, 0), New PointF(k, 1), New PointF(k - 1, 1), New PointF(k - 1, 0)}
+            FondAI(1).DataCalque(k).Stat = TabloStat(k)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Voisinages_OrdresMoyenneDesVoisinsEtIndicesDeMoranGeary()
+        Table({"V"}, {"TypeRapport"}, {New Double() {1, 2, 3, 4}})
+        CalqueEnLigne()
+        ListerVariablesDansCalculateur("TypeRapport")
+        Fform2.CheckedListBox1.SetItemChecked(0, True)
+        Fform2.NumericUpDown1.Value = 2
+        nNouvellesVariablesCalculateur = 0
+        CalculerVoisinages()
+
+        Dim L1 = ListeVoisins.First(Function(l) l.VoisinageCentreIden = "U1")
+        Assert.Equal(1L, L1.VoisinageVoisinPosition(1, 0))
+        Assert.Equal("U2", L1.VoisinageVoisinIden(1, 1))
+        Assert.Equal("U3", L1.VoisinageVoisinIden(2, 1))
+        Assert.Equal(2L, OrdreVoisinageEnCours)
+        Dim v As Integer = Variable("V_VOIS")
+        Assert.Equal(1L, nNouvellesVariablesCalculateur)
+        Assert.Equal({2.0, 2.0, 3.0, 3.0}, Enumerable.Range(1, 4).Select(Function(i) Val(TabloStat(i).ValeurStat(v))).ToArray())
+
+        NumVarSelectCouleur = Variable("V")
+        AutocorrelationCalculCoefficients()
+        Assert.Equal(1.0 / 3, AutoCorrMoran(1), 9)
+        Assert.Equal(0.3, AutoCorrGeary(1), 9)
+        ' Order 2 pairs U1-U3 and U2-U4: products (-1.5)(0.5) and (-0.5)(1.5), so I = -3 / 5.
+        Assert.Equal(-0.6, AutoCorrMoran(2), 9)
+        Assert.Equal(-1.0E+99, AutoCorrMoran(3))
+    End Sub
+
+    <Fact>
+    Public Sub Autocorrelation_UniteSansValeurLaisseeDeCote()
+        Table({"V"}, {"TypeRapport"}, {New Double() {1, 2, 3, 4}})
+        CalqueEnLigne()
+        ListerVariablesDansCalculateur("TypeRapport")
+        Fform2.NumericUpDown1.Value = 1
+        CalculerVoisinages()
+        TabloStat(4).ValeurStat(1) = StringManquant
+        NumVarSelectCouleur = 1
+        AutocorrelationCalculCoefficients()
+        ' U1 to U3 keep 1, 2, 3 (deviations -1, 0, 1): every neighbour product involves the 0, so
+        ' I = 0, and Geary's c = (2 / 8) x 4 / 2 = 0.5.
+        Assert.Equal(0.0, AutoCorrMoran(1), 9)
+        Assert.Equal(0.5, AutoCorrGeary(1), 9)
+    End Sub
+
+    ' --- Calculator ---------------------------------------------------------------------------
+
+    Private Shared Sub Calculer(ByVal Option_ As RadioButton, ByVal Cochees As Integer())
+        InitialiserCalculateur()
+        ' The option lists the variables; they are checked afterwards, as in the window.
+        Option_.Checked = True
+        For Each k In Cochees
+            Fform2.CheckedListBox1.SetItemChecked(k, True)
+        Next
+        nNouvellesVariablesCalculateur = 0
+        ExecuterCalculateur()
+    End Sub
+
+    <Fact>
+    Public Sub Calculateur_PourcentagesAjoutesAuTableau()
+        Table({"A", "B"}, {"TypeQuantité", "TypeQuantité"}, {New Double() {1, 3, 0}, New Double() {3, 1, 0}})
+        Calculer(Fform2.RadioButton1, {0, 1})
+
+        Assert.Equal(2L, nNouvellesVariablesCalculateur)
+        Dim a As Integer = Variable("A_PCT")
+        Assert.Equal("TypeRapport", TypeStat(a))
+        Assert.Equal("A_PCT_R_", NomVarStat(a))
+        Assert.True(NouvelleVariable(a))
+        Assert.Equal(25.0, Val(TabloStat(1).ValeurStat(a)))
+        Assert.Equal(75.0, Val(TabloStat(1).ValeurStat(Variable("B_PCT"))))
+        ' The row whose total is 0 is left out of the calculation and gets the missing value.
+        Assert.Equal(StringManquant, TabloStat(3).ValeurStat(a))
+    End Sub
+
+    <Fact>
+    Public Sub Calculateur_TousLesIndicesDeSpecialisation()
+        Table({"A", "B"}, {"TypeQuantité", "TypeQuantité"}, {New Double() {1, 2}, New Double() {1, 6}})
+        Calculer(Fform2.RadioButton9, {0, 1})
+
+        Assert.Equal(5L, nNouvellesVariablesCalculateur)
+        ' Specialisation = 100 x sum of squared shares: (0.5² + 0.5²) and (0.25² + 0.75²).
+        Dim s As Integer = Variable("A_SPE")
+        Assert.Equal({50.0, 62.5}, {Val(TabloStat(1).ValeurStat(s)), Val(TabloStat(2).ValeurStat(s))})
+        For Each Suffixe In {"_ISARD", "_EUCL", "_KHI2", "_ENTROPIE"}
+            Assert.True(Variable("A" & Suffixe) > 0, Suffixe)
+        Next
+        Assert.True(Fform2.RadioButton9.Checked)
+    End Sub
+
+    ' --- Discretisations ----------------------------------------------------------------------
+
+    ' Quantiles [Q6] in six classes, equal counts [EF], standard [ST] (odd counts only), Jenks,
+    ' equal amplitude [AM].
+    <Theory>
+    <InlineData(1, "Q6", 6)>
+    <InlineData(2, "EF", 4)>
+    <InlineData(3, "ST", 5)>
+    <InlineData(4, "JENKS", 4)>
+    <InlineData(5, "AM", 4)>
+    Public Sub Discretisation_ChaqueMethodeDonneDesBornesCroissantesQuiCouvrentLesValeurs(ByVal Methode As Integer, ByVal Nom As String, ByVal Classes As Integer)
+        Dim Valeurs As Double() = {1, 2, 3, 4, 5, 6, 7, 8, 30, 31, 32, 33}
+        Table({"V"}, {"TypeRapport"}, {Valeurs})
+        NumCalquesAI = 1 : ReDim FondAI(1) : CalqueCarteSurface = 1
+        TypeCarteEnCours = "Choro_VariableRapport"
+        Nclas = Classes
+        StatListerVariables()
+        Fform1.ListBox1.SelectedIndex = 0
+        TypeDiscret = Methode
+        Effectifs = New Long(Nclas) {} : EffectifsHistogramme = New Long(Nclas) {}
+        Moyennes = New Double(Nclas) {} : EcartTypes = New Double(Nclas) {}
+        Minimas = New Double(Nclas) {} : Maximas = New Double(Nclas) {}
+        Dim Erreur As Boolean = False
+        Discret_Initialiser(1, Erreur)
+
+        Assert.False(Erreur, Nom)
+        For j As Integer = 1 To Nclas
+            Assert.True(Born(j) >= Born(j - 1), Nom & " " & j)
+        Next
+        Assert.Equal(CLng(Valeurs.Length), Enumerable.Range(1, Nclas).Sum(Function(j) Effectifs(j)))
+        If Methode = 5 Then Assert.Equal({1.0, 9.0, 17.0, 25.0, 33.0}, Born.Take(5).ToArray())
+        ' Jenks puts the two groups of values in different classes.
+        If Methode = 4 Then
+            Dim Classe8, Classe30 As Integer
+            AffecterClasse_2(Classe8, 8)
+            AffecterClasse_2(Classe30, 30)
+            Assert.True(Classe8 < Classe30, String.Join(" ", Born))
+        End If
+    End Sub
+
+End Class

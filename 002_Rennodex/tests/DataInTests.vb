@@ -1,0 +1,356 @@
+' Opening and importing data, and macros: shapefile import, AI base map read-back, text table join, merge of a second table, macro FOND/STATIS run.
+Imports System.Drawing
+Imports System.Text
+Imports System.Windows.Forms
+
+Public Class DataInTests
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-in-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Messages As New List(Of String)
+    Private WithEvents Minuteur As New Timer With {.Interval = 50}
+    Private ChampsIdentifiant As String() = {"CODE"}
+
+    Public Sub New()
+        Directory.CreateDirectory(Dossier)
+        InitialiserDonnées()
+        YaMacroEnCours = False
+        YaAffichageMultiple = False
+        YaFondEtStatsOuverts = False
+        FichierFond = ""
+        FichierStat = ""
+        OKFichierGPKG = "NON"
+        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
+        Minuteur.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Minuteur.Stop()
+        Try
+            Directory.Delete(Dossier, True)
+        Catch
+        End Try
+    End Sub
+
+    ' Answers the program's modal windows: the DBF field choice (Form7) takes the identifier
+    ' fields and closes as "Valider" does; any message box is recorded and closed.
+    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
+        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not Fenetre.Visible Then Continue For
+            If Fenetre.GetType().Name = "Form7" Then
+                Dim Liste = CType(Fenetre.Controls.Find("ListBox2", True)(0), ListBox)
+                For Each Champ In ChampsIdentifiant
+                    Liste.Items.Add(Champ)
+                Next
+                Fenetre.Close()
+            ElseIf Fenetre.GetType().Name.Contains("MessageBox") Then
+                Messages.Add(String.Join(" ", Fenetre.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                Fenetre.Close()
+            End If
+        Next
+    End Sub
+
+    ' --- a small shapefile (.shp/.shx/.dbf), written here byte by byte ---
+
+    Private Structure Forme
+        Dim Code As String
+        Dim Pop As Integer
+        Dim Parties As PointF()()
+    End Structure
+
+    Private Shared Function Carre(x As Single, y As Single, cote As Single) As PointF()
+        ' Closed ring, clockwise as the format wants for outer rings.
+        Return {New PointF(x, y), New PointF(x, y + cote), New PointF(x + cote, y + cote), New PointF(x + cote, y), New PointF(x, y)}
+    End Function
+
+    Private Shared Sub EcrireEntierBE(w As BinaryWriter, v As Integer)
+        Dim b = BitConverter.GetBytes(v)
+        Array.Reverse(b)
+        w.Write(b)
+    End Sub
+
+    Private Shared Sub EcrireShapefile(Chemin As String, Formes As Forme(), Optional TypeFormes As Integer = 5)
+        Dim Contenus As New List(Of Byte())
+        For Each f In Formes
+            Using ms As New MemoryStream(), w As New BinaryWriter(ms)
+                Dim Points = f.Parties.SelectMany(Function(p) p).ToArray()
+                w.Write(TypeFormes)
+                If TypeFormes = 1 Then
+                    w.Write(CDbl(Points(0).X)) : w.Write(CDbl(Points(0).Y))
+                    w.Flush()
+                    Contenus.Add(ms.ToArray())
+                    Continue For
+                End If
+                w.Write(CDbl(Points.Min(Function(p) p.X))) : w.Write(CDbl(Points.Min(Function(p) p.Y)))
+                w.Write(CDbl(Points.Max(Function(p) p.X))) : w.Write(CDbl(Points.Max(Function(p) p.Y)))
+                w.Write(f.Parties.Length) : w.Write(Points.Length)
+                Dim Debut = 0
+                For Each p In f.Parties
+                    w.Write(Debut)
+                    Debut += p.Length
+                Next
+                For Each p In Points
+                    w.Write(CDbl(p.X)) : w.Write(CDbl(p.Y))
+                Next
+                w.Flush()
+                Contenus.Add(ms.ToArray())
+            End Using
+        Next
+        Dim EnTete = Sub(w As BinaryWriter, LongueurMots As Integer)
+                         EcrireEntierBE(w, 9994)
+                         w.Write(New Byte(19) {})
+                         EcrireEntierBE(w, LongueurMots)
+                         w.Write(1000) : w.Write(TypeFormes)
+                         w.Write(New Byte(63) {})
+                     End Sub
+        Dim LongueurShp = 100 + Contenus.Sum(Function(c) 8 + c.Length)
+        Using w As New BinaryWriter(File.Create(Chemin & ".shp"))
+            EnTete(w, LongueurShp \ 2)
+            For i = 0 To Contenus.Count - 1
+                EcrireEntierBE(w, i + 1) : EcrireEntierBE(w, Contenus(i).Length \ 2)
+                w.Write(Contenus(i))
+            Next
+        End Using
+        Using w As New BinaryWriter(File.Create(Chemin & ".shx"))
+            EnTete(w, (100 + 8 * Contenus.Count) \ 2)
+            Dim Position = 100
+            For Each c In Contenus
+                EcrireEntierBE(w, Position \ 2) : EcrireEntierBE(w, c.Length \ 2)
+                Position += 8 + c.Length
+            Next
+        End Using
+        ' dBASE III table: CODE (C, 10) and POP (N, 8).
+        Using w As New BinaryWriter(File.Create(Chemin & ".dbf"))
+            w.Write(CByte(3)) : w.Write(New Byte() {124, 1, 1})
+            w.Write(Formes.Length) : w.Write(CShort(32 + 2 * 32 + 1)) : w.Write(CShort(1 + 10 + 8))
+            w.Write(New Byte(19) {})
+            For Each Champ In {Tuple.Create("CODE", "C"c, 10), Tuple.Create("POP", "N"c, 8)}
+                Dim Nom(10) As Byte
+                Encoding.ASCII.GetBytes(Champ.Item1).CopyTo(Nom, 0)
+                w.Write(Nom) : w.Write(CByte(AscW(Champ.Item2))) : w.Write(New Byte(3) {})
+                w.Write(CByte(Champ.Item3)) : w.Write(CByte(0)) : w.Write(New Byte(13) {})
+            Next
+            w.Write(CByte(13))
+            For Each f In Formes
+                w.Write(Encoding.ASCII.GetBytes(" " & f.Code.PadRight(10) & f.Pop.ToString().PadLeft(8)))
+            Next
+            w.Write(CByte(26))
+        End Using
+    End Sub
+
+    Private Function TroisCommunes() As Forme()
+        ' A2 has two parts (an island), so two polygons share its identifier.
+        Return {New Forme With {.Code = "A1", .Pop = 1200, .Parties = {Carre(1000, 1000, 500)}},
+                New Forme With {.Code = "A2", .Pop = 300, .Parties = {Carre(1500, 1000, 500), Carre(2100, 1100, 100)}},
+                New Forme With {.Code = "A3", .Pop = 5000, .Parties = {Carre(1000, 1500, 1000)}}}
+    End Function
+
+    Private Function Importer(Formes As Forme(), Optional Couche As String = "communes", Optional TypeFormes As Integer = 5) As String
+        Dim Rep = Path.Combine(Dossier, "Region")
+        Directory.CreateDirectory(Rep)
+        EcrireShapefile(Path.Combine(Rep, Couche), Formes, TypeFormes)
+        FichierSHP = Path.Combine(Rep, Couche & ".shp")
+        ImporterFichierSHP()
+        Return Rep
+    End Function
+
+    Private Function EcrireTexte(Nom As String, ParamArray Lignes As String()) As String
+        Dim Chemin = Path.Combine(Dossier, Nom)
+        File.WriteAllLines(Chemin, Lignes)
+        Return Chemin
+    End Function
+
+    Private Shared Function Unite(Calque As Integer, Iden As String) As DataAI
+        Return FondAI(Calque).DataCalque.Skip(1).First(Function(u) u.Iden = Iden)
+    End Function
+
+    ' --- one test a job ---
+
+    <Fact>
+    Public Sub ImporterFichierSHP_EcritLeFondAIEtLeTableauDesDonnees()
+        Dim Rep = Importer(TroisCommunes())
+
+        Assert.Empty(Messages)
+        Assert.Equal(1, NumCalquesAI)
+        Assert.False(YaFondCoordGeo)
+        Assert.Equal(Path.Combine(Rep, "Region_Rennodex.AI"), FichierFond.Replace("\", Path.DirectorySeparatorChar))
+        Assert.True(File.Exists(FichierFond))
+        Dim Donnees = File.ReadAllLines(Path.Combine(Rep, "DataImport", "communes[Data].txt"))
+        Assert.Equal("Iden" & vbTab & "CODE" & vbTab & "POP" & vbTab & "SEQUENCE" & vbTab & "PREFIXE/SEQUENCE", Donnees(0))
+        Assert.Equal("A2" & vbTab & "A2" & vbTab & "300" & vbTab & "2" & vbTab & "COMMUNES2", Donnees(2))
+        Assert.Equal({"Iden" & vbTab & "NbPolygones", "A1" & vbTab & "1", "A2" & vbTab & "2", "A3" & vbTab & "1"},
+                     File.ReadAllLines(Path.Combine(Rep, "DataImport", "communes[NbPolygones].txt")))
+    End Sub
+
+    <Fact>
+    Public Sub AI_LireFichier_RelitLeFondEcritParLImportation()
+        Importer(TroisCommunes())
+
+        AI_LireFichier(FichierFond)
+
+        Assert.Equal(1, NumCalquesAI)
+        Assert.Equal("communes.S", FondAI(1).NomCalqueAI)
+        Assert.Equal(".S", FondAI(1).TypeCalque)
+        Assert.Equal(4L, FondAI(1).NumUnitesCalqueAI)
+        Assert.Equal({"A1", "A2", "A2", "A3"}, FondAI(1).DataCalque.Skip(1).Select(Function(u) u.Iden))
+        Dim A1 = Unite(1, "A1")
+        Assert.Equal({New PointF(1000, 1000), New PointF(1000, 1500), New PointF(1500, 1500), New PointF(1500, 1000)}, A1.CoordAI.Skip(1))
+        Assert.Equal(2L, Unite(1, "A2").Segment)
+        Assert.Equal({1000.0, 1000.0, 2200.0, 2500.0}, {XminTousCalques, YminTousCalques, XmaxTousCalques, YmaxTousCalques})
+        ' Screen y grows downward: A3 (map y 1500) is drawn above A1 (map y 1000).
+        Assert.True(FondAI(1).DataCalque(4).CoordEcran(1).Y < A1.CoordEcran(1).Y)
+    End Sub
+
+    <Fact>
+    Public Sub Jointure_RelieLeTableauTexteAuxUnitesDuFond()
+        Importer(TroisCommunes())
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_" & vbTab & "TAUX_R_", "A1" & vbTab & "1200" & vbTab & "2.5",
+                               "A3" & vbTab & "5000" & vbTab & "0.75", "Z9" & vbTab & "7" & vbTab & "1.5")
+
+        StatLireFichierTexte(Stat)
+        StatTyperVariable()
+        AI_LireFichier(FichierFond)
+        Jointure()
+
+        Assert.Empty(Messages)
+        Assert.Equal(1, FondAI(1).MatchData)
+        Assert.Equal(2L, NumLignesFichierStat)
+        Assert.Equal({"1200", "2.5"}, Unite(1, "A1").Stat.ValeurStat.Skip(1))
+        Assert.Equal(0, Unite(1, "A2").Stat.Matched)
+        Assert.Equal(StringManquant, Unite(1, "A2").Stat.ValeurStat(1))
+        Assert.Equal(1L, FondAI(1).NumManquantes)
+        Assert.Equal({"POP"}, Fform1.ListBox4.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+        Assert.Equal({"TAUX"}, Fform1.ListBox1.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+    End Sub
+
+    <Fact>
+    Public Sub FusionnerTabloStat_AjouteLesVariablesDuSecondTableau()
+        Importer(TroisCommunes())
+        StatLireFichierTexte(EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_", "A1" & vbTab & "1200", "A2" & vbTab & "300"))
+        StatTyperVariable()
+        AI_LireFichier(FichierFond)
+        Jointure()
+        ' A DENSI column of the merged table is stored as its logarithm.
+        Dim Fusion = EcrireTexte("fusion.txt", "Iden" & vbTab & "EMPLOIS_Q_" & vbTab & "DENSITE_R_", "A2" & vbTab & "40" & vbTab & "100", "A3" & vbTab & "900" & vbTab & "2.5")
+
+        ' FusionnerStatistiques without its file dialog: read, type, merge, join again.
+        Dim Etape = Sub(Nom As String, Args As Object())
+                        GetType(FICHIER_FUSION).GetMethod(Nom, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Args)
+                    End Sub
+        Etape("FusionStatLireFichierTexte", {Fusion})
+        Etape("FusionStatTyperVariable", {})
+        Etape("FusionnerTabloStat", {})
+        Jointure()
+
+        Assert.Empty(Messages)
+        Assert.Equal(3, NumVarStat)
+        Assert.Equal({"POP", "EMPLOIS", "DENSITE"}, NomVarStatSansType.Skip(1))
+        Assert.Equal({"TypeQuantité", "TypeRapport"}, TypeStat.Skip(2))
+        Assert.Equal({"1200", StringManquant, StringManquant}, Unite(1, "A1").Stat.ValeurStat.Skip(1))
+        Assert.Equal({"300", "40"}, Unite(1, "A2").Stat.ValeurStat.Skip(1).Take(2))
+        Assert.Equal(Math.Log(100), Val(Unite(1, "A2").Stat.ValeurStat(3)), 6)
+        ' A3 was only in the second table: it joins with the first variable missing.
+        Assert.Equal({StringManquant, "900"}, Unite(1, "A3").Stat.ValeurStat.Skip(1).Take(2))
+        Assert.Equal(3L, NumLignesFichierStat)
+        Assert.Equal({False, True, True}, NouvelleVariable.Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub ExecuterMacro_OuvreLeFondEtLesStatistiquesDesLignesFONDetSTATIS()
+        Importer(TroisCommunes())
+        Dim Fond = FichierFond
+        FichierFond = ""
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_", "A1" & vbTab & "1200", "A2" & vbTab & "300", "A3" & vbTab & "5000")
+        FichierMacro = EcrireTexte("carte.txt", "MacroRennodex", "FOND=" & Fond, "STATIS=" & Stat)
+
+        InclureMacro()
+        ExecuterMacro()
+
+        Assert.Empty(Messages)
+        Assert.True(YaFondEtStatsOuverts)
+        Assert.Equal(Fond, FichierFondCMD)
+        Assert.Equal(Stat, FichierStat)
+        Assert.Equal(1, FondAI(1).MatchData)
+        Assert.Equal("5000", Unite(1, "A3").Stat.ValeurStat(1))
+    End Sub
+
+    ' --- rules and branches the jobs rest on ---
+
+    <Fact>
+    Public Sub ImporterFichierSHP_ProjetteEnMercatorUnFondEnLongitudesLatitudes()
+        Importer({New Forme With {.Code = "B1", .Pop = 10, .Parties = {Carre(2, 48, 1)}}})
+        AI_LireFichier(FichierFond)
+        CalculerCentresGeo()
+
+        Assert.True(YaFondCoordGeo)
+        Assert.Equal(New PointF(2, 48), FondCoordGeo(1).FondPolygone(1).Coord(1))
+        Dim Coin = Unite(1, "B1").CoordAI(1)
+        Assert.Equal(6378137.0 * 2 * Math.PI / 180, Coin.X, 0)
+        Assert.InRange(Coin.Y, 6070000.0F, 6080000.0F)
+        Assert.Equal(2.5, CentresGeo(1)(1).X, 3)
+        Assert.Equal(48.5, CentresGeo(1)(1).Y, 3)
+    End Sub
+
+    <Fact>
+    Public Sub AI_LireFichier_LitLesCalquesTracesEtNotesDUnFichierExporte()
+        ' As ENREGISTRER_CARTES_AI writes it (Str$ spacing, octal accents, notes "Iden Nom [...]"),
+        ' with Unix line ends, a compound path carrying one note, a curve and a text-only layer.
+        Dim Fichier = Path.Combine(Dossier, "carte.ai")
+        File.WriteAllText(Fichier, String.Join(vbLf, "%!PS-Adobe-3.0", "%%Creator: Rennodex V5 Windows", "%%EndSetup",
+            "%AI5_BeginLayer", "1 1 1 1 0 0 1 255 79 79 Lb", "(D\351partements.S) Ln", "0 G", "0.2 w",
+            "*u", " 10.5  20 m", " 30  20 l", " 30  40 L", " 10.5  40  10.5  30  10.5  20 c", "s", " 12  22 m", " 14  22 l", " 14  24 l", "s", "*U",
+            "/AdobeNoteAttribute (D01 Ain [POP= 12]) XT",
+            " 50  50 m", " 60  50 l", " 60  60 l", "s", "/AdobeNoteAttribute (D02) XT", "LB", "%AI5_EndLayer--",
+            "%AI5_BeginLayer", "1 1 1 1 0 0 4 255 255 79 Lb", "(Legende) Ln", "0 To", "1 0 0 1 418.2 372.4 0 Tp", "(texte) Tx", "TO", "LB", "%AI5_EndLayer--",
+            "%%EOF") & vbLf, Encoding.GetEncoding(28591))
+
+        AI_LireFichier(Fichier)
+
+        Assert.Equal(1, NumCalquesAI)
+        Assert.Equal("Départements.S", FondAI(1).NomCalqueAI)
+        Assert.Equal({"D01", "D01", "D02"}, FondAI(1).DataCalque.Skip(1).Select(Function(u) u.Iden))
+        Assert.Equal({2L, 2L, 1L}, FondAI(1).DataCalque.Skip(1).Select(Function(u) u.Segment))
+        Assert.Equal({New PointF(10.5, 20), New PointF(30, 20), New PointF(30, 40), New PointF(10.5, 20)}, FondAI(1).DataCalque(1).CoordAI.Skip(1))
+        Assert.Equal({10.5, 20.0, 60.0, 60.0}, {XminTousCalques, YminTousCalques, XmaxTousCalques, YmaxTousCalques})
+    End Sub
+
+    <Fact>
+    Public Sub AI_Liens_TraceUnCalqueDeLignesEntreLesPointsDuTableauPointAPointB()
+        ChampsIdentifiant = {"CODE"}
+        Importer({New Forme With {.Code = "P1", .Pop = 1, .Parties = {New PointF() {New PointF(1000, 1000)}}},
+                  New Forme With {.Code = "P2", .Pop = 2, .Parties = {New PointF() {New PointF(2000, 1500)}}},
+                  New Forme With {.Code = "P3", .Pop = 3, .Parties = {New PointF() {New PointF(3000, 3000)}}}}, "villes", 1)
+        FichierStat = EcrireTexte("flux.txt", "PointA" & vbTab & "PointB" & vbTab & "FLUX_Q_",
+                                  "P1" & vbTab & "P2" & vbTab & "10", "P2" & vbTab & "P3" & vbTab & "5", "P1" & vbTab & "P9" & vbTab & "3")
+
+        StatLireFichierTexte(FichierStat)
+        StatTyperVariable()
+        AI_LireFichier(FichierFond)
+        AI_Liens()
+        Jointure()
+
+        Assert.Empty(Messages)
+        Assert.True(YaLienNouveau)
+        Assert.Equal({"villes.P", "flux.L"}, FondAI.Skip(1).Select(Function(c) c.NomCalqueAI))
+        Assert.Equal(New PointF(2000, 1500), Unite(1, "P2").CoordAI(1))
+        Dim Lien = Unite(2, "P1:P2")
+        Assert.Equal({New PointF(1000, 1000), New PointF(2000, 1500)}, Lien.CoordAI.Skip(1))
+        Assert.Equal(Unite(1, "P2").CoordEcran(1), Lien.CoordEcran(2))
+        Assert.Equal(2L, FondAI(2).NumUnitesCalqueAI)
+        Assert.Equal(1, FondAI(2).MatchData)
+        Assert.Equal("10", Lien.Stat.ValeurStat(1))
+    End Sub
+
+    <Fact>
+    Public Sub StatTyperVariable_TypeLesColonnesDuTableauTireDuDBF()
+        Dim Rep = Importer(TroisCommunes())
+
+        StatLireFichierTexte(Path.Combine(Rep, "DataImport", "communes[Data].txt"))
+        StatTyperVariable()
+
+        Assert.Equal({"CODE_N_", "POP_Q_", "SEQUENCE_Q_", "PREFIXE/SEQUENCE_N_"}, NomVarStat.Skip(1))
+        Assert.Equal({"TypeNominal", "TypeQuantité", "TypeQuantité", "TypeNominal"}, TypeStat.Skip(1))
+        Assert.False(TypesVariablesDansNomsVariables)
+        Assert.Equal({"A3", "A3", "5000"}, {TabloStat(3).Iden, TabloStat(3).ValeurStat(1), TabloStat(3).ValeurStat(2)})
+    End Sub
+End Class

@@ -1,0 +1,489 @@
+' Screen maps: each map type the main window offers, drawn by DistribuerCartes (bands by BandesTracerCarte)
+' from a small AI base map and a text table that the program opens and joins itself.
+Imports System.Drawing
+Imports System.Windows.Forms
+
+Public Class ScreenMapsTests
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-cartes-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Messages As New List(Of String)
+    Private WithEvents Minuteur As New Timer With {.Interval = 50}
+
+    Public Sub New()
+        Directory.CreateDirectory(Dossier)
+        InitialiserDonnées()
+        YaMacroEnCours = False
+        YaAffichageMultiple = False
+        YaExplo = False
+        YaFondEtStatsOuverts = False
+        FichierFond = ""
+        FichierStat = ""
+        OKFichierGPKG = "NON"
+        FichierCarteMacro = ""
+        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
+        Minuteur.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Minuteur.Stop()
+        Try
+            Directory.Delete(Dossier, True)
+        Catch
+        End Try
+    End Sub
+
+    ' Any message box the program opens is recorded and closed.
+    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
+        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Fenetre.Visible AndAlso Fenetre.GetType().Name.Contains("MessageBox") Then
+                Messages.Add(Fenetre.Text & " " & String.Join(" ", Fenetre.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                Fenetre.Close()
+            End If
+        Next
+    End Sub
+
+    ' --- base map and table ---
+
+    Private Shared Function Carre(x As Integer, y As Integer, cote As Integer) As String()
+        Return {$"{x} {y} m", $"{x} {y + cote} L", $"{x + cote} {y + cote} L", $"{x + cote} {y} L", $"{x} {y} L", "f"}
+    End Function
+
+    ' Four communes in a 2 x 2 grid of 500 (A2 also has an island) and a town at the centre of each;
+    ' or, for line maps, the communes and two roads named after the table rows L1 and L2 (a joined
+    ' line layer leaves the other layers unjoined).
+    Private Sub OuvrirFondEtStatistiques(Optional Routes As Boolean = False, Optional PopA4 As String = "-800", Optional TauxA4 As String = "4")
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(communes.S) Ln"}
+        For Each c In {Tuple.Create("A1", 1000, 1000), Tuple.Create("A3", 1000, 1500), Tuple.Create("A4", 1500, 1500)}
+            Ai.AddRange(Carre(c.Item2, c.Item3, 500))
+            Ai.Add($"/AdobeNoteAttribute ({c.Item1}) XT")
+        Next
+        Ai.Add("*u")
+        Ai.AddRange(Carre(1500, 1000, 500))
+        Ai.AddRange(Carre(2100, 1100, 100))
+        Ai.Add("*U")
+        Ai.Add("/AdobeNoteAttribute (A2) XT")
+        Ai.Add("%AI5_EndLayer--")
+        If Routes Then
+            Ai.AddRange({"%AI5_BeginLayer", "(routes.L) Ln",
+                         "1250 1250 m", "1750 1250 L", "S", "/AdobeNoteAttribute (L1) XT",
+                         "1250 1250 m", "1250 1750 L", "1750 1750 L", "S", "/AdobeNoteAttribute (L2) XT", "%AI5_EndLayer--"})
+        Else
+            Ai.AddRange({"%AI5_BeginLayer", "(villes.P) Ln"})
+            For Each v In {Tuple.Create("A1", 1250, 1250), Tuple.Create("A2", 1750, 1250), Tuple.Create("A3", 1250, 1750), Tuple.Create("A4", 1750, 1750)}
+                Ai.Add($"{v.Item2} {v.Item3} m")
+                Ai.Add($"/AdobeNoteAttribute ({v.Item1}) XT")
+            Next
+            Ai.Add("%AI5_EndLayer--")
+        End If
+        Dim Fond = Path.Combine(Dossier, "fond.ai")
+        File.WriteAllLines(Fond, Ai)
+        Dim Stat = Path.Combine(Dossier, "stat.txt")
+        File.WriteAllLines(Stat, {"Iden" & vbTab & "POP_Q_" & vbTab & "TAUX_R_" & vbTab & "TYPE_N_" & vbTab & "DENS_R_" & vbTab & "EMP_Q_",
+                                  "A1" & vbTab & "1200" & vbTab & "2.5" & vbTab & "rural" & vbTab & "10" & vbTab & "600",
+                                  "A2" & vbTab & "300" & vbTab & "0.5" & vbTab & "mixte" & vbTab & "40" & vbTab & "100",
+                                  "A3" & vbTab & "5000" & vbTab & "1.25" & vbTab & "urbain" & vbTab & "20" & vbTab & "2500",
+                                  "A4" & vbTab & PopA4 & vbTab & TauxA4 & vbTab & "rural" & vbTab & "30" & vbTab & "200",
+                                  "L1" & vbTab & "40" & vbTab & "1.5" & vbTab & "mixte" & vbTab & "5" & vbTab & "4",
+                                  "L2" & vbTab & "10" & vbTab & "3" & vbTab & "rural" & vbTab & "6" & vbTab & "1"})
+        ' Opened as a macro's FOND and STATIS lines open them (the open dialogs' job without dialogs).
+        FichierMacro = Path.Combine(Dossier, "ouvrir.txt")
+        File.WriteAllLines(FichierMacro, {"MacroRennodex", "FOND=" & Fond, "STATIS=" & Stat})
+        InclureMacro()
+        ExecuterMacro()
+        YaMacroEnCours = False
+        AfficherTypesCartes()
+    End Sub
+
+    Private Shared Function Variable(Nom As String) As Integer
+        Return Array.IndexOf(NomVarStatSansType, Nom)
+    End Function
+
+    ' Pixel of the drawn map at the first screen point of unit u of layer k.
+    Private Shared Function Pixel(k As Long, u As Long) As Color
+        Dim p = FondAI(k).DataCalque(u).CoordEcran(1)
+        Return CarteBitmap.GetPixel(CInt(p.X), CInt(p.Y))
+    End Function
+
+    Private Shared Function Rang(k As Long, Iden As String) As Long
+        For u As Long = 1 To FondAI(k).NumUnitesCalqueAI
+            If FondAI(k).DataCalque(u).Iden = Iden Then Return u
+        Next
+        Return 0
+    End Function
+
+    ' As the main window does: the variables are picked in ListBox1 (colour) and ListBox4
+    ' (symbol), then the map-type button hands the type to DistribuerCartes.
+    Private Sub Tracer(TypeCarte As String, Couleur As String, Cercle As String)
+        If Couleur <> "" Then Fform1.ListBox1.SelectedItem = Couleur
+        If Cercle <> "" Then Fform1.ListBox4.SelectedItem = Cercle
+        NumVarSelectCouleur = If(Couleur = "", 0, Variable(Couleur))
+        NumVarSelectCercle = If(Cercle = "", 0, Variable(Cercle))
+        TypeCarteEnCours = TypeCarte
+        DistribuerCartes("Ecran", 1)
+    End Sub
+
+    ' --- one test a map type ---
+
+    <Fact>
+    Public Sub ChoroplethRapport_ColorieChaqueCommuneSelonSaClasse()
+        OuvrirFondEtStatistiques()
+        ' Three classes of equal amplitude (with 5 values or fewer, quantiles fall back to it with
+        ' a warning).
+        Nclas = 3
+        TypeDiscret = 5
+        Fform1.CheckBox42.Checked = True      ' show the choropleth
+        Fform1.RadioButton33.Checked = True   ' blue colour range
+
+        Tracer("Choro_VariableRapport", "TAUX", "")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal({"A1", "A3", "A4", "A2", "A2"}.OrderBy(Function(s) s), CarteChoro.Skip(1).Select(Function(c) c.IdenChoro).OrderBy(Function(s) s))
+        For Each c In CarteChoro.Skip(1)
+            Assert.InRange(c.ClasseStatCouleur, 1, Nclas)
+            ' The commune is filled with the brush of its class.
+            Dim Centre As New PointF((c.XminPolyEcran + c.XmaxPolyEcran) / 2, (c.YminPolyEcran + c.YmaxPolyEcran) / 2)
+            Assert.Equal(PinceauxChoro(CInt(c.ClasseStatCouleur)).Color.ToArgb(), CarteBitmap.GetPixel(CInt(Centre.X), CInt(Centre.Y)).ToArgb())
+        Next
+        ' The lowest ratio (A2, 0.5) and the highest (A4, 4) fall in the first and last class.
+        Assert.Equal(1.0, CarteChoro.Skip(1).First(Function(c) c.IdenChoro = "A2").ClasseStatCouleur)
+        Assert.Equal(CDbl(Nclas), CarteChoro.Skip(1).First(Function(c) c.IdenChoro = "A4").ClasseStatCouleur)
+    End Sub
+
+    <Fact>
+    Public Sub ChoroplethNominale_DonneAChaqueModaliteSaCouleur()
+        OuvrirFondEtStatistiques()
+
+        Tracer("Choro_VariableNominale", "TYPE", "")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(5, UBound(CarteChoro))
+        For Each c In CarteChoro.Skip(1)
+            ' The class is the rank of the commune's modality, and the commune is filled with it.
+            Assert.Equal(c.ValeurModalChoro, Modalites(CInt(c.ClasseStatCouleur)))
+            Dim Centre As New PointF((c.XminPolyEcran + c.XmaxPolyEcran) / 2, (c.YminPolyEcran + c.YmaxPolyEcran) / 2)
+            Assert.Equal(PinceauxChoro(CInt(c.ClasseStatCouleur)).Color.ToArgb(), CarteBitmap.GetPixel(CInt(Centre.X), CInt(Centre.Y)).ToArgb())
+        Next
+        Assert.Equal(CarteChoro(1).ClasseStatCouleur, CarteChoro.Skip(1).First(Function(c) c.IdenChoro = "A4").ClasseStatCouleur)
+    End Sub
+
+    <Fact>
+    Public Sub Cercles_TracentUnCercleParVilleDeRayonCroissantAvecLaValeur()
+        OuvrirFondEtStatistiques()
+
+        Tracer("Cercles", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Cercles = CarteEnCercles.Skip(1).ToDictionary(Function(c) c.IdenCercle)
+        Assert.Equal({"A1", "A2", "A3", "A4"}, Cercles.Keys.OrderBy(Function(k) k))
+        ' Areas are proportional to the absolute values: 5000 (A3) > 1200 (A1) > 800 (A4) > 300 (A2).
+        Assert.True(Cercles("A3").RayonCercleEcran > Cercles("A1").RayonCercleEcran)
+        Assert.True(Cercles("A1").RayonCercleEcran > Cercles("A4").RayonCercleEcran)
+        Assert.True(Cercles("A4").RayonCercleEcran > Cercles("A2").RayonCercleEcran)
+        Assert.Equal(Math.Sqrt(5000 / 1200.0), Cercles("A3").RayonCercleEcran / Cercles("A1").RayonCercleEcran, 1)
+        ' A4 is negative: the legend is told that both signs are present.
+        Assert.False(Cercles("A4").ValeurStatPositive)
+        Assert.Equal(3L, Negatif_Positif_Cercles)
+        Assert.NotEqual(Color.White.ToArgb(), Pixel(CalqueCarteCercle, Rang(CalqueCarteCercle, "A3")).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub ChoroplethPlusCercles_TraceLesDeuxCouches()
+        OuvrirFondEtStatistiques()
+        Nclas = 3
+        TypeDiscret = 5
+        Fform1.CheckBox42.Checked = True
+        Fform1.RadioButton33.Checked = True
+
+        Tracer("Choro+Cercles", "TAUX", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(5, UBound(CarteChoro))
+        Assert.All(CarteChoro.Skip(1), Sub(c) Assert.InRange(c.ClasseStatCouleur, 1, 3))
+        Assert.Equal(4, UBound(CarteEnCercles))
+        Assert.All(CarteEnCercles.Skip(1), Sub(c) Assert.True(c.RayonCercleEcran > 0))
+    End Sub
+
+    <Fact>
+    Public Sub CerclesColores_ColorieChaqueCercleSelonLaClasseDeSaVille()
+        OuvrirFondEtStatistiques()
+        Nclas = 3
+        TypeDiscret = 5
+        Fform1.RadioButton33.Checked = True
+
+        Tracer("CerclesColores", "TAUX", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Cercles = CarteEnCercles.Skip(1).ToDictionary(Function(c) c.IdenCercle)
+        Assert.Equal(1.0, Cercles("A2").ClasseStatCouleur)
+        Assert.Equal(3.0, Cercles("A4").ClasseStatCouleur)
+        For Each c In Cercles.Values
+            Assert.Equal(PinceauxChoro(CInt(c.ClasseStatCouleur)).Color, c.CouleurDisque)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Nuages_SemeDesPointsProportionnelsALaValeurDansChaqueCommune()
+        OuvrirFondEtStatistiques()
+        Fform1.TextBox1.Text = "73"   ' points in all
+        Fform1.TextBox2.Text = "0"    ' no value per point: the sum over the points
+
+        Tracer("Nuages", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' |1200| + |300| + |5000| + |-800| = 7300, so one point stands for 100.
+        Assert.Equal(7300.0, Val(Fform1.Label19.Text))
+        Assert.Equal(100.0, ValeurPoint)
+        Dim Points = CarteChoro.Skip(1).GroupBy(Function(c) c.IdenChoro).ToDictionary(Function(g) g.Key, Function(g) g.ToList())
+        Assert.Equal(50L, Points("A3").Single().NumPointsNuages)
+        Assert.Equal(12L, Points("A1").Single().NumPointsNuages)
+        ' A2's 3 points are shared between its two polygons (2 each, rounded up from 1.5).
+        Assert.All(Points("A2"), Sub(c) Assert.Equal(2.0, c.NumSegment))
+        Assert.All(Points("A2"), Sub(c) Assert.Equal(2L, c.NumPointsNuages))
+        Assert.Equal(2L, Points("A4").Single().ValeurStatNuagesPositive)
+        Assert.Equal(1L, Points("A3").Single().ValeurStatNuagesPositive)
+    End Sub
+
+    <Fact>
+    Public Sub NuagesColores_ColorieLesPointsSelonLaClasseDeLaCommune()
+        OuvrirFondEtStatistiques()
+        Nclas = 3
+        TypeDiscret = 5
+        Fform1.RadioButton33.Checked = True
+        Fform1.TextBox1.Text = "73"
+        Fform1.TextBox2.Text = "0"
+
+        Tracer("NuagesColores", "TAUX", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim A3 = CarteChoro.Skip(1).Single(Function(c) c.IdenChoro = "A3")
+        Assert.Equal(50L, A3.NumPointsNuages)
+        Assert.Equal(PinceauxChoro(CInt(A3.ClasseStatCouleur)).Color.ToArgb(), A3.CouleurPointNuages.ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub Lignes_DonnentAChaqueRouteUneEpaisseurSelonSaValeur()
+        OuvrirFondEtStatistiques(Routes:=True)
+
+        Tracer("Lignes", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Lignes = CarteEnLignes.Skip(1).Take(2).ToDictionary(Function(l) l.IdenLigne)
+        Assert.Equal(40.0, Lignes("L1").ValeurStatLigneSignee)
+        Assert.Equal(3L, Lignes("L2").NumCoordAI)
+    End Sub
+
+    <Fact>
+    Public Sub LignesColorees_ColorientChaqueRouteSelonSaClasse()
+        OuvrirFondEtStatistiques(Routes:=True)
+        Nclas = 2
+        TypeDiscret = 5
+        Fform1.RadioButton33.Checked = True
+
+        Tracer("LignesColorees", "TAUX", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Lignes = CarteEnLignes.Skip(1).Take(2).ToDictionary(Function(l) l.IdenLigne)
+        Assert.Equal(1.0, Lignes("L1").ClasseStatCouleur)
+        Assert.Equal(2.0, Lignes("L2").ClasseStatCouleur)
+    End Sub
+
+    <Fact>
+    Public Sub Lissages_TracentLaSurfaceInterpoleeEnClasses()
+        OuvrirFondEtStatistiques()
+        Fform1.GroupBox38.Enabled = False     ' classes by number, not by typed bounds
+        Fform1.NumericUpDown5.Value = 4       ' four classes
+        Fform1.RadioButton22.Checked = True   ' blue smoothing range
+        Fform1.RadioButton6.Checked = True    ' by triangulation
+        Fform1.CheckBox39.Checked = True      ' draw the cells
+        Fform1.NumericUpDown6.Value = 20      ' grid cells
+        Fform1.NumericUpDown7.Value = 1       ' one triangulation pass
+
+        Tracer("Lissages", "TAUX", "")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.True(nCellules > 0)
+        ' Every drawn cell carries a class and is filled with its colour from the blue range.
+        Dim Dessinees = Enumerable.Range(1, CInt(nCellules)).Where(Function(k) MaillageElementDoitTracer(k)).ToList()
+        Assert.NotEmpty(Dessinees)
+        Assert.All(Dessinees, Sub(k) Assert.InRange(MaillageElementClasse(k), 1L, 4L))
+        Dim Cellule = MaillageElement(Dessinees(Dessinees.Count \ 2))
+        Dim Classe = MaillageElementClasse(Dessinees(Dessinees.Count \ 2))
+        Assert.Equal(PinceauxChoro(CInt(Classe)).Color.ToArgb(), CarteBitmap.GetPixel(Cellule.X + Cellule.Width \ 2, Cellule.Y + Cellule.Height \ 2).ToArgb())
+        Assert.Equal(Color.FromArgb(CouleurLissage_R(4, 1), CouleurLissage_G(4, 1), CouleurLissage_B(4, 1)).ToArgb(), PinceauxChoro(1).Color.ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub Huff_AjouteLaVariableEstimeeDesZonesDInfluence()
+        OuvrirFondEtStatistiques()
+        ' The Huff panel: no hierarchy level (first entry), then the variables; exponent 2.
+        Fform1.ComboBox3.Items.Clear()
+        Fform1.ComboBox3.Items.Add(RechercheResource("T0433"))
+        C9g_HuffListerVariablesNiveauxHierarchiques()
+        Fform1.ComboBox3.SelectedIndex = 0
+        Fform1.ComboBox2.Text = "2"
+        Fform1.NumericUpDown10.Value = 20   ' Huff grid
+
+        Fform1.CheckBox33.Checked = True    ' keep the estimate as a variable
+
+        Tracer("Huff", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim NumHuff = Array.FindIndex(NomVarStatSansType, Function(n) n IsNot Nothing AndAlso n.StartsWith("Huff Exp."))
+        Assert.True(NumHuff > 0)
+        Assert.All(TabloStat.Skip(1).Take(CInt(NumLignesFichierStat)), Sub(l) Assert.NotEqual(StringManquant, l.ValeurStat(NumHuff)))
+    End Sub
+
+    <Fact>
+    Public Sub Bandes_CoupentLesCommunesEnBandesColoreesParVariable()
+        OuvrirFondEtStatistiques()
+        BandesAfficherInterface()
+        Fform1.NumericUpDown18.Value = 4      ' stripe width
+        Fform1.NumericUpDown20.Value = 2      ' stripes per variable
+        Fform1.NumericUpDown19.Value = 1      ' zoom
+        Fform1.RadioButton74.Checked = True   ' median bounds
+        For Each Case_ In Fform1.Panel57.Controls.OfType(Of CheckBox)()   ' every listed ratio
+            Case_.Checked = True
+        Next
+        ' The bands panel acts only while it is on screen: it is shown in a window of its own.
+        Dim Parent = Fform1.Panel56.Parent
+        Using Hote As New Form
+            Hote.Controls.Add(Fform1.Panel56)
+            Hote.Show()
+            Fform1.Panel56.Show()
+            Try
+                BandesTracerCarte()
+            Finally
+                Parent.Controls.Add(Fform1.Panel56)
+            End Try
+        End Using
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal("Bandes", TypeCarteEnCours)
+        ' Every piece lies in one commune.
+        Assert.True(nUSBandes > 0)
+        Dim Pieces = PileUSBandes.Skip(1).Take(CInt(nUSBandes)).ToList()
+        Assert.All(Pieces, Sub(p) Assert.Contains(p.PileUSBandesIden, {"A1", "A2", "A3", "A4"}))
+        Assert.Equal(2L, BandesNvarGrille)   ' TAUX and DENS
+        ' Stripes follow one another in modules of 2 variables x 2 stripes: the stripe under a
+        ' piece gives its variable and its number in the variable's block.
+        Using g = Graphics.FromImage(New Bitmap(1, 1))
+            Dim Gauche = Pieces.Min(Function(p) p.PileUSBandesIntersect.GetBounds(g).Left)   ' left edge of the map
+            For Each p In Pieces
+                Dim Bande = CLng(Math.Floor((p.PileUSBandesIntersect.GetBounds(g).Left + 0.5 - Gauche) / 4))
+                Assert.Equal((Bande Mod 4) \ 2 + 1, p.PileUSBandesNumVar)
+                Assert.Equal(Bande Mod 2 + 1, p.PileUSBandesNumBande)
+            Next
+        End Using
+        ' A1 is cut into as many 4-pixel stripes as its screen width holds (plus the partial ones).
+        Dim Xs = FondAI(CalqueCarteSurface).DataCalque(Rang(CalqueCarteSurface, "A1")).CoordEcran.Skip(1).Select(Function(p) p.X)
+        Dim Largeur = Xs.Max() - Xs.Min()
+        Assert.InRange(Pieces.Where(Function(p) p.PileUSBandesIden = "A1").Count(), CInt(Math.Floor(Largeur / 4)), CInt(Math.Ceiling(Largeur / 4)) + 1)
+    End Sub
+    <Fact>
+    Public Sub CerclesMultiples_PartagentChaqueCercleEntreLesVariables()
+        OuvrirFondEtStatistiques(PopA4:="800")
+        ' A line map leaves ListBox4 single-choice; a fresh window allows several.
+        Fform1.ListBox4.SelectionMode = SelectionMode.MultiExtended
+        Fform1.ListBox4.ClearSelected()
+        Fform1.ListBox4.SelectedItems.Add("POP")
+        Fform1.ListBox4.SelectedItems.Add("EMP")
+
+        Tracer("CerclesMultiples", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(2L, nVarEnCerclesMultiples)
+        Dim A3 = CarteEnCerclesMultiples.Skip(1).Single(Function(c) c.IdenCercle = "A3")
+        Assert.Equal(7500.0, A3.EffectifTotal)
+        Assert.Equal({5000.0, 2500.0}, A3.ValeurStatCercle.Skip(1).Take(2))
+    End Sub
+
+    ' --- rules and branches the maps rest on ---
+
+    <Fact>
+    Public Sub ChoroplethRapport_UneValeurManquanteVaEnClasse0()
+        OuvrirFondEtStatistiques(TauxA4:="")
+        Nclas = 3
+        TypeDiscret = 5
+        Fform1.CheckBox42.Checked = True
+        Fform1.RadioButton33.Checked = True
+
+        Tracer("Choro_VariableRapport", "TAUX", "")
+
+        Dim A4 = CarteChoro.Skip(1).Single(Function(c) c.IdenChoro = "A4")
+        Assert.Equal(Val(StringManquant), A4.ValeurStatChoro)
+        Assert.Equal(0.0, A4.ClasseStatCouleur)
+        Dim Centre As New PointF((A4.XminPolyEcran + A4.XmaxPolyEcran) / 2, (A4.YminPolyEcran + A4.YmaxPolyEcran) / 2)
+        Assert.Equal(PinceauxChoro(0).Color.ToArgb(), CarteBitmap.GetPixel(CInt(Centre.X), CInt(Centre.Y)).ToArgb())
+        Assert.All(CarteChoro.Skip(1).Where(Function(c) c.IdenChoro <> "A4"), Sub(c) Assert.InRange(c.ClasseStatCouleur, 1, 3))
+    End Sub
+
+    <Theory>
+    <InlineData("-800", 3L)>
+    <InlineData("800", 1L)>
+    Public Sub Cercles_LaLegendeSaitSiLesDeuxSignesSontPresents(PopA4 As String, Mode As Long)
+        OuvrirFondEtStatistiques(PopA4:=PopA4)
+
+        Tracer("Cercles", "", "POP")
+
+        ' 1: positive values only; 3: both signs.
+        Assert.Equal(Mode, Negatif_Positif_Cercles)
+    End Sub
+
+    <Fact>
+    Public Sub Cercles_UneValeurManquanteNeDonnePasDeCercle()
+        OuvrirFondEtStatistiques(PopA4:="")
+
+        Tracer("Cercles", "", "POP")
+
+        Assert.Equal({"A1", "A2", "A3"}, CarteEnCercles.Skip(1).Select(Function(c) c.IdenCercle).OrderBy(Function(k) k))
+    End Sub
+
+    <Fact>
+    Public Sub GammeOlive_VaDuClairAuFonceEtSInverse()
+        OuvrirFondEtStatistiques()
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        TypeCarteEnCours = "Choro_VariableRapport"
+        Nclas = 4
+        Fform1.RadioButton28.Checked = True   ' olive range
+        Fform1.CheckBox1.Checked = False
+        Dim Gamme(0, 0) As Integer
+
+        SelectionnerGammeCouleur(Gamme)
+
+        ' The four classes run from the lightest to the darkest of the 20 olive colours.
+        Dim Clarte = Function(k As Integer) Gamme(k, 1) + Gamme(k, 2) + Gamme(k, 3)
+        Assert.True(Clarte(1) > Clarte(2) AndAlso Clarte(2) > Clarte(3) AndAlso Clarte(3) > Clarte(4))
+        Assert.Equal({CouleurLissage_R(20, 1), CouleurLissage_G(20, 1), CouleurLissage_B(20, 1)}, {Gamme(1, 1), Gamme(1, 2), Gamme(1, 3)})
+        Assert.Equal({CouleurLissage_R(20, 20), CouleurLissage_G(20, 20), CouleurLissage_B(20, 20)}, {Gamme(4, 1), Gamme(4, 2), Gamme(4, 3)})
+        Dim Fonce = {Gamme(4, 1), Gamme(4, 2), Gamme(4, 3)}
+
+        Fform1.CheckBox1.Checked = True       ' invert the colours
+        SelectionnerGammeCouleur(Gamme)
+        Fform1.CheckBox1.Checked = False
+        Fform1.RadioButton28.Checked = False
+
+        Assert.Equal(Fonce, {Gamme(1, 1), Gamme(1, 2), Gamme(1, 3)})
+    End Sub
+
+    <Fact>
+    Public Sub Huff_RelanceeReprendLaMemeVariableEstimee()
+        OuvrirFondEtStatistiques()
+        Fform1.ComboBox3.Items.Clear()
+        Fform1.ComboBox3.Items.Add(RechercheResource("T0433"))
+        C9g_HuffListerVariablesNiveauxHierarchiques()
+        Fform1.ComboBox3.SelectedIndex = 0
+        Fform1.ComboBox2.Text = "2"
+        Fform1.NumericUpDown10.Value = 20
+        Fform1.CheckBox33.Checked = True
+        Tracer("Huff", "", "POP")
+        Dim Variables = NumVarStat
+
+        Fform1.CheckBox33.Checked = True
+        Tracer("Huff", "", "POP")
+
+        Assert.Equal(Variables, NumVarStat)
+        ' A probability: the share of the strongest centre at each town.
+        Assert.All(FondAI(CalqueCarteCercle).DataCalque.Skip(1), Sub(u) Assert.InRange(Val(u.Stat.ValeurStat(NumVarStat)), 0.0, 1.0))
+    End Sub
+End Class
