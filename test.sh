@@ -11,7 +11,7 @@ done
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0
 for t in $TESTS; do
-  out=$(xvfb-run -a mono "$runner" "$t" -noappdomain -parallel none 2>&1); echo "$out"
+  out=$(xvfb-run -a mono "$runner" "$t" -noappdomain -noshadow -parallel none 2>&1); echo "$out"
   line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -n 1)
   if [ -z "$line" ]; then failed=$((failed + 1)); continue; fi
   total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')

@@ -884,6 +884,7 @@ Partial Class Form1
         Me.CheckBox2.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox2.Name = "CheckBox2"
         Me.CheckBox2.Text = "CheckBox2"
+        Me.CheckBox2.Checked = True
         '
         'CheckBox3
         '
@@ -891,6 +892,7 @@ Partial Class Form1
         Me.CheckBox3.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox3.Name = "CheckBox3"
         Me.CheckBox3.Text = "Contours"
+        Me.CheckBox3.Checked = True
         '
         'CheckBox4
         '
@@ -1109,6 +1111,7 @@ Partial Class Form1
         Me.CheckBox42.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox42.Name = "CheckBox42"
         Me.CheckBox42.Text = "CheckBox42"
+        Me.CheckBox42.Checked = True
         '
         'CheckedListBox1
         '
@@ -1804,6 +1807,7 @@ Partial Class Form1
         Me.NumericUpDown1.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown1.Name = "NumericUpDown1"
         Me.NumericUpDown1.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown1.Value = New Decimal(New Integer() {6, 0, 0, 0})
         '
         'NumericUpDown2
         '
@@ -1818,6 +1822,7 @@ Partial Class Form1
         Me.NumericUpDown3.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown3.Name = "NumericUpDown3"
         Me.NumericUpDown3.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown3.Value = New Decimal(New Integer() {30, 0, 0, 0})
         '
         'NumericUpDown4
         '
@@ -1825,6 +1830,7 @@ Partial Class Form1
         Me.NumericUpDown4.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown4.Name = "NumericUpDown4"
         Me.NumericUpDown4.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown4.Value = New Decimal(New Integer() {2, 0, 0, 0})
         '
         'NumericUpDown5
         '
@@ -1895,6 +1901,7 @@ Partial Class Form1
         Me.NumericUpDown17.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown17.Name = "NumericUpDown17"
         Me.NumericUpDown17.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown17.Value = New Decimal(New Integer() {8, 0, 0, 0})
         '
         'NumericUpDown18
         '
@@ -2558,6 +2565,7 @@ Partial Class Form1
         Me.RadioButton35.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton35.Name = "RadioButton35"
         Me.RadioButton35.Text = "Gamme 1"
+        Me.RadioButton35.Checked = True
         '
         'RadioButton36
         '
@@ -2649,6 +2657,7 @@ Partial Class Form1
         Me.RadioButton48.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton48.Name = "RadioButton48"
         Me.RadioButton48.Text = "RadioButton48"
+        Me.RadioButton48.Checked = True
         '
         'RadioButton49
         '
@@ -2670,6 +2679,7 @@ Partial Class Form1
         Me.RadioButton51.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton51.Name = "RadioButton51"
         Me.RadioButton51.Text = "RadioButton51"
+        Me.RadioButton51.Checked = True
         '
         'RadioButton52
         '
@@ -2754,6 +2764,7 @@ Partial Class Form1
         Me.RadioButton65.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton65.Name = "RadioButton65"
         Me.RadioButton65.Text = "RadioButton65"
+        Me.RadioButton65.Checked = True
         '
         'RadioButton66
         '
@@ -2775,6 +2786,7 @@ Partial Class Form1
         Me.RadioButton68.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton68.Name = "RadioButton68"
         Me.RadioButton68.Text = "RadioButton68"
+        Me.RadioButton68.Checked = True
         '
         'RadioButton69
         '
@@ -2893,12 +2905,14 @@ Partial Class Form1
         Me.TextBox1.Location = New System.Drawing.Point(154, 219)
         Me.TextBox1.Size = New System.Drawing.Size(140, 20)
         Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.Text = "0"
         '
         'TextBox2
         '
         Me.TextBox2.Location = New System.Drawing.Point(6, 243)
         Me.TextBox2.Size = New System.Drawing.Size(140, 20)
         Me.TextBox2.Name = "TextBox2"
+        Me.TextBox2.Text = "100"
         '
         'TextBox3
         '

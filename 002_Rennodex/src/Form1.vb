@@ -11,11 +11,12 @@ Imports Rennodex.DISCRETISATIONS
 Public Class Form1
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' The program's folder, where Sprache.spr, Curseurs\ and Sons\ are looked for.
+        DossierDemarrageRennodex = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location)
         LireTraduction()
         InitialiserDonnées()
         ToolStripMenuItem10.Text = RechercheResource("MenuItem10")
         NumericUpDown1.Value = Nclas
-        RadioButton35.Checked = True
     End Sub
 
     ''' <summary>

@@ -1384,8 +1384,8 @@ fichierok:
         RangVariableDansFichierMacro = "X" 'la variable est classée en variables fixes...
     End Function
 
-    ' Valeur absolue du code manquant StringManquant (Str(-10E+99)) une fois lu par Val.
-    Private Const DefautValeur As Double = 1.0E+100
+    ' Valeur absolue du code manquant StringManquant (Str(-1.0E+99)) une fois lu par Val.
+    Private Const DefautValeur As Double = 1.0E+99
     ''' <summary>
     ''' Returns the largest absolute value of the symbol variable at position RangDansListe, over
     ''' the units whose Stat.Matched is 1. A value equal to DefautValeur or to zero is dropped by

@@ -224,7 +224,7 @@ Module _INITIALISATIONS
         Dim MotSQL As String
         Dim CouleurMotSQL As Color
     End Structure
-    Public TabloMotsSql() As TexteSQL
+    Public TabloMotsSql(0) As TexteSQL
     Public NumCalquesAI As Integer
 
     Public NomColFichierStat() As String
@@ -642,7 +642,7 @@ Module _INITIALISATIONS
         NomVariableNom = ""
         ' Str always uses a period as decimal separator whatever the culture, so this text is the
         ' same on every machine.
-        StringManquant = Str(-10E+99)
+        StringManquant = Str(-1.0E+99)
 
         SeparMacro = StrDup(150, "*")
 

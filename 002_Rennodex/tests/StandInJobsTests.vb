@@ -5,19 +5,40 @@ Public Class StandInJobsTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Messages As New List(Of String)
+    Private WithEvents Minuteur As New System.Windows.Forms.Timer With {.Interval = 100}
 
     Public Sub New()
         Directory.CreateDirectory(Dossier)
         InitialiserDonnées()
         YaMacroEnCours = False
         CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
+        Minuteur.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Minuteur.Stop()
         Try
             Directory.Delete(Dossier, True)
         Catch
         End Try
+    End Sub
+
+    ' Answers the program's modal windows as the user does: in the DBF field dialog (Form7) the
+    ' identifier field is chosen and validated; a message box is recorded and closed.
+    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
+        For Each Fenetre In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
+            If Not Fenetre.Visible Then Continue For
+            If TypeOf Fenetre Is Form7 Then
+                Dim Dialogue = CType(Fenetre, Form7)
+                Dialogue.ListBox2.Items.Add("CODE")
+                Dialogue.Button1.Show()
+                Dialogue.Button1.PerformClick()
+            ElseIf Fenetre.GetType().Name.Contains("MessageBox") Then
+                Messages.Add(String.Join(" ", Fenetre.Controls.Cast(Of System.Windows.Forms.Control).Select(Function(c) c.Text)))
+                Fenetre.Close()
+            End If
+        Next
     End Sub
 
     Private Shared Sub EcrireLigne(ByVal Feuille As ISheet, ByVal n As Integer, ParamArray Valeurs As Object())
@@ -46,6 +67,7 @@ Public Class StandInJobsTests
 
         FICHIER_LIRE_EXCEL.StatLireFichierExcel(Chemin)
 
+        Assert.Empty(Messages)
         Assert.Equal("Communes", NomFeuilleExcelSelectionnee)
         Assert.Equal(3L, NumLignesFichierStat)
         Assert.Equal(2, NumVarStat)
@@ -86,6 +108,7 @@ Public Class StandInJobsTests
         Fform1.RichTextBox2.Text = "SELECT CODE FROM BDD WHERE POP > 1000 AND TAUX < 2 COUL2;"
         SQL.ExecuterRequeteSql()
 
+        Assert.Empty(Messages)
         Assert.Equal({"000", "000", "002"}, {TabloStat(1).ValeurStat(3), TabloStat(2).ValeurStat(3), TabloStat(3).ValeurStat(3)})
     End Sub
 
@@ -105,25 +128,19 @@ Public Class StandInJobsTests
         Dim OutilPose As Boolean = Not File.Exists(Outil)
         If OutilPose Then
             Directory.CreateDirectory(Path.GetDirectoryName(Outil))
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ogr2ogr", "ogr2ogr.exe"), Outil)
+            Dim DossierTests As String = Path.GetDirectoryName(New Uri(GetType(StandInJobsTests).Assembly.CodeBase).LocalPath)
+            File.Copy(Path.Combine(DossierTests, "ogr2ogr", "ogr2ogr.exe"), Outil)
         End If
-        ' The identifier field is chosen in the DBF dialog and validated, as the user does.
-        Dim Minuterie As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler Minuterie.Tick, Sub(s, e)
-                                       Dim Dialogue = System.Windows.Forms.Application.OpenForms.OfType(Of Form7)().FirstOrDefault(Function(f) f.Visible)
-                                       If Dialogue Is Nothing Then Return
-                                       Dialogue.ListBox2.Items.Add("CODE")
-                                       Dialogue.Button1.Show()
-                                       Dialogue.Button1.PerformClick()
-                                   End Sub
-        Minuterie.Start()
         Try
             ConvertirGEOJSON2SHP()
         Finally
-            Minuterie.Stop()
-            If OutilPose Then File.Delete(Outil)
+            If OutilPose Then
+                File.Delete(Outil)
+                If Not Directory.EnumerateFileSystemEntries(Path.GetDirectoryName(Outil)).Any() Then Directory.Delete(Path.GetDirectoryName(Outil))
+            End If
         End Try
 
+        Assert.Empty(Messages)
         Assert.Equal(1, NumCalquesAI)
         Dim Donnees As String = File.ReadAllText(Path.GetDirectoryName(FichierGPKG) & "\DataImport\zones[Data].txt")
         Assert.Contains("A1", Donnees)
