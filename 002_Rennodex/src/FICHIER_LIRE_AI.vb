@@ -316,7 +316,7 @@ Module FICHIER_LIRE_AI
         ' dx and dy must be nonzero. A single point or an empty extent gives an infinite or NaN
         ' scale.
         ns = CarteLargeur / dx
-        Dim Facteur_AI_EcranX = dx / CarteLargeur
+        Facteur_AI_EcranX = dx / CarteLargeur
         ew = CarteHauteur / dy
         Dim Facteur_AI_EcranY = dy / CarteHauteur
 
