@@ -16,6 +16,8 @@ Public Class Form1
         LireTraduction()
         InitialiserDonnées()
         ToolStripMenuItem10.Text = RechercheResource("MenuItem10")
+        ToolStripMenuItem8.Text = RechercheResource("MenuItem8")
+        ToolStripMenuItem12.Text = RechercheResource("T0007")
         NumericUpDown1.Value = Nclas
     End Sub
 
@@ -80,6 +82,19 @@ Public Class Form1
 
     Private Sub ToolStripMenuItem31_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem31.Click
         ENREGISTRER_CARTES_KML.AfficherCarteDansGoogleEarthPro()
+    End Sub
+
+    ' The calculator (resource "MenuItem8", the title Form2.2 gives its box); ReAfficherFenetreCarte
+    ' hides it again and lists the new variables.
+    Private Sub ToolStripMenuItem8_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem8.Click
+        CALCULATEUR.InitialiserCalculateur()
+        Fform2.Show()
+    End Sub
+
+    ' Co-adjacency of the choropleth maps whose contiguity graph was drawn (the item is shown with
+    ' CheckBox25); Form6 takes its title from T0007.
+    Private Sub ToolStripMenuItem12_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem12.Click
+        COMPARAISON_CARTES_CHORO.InitialiserCoadjacences()
     End Sub
 
     ' Exploration windows: the map types offered follow YaExplo (AfficherTypesCartes).
@@ -186,6 +201,29 @@ Public Class Form1
         CARTES_BANDES.BandesTracerCarte()
     End Sub
 
+    ' Value of a point / number of points (TextBox2 / TextBox1, macro VALEURPOINT / NOMBREPOINTS):
+    ' level 2 calibrates the dots again.
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 2)
+    End Sub
+
+    ' Value of the empty circle (CheckBox21, TextBox12) and of the largest circle (CheckBox22,
+    ' TextBox13), macro VALEURCERCLEVIDE / VALEURCERCLEMAX; InitialiserDialogueCercles hides each
+    ' box and its button with the check box unticked.
+    Private Sub CheckBox21_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox21.CheckedChanged
+        TextBox12.Visible = CheckBox21.Checked
+        Button43.Visible = CheckBox21.Checked
+    End Sub
+
+    Private Sub CheckBox22_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox22.CheckedChanged
+        TextBox13.Visible = CheckBox22.Checked
+        Button46.Visible = CheckBox22.Checked
+    End Sub
+
+    Private Sub Button43_Click(sender As Object, e As EventArgs) Handles Button43.Click, Button46.Click
+        If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 2)
+    End Sub
+
     Private Sub PictureBox3_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox3.MouseMove
         DeplacerSourisSurCarte(New PointF(e.X, e.Y))
     End Sub
@@ -243,6 +281,24 @@ Public Class Form1
     Private Sub Button77_Click(sender As Object, e As EventArgs) Handles Button77.Click
         BorneZeroArbitraire()
         If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 3)
+    End Sub
+
+    ' Bounds of the histogram (TypeDiscret 7; macro BORNES): the histogram takes the place of the
+    ' discretisation box.
+    Private Sub Button32_Click(sender As Object, e As EventArgs) Handles Button32.Click
+        HISTOGRAMMES.HistogrammeNouvelleStatistiques()
+    End Sub
+
+    ' A bound typed in TextBox11 (shown when a bound is picked on the histogram); Enter confirms.
+    Private Sub Button33_Click(sender As Object, e As EventArgs) Handles Button33.Click
+        HISTOGRAMMES.HistogrammeBorneSaisie()
+    End Sub
+
+    Private Sub TextBox11_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox11.KeyPress
+        If e.KeyChar = Chr(13) Then
+            e.Handled = True
+            HISTOGRAMMES.HistogrammeBorneSaisie()
+        End If
     End Sub
 
     Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDown
