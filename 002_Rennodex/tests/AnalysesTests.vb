@@ -12,6 +12,7 @@ Public Class AnalysesTests
     Private WithEvents Minuteur As New Timer With {.Interval = 50}
 
     Public Sub New()
+        DemarrerProgramme()
         Directory.CreateDirectory(Dossier)
         InitialiserDonnées()
         YaMacroEnCours = False
@@ -206,7 +207,6 @@ Public Class AnalysesTests
         Table({"A", "B", "C", "N"}, {"TypeRapport", "TypeRapport", "TypeRapport", "TypeNominal"},
               {New Double() {20, 50, 10}, New Double() {30, 25, 10}, New Double() {50, 25, 80}, New Double() {1, 2, 1}})
         NumVarSelectCouleur = Variable("N")
-        DossierDemarrageRennodex = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
         DiagTriExploListerVariable()
         Assert.Equal({"A", "B", "C"}, Formulaire4.ListBox1.Items.Cast(Of String).ToArray())
         Assert.Equal("N", CStr(Formulaire4.ListBox4.Items(1)))
@@ -226,7 +226,6 @@ Public Class AnalysesTests
         Table({"A", "B", "C", "N"}, {"TypeRapport", "TypeRapport", "TypeRapport", "TypeNominal"},
               {New Double() {20, 50, 10}, New Double() {30, 25, 10}, New Double() {50, 25, 80}, New Double() {2, 10, 2}})
         NumVarSelectCouleur = Variable("N")
-        DossierDemarrageRennodex = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
         DiagTriExploListerVariable()
         Formulaire4.ListBox1.SelectedIndex = 0 : Formulaire4.ListBox2.SelectedIndex = 1 : Formulaire4.ListBox3.SelectedIndex = 2
         Formulaire4.ListBox4.SelectedIndex = 1

@@ -12,6 +12,7 @@ Public Class DataInTests
     Private ChampsIdentifiant As String() = {"CODE"}
 
     Public Sub New()
+        DemarrerProgramme()
         Directory.CreateDirectory(Dossier)
         InitialiserDonnées()
         YaMacroEnCours = False

@@ -16,6 +16,7 @@ Public Class ExportTests
     Private ReadOnly DossierAlias As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Rennodex alias")
 
     Public Sub New()
+        DemarrerProgramme()
         Directory.CreateDirectory(Dossier)
         InitialiserDonnées()
         YaMacroEnCours = False

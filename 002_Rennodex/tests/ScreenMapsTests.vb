@@ -11,6 +11,7 @@ Public Class ScreenMapsTests
     Private WithEvents Minuteur As New Timer With {.Interval = 50}
 
     Public Sub New()
+        DemarrerProgramme()
         Directory.CreateDirectory(Dossier)
         InitialiserDonnées()
         YaMacroEnCours = False

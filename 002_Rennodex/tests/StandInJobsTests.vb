@@ -9,6 +9,7 @@ Public Class StandInJobsTests
     Private WithEvents Minuteur As New System.Windows.Forms.Timer With {.Interval = 100}
 
     Public Sub New()
+        DemarrerProgramme()
         Directory.CreateDirectory(Dossier)
         InitialiserDonnées()
         YaMacroEnCours = False

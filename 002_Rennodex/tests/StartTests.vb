@@ -6,6 +6,10 @@ Public Class StartTests
 
     <Fact>
     Public Sub Form1_AuDemarrage_ChargeLesTraductionsEtLesValeursParDefaut()
+        ' A second main window, after the program's own (Fform1): its Load reads Sprache.spr again
+        ' into the buffer as sized at the start.
+        DemarrerProgramme()
+        ReDim ResourceTraduction(12000)
         nRessource = 0
         Nclas = 0
         Using Fenetre As New Form1()
