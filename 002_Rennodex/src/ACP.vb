@@ -49,27 +49,7 @@ Module ACP
         DiagonaliserMatrice(Correlation, CARDJ, ValeursPropres, VecteursPropres, Inertie, NFacteurs, ErreurTraitement)
         If ErreurTraitement Then Exit Sub
 
-        ReDim TabloFacteursVariables(CInt(CARDJ))
-        For J = 0 To CARDJ
-            ReDim TabloFacteursVariables(J).CoordFacVar(CInt(Math.Max(3, NFacteurs)))
-            ReDim TabloFacteursVariables(J).CoordFacQLT(CInt(Math.Max(3, NFacteurs)))
-        Next J
-        ReDim TabloFacteursObservations(CInt(CARDI))
-        For I = 0 To CARDI
-            ReDim TabloFacteursObservations(I).CoordFacVar(CInt(Math.Max(3, NFacteurs)))
-            ReDim TabloFacteursObservations(I).CoordFacQLT(CInt(Math.Max(3, NFacteurs)))
-        Next I
-        ' Row 0 holds the counts, the total inertia and the share of each factor.
-        TabloFacteursVariables(0).CoordFacVar(1) = CARDJ
-        TabloFacteursVariables(0).CoordFacVar(2) = NFacteurs
-        TabloFacteursVariables(0).CoordFacVar(3) = Inertie
-        TabloFacteursObservations(0).CoordFacVar(1) = CARDI
-        TabloFacteursObservations(0).CoordFacVar(2) = NFacteurs
-        TabloFacteursObservations(0).CoordFacVar(3) = Inertie
-        For K = 1 To NFacteurs
-            TabloFacteursVariables(0).CoordFacQLT(K) = ValeursPropres(K) / Inertie * 100
-            TabloFacteursObservations(0).CoordFacQLT(K) = TabloFacteursVariables(0).CoordFacQLT(K)
-        Next K
+        PreparerTablosFacteurs(CARDI, CARDJ, NFacteurs, Inertie, ValeursPropres)
 
         ' The correlation of a variable with factor K is sqrt(lambda K) times its loading.
         For J = 1 To CARDJ
@@ -144,6 +124,35 @@ Module ACP
             If ValeursPropres(K) > Inertie * 0.000001 Then NFacteurs = K
         Next K
         If NFacteurs = 0 Then ErreurTraitement = True
+    End Sub
+
+    ''' <summary>
+    ''' Sizes TabloFacteursVariables (0..CARDJ) and TabloFacteursObservations (0..CARDI) for
+    ''' NFacteurs factors (at least 3); row 0 holds the counts, the total inertia and the share of
+    ''' each factor.
+    ''' </summary>
+    Friend Sub PreparerTablosFacteurs(ByVal CARDI As Long, ByVal CARDJ As Long, ByVal NFacteurs As Long, ByVal Inertie As Double, ByVal ValeursPropres() As Double)
+        Dim I, J, K As Long
+        ReDim TabloFacteursVariables(CInt(CARDJ))
+        For J = 0 To CARDJ
+            ReDim TabloFacteursVariables(J).CoordFacVar(CInt(Math.Max(3, NFacteurs)))
+            ReDim TabloFacteursVariables(J).CoordFacQLT(CInt(Math.Max(3, NFacteurs)))
+        Next J
+        ReDim TabloFacteursObservations(CInt(CARDI))
+        For I = 0 To CARDI
+            ReDim TabloFacteursObservations(I).CoordFacVar(CInt(Math.Max(3, NFacteurs)))
+            ReDim TabloFacteursObservations(I).CoordFacQLT(CInt(Math.Max(3, NFacteurs)))
+        Next I
+        TabloFacteursVariables(0).CoordFacVar(1) = CARDJ
+        TabloFacteursVariables(0).CoordFacVar(2) = NFacteurs
+        TabloFacteursVariables(0).CoordFacVar(3) = Inertie
+        TabloFacteursObservations(0).CoordFacVar(1) = CARDI
+        TabloFacteursObservations(0).CoordFacVar(2) = NFacteurs
+        TabloFacteursObservations(0).CoordFacVar(3) = Inertie
+        For K = 1 To NFacteurs
+            TabloFacteursVariables(0).CoordFacQLT(K) = ValeursPropres(K) / Inertie * 100
+            TabloFacteursObservations(0).CoordFacQLT(K) = TabloFacteursVariables(0).CoordFacQLT(K)
+        Next K
     End Sub
 
     ''' <summary>

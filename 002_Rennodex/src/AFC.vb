@@ -54,26 +54,7 @@ Module AFC
         ACP.DiagonaliserMatrice(S, CARDJ, ValeursPropres, VecteursPropres, Inertie, NFacteurs, ErreurTraitement)
         If ErreurTraitement Then Exit Sub
 
-        ReDim TabloFacteursVariables(CInt(CARDJ))
-        For J = 0 To CARDJ
-            ReDim TabloFacteursVariables(J).CoordFacVar(CInt(Math.Max(3, NFacteurs)))
-            ReDim TabloFacteursVariables(J).CoordFacQLT(CInt(Math.Max(3, NFacteurs)))
-        Next J
-        ReDim TabloFacteursObservations(CInt(CARDI))
-        For I = 0 To CARDI
-            ReDim TabloFacteursObservations(I).CoordFacVar(CInt(Math.Max(3, NFacteurs)))
-            ReDim TabloFacteursObservations(I).CoordFacQLT(CInt(Math.Max(3, NFacteurs)))
-        Next I
-        TabloFacteursVariables(0).CoordFacVar(1) = CARDJ
-        TabloFacteursVariables(0).CoordFacVar(2) = NFacteurs
-        TabloFacteursVariables(0).CoordFacVar(3) = Inertie
-        TabloFacteursObservations(0).CoordFacVar(1) = CARDI
-        TabloFacteursObservations(0).CoordFacVar(2) = NFacteurs
-        TabloFacteursObservations(0).CoordFacVar(3) = Inertie
-        For K = 1 To NFacteurs
-            TabloFacteursVariables(0).CoordFacQLT(K) = ValeursPropres(K) / Inertie * 100
-            TabloFacteursObservations(0).CoordFacQLT(K) = TabloFacteursVariables(0).CoordFacQLT(K)
-        Next K
+        ACP.PreparerTablosFacteurs(CARDI, CARDJ, NFacteurs, Inertie, ValeursPropres)
 
         ' Columns: G_jk = sqrt(lambda_k) u_jk / sqrt(c_j); their chi-square distance to the centre
         ' is taken from the column profiles.

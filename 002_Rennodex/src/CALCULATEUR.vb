@@ -965,9 +965,9 @@ VoirSuite:
     ''' <summary>
     ''' Writes one variable into TabloStat and into the statistics carried by the map layers, by
     ''' identifier. A variable of the same name and type is overwritten; otherwise it is added at
-    ''' the end of the list. Identifiers absent from Iden() get StringManquant.
+    ''' the end of the list. Identifiers absent from Iden() get StringManquant. Returns its rank.
     ''' </summary>
-    Public Sub AjouterVariableCalculee(NomVariable As String, TypeVariable As String, Iden() As String, Valeurs() As String, nValeurs As Long)
+    Public Function AjouterVariableCalculee(NomVariable As String, TypeVariable As String, Iden() As String, Valeurs() As String, nValeurs As Long) As Long
         Dim NumVar, i, k, NumCalque As Long
         Dim Extension As String = "_R_"
         Dim Table As New Dictionary(Of String, String)
@@ -1015,6 +1015,7 @@ VoirSuite:
             End With
         Next NumCalque
         NouvellesVariablesAjoutees = True
-    End Sub
+        Return NumVar
+    End Function
 
 End Module

@@ -382,7 +382,7 @@ FinIdentiteCercle2:
         Dim X2 As Double = X3 + RayonEnCours
         Dim X4 As Double = X2 + RayonEnCours * 1.3
         ' Un coup d'enfer pour parcourir les radioboutons qui indiquent si différenciation positif et négatif
-        Dim LesParams As Control.ControlCollection = Choix_Legende_cercle.Panel7.Controls
+        Dim LesParams As Control.ControlCollection = Fform1.Panel7.Controls
         Dim NumeroCercle As Long, TexteCheque As String
         Dim NumRadio As Long
         For NumeroCercle = 0 To 5

@@ -735,17 +735,7 @@ Module ENREGISTRER_CARTES_KML
                                          ByVal NomCalqueHabillage As String, ByVal RgbHabillage As String)
 
         If PositionCalque = 0 Then Exit Sub
-
-        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + NomCalqueHabillage + "</name>" + vbCrLf)
-        For p As Long = 1 To FondCoordGeo(PositionCalque).nPolygones
-            With FondCoordGeo(PositionCalque).FondPolygone(p)
-                FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + .Iden + "</name>" + vbCrLf)
-                EcrireStylePolygoneKML(FileStreamAI, RgbHabillage, RgbHabillage, False, True)
-                EcrirePolygoneKML(FileStreamAI, .Coord, .nPointsPoly, True)
-                FileStreamAI.Write("  </Placemark>" + vbCrLf)
-            End With
-        Next
-        FileStreamAI.Write("</Folder>" + vbCrLf)
+        TracerPolygonesKML(FileStreamAI, PositionCalque, True, True, "Habillage", NomCalqueHabillage, RgbHabillage)
 
     End Sub
 

@@ -677,7 +677,6 @@ Partial Module EXPLO
         Dim RayonClic As Long = 2
         Dim N As Long
 
-        If PointExploClic Is Nothing Then Exit Sub
         N = UBound(PointExploClic)
         For i As Long = 1 To N
             Dim PointSelection As Point = PointExploClic(i)

@@ -21,15 +21,6 @@ Public Class Form1
         NumericUpDown1.Value = Nclas
     End Sub
 
-    ''' <summary>
-    ''' MenuItem10 is the older name of ToolStripMenuItem10 (its text is the resource "MenuItem10").
-    ''' </summary>
-    Public ReadOnly Property MenuItem10 As ToolStripMenuItem
-        Get
-            Return ToolStripMenuItem10
-        End Get
-    End Property
-
 #Region "Menus"
 
     Private Sub MenuOuvrir_Click(sender As Object, e As EventArgs) Handles MenuOuvrir.Click

@@ -512,17 +512,7 @@ Partial Module PERSPECTIVE
             DefinirEspaceGraphique(CarteBitmap, AffichageCarte, MetaFichier, "")
             C0_CadreTracer()
             Dim Contour As New Pen(Color.DimGray)
-            Dim Profondeurs As New List(Of Double), Carreaux As New List(Of Point)
-            For i1 As Integer = 1 To CInt(NumX) - 1
-                For i2 As Integer = 1 To CInt(NumZ) - 1
-                    If Not DoitTracer(i1, i2) Then Continue For
-                    Profondeurs.Add(points(i1, i2).trans(3) + points(i1 + 1, i2).trans(3) + points(i1 + 1, i2 + 1).trans(3) + points(i1, i2 + 1).trans(3))
-                    Carreaux.Add(New Point(i1, i2))
-                Next
-            Next
-            Dim Ordre() As Point = Carreaux.ToArray
-            Array.Sort(Profondeurs.ToArray, Ordre)
-            For Each C As Point In Ordre
+            For Each C As Point In ENREGISTRER_CARTES_AI.Carreaux3DOrdonnes()
                 Dim Facette() As PointF = {New PointF(points(C.X, C.Y).trans(1), points(C.X, C.Y).trans(2)),
                                            New PointF(points(C.X + 1, C.Y).trans(1), points(C.X + 1, C.Y).trans(2)),
                                            New PointF(points(C.X + 1, C.Y + 1).trans(1), points(C.X + 1, C.Y + 1).trans(2)),

@@ -324,10 +324,7 @@ FinTestTypeDonnees:
     ''' </summary>
     Private Sub AjouterVariableHuff()
         Dim NomVariable As String = "Huff Exp." & Fform1.ComboBox2.Text & " " & NomVarStatSansType(NumVarSelectCercle)
-        AjouterVariableCalculee(NomVariable, "TypeRapport", New String() {""}, New String() {""}, 0)
-        For i As Long = 1 To NumVarStat
-            If NomVarStatSansType(i) = NomVariable And TypeStat(i) = "TypeRapport" Then NumVarEstimHuff = i
-        Next i
+        NumVarEstimHuff = AjouterVariableCalculee(NomVariable, "TypeRapport", New String() {""}, New String() {""}, 0)
     End Sub
 
     ''' <summary>

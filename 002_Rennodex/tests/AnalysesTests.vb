@@ -5,41 +5,12 @@ Imports System.Drawing
 Imports System.Windows.Forms
 
 Public Class AnalysesTests
-    Implements IDisposable
-
-    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-an-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Messages As New List(Of String)
-    Private WithEvents Minuteur As New Timer With {.Interval = 50}
+    Inherits EssaiProgramme
 
     Public Sub New()
-        DemarrerProgramme()
-        Directory.CreateDirectory(Dossier)
-        InitialiserDonnées()
-        YaMacroEnCours = False
-        YaAffichageMultiple = False
-        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
         TypeCarteEnCours = ""
         CalqueCarteSurface = 0 : CalqueCarteCercle = 0 : CalqueCarteLigne = 0
         NumCalquesAI = 0
-        Minuteur.Start()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Minuteur.Stop()
-        Try
-            Directory.Delete(Dossier, True)
-        Catch
-        End Try
-    End Sub
-
-    ' Any message box the program opens is recorded and closed.
-    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
-        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Fenetre.Visible AndAlso Fenetre.GetType().Name.Contains("MessageBox") Then
-                Messages.Add(String.Join(" ", Fenetre.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                Fenetre.Close()
-            End If
-        Next
     End Sub
 
     ' A statistics table: identifiers "U1".."Un", one column per variable, all units matched.
@@ -73,10 +44,6 @@ Public Class AnalysesTests
             Return Rennodex.My.MyProject.Forms.Form4
         End Get
     End Property
-
-    Private Shared Function Variable(ByVal Nom As String) As Integer
-        Return Array.IndexOf(NomVarStatSansType, Nom)
-    End Function
 
     ' --- MGO matrix ---------------------------------------------------------------------------
 

@@ -4,52 +4,19 @@ Imports System.Text
 Imports System.Windows.Forms
 
 Public Class DataInTests
-    Implements IDisposable
-
-    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-in-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Messages As New List(Of String)
-    Private WithEvents Minuteur As New Timer With {.Interval = 50}
-    Private ChampsIdentifiant As String() = {"CODE"}
+    Inherits EssaiProgramme
 
     Public Sub New()
-        DemarrerProgramme()
-        Directory.CreateDirectory(Dossier)
-        InitialiserDonnées()
-        YaMacroEnCours = False
-        YaAffichageMultiple = False
-        YaFondEtStatsOuverts = False
-        FichierFond = ""
-        FichierStat = ""
         OKFichierGPKG = "NON"
-        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
-        Minuteur.Start()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Minuteur.Stop()
-        Try
-            Directory.Delete(Dossier, True)
-        Catch
-        End Try
-    End Sub
-
-    ' Answers the program's modal windows: the DBF field choice (Form7) takes the identifier
-    ' fields and closes as "Valider" does; any message box is recorded and closed.
-    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
-        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not Fenetre.Visible Then Continue For
-            If Fenetre.GetType().Name = "Form7" Then
-                Dim Liste = CType(Fenetre.Controls.Find("ListBox2", True)(0), ListBox)
-                For Each Champ In ChampsIdentifiant
-                    Liste.Items.Add(Champ)
-                Next
-                Fenetre.Close()
-            ElseIf Fenetre.GetType().Name.Contains("MessageBox") Then
-                Messages.Add(String.Join(" ", Fenetre.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                Fenetre.Close()
-            End If
-        Next
-    End Sub
+    ' The DBF field choice (Form7) takes the identifier field and closes as "Valider" does.
+    Protected Overrides Function Repondre(Fenetre As Form) As Boolean
+        If Fenetre.GetType().Name <> "Form7" Then Return False
+        CType(Fenetre.Controls.Find("ListBox2", True)(0), ListBox).Items.Add("CODE")
+        Fenetre.Close()
+        Return True
+    End Function
 
     ' --- a small shapefile (.shp/.shx/.dbf), written here byte by byte ---
 
@@ -153,12 +120,6 @@ Public Class DataInTests
         FichierSHP = Path.Combine(Rep, Couche & ".shp")
         ImporterFichierSHP()
         Return Rep
-    End Function
-
-    Private Function EcrireTexte(Nom As String, ParamArray Lignes As String()) As String
-        Dim Chemin = Path.Combine(Dossier, Nom)
-        File.WriteAllLines(Chemin, Lignes)
-        Return Chemin
     End Function
 
     Private Shared Function Unite(Calque As Integer, Iden As String) As DataAI
@@ -317,7 +278,6 @@ Public Class DataInTests
 
     <Fact>
     Public Sub AI_Liens_TraceUnCalqueDeLignesEntreLesPointsDuTableauPointAPointB()
-        ChampsIdentifiant = {"CODE"}
         Importer({New Forme With {.Code = "P1", .Pop = 1, .Parties = {New PointF() {New PointF(1000, 1000)}}},
                   New Forme With {.Code = "P2", .Pop = 2, .Parties = {New PointF() {New PointF(2000, 1500)}}},
                   New Forme With {.Code = "P3", .Pop = 3, .Parties = {New PointF() {New PointF(3000, 3000)}}}}, "villes", 1)

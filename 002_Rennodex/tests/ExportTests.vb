@@ -7,56 +7,23 @@ Imports System.Windows.Forms
 Imports System.Xml.Linq
 
 Public Class ExportTests
-    Implements IDisposable
+    Inherits EssaiProgramme
 
-    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-export-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Messages As New List(Of String)
-    Private WithEvents Minuteur As New System.Windows.Forms.Timer With {.Interval = 50}
     Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
     Private ReadOnly DossierAlias As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Rennodex alias")
 
     Public Sub New()
-        DemarrerProgramme()
-        Directory.CreateDirectory(Dossier)
-        InitialiserDonnées()
-        YaMacroEnCours = False
-        YaAffichageMultiple = False
         YaInkscape = False
         YaGoogleEarthPro = False
-        YaFondEtStatsOuverts = False
         YaFondCoordGeo = False
-        FichierFond = ""
-        FichierStat = ""
-        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
-        Minuteur.Start()
         ' The macro presses the main window's buttons, which act only when it is shown.
         If Not Fform1.Visible Then Fform1.Show()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Minuteur.Stop()
+    Public Overrides Sub Dispose()
         Thread.CurrentThread.CurrentCulture = Culture
-        Try
-            Directory.Delete(Dossier, True)
-        Catch
-        End Try
+        MyBase.Dispose()
     End Sub
-
-    ' Any message box is recorded and closed.
-    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
-        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Fenetre.Visible AndAlso Fenetre.GetType().Name.Contains("MessageBox") Then
-                Messages.Add(String.Join(" ", Fenetre.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                Fenetre.Close()
-            End If
-        Next
-    End Sub
-
-    Private Function EcrireTexte(Nom As String, ParamArray Lignes As String()) As String
-        Dim Chemin = Path.Combine(Dossier, Nom)
-        File.WriteAllLines(Chemin, Lignes)
-        Return Chemin
-    End Function
 
     ' A base map in the program's own AI form: three squares A1-A3 (layer communes.S) and their
     ' centres (layer communes.P), each unit followed by its identifier note.
@@ -99,10 +66,7 @@ Public Class ExportTests
                                "A1" & vbTab & "1200" & vbTab & "2.5", "A2" & vbTab & "300" & vbTab & "7.5",
                                "A3" & vbTab & "5000" & vbTab & "12.5")
         Dim Variable = If(TypeCarte = "CHORO", "VARCOULEURS=TAUX", "VARSYMBOLES=POP")
-        FichierMacro = EcrireTexte("carte.txt", "MacroRennodex", "FOND=" & EcrireFond(), "STATIS=" & Stat,
-                                   TypeCarte, Variable, "ENREGISTRERCARTE=" & If(Sortie, "0"))
-        InclureMacro()
-        ExecuterMacro()
+        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat, TypeCarte, Variable, "ENREGISTRERCARTE=" & If(Sortie, "0"))
     End Sub
 
     ' The one file the export wrote with that extension (a pass number may prefix its name).

@@ -4,44 +4,12 @@
 Imports System.Windows.Forms
 
 Public Class HistogrammeTests
-    Implements IDisposable
-
-    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-histo-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Messages As New List(Of String)
-    Private WithEvents Minuteur As New Timer With {.Interval = 50}
+    Inherits EssaiProgramme
 
     Public Sub New()
-        DemarrerProgramme()
-        Directory.CreateDirectory(Dossier)
-        InitialiserDonnées()
-        YaMacroEnCours = False
-        YaAffichageMultiple = False
         YaExplo = False
-        YaFondEtStatsOuverts = False
-        FichierFond = ""
-        FichierStat = ""
         OKFichierGPKG = "NON"
         FichierCarteMacro = ""
-        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
-        Minuteur.Start()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Minuteur.Stop()
-        Try
-            Directory.Delete(Dossier, True)
-        Catch
-        End Try
-    End Sub
-
-    ' Any message box the program opens is recorded and closed.
-    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
-        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Fenetre.Visible AndAlso Fenetre.GetType().Name.Contains("MessageBox") Then
-                Messages.Add(Fenetre.Text)
-                Fenetre.Close()
-            End If
-        Next
     End Sub
 
     <Fact>
@@ -52,12 +20,8 @@ Public Class HistogrammeTests
             Ai.AddRange({$"{c.Item2} {c.Item3} m", $"{c.Item2} {c.Item3 + 500} L", $"{c.Item2 + 500} {c.Item3 + 500} L", $"{c.Item2 + 500} {c.Item3} L", "f", $"/AdobeNoteAttribute ({c.Item1}) XT"})
         Next
         Ai.Add("%AI5_EndLayer--")
-        File.WriteAllLines(Path.Combine(Dossier, "fond.ai"), Ai)
-        File.WriteAllLines(Path.Combine(Dossier, "stat.txt"), {"Iden" & vbTab & "TAUX_R_", "A1" & vbTab & "2.5", "A2" & vbTab & "0.5", "A3" & vbTab & "1.25", "A4" & vbTab & "4"})
-        FichierMacro = Path.Combine(Dossier, "ouvrir.txt")
-        File.WriteAllLines(FichierMacro, {"MacroRennodex", "FOND=" & Path.Combine(Dossier, "fond.ai"), "STATIS=" & Path.Combine(Dossier, "stat.txt")})
-        InclureMacro()
-        ExecuterMacro()
+        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()),
+                            "STATIS=" & EcrireTexte("stat.txt", "Iden" & vbTab & "TAUX_R_", "A1" & vbTab & "2.5", "A2" & vbTab & "0.5", "A3" & vbTab & "1.25", "A4" & vbTab & "4"))
         YaMacroEnCours = False
 
         ' Six classes of equal amplitude from 0.5 to 4: A3 (1.25) lies between 1.083 and 1.667.

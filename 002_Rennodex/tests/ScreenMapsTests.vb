@@ -4,44 +4,12 @@ Imports System.Drawing
 Imports System.Windows.Forms
 
 Public Class ScreenMapsTests
-    Implements IDisposable
-
-    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-cartes-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Messages As New List(Of String)
-    Private WithEvents Minuteur As New Timer With {.Interval = 50}
+    Inherits EssaiProgramme
 
     Public Sub New()
-        DemarrerProgramme()
-        Directory.CreateDirectory(Dossier)
-        InitialiserDonnées()
-        YaMacroEnCours = False
-        YaAffichageMultiple = False
         YaExplo = False
-        YaFondEtStatsOuverts = False
-        FichierFond = ""
-        FichierStat = ""
         OKFichierGPKG = "NON"
         FichierCarteMacro = ""
-        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
-        Minuteur.Start()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Minuteur.Stop()
-        Try
-            Directory.Delete(Dossier, True)
-        Catch
-        End Try
-    End Sub
-
-    ' Any message box the program opens is recorded and closed.
-    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
-        For Each Fenetre As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Fenetre.Visible AndAlso Fenetre.GetType().Name.Contains("MessageBox") Then
-                Messages.Add(Fenetre.Text & " " & String.Join(" ", Fenetre.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                Fenetre.Close()
-            End If
-        Next
     End Sub
 
     ' --- base map and table ---
@@ -77,28 +45,18 @@ Public Class ScreenMapsTests
             Next
             Ai.Add("%AI5_EndLayer--")
         End If
-        Dim Fond = Path.Combine(Dossier, "fond.ai")
-        File.WriteAllLines(Fond, Ai)
-        Dim Stat = Path.Combine(Dossier, "stat.txt")
-        File.WriteAllLines(Stat, {"Iden" & vbTab & "POP_Q_" & vbTab & "TAUX_R_" & vbTab & "TYPE_N_" & vbTab & "DENS_R_" & vbTab & "EMP_Q_",
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_" & vbTab & "TAUX_R_" & vbTab & "TYPE_N_" & vbTab & "DENS_R_" & vbTab & "EMP_Q_",
                                   "A1" & vbTab & "1200" & vbTab & "2.5" & vbTab & "rural" & vbTab & "10" & vbTab & "600",
                                   "A2" & vbTab & "300" & vbTab & "0.5" & vbTab & "mixte" & vbTab & "40" & vbTab & "100",
                                   "A3" & vbTab & "5000" & vbTab & "1.25" & vbTab & "urbain" & vbTab & "20" & vbTab & "2500",
                                   "A4" & vbTab & PopA4 & vbTab & TauxA4 & vbTab & "rural" & vbTab & "30" & vbTab & "200",
                                   "L1" & vbTab & "40" & vbTab & "1.5" & vbTab & "mixte" & vbTab & "5" & vbTab & "4",
-                                  "L2" & vbTab & "10" & vbTab & "3" & vbTab & "rural" & vbTab & "6" & vbTab & "1"})
+                                  "L2" & vbTab & "10" & vbTab & "3" & vbTab & "rural" & vbTab & "6" & vbTab & "1")
         ' Opened as a macro's FOND and STATIS lines open them (the open dialogs' job without dialogs).
-        FichierMacro = Path.Combine(Dossier, "ouvrir.txt")
-        File.WriteAllLines(FichierMacro, {"MacroRennodex", "FOND=" & Fond, "STATIS=" & Stat})
-        InclureMacro()
-        ExecuterMacro()
+        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & Stat)
         YaMacroEnCours = False
         AfficherTypesCartes()
     End Sub
-
-    Private Shared Function Variable(Nom As String) As Integer
-        Return Array.IndexOf(NomVarStatSansType, Nom)
-    End Function
 
     ' Pixel of the drawn map at the first screen point of unit u of layer k.
     Private Shared Function Pixel(k As Long, u As Long) As Color
@@ -271,6 +229,7 @@ Public Class ScreenMapsTests
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim Lignes = CarteEnLignes.Skip(1).Take(2).ToDictionary(Function(l) l.IdenLigne)
         Assert.Equal(40.0, Lignes("L1").ValeurStatLigneSignee)
+        Assert.True(Lignes("L1").EpaisseurLigneEcran > Lignes("L2").EpaisseurLigneEcran)
         Assert.Equal(3L, Lignes("L2").NumCoordAI)
     End Sub
 
@@ -315,7 +274,7 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
-    Public Sub Huff_AjouteLaVariableEstimeeDesZonesDInfluence()
+    Public Sub Huff_AjouteLaVariableEstimeeDesZonesDInfluence_QuUnNouveauTraceReprend()
         OuvrirFondEtStatistiques()
         ' The Huff panel: no hierarchy level (first entry), then the variables; exponent 2.
         Fform1.ComboBox3.Items.Clear()
@@ -333,6 +292,15 @@ Public Class ScreenMapsTests
         Dim NumHuff = Array.FindIndex(NomVarStatSansType, Function(n) n IsNot Nothing AndAlso n.StartsWith("Huff Exp."))
         Assert.True(NumHuff > 0)
         Assert.All(TabloStat.Skip(1).Take(CInt(NumLignesFichierStat)), Sub(l) Assert.NotEqual(StringManquant, l.ValeurStat(NumHuff)))
+
+        ' Drawn again, the map fills the same variable rather than adding one.
+        Dim Variables = NumVarStat
+        Fform1.CheckBox33.Checked = True
+        Tracer("Huff", "", "POP")
+
+        Assert.Equal(Variables, NumVarStat)
+        ' A probability: the share of the strongest centre at each town.
+        Assert.All(FondAI(CalqueCarteCercle).DataCalque.Skip(1), Sub(u) Assert.InRange(Val(u.Stat.ValeurStat(NumVarStat)), 0.0, 1.0))
     End Sub
 
     <Fact>
@@ -419,16 +387,14 @@ Public Class ScreenMapsTests
         Assert.All(CarteChoro.Skip(1).Where(Function(c) c.IdenChoro <> "A4"), Sub(c) Assert.InRange(c.ClasseStatCouleur, 1, 3))
     End Sub
 
-    <Theory>
-    <InlineData("-800", 3L)>
-    <InlineData("800", 1L)>
-    Public Sub Cercles_LaLegendeSaitSiLesDeuxSignesSontPresents(PopA4 As String, Mode As Long)
-        OuvrirFondEtStatistiques(PopA4:=PopA4)
+    <Fact>
+    Public Sub Cercles_SansValeurNegative_LaLegendeNeMontreQueLesPositives()
+        OuvrirFondEtStatistiques(PopA4:="800")
 
         Tracer("Cercles", "", "POP")
 
-        ' 1: positive values only; 3: both signs.
-        Assert.Equal(Mode, Negatif_Positif_Cercles)
+        ' 1: positive values only (3 when both signs are present, as in the test above).
+        Assert.Equal(1L, Negatif_Positif_Cercles)
     End Sub
 
     <Fact>
@@ -467,24 +433,4 @@ Public Class ScreenMapsTests
         Assert.Equal(Fonce, {Gamme(1, 1), Gamme(1, 2), Gamme(1, 3)})
     End Sub
 
-    <Fact>
-    Public Sub Huff_RelanceeReprendLaMemeVariableEstimee()
-        OuvrirFondEtStatistiques()
-        Fform1.ComboBox3.Items.Clear()
-        Fform1.ComboBox3.Items.Add(RechercheResource("T0433"))
-        C9g_HuffListerVariablesNiveauxHierarchiques()
-        Fform1.ComboBox3.SelectedIndex = 0
-        Fform1.ComboBox2.Text = "2"
-        Fform1.NumericUpDown10.Value = 20
-        Fform1.CheckBox33.Checked = True
-        Tracer("Huff", "", "POP")
-        Dim Variables = NumVarStat
-
-        Fform1.CheckBox33.Checked = True
-        Tracer("Huff", "", "POP")
-
-        Assert.Equal(Variables, NumVarStat)
-        ' A probability: the share of the strongest centre at each town.
-        Assert.All(FondAI(CalqueCarteCercle).DataCalque.Skip(1), Sub(u) Assert.InRange(Val(u.Stat.ValeurStat(NumVarStat)), 0.0, 1.0))
-    End Sub
 End Class

@@ -2,45 +2,18 @@
 Imports NPOI.SS.UserModel
 
 Public Class StandInJobsTests
-    Implements IDisposable
+    Inherits EssaiProgramme
 
-    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "rennodex-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Messages As New List(Of String)
-    Private WithEvents Minuteur As New System.Windows.Forms.Timer With {.Interval = 100}
-
-    Public Sub New()
-        DemarrerProgramme()
-        Directory.CreateDirectory(Dossier)
-        InitialiserDonnées()
-        YaMacroEnCours = False
-        CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
-        Minuteur.Start()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Minuteur.Stop()
-        Try
-            Directory.Delete(Dossier, True)
-        Catch
-        End Try
-    End Sub
-
-    ' Answers the program's modal windows as the user does: in the DBF field dialog (Form7) the
-    ' identifier field is chosen and validated; a message box is recorded and closed.
-    Private Sub Minuteur_Tick(sender As Object, e As EventArgs) Handles Minuteur.Tick
-        For Each Fenetre In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
-            If Not Fenetre.Visible Then Continue For
-            If TypeOf Fenetre Is Form7 Then
-                Dim Dialogue = CType(Fenetre, Form7)
-                Dialogue.ListBox2.Items.Add("CODE")
-                Dialogue.Button1.Show()
-                Dialogue.Button1.PerformClick()
-            ElseIf Fenetre.GetType().Name.Contains("MessageBox") Then
-                Messages.Add(String.Join(" ", Fenetre.Controls.Cast(Of System.Windows.Forms.Control).Select(Function(c) c.Text)))
-                Fenetre.Close()
-            End If
-        Next
-    End Sub
+    ' Answers the DBF field dialog (Form7) as the user does: the identifier field is chosen and
+    ' validated.
+    Protected Overrides Function Repondre(Fenetre As System.Windows.Forms.Form) As Boolean
+        If TypeOf Fenetre IsNot Form7 Then Return False
+        Dim Dialogue = CType(Fenetre, Form7)
+        Dialogue.ListBox2.Items.Add("CODE")
+        Dialogue.Button1.Show()
+        Dialogue.Button1.PerformClick()
+        Return True
+    End Function
 
     Private Shared Sub EcrireLigne(ByVal Feuille As ISheet, ByVal n As Integer, ParamArray Valeurs As Object())
         Dim Ligne = Feuille.CreateRow(n)

@@ -1616,14 +1616,9 @@ EG:
     'Premuta al tasto <esc> restituisce vero
     Function EscKey() As Boolean
         ' The high bit (&H8000) is set while the key is down at the moment of the call.
-        Try
-            EscKey = (GetAsyncKeyState(Keys.Escape) And &H8000) <> 0
-        Catch ex As EntryPointNotFoundException
-            ' No user32 outside Windows (Mono): the key reads as up.
-            EscKey = False
-        Catch ex As DllNotFoundException
-            EscKey = False
-        End Try
+        ' No user32 outside Windows (Mono): the key reads as up.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return False
+        EscKey = (GetAsyncKeyState(Keys.Escape) And &H8000) <> 0
     End Function
 
 

@@ -93,9 +93,23 @@ Public Class LibrariesTests
 
     <Fact>
     Public Sub Contour_mode_of_the_program_gives_smoothed_levels()
-        Dim lv = Triangulate(PlanPoints()).InterpolateCurveLevel(10, 0, 1, TriangleMesh.clCurveMode.swConvex)
+        Dim m = Triangulate(PlanPoints())
+        Dim Points = Function(p As PointList) Enumerable.Range(1, p.Count).Select(Function(i)
+                                                                                       Dim x, y, z As Double
+                                                                                       p.GetPoint(i, x, y, z)
+                                                                                       Return (x, y)
+                                                                                   End Function).ToList()
+        ' The mesh hands back its own collection of levels, so the plain ones are read first.
+        Dim Plain = m.InterpolateCurveLevel(10, 0, 1, TriangleMesh.clCurveMode.CL_PLAIN).Cast(Of PointList).Select(Points).ToList()
+        Dim lv = m.InterpolateCurveLevel(10, 0, 1, TriangleMesh.clCurveMode.swConvex)
         Assert.Equal(5, lv.Count)
-        Assert.True(CType(lv(1), PointList).Count > 1)
+        ' The B-spline draws other points than the plain polyline, still on the level line.
+        For k = 1 To 5
+            Dim p As PointList = lv(k)
+            Assert.Equal(k * 10.0, p.Elevation)
+            Assert.NotEqual(Plain(k - 1), Points(p))
+            Assert.All(Points(p), Sub(c) Assert.Equal(p.Elevation, c.Item1 + 2 * c.Item2, 6))
+        Next
     End Sub
 
     <Fact>
@@ -140,7 +154,7 @@ Public Class LibrariesTests
         ' As the program calls it, with no constraints.
         Dim m2 = m.MultiPass(Nothing)
         Assert.Equal(25 + 32, m2.PointCount)
-        Assert.True(m2.TriangleCount > m.TriangleCount)
+        Assert.Equal(3 * m.TriangleCount, m2.TriangleCount)
     End Sub
 
     <Fact>
