@@ -370,6 +370,11 @@ Partial Class Form1
         Me.ToolStripMenuItem7 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem8 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem9 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuACP = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuAFC = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuCAHMesures = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuCAHCorrespondances = New System.Windows.Forms.ToolStripMenuItem()
+        Me.BoutonLancerAnalyse = New System.Windows.Forms.Button()
         Me.ToolStripMenuItem10 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem12 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem13 = New System.Windows.Forms.ToolStripMenuItem()
@@ -613,7 +618,7 @@ Partial Class Form1
         '
         'Button8
         '
-        Me.Button8.Location = New System.Drawing.Point(6, 18)
+        Me.Button8.Location = New System.Drawing.Point(6, 350)
         Me.Button8.Size = New System.Drawing.Size(100, 23)
         Me.Button8.Name = "Button8"
         Me.Button8.Text = "Button8"
@@ -805,7 +810,7 @@ Partial Class Form1
         Me.Button67.Location = New System.Drawing.Point(214, 18)
         Me.Button67.Size = New System.Drawing.Size(100, 23)
         Me.Button67.Name = "Button67"
-        Me.Button67.Text = "Button67"
+        Me.Button67.Text = "Fermer"
         '
         'Button77
         '
@@ -973,8 +978,8 @@ Partial Class Form1
         '
         'CheckBox20
         '
-        Me.CheckBox20.Location = New System.Drawing.Point(110, 18)
-        Me.CheckBox20.Size = New System.Drawing.Size(150, 20)
+        Me.CheckBox20.Location = New System.Drawing.Point(6, 152)
+        Me.CheckBox20.Size = New System.Drawing.Size(200, 20)
         Me.CheckBox20.Name = "CheckBox20"
         Me.CheckBox20.Text = "CheckBox20"
         '
@@ -994,14 +999,14 @@ Partial Class Form1
         '
         'CheckBox23
         '
-        Me.CheckBox23.Location = New System.Drawing.Point(6, 45)
+        Me.CheckBox23.Location = New System.Drawing.Point(6, 378)
         Me.CheckBox23.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox23.Name = "CheckBox23"
         Me.CheckBox23.Text = "CheckBox23"
         '
         'CheckBox24
         '
-        Me.CheckBox24.Location = New System.Drawing.Point(160, 45)
+        Me.CheckBox24.Location = New System.Drawing.Point(160, 378)
         Me.CheckBox24.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox24.Name = "CheckBox24"
         Me.CheckBox24.Text = "CheckBox24"
@@ -1115,8 +1120,8 @@ Partial Class Form1
         '
         'CheckedListBox1
         '
-        Me.CheckedListBox1.Location = New System.Drawing.Point(6, 69)
-        Me.CheckedListBox1.Size = New System.Drawing.Size(300, 95)
+        Me.CheckedListBox1.Location = New System.Drawing.Point(0, 0)
+        Me.CheckedListBox1.Size = New System.Drawing.Size(316, 130)
         Me.CheckedListBox1.Name = "CheckedListBox1"
         '
         'CheckedListBox2
@@ -1377,10 +1382,25 @@ Partial Class Form1
         '
         'GroupBox23
         '
-        Me.GroupBox23.Location = New System.Drawing.Point(6, 168)
-        Me.GroupBox23.Size = New System.Drawing.Size(60, 30)
+        Me.GroupBox23.Controls.Add(Me.Panel34)
+        Me.GroupBox23.Controls.Add(Me.CheckBox20)
+        Me.GroupBox23.Controls.Add(Me.Label77)
+        Me.GroupBox23.Controls.Add(Me.NumericUpDown13)
+        Me.GroupBox23.Controls.Add(Me.Label56)
+        Me.GroupBox23.Controls.Add(Me.PictureBox16)
+        Me.GroupBox23.Controls.Add(Me.ListBox5)
+        Me.GroupBox23.Controls.Add(Me.BoutonLancerAnalyse)
+        Me.GroupBox23.Location = New System.Drawing.Point(6, 18)
+        Me.GroupBox23.Size = New System.Drawing.Size(328, 326)
         Me.GroupBox23.Name = "GroupBox23"
-        Me.GroupBox23.Text = "GroupBox23"
+        Me.GroupBox23.Text = "Variables"
+        '
+        'BoutonLancerAnalyse
+        '
+        Me.BoutonLancerAnalyse.Location = New System.Drawing.Point(6, 296)
+        Me.BoutonLancerAnalyse.Size = New System.Drawing.Size(100, 23)
+        Me.BoutonLancerAnalyse.Name = "BoutonLancerAnalyse"
+        Me.BoutonLancerAnalyse.Text = "Lancer"
         '
         'GroupBox24
         '
@@ -1390,10 +1410,12 @@ Partial Class Form1
         Me.GroupBox24.Controls.Add(Me.RichTextBox1)
         Me.GroupBox24.Controls.Add(Me.PictureBox17)
         Me.GroupBox24.Controls.Add(Me.GroupeRadiosMultiv3)
-        Me.GroupBox24.Location = New System.Drawing.Point(6, 976)
-        Me.GroupBox24.Size = New System.Drawing.Size(324, 343)
+        Me.GroupBox24.Controls.Add(Me.Panel37)
+        Me.GroupBox24.Location = New System.Drawing.Point(0, 0)
+        Me.GroupBox24.Size = New System.Drawing.Size(1000, 600)
         Me.GroupBox24.Name = "GroupBox24"
         Me.GroupBox24.Text = "GroupBox24"
+        Me.GroupBox24.Visible = False
         '
         'GroupBox25
         '
@@ -1605,7 +1627,7 @@ Partial Class Form1
         '
         'Label56
         '
-        Me.Label56.Location = New System.Drawing.Point(70, 168)
+        Me.Label56.Location = New System.Drawing.Point(6, 200)
         Me.Label56.Size = New System.Drawing.Size(150, 16)
         Me.Label56.Name = "Label56"
         Me.Label56.Text = "Label56"
@@ -1619,7 +1641,7 @@ Partial Class Form1
         '
         'Label63
         '
-        Me.Label63.Location = New System.Drawing.Point(160, 202)
+        Me.Label63.Location = New System.Drawing.Point(512, 0)
         Me.Label63.Size = New System.Drawing.Size(150, 16)
         Me.Label63.Name = "Label63"
         Me.Label63.Text = "Label63"
@@ -1675,7 +1697,7 @@ Partial Class Form1
         '
         'Label77
         '
-        Me.Label77.Location = New System.Drawing.Point(6, 222)
+        Me.Label77.Location = New System.Drawing.Point(6, 178)
         Me.Label77.Size = New System.Drawing.Size(150, 16)
         Me.Label77.Name = "Label77"
         Me.Label77.Text = "Label77"
@@ -1743,26 +1765,26 @@ Partial Class Form1
         '
         'ListBox5
         '
-        Me.ListBox5.Location = New System.Drawing.Point(6, 242)
-        Me.ListBox5.Size = New System.Drawing.Size(300, 95)
+        Me.ListBox5.Location = New System.Drawing.Point(6, 220)
+        Me.ListBox5.Size = New System.Drawing.Size(316, 70)
         Me.ListBox5.Name = "ListBox5"
         '
         'ListBox6
         '
-        Me.ListBox6.Location = New System.Drawing.Point(6, 341)
-        Me.ListBox6.Size = New System.Drawing.Size(300, 95)
+        Me.ListBox6.Location = New System.Drawing.Point(0, 0)
+        Me.ListBox6.Size = New System.Drawing.Size(150, 64)
         Me.ListBox6.Name = "ListBox6"
         '
         'ListBox7
         '
-        Me.ListBox7.Location = New System.Drawing.Point(6, 440)
-        Me.ListBox7.Size = New System.Drawing.Size(300, 95)
+        Me.ListBox7.Location = New System.Drawing.Point(154, 0)
+        Me.ListBox7.Size = New System.Drawing.Size(150, 64)
         Me.ListBox7.Name = "ListBox7"
         '
         'ListBox8
         '
-        Me.ListBox8.Location = New System.Drawing.Point(6, 539)
-        Me.ListBox8.Size = New System.Drawing.Size(300, 95)
+        Me.ListBox8.Location = New System.Drawing.Point(512, 18)
+        Me.ListBox8.Size = New System.Drawing.Size(150, 46)
         Me.ListBox8.Name = "ListBox8"
         '
         'ListBox9
@@ -1869,7 +1891,7 @@ Partial Class Form1
         '
         'NumericUpDown13
         '
-        Me.NumericUpDown13.Location = New System.Drawing.Point(6, 638)
+        Me.NumericUpDown13.Location = New System.Drawing.Point(160, 176)
         Me.NumericUpDown13.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown13.Name = "NumericUpDown13"
         Me.NumericUpDown13.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
@@ -1880,6 +1902,7 @@ Partial Class Form1
         Me.NumericUpDown14.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown14.Name = "NumericUpDown14"
         Me.NumericUpDown14.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown14.Value = New Decimal(New Integer() {5, 0, 0, 0})
         '
         'NumericUpDown15
         '
@@ -2082,8 +2105,9 @@ Partial Class Form1
         '
         'Panel34
         '
-        Me.Panel34.Location = New System.Drawing.Point(6, 662)
-        Me.Panel34.Size = New System.Drawing.Size(60, 30)
+        Me.Panel34.Controls.Add(Me.CheckedListBox1)
+        Me.Panel34.Location = New System.Drawing.Point(6, 18)
+        Me.Panel34.Size = New System.Drawing.Size(316, 130)
         Me.Panel34.Name = "Panel34"
         '
         'Panel35
@@ -2100,8 +2124,13 @@ Partial Class Form1
         '
         'Panel37
         '
-        Me.Panel37.Location = New System.Drawing.Point(134, 662)
-        Me.Panel37.Size = New System.Drawing.Size(60, 30)
+        Me.Panel37.Controls.Add(Me.ListBox6)
+        Me.Panel37.Controls.Add(Me.ListBox7)
+        Me.Panel37.Controls.Add(Me.GroupeRadiosMultiv2)
+        Me.Panel37.Controls.Add(Me.Label63)
+        Me.Panel37.Controls.Add(Me.ListBox8)
+        Me.Panel37.Location = New System.Drawing.Point(6, 400)
+        Me.Panel37.Size = New System.Drawing.Size(668, 64)
         Me.Panel37.Name = "Panel37"
         '
         'Panel38
@@ -2278,8 +2307,8 @@ Partial Class Form1
         '
         'PictureBox16
         '
-        Me.PictureBox16.Location = New System.Drawing.Point(6, 730)
-        Me.PictureBox16.Size = New System.Drawing.Size(300, 150)
+        Me.PictureBox16.Location = New System.Drawing.Point(300, 200)
+        Me.PictureBox16.Size = New System.Drawing.Size(16, 16)
         Me.PictureBox16.Name = "PictureBox16"
         '
         'PictureBox17
@@ -2287,6 +2316,7 @@ Partial Class Form1
         Me.PictureBox17.Location = New System.Drawing.Point(6, 129)
         Me.PictureBox17.Size = New System.Drawing.Size(300, 150)
         Me.PictureBox17.Name = "PictureBox17"
+        Me.PictureBox17.BackColor = System.Drawing.Color.Black
         '
         'PictureBox19
         '
@@ -2597,15 +2627,15 @@ Partial Class Form1
         '
         'RadioButton40
         '
-        Me.RadioButton40.Location = New System.Drawing.Point(160, 4)
+        Me.RadioButton40.Location = New System.Drawing.Point(6, 22)
         Me.RadioButton40.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton40.Name = "RadioButton40"
         Me.RadioButton40.Text = "RadioButton40"
         '
         'RadioButton41
         '
-        Me.RadioButton41.Location = New System.Drawing.Point(6, 28)
-        Me.RadioButton41.Size = New System.Drawing.Size(150, 20)
+        Me.RadioButton41.Location = New System.Drawing.Point(6, 40)
+        Me.RadioButton41.Size = New System.Drawing.Size(180, 20)
         Me.RadioButton41.Name = "RadioButton41"
         Me.RadioButton41.Text = "RadioButton41"
         '
@@ -3002,7 +3032,7 @@ Partial Class Form1
         '
         Me.ToolStripMenuItem3.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem10, Me.ToolStripMenuItem8, Me.ToolStripMenuItem9, Me.ToolStripMenuItem12, Me.ToolStripMenuItem13, Me.ToolStripMenuItem17, Me.ToolStripMenuItem20})
         Me.ToolStripMenuItem3.Name = "ToolStripMenuItem3"
-        Me.ToolStripMenuItem3.Text = "ToolStripMenuItem3"
+        Me.ToolStripMenuItem3.Text = "Analyses"
         '
         'ToolStripMenuItem4
         '
@@ -3030,7 +3060,32 @@ Partial Class Form1
         'ToolStripMenuItem9
         '
         Me.ToolStripMenuItem9.Name = "ToolStripMenuItem9"
-        Me.ToolStripMenuItem9.Text = "ToolStripMenuItem9"
+        Me.ToolStripMenuItem9.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuACP, Me.MenuAFC, Me.MenuCAHMesures, Me.MenuCAHCorrespondances})
+        Me.ToolStripMenuItem9.Text = "Analyse multivariée"
+        '
+        'MenuACP
+        '
+        Me.MenuACP.Name = "MenuACP"
+        Me.MenuACP.Tag = "ACP"
+        Me.MenuACP.Text = "ACP"
+        '
+        'MenuAFC
+        '
+        Me.MenuAFC.Name = "MenuAFC"
+        Me.MenuAFC.Tag = "AFC"
+        Me.MenuAFC.Text = "AFC"
+        '
+        'MenuCAHMesures
+        '
+        Me.MenuCAHMesures.Name = "MenuCAHMesures"
+        Me.MenuCAHMesures.Tag = "CAHmesures"
+        Me.MenuCAHMesures.Text = "CAH (mesures)"
+        '
+        'MenuCAHCorrespondances
+        '
+        Me.MenuCAHCorrespondances.Name = "MenuCAHCorrespondances"
+        Me.MenuCAHCorrespondances.Tag = "CAHcorrespondances"
+        Me.MenuCAHCorrespondances.Text = "CAH (correspondances)"
         '
         'ToolStripMenuItem10
         '
@@ -3047,7 +3102,8 @@ Partial Class Form1
         'ToolStripMenuItem13
         '
         Me.ToolStripMenuItem13.Name = "ToolStripMenuItem13"
-        Me.ToolStripMenuItem13.Text = "ToolStripMenuItem13"
+        Me.ToolStripMenuItem13.Tag = "MGO"
+        Me.ToolStripMenuItem13.Text = "Matrice ordonnable (MGO)"
         '
         'ToolStripMenuItem15
         '
@@ -3134,8 +3190,8 @@ Partial Class Form1
         Me.GroupeRadiosMultiv2.Controls.Add(Me.RadioButton39)
         Me.GroupeRadiosMultiv2.Controls.Add(Me.RadioButton40)
         Me.GroupeRadiosMultiv2.Controls.Add(Me.RadioButton41)
-        Me.GroupeRadiosMultiv2.Location = New System.Drawing.Point(6, 918)
-        Me.GroupeRadiosMultiv2.Size = New System.Drawing.Size(320, 54)
+        Me.GroupeRadiosMultiv2.Location = New System.Drawing.Point(308, 0)
+        Me.GroupeRadiosMultiv2.Size = New System.Drawing.Size(200, 64)
         Me.GroupeRadiosMultiv2.Name = "GroupeRadiosMultiv2"
         '
         'GroupeRadiosCadres
@@ -3355,33 +3411,18 @@ Partial Class Form1
         'Groupe_MULTIV
         '
         Me.Groupe_MULTIV.Controls.Add(Me.Button8)
-        Me.Groupe_MULTIV.Controls.Add(Me.CheckBox20)
         Me.Groupe_MULTIV.Controls.Add(Me.CheckBox23)
         Me.Groupe_MULTIV.Controls.Add(Me.CheckBox24)
-        Me.Groupe_MULTIV.Controls.Add(Me.CheckedListBox1)
         Me.Groupe_MULTIV.Controls.Add(Me.GroupBox23)
-        Me.Groupe_MULTIV.Controls.Add(Me.Label56)
         Me.Groupe_MULTIV.Controls.Add(Me.Label62)
-        Me.Groupe_MULTIV.Controls.Add(Me.Label63)
-        Me.Groupe_MULTIV.Controls.Add(Me.Label77)
-        Me.Groupe_MULTIV.Controls.Add(Me.ListBox5)
-        Me.Groupe_MULTIV.Controls.Add(Me.ListBox6)
-        Me.Groupe_MULTIV.Controls.Add(Me.ListBox7)
-        Me.Groupe_MULTIV.Controls.Add(Me.ListBox8)
-        Me.Groupe_MULTIV.Controls.Add(Me.NumericUpDown13)
         Me.Groupe_MULTIV.Controls.Add(Me.NumericUpDown14)
         Me.Groupe_MULTIV.Controls.Add(Me.NumericUpDown15)
         Me.Groupe_MULTIV.Controls.Add(Me.NumericUpDown16)
-        Me.Groupe_MULTIV.Controls.Add(Me.Panel34)
         Me.Groupe_MULTIV.Controls.Add(Me.Panel36)
-        Me.Groupe_MULTIV.Controls.Add(Me.Panel37)
         Me.Groupe_MULTIV.Controls.Add(Me.Panel38)
         Me.Groupe_MULTIV.Controls.Add(Me.Panel40)
         Me.Groupe_MULTIV.Controls.Add(Me.Panel41)
-        Me.Groupe_MULTIV.Controls.Add(Me.PictureBox16)
         Me.Groupe_MULTIV.Controls.Add(Me.GroupeRadiosMultiv1)
-        Me.Groupe_MULTIV.Controls.Add(Me.GroupeRadiosMultiv2)
-        Me.Groupe_MULTIV.Controls.Add(Me.GroupBox24)
         Me.Groupe_MULTIV.Location = New System.Drawing.Point(6, 1037)
         Me.Groupe_MULTIV.Size = New System.Drawing.Size(340, 1325)
         Me.Groupe_MULTIV.Name = "Groupe_MULTIV"
@@ -3766,6 +3807,7 @@ Partial Class Form1
         'Form1
         '
         Me.ClientSize = New System.Drawing.Size(1024, 700)
+        Me.Controls.Add(Me.GroupBox24)
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.GroupBox12)
         Me.Controls.Add(Me.GroupBox13)
@@ -4261,6 +4303,11 @@ Partial Class Form1
     Friend WithEvents ToolStripMenuItem7 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem9 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuACP As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuAFC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuCAHMesures As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuCAHCorrespondances As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BoutonLancerAnalyse As System.Windows.Forms.Button
     Friend WithEvents ToolStripMenuItem10 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem12 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem13 As System.Windows.Forms.ToolStripMenuItem

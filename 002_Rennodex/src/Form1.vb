@@ -105,6 +105,39 @@ Public Class Form1
 
 #End Region
 
+#Region "Analyse multivariée"
+
+    ' The Tag of the item names the analysis (TypeAnalyseDesDonnees); its variables are ticked in
+    ' GroupBox23 and BoutonLancerAnalyse runs it. "MGO" opens the matrix on the ticked variables.
+    Private Sub AnalyseDesDonnees_Click(sender As Object, e As EventArgs) Handles MenuACP.Click, MenuAFC.Click,
+            MenuCAHMesures.Click, MenuCAHCorrespondances.Click, ToolStripMenuItem13.Click
+        TypeAnalyseDesDonnees = CStr(CType(sender, ToolStripMenuItem).Tag)
+        Multiv.InitialiserMultiv()
+        Multiv.AfficherCadreAnalyseMultivariee()
+        FluxDroite.ScrollControlIntoView(GroupBox23)
+    End Sub
+
+    Private Sub BoutonLancerAnalyse_Click(sender As Object, e As EventArgs) Handles BoutonLancerAnalyse.Click
+        Multiv.AnalyseMultivariee()
+    End Sub
+
+    ' The factor plot of the results: factors across (ListBox6) and up (ListBox7), and what is
+    ' plotted (RadioButton39/40/41). RepertoireSortie draws each pair itself.
+    Private Sub Facteurs_Changed(sender As Object, e As EventArgs) Handles ListBox6.SelectedIndexChanged,
+            ListBox7.SelectedIndexChanged, RadioButton39.CheckedChanged, RadioButton40.CheckedChanged, RadioButton41.CheckedChanged
+        If Not YaEnregistrerMultiv AndAlso ListBox6.SelectedIndex >= 0 AndAlso ListBox7.SelectedIndex >= 0 Then
+            Multiv.GraphiqueFacteurs("Ecran", "")
+        End If
+    End Sub
+
+    ' The results cover the window (AfficherSortieAcpAfc hides the map); Button67 closes them.
+    Private Sub Button67_Click(sender As Object, e As EventArgs) Handles Button67.Click
+        GroupBox24.Hide()
+        PictureBox3.Show()
+    End Sub
+
+#End Region
+
 #Region "Variables et types de cartes"
 
     Private Sub ListBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox1.SelectedIndexChanged

@@ -2,7 +2,7 @@ Partial Module Multiv
     ''' <summary>
     ''' Runs the analysis named in TypeAnalyseDesDonnees on the checked variables. Any failure shows
     ''' the R253/R443 message, re-enables the menu through MenuForm1Enabled and disables MenuItem10.
-    ''' An analysis type outside the four cases ends with nothing shown.
+    ''' "MGO" opens the matrix on the gathered data; any other type ends with nothing shown.
     ''' </summary>
     Public Sub AnalyseMultivariee()
         Dim IdenFIJ(), NomsVariablesSelectionnees(), MessMulti, NomFI() As String
@@ -45,6 +45,9 @@ Partial Module Multiv
                 CAH.ANCAH(NomsVariablesSelectionnees, IdenFIJ, FIJprim, FI, FJ, NumLigneEnCours, kVariableSelectionnee, NomFI, UniteSupSelection, ErreurTraitement)
                 ' CAH goes to L0 because its error path has to consult ErreurMemoireCAH.
                 GoTo L0
+            Case "MGO"
+                MULTIV_MGO.InitialiserMGO(NomsVariablesSelectionnees, IdenFIJ, FIJprim, NumLigneEnCours, kVariableSelectionnee, NomFI)
+                Exit Sub
         End Select
         'Affichage des erreurs éventuelles de traitement
         If ErreurTraitement = True Then
@@ -107,9 +110,9 @@ L0:
         nIdenVar = -1
         For ib = 1 To NumVarStat
             Select Case TypeAnalyseDesDonnees
-                ' ACP and CAHmesures take TypeRapport variables, while AFC and CAHcorrespondances
+                ' ACP, MGO and CAHmesures take TypeRapport variables, while AFC and CAHcorrespondances
                 ' take TypeQuantité ones.
-                Case "ACP"
+                Case "ACP", "MGO"
                     TexteStat = "" : TexteStat = TypeStat(ib)
                     If TexteStat = "TypeRapport" Then
                         Fform1.CheckedListBox1.Items.Add(NomVarStatSansType(ib))

@@ -36,6 +36,7 @@ Public Class AnalysesTests
         Next
         TabIdentifiantsDonneesEnCours = {""}.Concat(Enumerable.Range(1, n).Select(Function(i) "U" & i)).OrderBy(Function(s) s, StringComparer.Ordinal).ToArray()
         Fform1.ListView2.Items.Clear()
+        Fform1.GroupBox3.Show() ' as reading a table does (FICHIER_UTILITAIRES)
     End Sub
 
     ' The program's default instance of the triangular diagram window.
@@ -49,13 +50,10 @@ Public Class AnalysesTests
 
     <Fact>
     Public Sub MatriceMGO_LigneDeplaceeEtClasseurEnregistre()
-        Dim FIJ(4, 2) As Double
-        For i As Integer = 1 To 4
-            FIJ(i, 1) = i * 10 : FIJ(i, 2) = 50 - i * 10
-        Next
         Table({"A", "B"}, {"TypeRapport", "TypeRapport"}, {New Double() {10, 20, 30, 40}, New Double() {40, 30, 20, 10}})
         Rennodex.My.MyProject.Forms.FormMGO.CheckBox1.Checked = False
-        InitialiserMGO({"", "A", "B"}, {"", "U1", "U2", "U3", "U4"}, FIJ, 4, 2, {"", "n1", "n2", "n3", "n4"})
+        Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
+        Assert.True(Rennodex.My.MyProject.Forms.FormMGO.Visible)
 
         ' Row 1 moved in front of row 4, as a click on row 1 then on row 4 does.
         IndexLigneDebutSelect = 1 : IndexLigneFinSelect = 1 : IndexLigneTransfertSelect = 4
@@ -87,14 +85,14 @@ Public Class AnalysesTests
 
     ' --- PCA, correspondence analysis, classification -------------------------------------------
 
-    Private Shared Sub Analyser(ByVal Type As String, ByVal Colonnes As String())
-        TypeAnalyseDesDonnees = Type
-        InitialiserMultiv()
+    ' As from the window: the analysis menu item, the variables ticked, then the run button.
+    Private Shared Sub Analyser(ByVal Menu As ToolStripMenuItem, ByVal Colonnes As String())
+        Menu.PerformClick()
         For Each Nom In Colonnes
             Fform1.CheckedListBox1.SetItemChecked(Fform1.CheckedListBox1.Items.IndexOf(Nom), True)
         Next
         Fform1.CheckBox20.Checked = False
-        AnalyseMultivariee()
+        Fform1.BoutonLancerAnalyse.PerformClick()
     End Sub
 
     <Fact>
@@ -102,7 +100,7 @@ Public Class AnalysesTests
         ' X2 = 2 X1, and X3 is uncorrelated with both: eigenvalues 2, 1 and 0.
         Table({"X1", "X2", "X3"}, {"TypeRapport", "TypeRapport", "TypeRapport"},
               {New Double() {1, 2, 3, 4, 5, 6}, New Double() {2, 4, 6, 8, 10, 12}, New Double() {1.5, 0.5, 0.5, 0.5, 0.5, 1.5}})
-        Analyser("ACP", {"X1", "X2", "X3"})
+        Analyser(Fform1.MenuACP, {"X1", "X2", "X3"})
 
         With TabloFacteursVariables(0)
             Assert.Equal(3.0, .CoordFacVar(1))
@@ -117,13 +115,15 @@ Public Class AnalysesTests
         Dim F1 = Enumerable.Range(1, 6).Select(Function(i) TabloFacteursObservations(i).CoordFacVar(1) * Math.Sign(TabloFacteursVariables(1).CoordFacVar(1))).ToArray()
         Assert.Equal(F1.OrderBy(Function(x) x).ToArray(), F1)
         Assert.Equal({"CP1 [66.67%]", "CP2 [33.33%]"}, Fform1.ListBox6.Items.Cast(Of String).ToArray())
+        ' The factor plot of CP1 x CP2 is drawn in the results.
+        Assert.NotNull(Fform1.PictureBox17.Image)
     End Sub
 
     <Fact>
     Public Sub AFC_InertieTotaleEgaleAuKhiDeuxSurEffectif()
         ' Two profiles and their mirror: chi-square / N = 0.36 on a single axis.
         Table({"A", "B"}, {"TypeQuantité", "TypeQuantité"}, {New Double() {8, 2, 8, 2}, New Double() {2, 8, 2, 8}})
-        Analyser("AFC", {"A", "B"})
+        Analyser(Fform1.MenuAFC, {"A", "B"})
 
         With TabloFacteursVariables(0)
             Assert.Equal(1.0, .CoordFacVar(2))
@@ -141,7 +141,7 @@ Public Class AnalysesTests
         Table({"X", "Y"}, {"TypeRapport", "TypeRapport"},
               {New Double() {0, 1, 0, 10, 11, 10}, New Double() {1, 0, 2, 12, 10, 11}})
         Fform1.NumericUpDown16.Value = 2
-        Analyser("CAHmesures", {"X", "Y"})
+        Analyser(Fform1.MenuCAHMesures, {"X", "Y"})
 
         Dim v As Integer = Variable("CAH_2")
         Assert.True(v > 0)
