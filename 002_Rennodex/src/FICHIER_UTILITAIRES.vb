@@ -484,6 +484,7 @@ Module FICHIER_UTILITAIRES
             StatListerVariables()
         Else
             TypesVariablesAfficher()         'facultatif: permet de visualiser les types de variables 
+            StatListerVariables()
         End If
         Fform1.GroupBox3.Show()
         Application.DoEvents()

@@ -432,6 +432,8 @@ Partial Class Form1
         Me.FluxDroite = New System.Windows.Forms.FlowLayoutPanel()
         Me.MenuOuvrir = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuFusionner = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuChangerStatistiques = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuSupprimerAlias = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuEnregistrerDonnees = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuExecuterMacro = New System.Windows.Forms.ToolStripMenuItem()
         Me.Separateur1 = New System.Windows.Forms.ToolStripSeparator()
@@ -586,14 +588,14 @@ Partial Class Form1
         Me.Button3.Location = New System.Drawing.Point(6, 18)
         Me.Button3.Size = New System.Drawing.Size(100, 23)
         Me.Button3.Name = "Button3"
-        Me.Button3.Text = "Button3"
+        Me.Button3.Text = "Identifiants"
         '
         'Button4
         '
         Me.Button4.Location = New System.Drawing.Point(110, 18)
         Me.Button4.Size = New System.Drawing.Size(100, 23)
         Me.Button4.Name = "Button4"
-        Me.Button4.Text = "Button4"
+        Me.Button4.Text = "Recalibrer"
         '
         'Button5
         '
@@ -621,14 +623,14 @@ Partial Class Form1
         Me.Button8.Location = New System.Drawing.Point(6, 350)
         Me.Button8.Size = New System.Drawing.Size(100, 23)
         Me.Button8.Name = "Button8"
-        Me.Button8.Text = "Button8"
+        Me.Button8.Text = ""
         '
         'Button11
         '
         Me.Button11.Location = New System.Drawing.Point(6, 18)
         Me.Button11.Size = New System.Drawing.Size(100, 23)
         Me.Button11.Name = "Button11"
-        Me.Button11.Text = "Button11"
+        Me.Button11.Text = "Pas personnalisés"
         '
         'Button12
         '
@@ -705,28 +707,28 @@ Partial Class Form1
         Me.Button32.Location = New System.Drawing.Point(110, 99)
         Me.Button32.Size = New System.Drawing.Size(100, 23)
         Me.Button32.Name = "Button32"
-        Me.Button32.Text = "Button32"
+        Me.Button32.Text = "Histogramme"
         '
         'Button33
         '
         Me.Button33.Location = New System.Drawing.Point(6, 18)
         Me.Button33.Size = New System.Drawing.Size(100, 23)
         Me.Button33.Name = "Button33"
-        Me.Button33.Text = "Button33"
+        Me.Button33.Text = "Valider"
         '
         'Button36
         '
         Me.Button36.Location = New System.Drawing.Point(214, 18)
         Me.Button36.Size = New System.Drawing.Size(100, 23)
         Me.Button36.Name = "Button36"
-        Me.Button36.Text = "Button36"
+        Me.Button36.Text = "Trames…"
         '
         'Button37
         '
         Me.Button37.Location = New System.Drawing.Point(6, 45)
         Me.Button37.Size = New System.Drawing.Size(100, 23)
         Me.Button37.Name = "Button37"
-        Me.Button37.Text = "Button37"
+        Me.Button37.Text = "Fermer"
         '
         'Button38
         '
@@ -761,7 +763,7 @@ Partial Class Form1
         Me.Button43.Location = New System.Drawing.Point(6, 18)
         Me.Button43.Size = New System.Drawing.Size(100, 23)
         Me.Button43.Name = "Button43"
-        Me.Button43.Text = "Button43"
+        Me.Button43.Text = "Appliquer"
         '
         'Button44
         '
@@ -782,7 +784,7 @@ Partial Class Form1
         Me.Button46.Location = New System.Drawing.Point(110, 45)
         Me.Button46.Size = New System.Drawing.Size(100, 23)
         Me.Button46.Name = "Button46"
-        Me.Button46.Text = "Button46"
+        Me.Button46.Text = "Appliquer"
         '
         'Button50
         '
@@ -817,35 +819,35 @@ Partial Class Form1
         Me.Button77.Location = New System.Drawing.Point(214, 45)
         Me.Button77.Size = New System.Drawing.Size(100, 23)
         Me.Button77.Name = "Button77"
-        Me.Button77.Text = "Button77"
+        Me.Button77.Text = "Appliquer"
         '
         'Button78
         '
         Me.Button78.Location = New System.Drawing.Point(214, 99)
         Me.Button78.Size = New System.Drawing.Size(100, 23)
         Me.Button78.Name = "Button78"
-        Me.Button78.Text = "Button78"
+        Me.Button78.Text = ""
         '
         'Button79
         '
         Me.Button79.Location = New System.Drawing.Point(6, 126)
         Me.Button79.Size = New System.Drawing.Size(100, 23)
         Me.Button79.Name = "Button79"
-        Me.Button79.Text = "Button79"
+        Me.Button79.Text = ""
         '
         'Button86
         '
         Me.Button86.Location = New System.Drawing.Point(6, 18)
         Me.Button86.Size = New System.Drawing.Size(100, 23)
         Me.Button86.Name = "Button86"
-        Me.Button86.Text = "Button86"
+        Me.Button86.Text = "Copier"
         '
         'Button94
         '
         Me.Button94.Location = New System.Drawing.Point(6, 72)
         Me.Button94.Size = New System.Drawing.Size(100, 23)
         Me.Button94.Name = "Button94"
-        Me.Button94.Text = "Button94"
+        Me.Button94.Text = "Filtrer"
         '
         'Button96
         '
@@ -888,7 +890,7 @@ Partial Class Form1
         Me.CheckBox2.Location = New System.Drawing.Point(110, 72)
         Me.CheckBox2.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox2.Name = "CheckBox2"
-        Me.CheckBox2.Text = "CheckBox2"
+        Me.CheckBox2.Text = "Borne de divergence"
         Me.CheckBox2.Checked = True
         '
         'CheckBox3
@@ -904,70 +906,70 @@ Partial Class Form1
         Me.CheckBox4.Location = New System.Drawing.Point(6, 18)
         Me.CheckBox4.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox4.Name = "CheckBox4"
-        Me.CheckBox4.Text = "CheckBox4"
+        Me.CheckBox4.Text = "Trames"
         '
         'CheckBox5
         '
         Me.CheckBox5.Location = New System.Drawing.Point(110, 18)
         Me.CheckBox5.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox5.Name = "CheckBox5"
-        Me.CheckBox5.Text = "CheckBox5"
+        Me.CheckBox5.Text = ""
         '
         'CheckBox6
         '
         Me.CheckBox6.Location = New System.Drawing.Point(160, 18)
         Me.CheckBox6.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox6.Name = "CheckBox6"
-        Me.CheckBox6.Text = "CheckBox6"
+        Me.CheckBox6.Text = "Points de mesure"
         '
         'CheckBox7
         '
         Me.CheckBox7.Location = New System.Drawing.Point(6, 18)
         Me.CheckBox7.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox7.Name = "CheckBox7"
-        Me.CheckBox7.Text = "CheckBox7"
+        Me.CheckBox7.Text = "Limites d'influence"
         '
         'CheckBox8
         '
         Me.CheckBox8.Location = New System.Drawing.Point(160, 18)
         Me.CheckBox8.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox8.Name = "CheckBox8"
-        Me.CheckBox8.Text = "CheckBox8"
+        Me.CheckBox8.Text = "Découper sur le fond"
         '
         'CheckBox9
         '
         Me.CheckBox9.Location = New System.Drawing.Point(6, 45)
         Me.CheckBox9.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox9.Name = "CheckBox9"
-        Me.CheckBox9.Text = "CheckBox9"
+        Me.CheckBox9.Text = ""
         '
         'CheckBox10
         '
         Me.CheckBox10.Location = New System.Drawing.Point(6, 42)
         Me.CheckBox10.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox10.Name = "CheckBox10"
-        Me.CheckBox10.Text = "CheckBox10"
+        Me.CheckBox10.Text = "Points de mesure"
         '
         'CheckBox11
         '
         Me.CheckBox11.Location = New System.Drawing.Point(6, 42)
         Me.CheckBox11.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox11.Name = "CheckBox11"
-        Me.CheckBox11.Text = "CheckBox11"
+        Me.CheckBox11.Text = "Découper sur le fond"
         '
         'CheckBox17
         '
         Me.CheckBox17.Location = New System.Drawing.Point(160, 42)
         Me.CheckBox17.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox17.Name = "CheckBox17"
-        Me.CheckBox17.Text = "CheckBox17"
+        Me.CheckBox17.Text = "Inverser les couleurs"
         '
         'CheckBox18
         '
         Me.CheckBox18.Location = New System.Drawing.Point(6, 66)
         Me.CheckBox18.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox18.Name = "CheckBox18"
-        Me.CheckBox18.Text = "CheckBox18"
+        Me.CheckBox18.Text = "Estimations et résidus"
         '
         'CheckBox19
         '
@@ -981,35 +983,35 @@ Partial Class Form1
         Me.CheckBox20.Location = New System.Drawing.Point(6, 152)
         Me.CheckBox20.Size = New System.Drawing.Size(200, 20)
         Me.CheckBox20.Name = "CheckBox20"
-        Me.CheckBox20.Text = "CheckBox20"
+        Me.CheckBox20.Text = "Rangs"
         '
         'CheckBox21
         '
         Me.CheckBox21.Location = New System.Drawing.Point(6, 45)
         Me.CheckBox21.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox21.Name = "CheckBox21"
-        Me.CheckBox21.Text = "CheckBox21"
+        Me.CheckBox21.Text = "Valeur cercle vide"
         '
         'CheckBox22
         '
         Me.CheckBox22.Location = New System.Drawing.Point(160, 99)
         Me.CheckBox22.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox22.Name = "CheckBox22"
-        Me.CheckBox22.Text = "CheckBox22"
+        Me.CheckBox22.Text = "Valeur cercle max."
         '
         'CheckBox23
         '
         Me.CheckBox23.Location = New System.Drawing.Point(6, 378)
         Me.CheckBox23.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox23.Name = "CheckBox23"
-        Me.CheckBox23.Text = "CheckBox23"
+        Me.CheckBox23.Text = "Identifiants"
         '
         'CheckBox24
         '
         Me.CheckBox24.Location = New System.Drawing.Point(160, 378)
         Me.CheckBox24.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox24.Name = "CheckBox24"
-        Me.CheckBox24.Text = "CheckBox24"
+        Me.CheckBox24.Text = "Borner les axes"
         '
         'CheckBox25
         '
@@ -1024,35 +1026,35 @@ Partial Class Form1
         Me.CheckBox26.Location = New System.Drawing.Point(6, 123)
         Me.CheckBox26.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox26.Name = "CheckBox26"
-        Me.CheckBox26.Text = "CheckBox26"
+        Me.CheckBox26.Text = "Graphe de contiguïté"
         '
         'CheckBox27
         '
         Me.CheckBox27.Location = New System.Drawing.Point(160, 123)
         Me.CheckBox27.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox27.Name = "CheckBox27"
-        Me.CheckBox27.Text = "CheckBox27"
+        Me.CheckBox27.Text = "Identifiant"
         '
         'CheckBox28
         '
         Me.CheckBox28.Location = New System.Drawing.Point(6, 147)
         Me.CheckBox28.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox28.Name = "CheckBox28"
-        Me.CheckBox28.Text = "CheckBox28"
+        Me.CheckBox28.Text = "Nom"
         '
         'CheckBox29
         '
         Me.CheckBox29.Location = New System.Drawing.Point(160, 147)
         Me.CheckBox29.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox29.Name = "CheckBox29"
-        Me.CheckBox29.Text = "CheckBox29"
+        Me.CheckBox29.Text = "Valeur"
         '
         'CheckBox31
         '
         Me.CheckBox31.Location = New System.Drawing.Point(6, 69)
         Me.CheckBox31.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox31.Name = "CheckBox31"
-        Me.CheckBox31.Text = "CheckBox31"
+        Me.CheckBox31.Text = "Cercles affrontés"
         '
         'CheckBox32
         '
@@ -1066,28 +1068,28 @@ Partial Class Form1
         Me.CheckBox33.Location = New System.Drawing.Point(160, 66)
         Me.CheckBox33.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox33.Name = "CheckBox33"
-        Me.CheckBox33.Text = "CheckBox33"
+        Me.CheckBox33.Text = "Gradient d'influence"
         '
         'CheckBox34
         '
         Me.CheckBox34.Location = New System.Drawing.Point(6, 171)
         Me.CheckBox34.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox34.Name = "CheckBox34"
-        Me.CheckBox34.Text = "CheckBox34"
+        Me.CheckBox34.Text = "Numéro"
         '
         'CheckBox35
         '
         Me.CheckBox35.Location = New System.Drawing.Point(6, 18)
         Me.CheckBox35.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox35.Name = "CheckBox35"
-        Me.CheckBox35.Text = "CheckBox35"
+        Me.CheckBox35.Text = "Zéro = manquant"
         '
         'CheckBox36
         '
         Me.CheckBox36.Location = New System.Drawing.Point(6, 18)
         Me.CheckBox36.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox36.Name = "CheckBox36"
-        Me.CheckBox36.Text = "CheckBox36"
+        Me.CheckBox36.Text = "Contour noir"
         '
         'CheckBox38
         '
@@ -1115,7 +1117,7 @@ Partial Class Form1
         Me.CheckBox42.Location = New System.Drawing.Point(6, 195)
         Me.CheckBox42.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox42.Name = "CheckBox42"
-        Me.CheckBox42.Text = "CheckBox42"
+        Me.CheckBox42.Text = "Voir la choroplèthe"
         Me.CheckBox42.Checked = True
         '
         'CheckedListBox1
@@ -1189,7 +1191,7 @@ Partial Class Form1
         Me.GroupBox1.Location = New System.Drawing.Point(160, 69)
         Me.GroupBox1.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Text = "GroupBox1"
+        Me.GroupBox1.Text = "Modalités"
         Me.GroupBox1.Visible = False
         '
         'GroupBox2
@@ -1259,14 +1261,14 @@ Partial Class Form1
         Me.GroupBox6.Location = New System.Drawing.Point(160, 139)
         Me.GroupBox6.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox6.Name = "GroupBox6"
-        Me.GroupBox6.Text = "GroupBox6"
+        Me.GroupBox6.Text = ""
         '
         'GroupBox7
         '
         Me.GroupBox7.Location = New System.Drawing.Point(224, 69)
         Me.GroupBox7.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox7.Name = "GroupBox7"
-        Me.GroupBox7.Text = "GroupBox7"
+        Me.GroupBox7.Text = ""
         Me.GroupBox7.Visible = False
         '
         'GroupBox8
@@ -1274,7 +1276,7 @@ Partial Class Form1
         Me.GroupBox8.Location = New System.Drawing.Point(6, 103)
         Me.GroupBox8.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox8.Name = "GroupBox8"
-        Me.GroupBox8.Text = "GroupBox8"
+        Me.GroupBox8.Text = "Histogramme"
         Me.GroupBox8.Visible = False
         '
         'GroupBox9
@@ -1292,7 +1294,7 @@ Partial Class Form1
         Me.GroupBox10.Location = New System.Drawing.Point(160, 18)
         Me.GroupBox10.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox10.Name = "GroupBox10"
-        Me.GroupBox10.Text = "GroupBox10"
+        Me.GroupBox10.Text = "Trames"
         Me.GroupBox10.Visible = False
         '
         'GroupBox12
@@ -1320,7 +1322,7 @@ Partial Class Form1
         Me.GroupBox14.Location = New System.Drawing.Point(70, 103)
         Me.GroupBox14.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox14.Name = "GroupBox14"
-        Me.GroupBox14.Text = "GroupBox14"
+        Me.GroupBox14.Text = "Paramètres cartographiques"
         Me.GroupBox14.Visible = False
         '
         'GroupBox15
@@ -1328,14 +1330,14 @@ Partial Class Form1
         Me.GroupBox15.Location = New System.Drawing.Point(160, 45)
         Me.GroupBox15.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox15.Name = "GroupBox15"
-        Me.GroupBox15.Text = "GroupBox15"
+        Me.GroupBox15.Text = ""
         '
         'GroupBox16
         '
         Me.GroupBox16.Location = New System.Drawing.Point(134, 103)
         Me.GroupBox16.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox16.Name = "GroupBox16"
-        Me.GroupBox16.Text = "GroupBox16"
+        Me.GroupBox16.Text = "Densité de points"
         Me.GroupBox16.Visible = False
         '
         'GroupBox17
@@ -1343,7 +1345,7 @@ Partial Class Form1
         Me.GroupBox17.Location = New System.Drawing.Point(224, 139)
         Me.GroupBox17.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox17.Name = "GroupBox17"
-        Me.GroupBox17.Text = "GroupBox17"
+        Me.GroupBox17.Text = "Lissage"
         Me.GroupBox17.Visible = False
         '
         'GroupBox18
@@ -1363,7 +1365,7 @@ Partial Class Form1
         Me.GroupBox19.Location = New System.Drawing.Point(6, 173)
         Me.GroupBox19.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox19.Name = "GroupBox19"
-        Me.GroupBox19.Text = "GroupBox19"
+        Me.GroupBox19.Text = "Huff"
         Me.GroupBox19.Visible = False
         '
         'GroupBox20
@@ -1371,14 +1373,14 @@ Partial Class Form1
         Me.GroupBox20.Location = New System.Drawing.Point(224, 45)
         Me.GroupBox20.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox20.Name = "GroupBox20"
-        Me.GroupBox20.Text = "GroupBox20"
+        Me.GroupBox20.Text = ""
         '
         'GroupBox21
         '
         Me.GroupBox21.Location = New System.Drawing.Point(6, 79)
         Me.GroupBox21.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox21.Name = "GroupBox21"
-        Me.GroupBox21.Text = "GroupBox21"
+        Me.GroupBox21.Text = "Choix du calque"
         '
         'GroupBox23
         '
@@ -1414,7 +1416,7 @@ Partial Class Form1
         Me.GroupBox24.Location = New System.Drawing.Point(0, 0)
         Me.GroupBox24.Size = New System.Drawing.Size(1000, 600)
         Me.GroupBox24.Name = "GroupBox24"
-        Me.GroupBox24.Text = "GroupBox24"
+        Me.GroupBox24.Text = "Résultats"
         Me.GroupBox24.Visible = False
         '
         'GroupBox25
@@ -1422,7 +1424,7 @@ Partial Class Form1
         Me.GroupBox25.Location = New System.Drawing.Point(6, 18)
         Me.GroupBox25.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox25.Name = "GroupBox25"
-        Me.GroupBox25.Text = "GroupBox25"
+        Me.GroupBox25.Text = ""
         Me.GroupBox25.Visible = False
         '
         'GroupBox26
@@ -1430,7 +1432,7 @@ Partial Class Form1
         Me.GroupBox26.Location = New System.Drawing.Point(110, 18)
         Me.GroupBox26.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox26.Name = "GroupBox26"
-        Me.GroupBox26.Text = "GroupBox26"
+        Me.GroupBox26.Text = ""
         '
         'GroupBox27
         '
@@ -1446,28 +1448,28 @@ Partial Class Form1
         Me.GroupBox28.Location = New System.Drawing.Point(6, 141)
         Me.GroupBox28.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox28.Name = "GroupBox28"
-        Me.GroupBox28.Text = "GroupBox28"
+        Me.GroupBox28.Text = "Filtre des modalités"
         '
         'GroupBox29
         '
         Me.GroupBox29.Location = New System.Drawing.Point(110, 18)
         Me.GroupBox29.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox29.Name = "GroupBox29"
-        Me.GroupBox29.Text = "GroupBox29"
+        Me.GroupBox29.Text = ""
         '
         'GroupBox30
         '
         Me.GroupBox30.Location = New System.Drawing.Point(174, 18)
         Me.GroupBox30.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox30.Name = "GroupBox30"
-        Me.GroupBox30.Text = "GroupBox30"
+        Me.GroupBox30.Text = "Couleurs"
         '
         'GroupBox31
         '
         Me.GroupBox31.Location = New System.Drawing.Point(238, 18)
         Me.GroupBox31.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox31.Name = "GroupBox31"
-        Me.GroupBox31.Text = "GroupBox31"
+        Me.GroupBox31.Text = ""
         Me.GroupBox31.Visible = False
         '
         'GroupBox32
@@ -1475,35 +1477,35 @@ Partial Class Form1
         Me.GroupBox32.Location = New System.Drawing.Point(6, 52)
         Me.GroupBox32.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox32.Name = "GroupBox32"
-        Me.GroupBox32.Text = "GroupBox32"
+        Me.GroupBox32.Text = ""
         '
         'GroupBox33
         '
         Me.GroupBox33.Location = New System.Drawing.Point(70, 52)
         Me.GroupBox33.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox33.Name = "GroupBox33"
-        Me.GroupBox33.Text = "GroupBox33"
+        Me.GroupBox33.Text = "Couleur de fond"
         '
         'GroupBox34
         '
         Me.GroupBox34.Location = New System.Drawing.Point(134, 52)
         Me.GroupBox34.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox34.Name = "GroupBox34"
-        Me.GroupBox34.Text = "GroupBox34"
+        Me.GroupBox34.Text = "Couleur des contours"
         '
         'GroupBox35
         '
         Me.GroupBox35.Location = New System.Drawing.Point(198, 52)
         Me.GroupBox35.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox35.Name = "GroupBox35"
-        Me.GroupBox35.Text = "GroupBox35"
+        Me.GroupBox35.Text = ""
         '
         'GroupBox36
         '
         Me.GroupBox36.Location = New System.Drawing.Point(198, 103)
         Me.GroupBox36.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox36.Name = "GroupBox36"
-        Me.GroupBox36.Text = "GroupBox36"
+        Me.GroupBox36.Text = "Couleurs des variables"
         Me.GroupBox36.Visible = False
         '
         'GroupBox37
@@ -1511,147 +1513,147 @@ Partial Class Form1
         Me.GroupBox37.Location = New System.Drawing.Point(262, 103)
         Me.GroupBox37.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox37.Name = "GroupBox37"
-        Me.GroupBox37.Text = "GroupBox37"
+        Me.GroupBox37.Text = "Couleurs"
         '
         'GroupBox38
         '
         Me.GroupBox38.Location = New System.Drawing.Point(6, 18)
         Me.GroupBox38.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox38.Name = "GroupBox38"
-        Me.GroupBox38.Text = "GroupBox38"
+        Me.GroupBox38.Text = "Schéma de couleurs"
         '
         'Label1
         '
         Me.Label1.Location = New System.Drawing.Point(6, 18)
         Me.Label1.Size = New System.Drawing.Size(150, 16)
         Me.Label1.Name = "Label1"
-        Me.Label1.Text = "Label1"
+        Me.Label1.Text = ""
         '
         'Label5
         '
         Me.Label5.Location = New System.Drawing.Point(6, 137)
         Me.Label5.Size = New System.Drawing.Size(150, 16)
         Me.Label5.Name = "Label5"
-        Me.Label5.Text = "Label5"
+        Me.Label5.Text = ""
         '
         'Label6
         '
         Me.Label6.Location = New System.Drawing.Point(160, 137)
         Me.Label6.Size = New System.Drawing.Size(150, 16)
         Me.Label6.Name = "Label6"
-        Me.Label6.Text = "Label6"
+        Me.Label6.Text = "Mode de discrétisation"
         '
         'Label8
         '
         Me.Label8.Location = New System.Drawing.Point(6, 18)
         Me.Label8.Size = New System.Drawing.Size(150, 16)
         Me.Label8.Name = "Label8"
-        Me.Label8.Text = "Label8"
+        Me.Label8.Text = ""
         '
         'Label10
         '
         Me.Label10.Location = New System.Drawing.Point(6, 157)
         Me.Label10.Size = New System.Drawing.Size(150, 16)
         Me.Label10.Name = "Label10"
-        Me.Label10.Text = "Label10"
+        Me.Label10.Text = "Taille maximale"
         '
         'Label11
         '
         Me.Label11.Location = New System.Drawing.Point(160, 157)
         Me.Label11.Size = New System.Drawing.Size(150, 16)
         Me.Label11.Name = "Label11"
-        Me.Label11.Text = "Label11"
+        Me.Label11.Text = "Couleur des cercles"
         '
         'Label12
         '
         Me.Label12.Location = New System.Drawing.Point(6, 177)
         Me.Label12.Size = New System.Drawing.Size(150, 16)
         Me.Label12.Name = "Label12"
-        Me.Label12.Text = "Label12"
+        Me.Label12.Text = "Réserver les petits"
         '
         'Label19
         '
         Me.Label19.Location = New System.Drawing.Point(160, 177)
         Me.Label19.Size = New System.Drawing.Size(150, 16)
         Me.Label19.Name = "Label19"
-        Me.Label19.Text = "Label19"
+        Me.Label19.Text = ""
         '
         'Label21
         '
         Me.Label21.Location = New System.Drawing.Point(6, 197)
         Me.Label21.Size = New System.Drawing.Size(150, 16)
         Me.Label21.Name = "Label21"
-        Me.Label21.Text = "Label21"
+        Me.Label21.Text = "Couleur des points"
         '
         'Label22
         '
         Me.Label22.Location = New System.Drawing.Point(70, 173)
         Me.Label22.Size = New System.Drawing.Size(150, 16)
         Me.Label22.Name = "Label22"
-        Me.Label22.Text = "Label22"
+        Me.Label22.Text = "Pas"
         '
         'Label23
         '
         Me.Label23.Location = New System.Drawing.Point(6, 18)
         Me.Label23.Size = New System.Drawing.Size(150, 16)
         Me.Label23.Name = "Label23"
-        Me.Label23.Text = "Label23"
+        Me.Label23.Text = ""
         '
         'Label28
         '
         Me.Label28.Location = New System.Drawing.Point(6, 207)
         Me.Label28.Size = New System.Drawing.Size(150, 16)
         Me.Label28.Name = "Label28"
-        Me.Label28.Text = "Label28"
+        Me.Label28.Text = ""
         '
         'Label29
         '
         Me.Label29.Location = New System.Drawing.Point(160, 207)
         Me.Label29.Size = New System.Drawing.Size(150, 16)
         Me.Label29.Name = "Label29"
-        Me.Label29.Text = "Label29"
+        Me.Label29.Text = ""
         '
         'Label50
         '
         Me.Label50.Location = New System.Drawing.Point(6, 227)
         Me.Label50.Size = New System.Drawing.Size(150, 16)
         Me.Label50.Name = "Label50"
-        Me.Label50.Text = "Label50"
+        Me.Label50.Text = "Niveaux hiérarchiques"
         '
         'Label54
         '
         Me.Label54.Location = New System.Drawing.Point(160, 227)
         Me.Label54.Size = New System.Drawing.Size(150, 16)
         Me.Label54.Name = "Label54"
-        Me.Label54.Text = "Label54"
+        Me.Label54.Text = ""
         '
         'Label56
         '
         Me.Label56.Location = New System.Drawing.Point(6, 200)
         Me.Label56.Size = New System.Drawing.Size(150, 16)
         Me.Label56.Name = "Label56"
-        Me.Label56.Text = "Label56"
+        Me.Label56.Text = "Unités supplémentaires"
         '
         'Label62
         '
         Me.Label62.Location = New System.Drawing.Point(6, 202)
         Me.Label62.Size = New System.Drawing.Size(150, 16)
         Me.Label62.Name = "Label62"
-        Me.Label62.Text = "Label62"
+        Me.Label62.Text = ""
         '
         'Label63
         '
         Me.Label63.Location = New System.Drawing.Point(512, 0)
         Me.Label63.Size = New System.Drawing.Size(150, 16)
         Me.Label63.Name = "Label63"
-        Me.Label63.Text = "Label63"
+        Me.Label63.Text = "Colorier selon"
         '
         'Label66
         '
         Me.Label66.Location = New System.Drawing.Point(6, 18)
         Me.Label66.Size = New System.Drawing.Size(150, 16)
         Me.Label66.Name = "Label66"
-        Me.Label66.Text = "Label66"
+        Me.Label66.Text = "Alias"
         '
         'Label71
         '
@@ -1700,49 +1702,49 @@ Partial Class Form1
         Me.Label77.Location = New System.Drawing.Point(6, 178)
         Me.Label77.Size = New System.Drawing.Size(150, 16)
         Me.Label77.Name = "Label77"
-        Me.Label77.Text = "Label77"
+        Me.Label77.Text = ""
         '
         'Label79
         '
         Me.Label79.Location = New System.Drawing.Point(160, 195)
         Me.Label79.Size = New System.Drawing.Size(150, 16)
         Me.Label79.Name = "Label79"
-        Me.Label79.Text = "Label79"
+        Me.Label79.Text = ""
         '
         'Label83
         '
         Me.Label83.Location = New System.Drawing.Point(70, 79)
         Me.Label83.Size = New System.Drawing.Size(150, 16)
         Me.Label83.Name = "Label83"
-        Me.Label83.Text = "Label83"
+        Me.Label83.Text = "Pour ce type de carte vous pouvez :"
         '
         'Label85
         '
         Me.Label85.Location = New System.Drawing.Point(6, 86)
         Me.Label85.Size = New System.Drawing.Size(150, 16)
         Me.Label85.Name = "Label85"
-        Me.Label85.Text = "Label85"
+        Me.Label85.Text = ""
         '
         'Label86
         '
         Me.Label86.Location = New System.Drawing.Point(160, 86)
         Me.Label86.Size = New System.Drawing.Size(150, 16)
         Me.Label86.Name = "Label86"
-        Me.Label86.Text = "Label86"
+        Me.Label86.Text = ""
         '
         'Label89
         '
         Me.Label89.Location = New System.Drawing.Point(6, 106)
         Me.Label89.Size = New System.Drawing.Size(150, 16)
         Me.Label89.Name = "Label89"
-        Me.Label89.Text = "Label89"
+        Me.Label89.Text = ""
         '
         'Label90
         '
         Me.Label90.Location = New System.Drawing.Point(160, 106)
         Me.Label90.Size = New System.Drawing.Size(150, 16)
         Me.Label90.Name = "Label90"
-        Me.Label90.Text = "Label90"
+        Me.Label90.Text = ""
         '
         'ListBox1
         '
@@ -1837,6 +1839,7 @@ Partial Class Form1
         Me.NumericUpDown2.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown2.Name = "NumericUpDown2"
         Me.NumericUpDown2.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown2.Value = New Decimal(New Integer() {6, 0, 0, 0})
         '
         'NumericUpDown3
         '
@@ -1974,6 +1977,7 @@ Partial Class Form1
         Me.NumericUpDown24.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown24.Name = "NumericUpDown24"
         Me.NumericUpDown24.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown24.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'NumericUpDown25
         '
@@ -2363,35 +2367,36 @@ Partial Class Form1
         Me.RadioButton1.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton1.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton1.Name = "RadioButton1"
-        Me.RadioButton1.Text = "RadioButton1"
+        Me.RadioButton1.Text = "Points"
+        Me.RadioButton1.Checked = True
         '
         'RadioButton2
         '
         Me.RadioButton2.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton2.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton2.Name = "RadioButton2"
-        Me.RadioButton2.Text = "RadioButton2"
+        Me.RadioButton2.Text = "Lignes"
         '
         'RadioButton3
         '
         Me.RadioButton3.Location = New System.Drawing.Point(6, 28)
         Me.RadioButton3.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton3.Name = "RadioButton3"
-        Me.RadioButton3.Text = "RadioButton3"
+        Me.RadioButton3.Text = "Lignes à 90°"
         '
         'RadioButton4
         '
         Me.RadioButton4.Location = New System.Drawing.Point(160, 28)
         Me.RadioButton4.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton4.Name = "RadioButton4"
-        Me.RadioButton4.Text = "RadioButton4"
+        Me.RadioButton4.Text = "Lignes à 45°"
         '
         'RadioButton5
         '
         Me.RadioButton5.Location = New System.Drawing.Point(6, 52)
         Me.RadioButton5.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton5.Name = "RadioButton5"
-        Me.RadioButton5.Text = "RadioButton5"
+        Me.RadioButton5.Text = "Lignes à 135°"
         '
         'RadioButton6
         '
@@ -2412,126 +2417,128 @@ Partial Class Form1
         Me.RadioButton9.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton9.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton9.Name = "RadioButton9"
-        Me.RadioButton9.Text = "RadioButton9"
+        Me.RadioButton9.Text = "Rouge"
+        Me.RadioButton9.Checked = True
         '
         'RadioButton10
         '
         Me.RadioButton10.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton10.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton10.Name = "RadioButton10"
-        Me.RadioButton10.Text = "RadioButton10"
+        Me.RadioButton10.Text = "Bleu"
         '
         'RadioButton11
         '
         Me.RadioButton11.Location = New System.Drawing.Point(6, 28)
         Me.RadioButton11.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton11.Name = "RadioButton11"
-        Me.RadioButton11.Text = "RadioButton11"
+        Me.RadioButton11.Text = "Violet"
         '
         'RadioButton12
         '
         Me.RadioButton12.Location = New System.Drawing.Point(160, 28)
         Me.RadioButton12.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton12.Name = "RadioButton12"
-        Me.RadioButton12.Text = "RadioButton12"
+        Me.RadioButton12.Text = "Vert"
         '
         'RadioButton13
         '
         Me.RadioButton13.Location = New System.Drawing.Point(6, 52)
         Me.RadioButton13.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton13.Name = "RadioButton13"
-        Me.RadioButton13.Text = "RadioButton13"
+        Me.RadioButton13.Text = "Gris"
         '
         'RadioButton14
         '
         Me.RadioButton14.Location = New System.Drawing.Point(160, 52)
         Me.RadioButton14.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton14.Name = "RadioButton14"
-        Me.RadioButton14.Text = "RadioButton14"
+        Me.RadioButton14.Text = "Bleu / rouge"
         '
         'RadioButton15
         '
         Me.RadioButton15.Location = New System.Drawing.Point(6, 76)
         Me.RadioButton15.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton15.Name = "RadioButton15"
-        Me.RadioButton15.Text = "RadioButton15"
+        Me.RadioButton15.Text = "Mauve"
         '
         'RadioButton16
         '
         Me.RadioButton16.Location = New System.Drawing.Point(160, 76)
         Me.RadioButton16.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton16.Name = "RadioButton16"
-        Me.RadioButton16.Text = "RadioButton16"
+        Me.RadioButton16.Text = "Olive"
         '
         'RadioButton17
         '
         Me.RadioButton17.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton17.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton17.Name = "RadioButton17"
-        Me.RadioButton17.Text = "RadioButton17"
+        Me.RadioButton17.Text = "Olive"
+        Me.RadioButton17.Checked = True
         '
         'RadioButton18
         '
         Me.RadioButton18.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton18.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton18.Name = "RadioButton18"
-        Me.RadioButton18.Text = "RadioButton18"
+        Me.RadioButton18.Text = "Mauve"
         '
         'RadioButton19
         '
         Me.RadioButton19.Location = New System.Drawing.Point(6, 28)
         Me.RadioButton19.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton19.Name = "RadioButton19"
-        Me.RadioButton19.Text = "RadioButton19"
+        Me.RadioButton19.Text = "Bleu / rouge"
         '
         'RadioButton20
         '
         Me.RadioButton20.Location = New System.Drawing.Point(160, 28)
         Me.RadioButton20.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton20.Name = "RadioButton20"
-        Me.RadioButton20.Text = "RadioButton20"
+        Me.RadioButton20.Text = "Violet"
         '
         'RadioButton21
         '
         Me.RadioButton21.Location = New System.Drawing.Point(6, 52)
         Me.RadioButton21.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton21.Name = "RadioButton21"
-        Me.RadioButton21.Text = "RadioButton21"
+        Me.RadioButton21.Text = "Gris"
         '
         'RadioButton22
         '
         Me.RadioButton22.Location = New System.Drawing.Point(160, 52)
         Me.RadioButton22.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton22.Name = "RadioButton22"
-        Me.RadioButton22.Text = "RadioButton22"
+        Me.RadioButton22.Text = "Bleu"
         '
         'RadioButton23
         '
         Me.RadioButton23.Location = New System.Drawing.Point(6, 76)
         Me.RadioButton23.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton23.Name = "RadioButton23"
-        Me.RadioButton23.Text = "RadioButton23"
+        Me.RadioButton23.Text = "Vert"
         '
         'RadioButton24
         '
         Me.RadioButton24.Location = New System.Drawing.Point(160, 76)
         Me.RadioButton24.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton24.Name = "RadioButton24"
-        Me.RadioButton24.Text = "RadioButton24"
+        Me.RadioButton24.Text = "Rouge"
         '
         'RadioButton25
         '
         Me.RadioButton25.Location = New System.Drawing.Point(6, 100)
         Me.RadioButton25.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton25.Name = "RadioButton25"
-        Me.RadioButton25.Text = "RadioButton25"
+        Me.RadioButton25.Text = "Vert / rouge"
         '
         'RadioButton26
         '
         Me.RadioButton26.Location = New System.Drawing.Point(6, 100)
         Me.RadioButton26.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton26.Name = "RadioButton26"
-        Me.RadioButton26.Text = "RadioButton26"
+        Me.RadioButton26.Text = "Vert / rouge"
         '
         'RadioButton27
         '
@@ -2609,49 +2616,50 @@ Partial Class Form1
         Me.RadioButton37.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton37.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton37.Name = "RadioButton37"
-        Me.RadioButton37.Text = "RadioButton37"
+        Me.RadioButton37.Text = "Profils"
         '
         'RadioButton38
         '
         Me.RadioButton38.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton38.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton38.Name = "RadioButton38"
-        Me.RadioButton38.Text = "RadioButton38"
+        Me.RadioButton38.Text = "Arbre"
+        Me.RadioButton38.Checked = True
         '
         'RadioButton39
         '
         Me.RadioButton39.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton39.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton39.Name = "RadioButton39"
-        Me.RadioButton39.Text = "RadioButton39"
+        Me.RadioButton39.Text = "Variables"
         '
         'RadioButton40
         '
         Me.RadioButton40.Location = New System.Drawing.Point(6, 22)
         Me.RadioButton40.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton40.Name = "RadioButton40"
-        Me.RadioButton40.Text = "RadioButton40"
+        Me.RadioButton40.Text = "Observations"
         '
         'RadioButton41
         '
         Me.RadioButton41.Location = New System.Drawing.Point(6, 40)
         Me.RadioButton41.Size = New System.Drawing.Size(180, 20)
         Me.RadioButton41.Name = "RadioButton41"
-        Me.RadioButton41.Text = "RadioButton41"
+        Me.RadioButton41.Text = "Variables et observations"
         '
         'RadioButton42
         '
         Me.RadioButton42.Location = New System.Drawing.Point(160, 100)
         Me.RadioButton42.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton42.Name = "RadioButton42"
-        Me.RadioButton42.Text = "RadioButton42"
+        Me.RadioButton42.Text = "Marron"
         '
         'RadioButton43
         '
         Me.RadioButton43.Location = New System.Drawing.Point(160, 100)
         Me.RadioButton43.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton43.Name = "RadioButton43"
-        Me.RadioButton43.Text = "RadioButton43"
+        Me.RadioButton43.Text = "Marron"
         '
         'RadioButton44
         '
@@ -2686,7 +2694,7 @@ Partial Class Form1
         Me.RadioButton48.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton48.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton48.Name = "RadioButton48"
-        Me.RadioButton48.Text = "RadioButton48"
+        Me.RadioButton48.Text = "Sans référence"
         Me.RadioButton48.Checked = True
         '
         'RadioButton49
@@ -2708,7 +2716,7 @@ Partial Class Form1
         Me.RadioButton51.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton51.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton51.Name = "RadioButton51"
-        Me.RadioButton51.Text = "RadioButton51"
+        Me.RadioButton51.Text = "Cercles"
         Me.RadioButton51.Checked = True
         '
         'RadioButton52
@@ -2716,7 +2724,7 @@ Partial Class Form1
         Me.RadioButton52.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton52.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton52.Name = "RadioButton52"
-        Me.RadioButton52.Text = "RadioButton52"
+        Me.RadioButton52.Text = "Sphères"
         '
         'RadioButton55
         '
@@ -2793,7 +2801,7 @@ Partial Class Form1
         Me.RadioButton65.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton65.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton65.Name = "RadioButton65"
-        Me.RadioButton65.Text = "RadioButton65"
+        Me.RadioButton65.Text = "Ordre numérique"
         Me.RadioButton65.Checked = True
         '
         'RadioButton66
@@ -2801,7 +2809,7 @@ Partial Class Form1
         Me.RadioButton66.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton66.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton66.Name = "RadioButton66"
-        Me.RadioButton66.Text = "RadioButton66"
+        Me.RadioButton66.Text = "Ordre alphabétique"
         '
         'RadioButton67
         '
@@ -2823,14 +2831,14 @@ Partial Class Form1
         Me.RadioButton69.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton69.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton69.Name = "RadioButton69"
-        Me.RadioButton69.Text = "RadioButton69"
+        Me.RadioButton69.Text = "Petit repère"
         '
         'RadioButton72
         '
         Me.RadioButton72.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton72.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton72.Name = "RadioButton72"
-        Me.RadioButton72.Text = "RadioButton72"
+        Me.RadioButton72.Text = "Identifiant d'abord"
         '
         'RadioButton73
         '
@@ -2865,49 +2873,50 @@ Partial Class Form1
         Me.RadioButton87.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton87.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton87.Name = "RadioButton87"
-        Me.RadioButton87.Text = "RadioButton87"
+        Me.RadioButton87.Text = "Couleur 1"
         '
         'RadioButton88
         '
         Me.RadioButton88.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton88.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton88.Name = "RadioButton88"
-        Me.RadioButton88.Text = "RadioButton88"
+        Me.RadioButton88.Text = "Couleur 2"
         '
         'RadioButton89
         '
         Me.RadioButton89.Location = New System.Drawing.Point(6, 28)
         Me.RadioButton89.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton89.Name = "RadioButton89"
-        Me.RadioButton89.Text = "RadioButton89"
+        Me.RadioButton89.Text = "Couleur 3"
+        Me.RadioButton89.Checked = True
         '
         'RadioButton90
         '
         Me.RadioButton90.Location = New System.Drawing.Point(160, 28)
         Me.RadioButton90.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton90.Name = "RadioButton90"
-        Me.RadioButton90.Text = "RadioButton90"
+        Me.RadioButton90.Text = "Couleur 4"
         '
         'RadioButton91
         '
         Me.RadioButton91.Location = New System.Drawing.Point(6, 52)
         Me.RadioButton91.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton91.Name = "RadioButton91"
-        Me.RadioButton91.Text = "RadioButton91"
+        Me.RadioButton91.Text = "Couleur 5"
         '
         'RadioButton92
         '
         Me.RadioButton92.Location = New System.Drawing.Point(160, 52)
         Me.RadioButton92.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton92.Name = "RadioButton92"
-        Me.RadioButton92.Text = "RadioButton92"
+        Me.RadioButton92.Text = "Couleur 6"
         '
         'RadioButton93
         '
         Me.RadioButton93.Location = New System.Drawing.Point(6, 76)
         Me.RadioButton93.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton93.Name = "RadioButton93"
-        Me.RadioButton93.Text = "RadioButton93"
+        Me.RadioButton93.Text = "Couleur 7"
         '
         'RichTextBox1
         '
@@ -3024,7 +3033,7 @@ Partial Class Form1
         '
         'ToolStripMenuItem1
         '
-        Me.ToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuOuvrir, Me.MenuFusionner, Me.MenuEnregistrerDonnees, Me.MenuExecuterMacro, Me.Separateur1, Me.ToolStripMenuItem4, Me.ToolStripMenuItem5, Me.ToolStripMenuItem15, Me.ToolStripMenuItem23, Me.ToolStripMenuItem31, Me.ToolStripMenuItem18, Me.ToolStripMenuItem30, Me.Separateur2, Me.MenuEnregistrerMacro, Me.Separateur3, Me.MenuQuitter})
+        Me.ToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuOuvrir, Me.MenuChangerStatistiques, Me.MenuFusionner, Me.MenuEnregistrerDonnees, Me.MenuExecuterMacro, Me.Separateur1, Me.ToolStripMenuItem4, Me.ToolStripMenuItem5, Me.ToolStripMenuItem15, Me.ToolStripMenuItem23, Me.ToolStripMenuItem31, Me.ToolStripMenuItem18, Me.ToolStripMenuItem30, Me.Separateur2, Me.MenuEnregistrerMacro, Me.MenuSupprimerAlias, Me.Separateur3, Me.MenuQuitter})
         Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
         Me.ToolStripMenuItem1.Text = "Fichier"
         '
@@ -3130,7 +3139,7 @@ Partial Class Form1
         'ToolStripMenuItem21
         '
         Me.ToolStripMenuItem21.Name = "ToolStripMenuItem21"
-        Me.ToolStripMenuItem21.Text = "ToolStripMenuItem21"
+        Me.ToolStripMenuItem21.Text = ""
         '
         'ToolStripMenuItem23
         '
@@ -3762,6 +3771,17 @@ Partial Class Form1
         Me.MenuFusionner.Name = "MenuFusionner"
         Me.MenuFusionner.Text = "Fusionner un tableau…"
         '
+        'MenuChangerStatistiques
+        '
+        Me.MenuChangerStatistiques.Name = "MenuChangerStatistiques"
+        Me.MenuChangerStatistiques.Text = "Changer seulement le tableau statistique…"
+        Me.MenuChangerStatistiques.Enabled = False
+        '
+        'MenuSupprimerAlias
+        '
+        Me.MenuSupprimerAlias.Name = "MenuSupprimerAlias"
+        Me.MenuSupprimerAlias.Text = "Supprimer tous les alias"
+        '
         'MenuEnregistrerDonnees
         '
         Me.MenuEnregistrerDonnees.Name = "MenuEnregistrerDonnees"
@@ -4365,6 +4385,8 @@ Partial Class Form1
     Friend WithEvents FluxDroite As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents MenuOuvrir As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuFusionner As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuChangerStatistiques As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuSupprimerAlias As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuEnregistrerDonnees As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuExecuterMacro As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Separateur1 As System.Windows.Forms.ToolStripSeparator

@@ -15,6 +15,9 @@ Public Class Form1
         DossierDemarrageRennodex = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location)
         LireTraduction()
         InitialiserDonnées()
+        ' The documents folder the jobs write into (MacroGo.txt, aliases, temporary maps), as
+        ' ChoixFichiers makes it.
+        RepertoireMesDocumentsRennodex()
         ToolStripMenuItem10.Text = RechercheResource("MenuItem10")
         ToolStripMenuItem8.Text = RechercheResource("MenuItem8")
         ToolStripMenuItem12.Text = RechercheResource("T0007")
@@ -398,6 +401,20 @@ Public Class Form1
             e.Handled = True
             ControleBoutonPresser = 1
         End If
+    End Sub
+
+#End Region
+
+#Region "Fichier et fenêtre"
+
+    ' The table alone: ChoixFichiers skips the map dialog and joins the new table to the map open.
+    Private Sub MenuChangerStatistiques_Click(sender As Object, e As EventArgs) Handles MenuChangerStatistiques.Click
+        ChoixFichiers("Statistiques")
+    End Sub
+
+    ' The "[alias]" shortcuts ChoixFichiers leaves in the documents folder.
+    Private Sub MenuSupprimerAlias_Click(sender As Object, e As EventArgs) Handles MenuSupprimerAlias.Click
+        SupprimerTousAlias()
     End Sub
 
 #End Region

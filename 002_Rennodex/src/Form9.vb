@@ -21,26 +21,26 @@ Public Class Form9
         Try
             Select Case LangueShort
                 Case "_A"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_FR.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_FR.htm"
                 Case "_B"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_GB.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_GB.htm"
                 Case "_C"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_SP.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_SP.htm"
                 Case "_D"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_PT.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_PT.htm"
                 Case "_E"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_DE.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_DE.htm"
                 Case "_F"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_GB.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_GB.htm"
                 Case "_G"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_IT.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_IT.htm"
                 Case "_H"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_GB.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_GB.htm"
                 Case "_J"
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_RO.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_RO.htm"
                 Case Else
                     ' Unknown codes show the English page.
-                    sinfo = Application.StartupPath + "Aides\MGO\Info_GB.htm"
+                    sinfo = Application.StartupPath + "\Aides\MGO\Info_GB.htm"
             End Select
 
             WebBrowser1.Navigate(sinfo)

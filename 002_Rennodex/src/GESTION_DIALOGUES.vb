@@ -1966,6 +1966,7 @@ Module GESTION_DIALOGUES
         Fform1.ToolStripMenuItem7.Enabled = True
         Fform1.ToolStripMenuItem3.Enabled = True
         Fform1.ToolStripMenuItem21.Enabled = True
+        Fform1.MenuChangerStatistiques.Enabled = True
         System.Windows.Forms.Application.DoEvents()
     End Sub
 

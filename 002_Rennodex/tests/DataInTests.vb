@@ -236,6 +236,42 @@ Public Class DataInTests
         Assert.Equal("5000", Unite(1, "A3").Stat.ValeurStat(1))
     End Sub
 
+    <Fact>
+    Public Sub Jointure_TableauSansTypes_ListeLesVariablesApresLeDialogueDesTypes()
+        Dim Rep = Importer(TroisCommunes())
+        Dim Fond = FichierFond
+        FichierFond = ""
+
+        ' The [Data].txt of the import carries no _Q_/_R_/_N_ in its column names, so the types
+        ' dialog opens (a macro presses its Button2).
+        ExecuterLignesMacro("FOND=" & Fond, "STATIS=" & Path.Combine(Rep, "DataImport", "communes[Data].txt"))
+
+        Assert.Empty(Messages)
+        Assert.Equal({"POP", "SEQUENCE"}, Fform1.ListBox4.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+        Assert.Equal({"CODE", "PREFIXE/SEQUENCE"}, Fform1.ListBox1.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+    End Sub
+
+    <Fact>
+    Public Sub ExecuterMacro_AuPremierDemarrage_EcritDansLeDossierDesDocumentsCreeAuDemarrage()
+        Importer(TroisCommunes())
+        Dim Fond = FichierFond
+        FichierFond = ""
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_", "A1" & vbTab & "1200", "A2" & vbTab & "300", "A3" & vbTab & "5000")
+        ' A first start: the documents folder does not exist until the main window loads.
+        CheminMesDocumentsRennodex = Path.Combine(Dossier, "Documents", "Rennodex alias") & Path.DirectorySeparatorChar
+        ReDim ResourceTraduction(12000)
+        Using Fenetre As New Form1()
+            Fenetre.Show()
+            Fenetre.Hide()
+        End Using
+
+        ExecuterLignesMacro("FOND=" & Fond, "STATIS=" & Stat)
+
+        Assert.Empty(Messages)
+        Assert.True(YaFondEtStatsOuverts)
+        Assert.True(File.Exists(CheminMesDocumentsRennodex & "MacroGo.txt"))
+    End Sub
+
     ' --- rules and branches the jobs rest on ---
 
     <Fact>
