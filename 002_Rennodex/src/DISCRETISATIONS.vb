@@ -935,9 +935,11 @@ caro:
         End If
 
         For y = 1 To Nclas - 1
-            ' A class holding a single value becomes zero-width, which AffecterClasse_2 matches
-            ' only on exact equality.
-            If Statsizeclass(y) = 1 Then Born(y) = Born(y - 1)
+            ' Statsizeclass(y) is the y-th class from the top, between Born(Nclas − y) and
+            ' Born(Nclas + 1 − y). A class holding a single value becomes zero-width, which
+            ' AffecterClasse_2 matches only on exact equality; not when the class under it holds a
+            ' single value too, as that value would then lose its own lower bound.
+            If Statsizeclass(y) = 1 And Statsizeclass(y + 1) <> 1 Then Born(Nclas + 1 - y) = Born(Nclas - y)
         Next
 
 

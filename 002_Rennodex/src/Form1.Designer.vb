@@ -974,7 +974,7 @@ Partial Class Form1
         Me.CheckBox19.Location = New System.Drawing.Point(6, 99)
         Me.CheckBox19.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox19.Name = "CheckBox19"
-        Me.CheckBox19.Text = "CheckBox19"
+        Me.CheckBox19.Text = "Autocorrélation"
         '
         'CheckBox20
         '
@@ -1016,7 +1016,7 @@ Partial Class Form1
         Me.CheckBox25.Location = New System.Drawing.Point(160, 45)
         Me.CheckBox25.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox25.Name = "CheckBox25"
-        Me.CheckBox25.Text = "CheckBox25"
+        Me.CheckBox25.Text = "Graphe de contiguïté"
         Me.CheckBox25.ThreeState = True
         '
         'CheckBox26
@@ -1108,7 +1108,7 @@ Partial Class Form1
         Me.CheckBox41.Location = New System.Drawing.Point(160, 171)
         Me.CheckBox41.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox41.Name = "CheckBox41"
-        Me.CheckBox41.Text = "CheckBox41"
+        Me.CheckBox41.Text = "Discontinuités"
         '
         'CheckBox42
         '
@@ -1967,6 +1967,8 @@ Partial Class Form1
         Me.NumericUpDown23.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown23.Name = "NumericUpDown23"
         Me.NumericUpDown23.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown23.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.NumericUpDown23.Value = New Decimal(New Integer() {10, 0, 0, 0})
         '
         'NumericUpDown24
         '
@@ -1980,7 +1982,8 @@ Partial Class Form1
         Me.NumericUpDown25.Location = New System.Drawing.Point(80, 219)
         Me.NumericUpDown25.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown25.Name = "NumericUpDown25"
-        Me.NumericUpDown25.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown25.Maximum = New Decimal(New Integer() {15, 0, 0, 0})
+        Me.NumericUpDown25.Value = New Decimal(New Integer() {6, 0, 0, 0})
         '
         'Panel1
         '
@@ -2808,14 +2811,14 @@ Partial Class Form1
         Me.RadioButton67.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton67.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton67.Name = "RadioButton67"
-        Me.RadioButton67.Text = "RadioButton67"
+        Me.RadioButton67.Text = "Fichier de couleurs"
         '
         'RadioButton68
         '
         Me.RadioButton68.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton68.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton68.Name = "RadioButton68"
-        Me.RadioButton68.Text = "RadioButton68"
+        Me.RadioButton68.Text = "Couleurs par défaut"
         Me.RadioButton68.Checked = True
         '
         'RadioButton69
@@ -3161,6 +3164,7 @@ Partial Class Form1
         Me.TrackBar2.Location = New System.Drawing.Point(6, 42)
         Me.TrackBar2.Size = New System.Drawing.Size(150, 45)
         Me.TrackBar2.Name = "TrackBar2"
+        Me.TrackBar2.Maximum = 15
         '
         'GroupeRadiosReference
         '

@@ -150,7 +150,9 @@ Public Class Form1
         AfficherTypesCartes()
     End Sub
 
-    Private Sub TracerTypeCarte(TypeCarte As String)
+    ' Grille: the circles stand on a grid of points over the surface units (C3g_GrillePointsDefinir).
+    Private Sub TracerTypeCarte(TypeCarte As String, Optional Grille As Boolean = False)
+        YaGrillePoints = Grille
         TypeCarteEnCours = TypeCarte
         DistribuerCartes("Ecran", 1)
     End Sub
@@ -181,8 +183,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button104_Click(sender As Object, e As EventArgs) Handles Button104.Click
-        YaGrillePoints = True
-        TracerTypeCarte("Nuages")
+        TracerTypeCarte("Cercles", True)
     End Sub
 
     Private Sub Button41_Click(sender As Object, e As EventArgs) Handles Button41.Click
@@ -191,8 +192,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button105_Click(sender As Object, e As EventArgs) Handles Button105.Click
-        YaGrillePoints = True
-        TracerTypeCarte("NuagesColores")
+        TracerTypeCarte("CerclesColores", True)
     End Sub
 
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
@@ -339,7 +339,6 @@ Public Class Form1
 
     ' The twenty colour ranges sit on the three pages of TabControl1; DesactiverBoutonsCouleurs
     ' unchecks the ones on the other pages (NouveauBoutonCouleur is the number of the button kept).
-    ' The map is redrawn when the user picks a range; a macro sets the range before its map.
     Private Sub BoutonCouleur_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton27.CheckedChanged,
             RadioButton28.CheckedChanged, RadioButton29.CheckedChanged, RadioButton30.CheckedChanged, RadioButton31.CheckedChanged,
             RadioButton32.CheckedChanged, RadioButton33.CheckedChanged, RadioButton34.CheckedChanged, RadioButton35.CheckedChanged,
@@ -350,7 +349,16 @@ Public Class Form1
         If Not Bouton.Checked Then Exit Sub
         NouveauBoutonCouleur = CInt(Mid(Bouton.Name, Len("RadioButton") + 1))
         DesactiverBoutonsCouleurs()
-        If Bouton.Focused AndAlso TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 3)
+    End Sub
+
+    ' The map is redrawn when the user clicks a range; a macro checks the range before its map.
+    Private Sub BoutonCouleur_Click(sender As Object, e As EventArgs) Handles RadioButton27.Click,
+            RadioButton28.Click, RadioButton29.Click, RadioButton30.Click, RadioButton31.Click,
+            RadioButton32.Click, RadioButton33.Click, RadioButton34.Click, RadioButton35.Click,
+            RadioButton36.Click, RadioButton55.Click, RadioButton56.Click, RadioButton57.Click,
+            RadioButton58.Click, RadioButton59.Click, RadioButton60.Click, RadioButton61.Click,
+            RadioButton62.Click, RadioButton63.Click, RadioButton64.Click
+        If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 3)
     End Sub
 
     ' Patterns for the AI output: Button36 shows their box in place of the discretisation box,
@@ -398,6 +406,25 @@ Public Class Form1
             e.Handled = True
             ControleBoutonPresser = 1
         End If
+    End Sub
+
+#End Region
+
+#Region "Cartes (1)"
+
+    ' Colours of the nominal values from a workbook (macro FICHIERCOULEURSMOD): RadioButton67 reads
+    ' it (a macro has read it already), RadioButton68 goes back to the colours of the legend; the
+    ' map is drawn again with them (Tabulation applies them).
+    Private Sub RadioButton67_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton67.CheckedChanged
+        If Not RadioButton67.Checked Then Exit Sub
+        OuvrirFichierCouleursDiscretes()
+        If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 2)
+    End Sub
+
+    Private Sub RadioButton68_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton68.CheckedChanged
+        If Not RadioButton68.Checked Then Exit Sub
+        YaNouvelleGammeCouleursDiscretes = False
+        If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 2)
     End Sub
 
 #End Region

@@ -652,6 +652,8 @@ SuiteIchoro:
 
         Dim StatutAnnulerDicrot As Boolean = False
 
+        ' The graph's neighbours (ListeVoisins), when no neighbourhood has been computed yet.
+        If OrdreVoisinageEnCours = 0 Then CalculerVoisinages()
         C12b_ChoroGrapheContiguitesDefinir()
 
         'Calculer la variable rapport si c'est une carte Choro de type Variable Rapport

@@ -197,6 +197,8 @@ Partial Module TRACER_CARTES_ECRAN
         If Fform1.CheckBox19.Checked = True Then
             If (TypeCarteEnCours = "Choro+Cercles" And TypeStat(NumVarSelectCouleur) = "TypeRapport") Or TypeCarteEnCours = "Choro_VariableRapport" Then
                 ixScreen = dXdebScreen + 3
+                ' The neighbours by order, when no neighbourhood has been computed yet.
+                If OrdreVoisinageEnCours = 0 Then CalculerVoisinages()
                 If OrdreVoisinageEnCours > 0 Then
                     ' This must run before AutoCorrMoran and AutoCorrGeary are read below. Orders
                     ' 1 to OrdreVoisinageEnCours are listed.

@@ -8,12 +8,14 @@ Partial Module TRACER_CARTES_ECRAN
     ''Cartes Proportionnelles
     Sub C3b_CerclesDefinir(ByVal TypeAffichage As String)
         Dim TypeCarteEnCours1 As String = TypeCarteEnCours
-        ReDim CarteEnCercles(FondAI(CalqueCarteCercle).NumUnitesCalqueAI)
+        ' The grid maps put their circles on the points of a grid laid over the surface units.
+        Dim CalqueCercles As CalquesAI = If(YaGrillePoints, C3g_GrillePointsDefinir(), FondAI(CalqueCarteCercle))
+        ReDim CarteEnCercles(CalqueCercles.NumUnitesCalqueAI)
         Dim NumCercle As Long = 0
         ' Counts kept circles whose value is exactly zero.
         Dim nZero As Long = 0  '10/02/2021
         'Stockage des valeurs
-        With FondAI(CalqueCarteCercle)
+        With CalqueCercles
             For IdIndiv As Long = 1 To .NumUnitesCalqueAI
                 With .DataCalque(IdIndiv)
                     If .Stat.Matched = 1 Then
@@ -53,7 +55,7 @@ Partial Module TRACER_CARTES_ECRAN
                 End With
             Next
         End With
-        If NumCercle = 0 OrElse nZero = FondAI(CalqueCarteCercle).NumUnitesCalqueAI Then Exit Sub ' C'est-à-dire exit si carte vide 10/02/2021
+        If NumCercle = 0 OrElse nZero = CalqueCercles.NumUnitesCalqueAI Then Exit Sub ' C'est-à-dire exit si carte vide 10/02/2021
         ' Index 0 is never filled, so arrays here are 1-based.
         Dim TrieCercles(NumCercle) As Double
         ReDim Preserve CarteEnCercles(NumCercle)
@@ -285,6 +287,47 @@ Partial Module TRACER_CARTES_ECRAN
 
         Application.DoEvents()
     End Sub
+    ''' <summary>
+    ''' Grid of points of the grid maps (YaGrillePoints): the nodes of a regular grid of
+    ''' NumericUpDown23 screen pixels that fall inside the units of the surface layer, as a point
+    ''' layer. Each point carries its unit's identifier, name and data, and in nPointsBertin the
+    ''' number of points of its unit, among which C3b_CerclesDefinir shares the unit's value.
+    ''' </summary>
+    Function C3g_GrillePointsDefinir() As CalquesAI
+        Dim Pas As Single = Fform1.NumericUpDown23.Value
+        Dim Grille As CalquesAI
+        Dim Points As New List(Of DataAI) From {New DataAI}   ' slot 0 unused
+        Dim nPoints As New Dictionary(Of String, Long)
+        With FondAI(CalqueCarteSurface)
+            For NumUnite As Long = 1 To .NumUnitesCalqueAI
+                If .DataCalque(NumUnite).NumCoordAI < 3 Then Continue For
+                Dim Contour As New Drawing2D.GraphicsPath
+                Contour.AddPolygon(.DataCalque(NumUnite).CoordEcran.Skip(1).Take(CInt(.DataCalque(NumUnite).NumCoordAI)).ToArray())
+                Dim Cadre As RectangleF = Contour.GetBounds()
+                ' The nodes are the multiples of the step, so that the grid runs on from unit to unit.
+                For X As Single = CSng(Math.Ceiling(Cadre.Left / Pas)) * Pas To Cadre.Right Step Pas
+                    For Y As Single = CSng(Math.Ceiling(Cadre.Top / Pas)) * Pas To Cadre.Bottom Step Pas
+                        If Not Contour.IsVisible(X, Y) Then Continue For
+                        Dim Point As DataAI = .DataCalque(NumUnite)
+                        Point.Segment = 1
+                        Point.NumCoordAI = 1
+                        ReDim Point.CoordAI(1), Point.CoordEcran(1)
+                        Point.CoordEcran(1) = New PointF(X, Y)
+                        ' The screen point back in the base map's coordinates (AI_CalculCoordEcran).
+                        Point.CoordAI(1) = New PointF(CSng((X - 15 - CentrageX) / Facteur + XminTousCalques), CSng(YmaxTousCalques - (Y - CentrageY) / Facteur))
+                        Points.Add(Point)
+                        If nPoints.ContainsKey(Point.Iden) Then nPoints(Point.Iden) += 1 Else nPoints.Add(Point.Iden, 1)
+                    Next
+                Next
+            Next
+        End With
+        Grille.NumUnitesCalqueAI = Points.Count - 1
+        Grille.DataCalque = Points.ToArray()
+        For NumPoint As Long = 1 To Grille.NumUnitesCalqueAI
+            Grille.DataCalque(CInt(NumPoint)).Stat.nPointsBertin = nPoints(Grille.DataCalque(CInt(NumPoint)).Iden)
+        Next
+        Return Grille
+    End Function
     ''' <summary>
     ''' Optimal natural breaks by dynamic programming over the values sorted in descending order. On
     ''' return, Born(0) to Born(Nclasses) hold ascending indices into the sorted list rather than

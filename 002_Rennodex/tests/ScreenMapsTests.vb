@@ -433,4 +433,195 @@ Public Class ScreenMapsTests
         Assert.Equal(Fonce, {Gamme(1, 1), Gamme(1, 2), Gamme(1, 3)})
     End Sub
 
+    ' --- discretisation, overlays, dot density on a grid, nominal colours ---
+
+    ' Nine squares of 100 in a 3 x 3 grid, U1 to U9 row by row from the bottom left, a town at the
+    ' centre of each; TAUX runs 2, 4, 5, 7, 10, 12, 15, 18, 30, POP 100 to 900.
+    Private Sub OuvrirGrille3x3()
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(grille.S) Ln"}
+        Dim Villes As New List(Of String) From {"%AI5_BeginLayer", "(centres.P) Ln"}
+        Dim Stat As New List(Of String) From {"Iden" & vbTab & "POP_Q_" & vbTab & "TAUX_R_" & vbTab & "TYPE_N_"}
+        Dim Taux = {2, 4, 5, 7, 10, 12, 15, 18, 30}
+        For k = 0 To 8
+            Dim x = 1000 + (k Mod 3) * 100, y = 1000 + (k \ 3) * 100
+            Ai.AddRange(Carre(x, y, 100))
+            Ai.Add($"/AdobeNoteAttribute (U{k + 1}) XT")
+            Villes.AddRange({$"{x + 50} {y + 50} m", $"/AdobeNoteAttribute (U{k + 1}) XT"})
+            Stat.Add($"U{k + 1}" & vbTab & (100 * (k + 1)) & vbTab & Taux(k) & vbTab & If(k < 3, "rural", "urbain"))
+        Next
+        Ai.Add("%AI5_EndLayer--")
+        Ai.AddRange(Villes)
+        Ai.Add("%AI5_EndLayer--")
+        ExecuterLignesMacro("FOND=" & EcrireTexte("grille.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("grille.txt", Stat.ToArray()))
+        YaMacroEnCours = False
+        AfficherTypesCartes()
+        Fform1.CheckBox42.Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub Quantiles_Q6_NeufValeurs_BornesCalculeesALaMain()
+        OuvrirGrille3x3()
+        Tracer("Choro_VariableRapport", "TAUX", "")
+
+        Fform1.Button14.PerformClick()   ' [Q6], six classes
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' By hand, n = 9: a quarter of 9 is 2 at each end, less 5 % (at least 1) for the end
+        ' classes, so from the top 1, 1, 2, 3, 1, 1 values: 30 | 18 | 15 12 | 10 7 5 | 4 | 2. Each
+        ' class starts at its lowest value; the classes of 18 and of 30 hold one value and 18 closes
+        ' its class (the class of 2 is under the class of 4, which also holds one value).
+        Assert.Equal({2.0, 4, 5, 12, 18, 18, 30}, Born.Take(7))
+        Assert.Equal({1L, 1, 3, 2, 1, 1}, Effectifs.Skip(1).Take(6))
+    End Sub
+
+    <Fact>
+    Public Sub EffectifsEgaux_EF_NeufValeurs_AucuneClasseVide()
+        OuvrirGrille3x3()
+        Tracer("Choro_VariableRapport", "TAUX", "")
+
+        Fform1.Button15.PerformClick()   ' [EF], six classes: 2 at each end, then 1, 1, and 2 in the centre
+
+        ' 2 4 | 5 | 7 10 | 12 | 15 | 18 30: the single classes of 5, 12 and 15 keep their value.
+        Assert.Equal({2L, 1, 2, 1, 1, 2}, Effectifs.Skip(1).Take(6))
+    End Sub
+
+    <Fact>
+    Public Sub GrapheDeContiguite_RelieLesVoisinsQuiSeTouchentDansUneMemeClasse()
+        OuvrirGrille3x3()
+        Fform1.CheckBox25.Checked = True      ' graph: links within a class
+
+        Tracer("Choro_VariableRapport", "TAUX", "")
+        Fform1.CheckBox25.Checked = False
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' Q6 classes: U3, U4, U5 share a class, as U6 and U7 do; U3-U5 touch at a corner, U4-U5 on
+        ' a side.
+        Dim Liens = CoadjacencesChoro(nCartesCoadjacencesChoro)
+        Assert.Contains("#U3§U5§ 0#", Liens)
+        Assert.Contains("#U4§U5§ 0#", Liens)
+    End Sub
+
+    <Fact>
+    Public Sub Autocorrelation_TableauDesOrdresDeVoisinageDansLaLegende()
+        OuvrirGrille3x3()
+        Fform1.CheckBox19.Checked = True      ' autocorrelation table in the legend
+
+        Tracer("Choro_VariableRapport", "TAUX", "")
+        Fform1.CheckBox19.Checked = False
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' Orders 1 to 3 (the calculator's default order), each with its Moran and Geary values.
+        Assert.Equal(3L, OrdreVoisinageEnCours)
+        Assert.NotEqual(-1.0E+99, AutoCorrMoran(1))
+        Assert.NotEqual(-1.0E+99, AutoCorrGeary(1))
+    End Sub
+
+    <Fact>
+    Public Sub Discontinuites_TracentLesFrontieresSelonLEcartDeValeur()
+        OuvrirGrille3x3()
+        Fform1.CheckBox42.Checked = False     ' the borders alone
+        Fform1.CheckBox41.Checked = True      ' discontinuities, at most 6 pixels wide
+
+        Tracer("Choro_VariableRapport", "TAUX", "")
+        Fform1.CheckBox41.Checked = False
+        Fform1.CheckBox42.Checked = True
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Frontieres = FondDisc(0).DataCalque.Skip(1).Take(CInt(FondDisc(0).NumUnitesCalqueAI)).ToList()
+        ' The largest gap between units sharing a side (U6 12 - U9 30 = 18) is drawn 6 wide.
+        Dim U6U9 = Frontieres.First(Function(f) f.IdenDiscA = "U6" And f.IdenDiscB = "U9")
+        Assert.Equal("18", U6U9.Stat.ValeurStat(1))
+        Assert.Equal("6", U6U9.Stat.ValeurStat(2))
+        Dim Milieu = U6U9.CoordEcran(0)
+        Assert.NotEqual(Color.White.ToArgb(), CarteBitmap.GetPixel(CInt(Milieu.X), CInt(Milieu.Y)).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub DensiteSurGrille_PartageLaValeurDeChaqueUniteEntreLesPointsDeLaGrille()
+        OuvrirGrille3x3()
+        Fform1.ListBox4.SelectedItem = "POP"
+        Fform1.NumericUpDown23.Value = 20     ' a point every 20 pixels
+
+        Fform1.Button104.PerformClick()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal("Cercles", TypeCarteEnCours)
+        Dim Cercles = CarteEnCercles.Skip(1).ToList()
+        ' The circles stand on the grid, several in each unit, not on the towns.
+        Assert.All(Cercles, Sub(c) Assert.Equal(0, CInt(c.CoordCercleEcran.X) Mod 20))
+        Assert.All(Cercles, Sub(c) Assert.Equal(0, CInt(c.CoordCercleEcran.Y) Mod 20))
+        For k = 1 To 9
+            Dim Unite = Cercles.Where(Function(c) c.IdenCercle = "U" & k).ToList()
+            Assert.True(Unite.Count > 4, "U" & k & ": " & Unite.Count)
+            ' Each point carries its share of the unit's POP (100 k).
+            Assert.All(Unite, Sub(c) Assert.Equal(100.0 * k / Unite.Count, c.ValeurStatCercleSignee, 6))
+        Next
+        Dim Plus = Cercles.Last()
+        Assert.NotEqual(Color.White.ToArgb(), CarteBitmap.GetPixel(CInt(Plus.CoordCercleEcran.X), CInt(Plus.CoordCercleEcran.Y)).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub CouleursDesModalites_LuesDansLeClasseurChoisi()
+        OuvrirGrille3x3()
+        Dim Classeur As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim Feuille = Classeur.CreateSheet("Couleurs")
+        For Each Ligne In {({"TYPE", "ROUGE", "VERT", "BLEU"}), ({"rural", "0", "128", "0"}), ({"urbain", "128", "0", "128"})}
+            Dim Rangee = Feuille.CreateRow(Feuille.PhysicalNumberOfRows)
+            For c = 0 To 3
+                If c > 0 And Ligne(0) <> "TYPE" Then Rangee.CreateCell(c).SetCellValue(CDbl(Ligne(c))) Else Rangee.CreateCell(c).SetCellValue(Ligne(c))
+            Next
+        Next
+        Dim Chemin = Path.Combine(Dossier, "couleurs.xls")
+        Using Flux As New FileStream(Chemin, FileMode.Create)
+            Classeur.Write(Flux)
+        End Using
+        Tracer("Choro_VariableNominale", "TYPE", "")
+        ' The open dialog that RadioButton67 shows is given the workbook.
+        Dim Reponse As New Timer With {.Interval = 100}
+        AddHandler Reponse.Tick, Sub()
+                                     For Each Dialogue In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.AcceptButton IsNot Nothing).ToList()
+                                         Reponse.Stop()
+                                         Dim Champs = New Stack(Of Control)(Dialogue.Controls.Cast(Of Control))
+                                         Do While Champs.Count > 0
+                                             Dim c = Champs.Pop()
+                                             If c.GetType() Is GetType(ComboBox) AndAlso c.Text = "" Then c.Text = Chemin
+                                             For Each e As Control In c.Controls : Champs.Push(e) : Next
+                                         Loop
+                                         Dialogue.AcceptButton.PerformClick()
+                                     Next
+                                 End Sub
+        Reponse.Start()
+
+        Fform1.RadioButton67.PerformClick()
+        Reponse.Stop()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        For Each Couleur In {Tuple.Create("U1", Color.FromArgb(0, 128, 0)), Tuple.Create("U9", Color.FromArgb(128, 0, 128))}
+            Dim u = CarteChoro.Skip(1).Single(Function(c) c.IdenChoro = Couleur.Item1)
+            Assert.Equal(Couleur.Item2.ToArgb(), PinceauxChoro(CInt(u.ClasseStatCouleur)).Color.ToArgb())
+            Dim Centre As New PointF((u.XminPolyEcran + u.XmaxPolyEcran) / 2, (u.YminPolyEcran + u.YmaxPolyEcran) / 2)
+            Assert.Equal(Couleur.Item2.ToArgb(), CarteBitmap.GetPixel(CInt(Centre.X), CInt(Centre.Y)).ToArgb())
+        Next
+        Fform1.RadioButton68.PerformClick()   ' back to the legend's colours
+    End Sub
+
+    <Fact>
+    Public Sub GammeDeCouleurs_CliqueeSurUnAutreOnglet_RedessineLaCarte()
+        OuvrirGrille3x3()
+        Fform1.RadioButton35.Checked = True   ' range 1
+        Tracer("Choro_VariableRapport", "TAUX", "")
+        Dim U9 = CarteChoro.Skip(1).Single(Function(c) c.IdenChoro = "U9")
+        Dim Centre As New PointF((U9.XminPolyEcran + U9.XmaxPolyEcran) / 2, (U9.YminPolyEcran + U9.YmaxPolyEcran) / 2)
+        Dim Avant = CarteBitmap.GetPixel(CInt(Centre.X), CInt(Centre.Y)).ToArgb()
+
+        Fform1.TabControl1.SelectedTab = Fform1.TabPage3
+        Fform1.RadioButton64.PerformClick()   ' range 20, clicked before it has the focus
+        Dim Apres = CarteBitmap.GetPixel(CInt(Centre.X), CInt(Centre.Y)).ToArgb()
+        Fform1.RadioButton35.Checked = True
+        Fform1.TabControl1.SelectedTab = Fform1.TabPage1
+
+        Assert.NotEqual(Avant, Apres)
+        Assert.Equal(PinceauxChoro(CInt(U9.ClasseStatCouleur)).Color.ToArgb(), Apres)
+    End Sub
+
 End Class
