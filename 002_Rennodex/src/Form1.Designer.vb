@@ -872,7 +872,7 @@ Partial Class Form1
         'Button105
         '
         Me.Button105.Location = New System.Drawing.Point(6, 153)
-        Me.Button105.Size = New System.Drawing.Size(100, 23)
+        Me.Button105.Size = New System.Drawing.Size(150, 23)
         Me.Button105.Name = "Button105"
         Me.Button105.Text = "Densité colorée (grille)"
         '
@@ -2818,7 +2818,7 @@ Partial Class Form1
         Me.RadioButton68.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton68.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton68.Name = "RadioButton68"
-        Me.RadioButton68.Text = "Couleurs par défaut"
+        Me.RadioButton68.Text = "Sans fichier"
         Me.RadioButton68.Checked = True
         '
         'RadioButton69
