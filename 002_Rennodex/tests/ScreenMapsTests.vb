@@ -367,6 +367,37 @@ Public Class ScreenMapsTests
         Assert.Equal({5000.0, 2500.0}, A3.ValeurStatCercle.Skip(1).Take(2))
     End Sub
 
+    ' The macro the drawing recorded (Fichier > Enregistrer la macro), run on a fresh start as
+    ' Fichier > Exécuter une macro runs it, draws the same map again.
+    <Fact>
+    Public Sub EnregistrerCMD_LaMacroDUneCarteChoroPlusCerclesLaRetraceAuDemarrage()
+        OuvrirFondEtStatistiques()
+        Nclas = 3
+        TypeDiscret = 5
+        Tracer("Choro+Cercles", "TAUX", "POP")
+        Dim Macro = Path.Combine(Dossier, "macro enregistrée.txt")
+        MACRO_ENREGISTRER.EnregistrerCMD(Macro)
+
+        YaFondEtStatsOuverts = False
+        FichierFond = ""
+        FichierStat = ""
+        TypeCarteEnCours = ""
+        Nclas = 6
+        TypeDiscret = 1
+        FichierMacro = Macro
+        InclureMacro()
+        ExecuterMacro()
+
+        ' The one box is the quantile warning of the first drawing: the map is drawn from its
+        ' VARCOULEURS line, before DISCRET, with the [Q6] the run starts from (4 units).
+        Assert.True(Messages.Count = 1, String.Join(vbLf, Messages))
+        Assert.Equal("Choro+Cercles", TypeCarteEnCours)
+        Assert.Equal({"TAUX", "POP"}, {Fform1.ListBox1.SelectedItem, Fform1.ListBox4.SelectedItem})
+        Assert.Equal({3L, 5L}, {Nclas, TypeDiscret})
+        Assert.Equal(5, UBound(CarteChoro))
+        Assert.Equal(4, UBound(CarteEnCercles))
+    End Sub
+
     ' --- rules and branches the maps rest on ---
 
     <Fact>
