@@ -26,7 +26,10 @@ Public Class Form1
 
 #Region "Menus"
 
+    ' NomFichierMacro is the macro a help link names; ExecuterMacro leaves the last run's copy
+    ' (MacroGo.txt) there, which the menu's dialogs are not to run again.
     Private Sub MenuOuvrir_Click(sender As Object, e As EventArgs) Handles MenuOuvrir.Click
+        NomFichierMacro = ""
         ChoixFichiers("")
     End Sub
 
@@ -417,6 +420,7 @@ Public Class Form1
 
     ' The table alone: ChoixFichiers skips the map dialog and joins the new table to the map open.
     Private Sub MenuChangerStatistiques_Click(sender As Object, e As EventArgs) Handles MenuChangerStatistiques.Click
+        NomFichierMacro = ""
         ChoixFichiers("Statistiques")
     End Sub
 

@@ -541,8 +541,8 @@ Public Class ScreenMapsTests
         Fform1.CheckBox19.Checked = False
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
-        ' Orders 1 to 3 (the calculator's default order), each with its Moran and Geary values.
-        Assert.Equal(3L, OrdreVoisinageEnCours)
+        ' Orders 1 to the calculator's order (Form2's NumericUpDown1), each with its Moran and Geary values.
+        Assert.Equal(CLng(Fform2.NumericUpDown1.Value), OrdreVoisinageEnCours)
         Assert.NotEqual(-1.0E+99, AutoCorrMoran(1))
         Assert.NotEqual(-1.0E+99, AutoCorrGeary(1))
     End Sub
