@@ -173,12 +173,14 @@ SuivantJ:
             BarreInitialiser_Form5(.NumUnitesCalqueAI)
             For k = 1 To .NumUnitesCalqueAI
                 If .DataCalque(k).CoordAI IsNot Nothing Then
-                    For Each Point As PointF In .DataCalque(k).CoordAI
+                    ' Index 0 of CoordAI is left unused at (0,0) by the AI reader.
+                    For p As Integer = 1 To UBound(.DataCalque(k).CoordAI)
+                        Dim Point As PointF = .DataCalque(k).CoordAI(p)
                         Cle = Math.Round(Point.X, 3).ToString(Globalization.CultureInfo.InvariantCulture) & ";" & Math.Round(Point.Y, 3).ToString(Globalization.CultureInfo.InvariantCulture)
                         If Not Sommets.ContainsKey(Cle) Then Sommets.Add(Cle, New List(Of Long))
                         j = Position(.DataCalque(k).Iden)
                         If Not Sommets(Cle).Contains(j) Then Sommets(Cle).Add(j)
-                    Next Point
+                    Next p
                 End If
                 If k Mod 50 = 0 Then BarreMAJ_Form5(k)
             Next k

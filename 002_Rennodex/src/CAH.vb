@@ -110,6 +110,7 @@ Module CAH
         Next I
         CalculerProfilsClasses(FIJ, CARDI, CARDJ, Classes, NClasCah)
         AjouterVariableCalculee("CAH_" & NClasCah.ToString, "TypeNominal", IdenFIJ, Valeurs, CARDI)
+        StatListerVariables()
 
         EcrireNiveauxCAH()
         Fform1.GroupBox24.Top = 0 : Fform1.GroupBox24.Left = 0

@@ -394,8 +394,9 @@ Suiv:
 
         Select Case TypeAffichage
             Case "MetaFile"
-                ' Disposing the metafile closes it once drawing into it is finished.
+                ' Disposing its Graphics writes the metafile, and disposing the metafile closes it.
                 If RepSortie <> "" Then
+                    AffichageGraphBivarExplo.Dispose()
                     MetaFichierGraphiqueBivarExplo.Dispose()
                 End If
         End Select

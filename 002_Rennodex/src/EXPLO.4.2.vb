@@ -94,14 +94,15 @@ Partial Module EXPLO
         '----------------------------------------------------------------------------------------------------------------
         'REDIMMENSIONNE LES MATRICES DE CALCUL
         '----------------------------------------------------------------------------------------------------------------
-        ReDim Moyennes(NumVarModalitesCarto, 138)
-        ReDim Eff(NumVarModalitesCarto, 138)
-        ReDim EcartTypes(NumVarModalitesCarto, 138)
-        ReDim EcartsMoyennes(NumVarModalitesCarto, 138)
-        ReDim Minimums(NumVarModalitesCarto, 138)
-        ReDim Maximums(NumVarModalitesCarto, 138)
-        ReDim CoeffVariation(NumVarModalitesCarto, 138)
-        ReDim ModaliteActiveC(138)
+        ' Columns 0 to 139, as ExploEcrireEnTete and ExploEcrireValeurs read them.
+        ReDim Moyennes(NumVarModalitesCarto, 139)
+        ReDim Eff(NumVarModalitesCarto, 139)
+        ReDim EcartTypes(NumVarModalitesCarto, 139)
+        ReDim EcartsMoyennes(NumVarModalitesCarto, 139)
+        ReDim Minimums(NumVarModalitesCarto, 139)
+        ReDim Maximums(NumVarModalitesCarto, 139)
+        ReDim CoeffVariation(NumVarModalitesCarto, 139)
+        ReDim ModaliteActiveC(139)
 
         TexteDebut = ""
         TexteCroisement = ""

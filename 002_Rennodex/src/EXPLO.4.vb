@@ -416,7 +416,8 @@ Partial Module EXPLO
 
         Form4.PictureBox1.Image = BitmapDiagTriExplo
 
-        If TypeAffichage = "MetaFile" And Route <> "" Then MetaFichierGraphiqueDiagTriExplo.Dispose()
+        ' Disposing its Graphics writes the metafile, and disposing the metafile closes it.
+        If TypeAffichage = "MetaFile" And Route <> "" Then AffichageDiagTriExplo.Dispose() : MetaFichierGraphiqueDiagTriExplo.Dispose()
 
         YaDiagTriExplo = True
 

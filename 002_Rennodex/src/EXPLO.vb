@@ -50,7 +50,59 @@ Partial Module EXPLO
             End If
         Next i
 
+        ' The colouring list, as the triangular diagram's: entry 0 for no variable, then the
+        ' nominal variables (GraphBivarExploColorierAvecVariableNominale reads the same ranks).
+        Form3.ListBox5.Items.Clear()
+        Form3.ListBox5.Items.Add(RechercheResource("R334"))
+        ReDim RangVariablesColoriageDiagTriExplo(0)
+        nVar = 0
+        For i As Long = 1 To NumVarStat
+            If TypeStat(CInt(i)) = "TypeNominal" Then
+                Form3.ListBox5.Items.Add(NomVarStatSansType(CInt(i)))
+                nVar += 1
+                ReDim Preserve RangVariablesColoriageDiagTriExplo(nVar)
+                RangVariablesColoriageDiagTriExplo(nVar) = i
+            End If
+        Next i
+
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Starts an exploration (bivariate graph, triangular diagram and the SQL panel Panel48, which
+    ''' ExploFermerFenetres closes with them): the exploration colours go in a new nominal variable
+    ''' "Exploration n°N", every unit "000", taken as the colour variable and mapped; the identifiers
+    ''' are sorted for MettreAJourVariableExplo, the colour selectors shown, and the SQL base built on
+    ''' the variables before it.
+    ''' </summary>
+    Sub ExploInitialiser()
+        Dim n As Long = UBound(TabloStat)
+        Dim Iden(n), Valeurs(n) As String
+        Dim Nom As String = RechercheResource("T0374") & " n°" & NumeroExploration()
+        Dim ErreurCode As Long
+        Dim TexteErreur As String = ""
+
+        For i As Long = 1 To n
+            Iden(i) = TabloStat(i).Iden
+            Valeurs(i) = "000"
+        Next i
+        AjouterVariableCalculee(Nom, "TypeNominal", Iden, Valeurs, n)
+        StatListerVariables()
+        Fform1.ListBox1.SelectedItem = Nom
+        TrierIdentifiantsDonnees()
+        TrierIdentifiantsCalqueEnCours()
+        AfficherCouleursExplo()
+        If CalqueCarteSurface > 0 Then
+            TypeCarteEnCours = "Choro_VariableNominale"
+            DistribuerCartes("Ecran", 1)
+        End If
+        SelecteursAfficherCouleurExplo()
+
+        Fform1.ComboBox4.Items.Clear()
+        ConstruireBDD(ErreurCode, TexteErreur)
+        If Fform1.ComboBox7.Items.Count = 0 Then InitialiserComboCouleurs()
+        SqlAfficher_1()
+        Fform1.Panel48.Show()
     End Sub
     '---------------------------------------------------------------------
     Private Sub GraphBivarExploMinMax(ByVal Tableau() As Double, ByVal nPts As Long, ByRef Minimum As Double, ByRef Maximum As Double)

@@ -642,7 +642,7 @@ Partial Class Form1
         Me.Button13.Location = New System.Drawing.Point(6, 18)
         Me.Button13.Size = New System.Drawing.Size(100, 23)
         Me.Button13.Name = "Button13"
-        Me.Button13.Text = "Button13"
+        Me.Button13.Text = "Enregistrer…"
         '
         'Button14
         '
@@ -803,7 +803,7 @@ Partial Class Form1
         Me.Button66.Location = New System.Drawing.Point(110, 18)
         Me.Button66.Size = New System.Drawing.Size(100, 23)
         Me.Button66.Name = "Button66"
-        Me.Button66.Text = "Button66"
+        Me.Button66.Text = "Impression…"
         '
         'Button67
         '
@@ -1056,10 +1056,10 @@ Partial Class Form1
         '
         'CheckBox32
         '
-        Me.CheckBox32.Location = New System.Drawing.Point(6, 18)
+        Me.CheckBox32.Location = New System.Drawing.Point(155, 84)
         Me.CheckBox32.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox32.Name = "CheckBox32"
-        Me.CheckBox32.Text = "CheckBox32"
+        Me.CheckBox32.Text = "Garder la 1re couleur"
         '
         'CheckBox33
         '
@@ -1156,31 +1156,33 @@ Partial Class Form1
         '
         'ComboBox4
         '
-        Me.ComboBox4.Location = New System.Drawing.Point(160, 18)
+        Me.ComboBox4.Location = New System.Drawing.Point(0, 58)
         Me.ComboBox4.Size = New System.Drawing.Size(150, 21)
         Me.ComboBox4.Name = "ComboBox4"
         '
         'ComboBox5
         '
-        Me.ComboBox5.Location = New System.Drawing.Point(6, 43)
+        Me.ComboBox5.Location = New System.Drawing.Point(155, 58)
         Me.ComboBox5.Size = New System.Drawing.Size(150, 21)
         Me.ComboBox5.Name = "ComboBox5"
+        Me.ComboBox5.Items.AddRange(New Object() {"=", "<>", "<", "<=", ">", ">=", "AND", "OR", "NOT"})
         '
         'ComboBox6
         '
-        Me.ComboBox6.Location = New System.Drawing.Point(160, 43)
+        Me.ComboBox6.Location = New System.Drawing.Point(155, 16)
         Me.ComboBox6.Size = New System.Drawing.Size(150, 21)
         Me.ComboBox6.Name = "ComboBox6"
+        Me.ComboBox6.Items.AddRange(New Object() {"SELECT * FROM BDD WHERE", ";"})
         '
         'ComboBox7
         '
-        Me.ComboBox7.Location = New System.Drawing.Point(6, 68)
+        Me.ComboBox7.Location = New System.Drawing.Point(0, 16)
         Me.ComboBox7.Size = New System.Drawing.Size(150, 21)
         Me.ComboBox7.Name = "ComboBox7"
         '
         'ComboBox8
         '
-        Me.ComboBox8.Location = New System.Drawing.Point(160, 68)
+        Me.ComboBox8.Location = New System.Drawing.Point(0, 100)
         Me.ComboBox8.Size = New System.Drawing.Size(150, 21)
         Me.ComboBox8.Name = "ComboBox8"
         '
@@ -1655,42 +1657,43 @@ Partial Class Form1
         '
         'Label71
         '
-        Me.Label71.Location = New System.Drawing.Point(6, 93)
-        Me.Label71.Size = New System.Drawing.Size(150, 16)
+        Me.Label71.Location = New System.Drawing.Point(0, 126)
+        Me.Label71.Size = New System.Drawing.Size(300, 36)
         Me.Label71.Name = "Label71"
         Me.Label71.Text = "Label71"
+        Me.Label71.Visible = False
         '
         'Label72
         '
-        Me.Label72.Location = New System.Drawing.Point(160, 93)
+        Me.Label72.Location = New System.Drawing.Point(0, 42)
         Me.Label72.Size = New System.Drawing.Size(150, 16)
         Me.Label72.Name = "Label72"
         Me.Label72.Text = "Label72"
         '
         'Label73
         '
-        Me.Label73.Location = New System.Drawing.Point(6, 113)
+        Me.Label73.Location = New System.Drawing.Point(155, 42)
         Me.Label73.Size = New System.Drawing.Size(150, 16)
         Me.Label73.Name = "Label73"
         Me.Label73.Text = "Label73"
         '
         'Label74
         '
-        Me.Label74.Location = New System.Drawing.Point(160, 113)
+        Me.Label74.Location = New System.Drawing.Point(155, 0)
         Me.Label74.Size = New System.Drawing.Size(150, 16)
         Me.Label74.Name = "Label74"
         Me.Label74.Text = "Label74"
         '
         'Label75
         '
-        Me.Label75.Location = New System.Drawing.Point(6, 133)
+        Me.Label75.Location = New System.Drawing.Point(0, 0)
         Me.Label75.Size = New System.Drawing.Size(150, 16)
         Me.Label75.Name = "Label75"
         Me.Label75.Text = "Label75"
         '
         'Label76
         '
-        Me.Label76.Location = New System.Drawing.Point(160, 133)
+        Me.Label76.Location = New System.Drawing.Point(0, 84)
         Me.Label76.Size = New System.Drawing.Size(150, 16)
         Me.Label76.Name = "Label76"
         Me.Label76.Text = "Label76"
@@ -2188,9 +2191,10 @@ Partial Class Form1
         '
         'Panel48
         '
-        Me.Panel48.Location = New System.Drawing.Point(6, 153)
-        Me.Panel48.Size = New System.Drawing.Size(60, 30)
+        Me.Panel48.Location = New System.Drawing.Point(6, 18)
+        Me.Panel48.Size = New System.Drawing.Size(308, 250)
         Me.Panel48.Name = "Panel48"
+        Me.Panel48.Visible = False
         '
         'Panel49
         '
@@ -2692,16 +2696,17 @@ Partial Class Form1
         'RadioButton49
         '
         Me.RadioButton49.Location = New System.Drawing.Point(6, 4)
-        Me.RadioButton49.Size = New System.Drawing.Size(150, 20)
+        Me.RadioButton49.Size = New System.Drawing.Size(90, 20)
         Me.RadioButton49.Name = "RadioButton49"
-        Me.RadioButton49.Text = "RadioButton49"
+        Me.RadioButton49.Text = "fond blanc"
+        Me.RadioButton49.Checked = True
         '
         'RadioButton50
         '
         Me.RadioButton50.Location = New System.Drawing.Point(6, 28)
-        Me.RadioButton50.Size = New System.Drawing.Size(150, 20)
+        Me.RadioButton50.Size = New System.Drawing.Size(90, 20)
         Me.RadioButton50.Name = "RadioButton50"
-        Me.RadioButton50.Text = "RadioButton50"
+        Me.RadioButton50.Text = "fond noir"
         '
         'RadioButton51
         '
@@ -2917,8 +2922,8 @@ Partial Class Form1
         '
         'RichTextBox2
         '
-        Me.RichTextBox2.Location = New System.Drawing.Point(6, 187)
-        Me.RichTextBox2.Size = New System.Drawing.Size(300, 80)
+        Me.RichTextBox2.Location = New System.Drawing.Point(0, 126)
+        Me.RichTextBox2.Size = New System.Drawing.Size(300, 118)
         Me.RichTextBox2.Name = "RichTextBox2"
         '
         'TabControl1
@@ -3625,20 +3630,20 @@ Partial Class Form1
         '
         'Groupe_SQL
         '
-        Me.Groupe_SQL.Controls.Add(Me.CheckBox32)
-        Me.Groupe_SQL.Controls.Add(Me.ComboBox4)
-        Me.Groupe_SQL.Controls.Add(Me.ComboBox5)
-        Me.Groupe_SQL.Controls.Add(Me.ComboBox6)
-        Me.Groupe_SQL.Controls.Add(Me.ComboBox7)
-        Me.Groupe_SQL.Controls.Add(Me.ComboBox8)
-        Me.Groupe_SQL.Controls.Add(Me.Label71)
-        Me.Groupe_SQL.Controls.Add(Me.Label72)
-        Me.Groupe_SQL.Controls.Add(Me.Label73)
-        Me.Groupe_SQL.Controls.Add(Me.Label74)
-        Me.Groupe_SQL.Controls.Add(Me.Label75)
-        Me.Groupe_SQL.Controls.Add(Me.Label76)
+        Me.Panel48.Controls.Add(Me.CheckBox32)
+        Me.Panel48.Controls.Add(Me.ComboBox4)
+        Me.Panel48.Controls.Add(Me.ComboBox5)
+        Me.Panel48.Controls.Add(Me.ComboBox6)
+        Me.Panel48.Controls.Add(Me.ComboBox7)
+        Me.Panel48.Controls.Add(Me.ComboBox8)
+        Me.Panel48.Controls.Add(Me.Label71)
+        Me.Panel48.Controls.Add(Me.Label72)
+        Me.Panel48.Controls.Add(Me.Label73)
+        Me.Panel48.Controls.Add(Me.Label74)
+        Me.Panel48.Controls.Add(Me.Label75)
+        Me.Panel48.Controls.Add(Me.Label76)
         Me.Groupe_SQL.Controls.Add(Me.Panel48)
-        Me.Groupe_SQL.Controls.Add(Me.RichTextBox2)
+        Me.Panel48.Controls.Add(Me.RichTextBox2)
         Me.Groupe_SQL.Location = New System.Drawing.Point(6, 5038)
         Me.Groupe_SQL.Size = New System.Drawing.Size(320, 273)
         Me.Groupe_SQL.Name = "Groupe_SQL"

@@ -92,6 +92,7 @@ Public Class Form1
     Private Sub MenuGraphiqueBivarie_Click(sender As Object, e As EventArgs) Handles MenuGraphiqueBivarie.Click
         YaExplo = True
         EXPLO.GraphBivarExploListerVariables()
+        EXPLO.ExploInitialiser()
         Form3.Show()
         AfficherTypesCartes()
     End Sub
@@ -99,6 +100,7 @@ Public Class Form1
     Private Sub MenuDiagrammeTriangulaire_Click(sender As Object, e As EventArgs) Handles MenuDiagrammeTriangulaire.Click
         YaExplo = True
         EXPLO.DiagTriExploListerVariable()
+        EXPLO.ExploInitialiser()
         Form4.Show()
         AfficherTypesCartes()
     End Sub
@@ -112,8 +114,11 @@ Public Class Form1
     Private Sub AnalyseDesDonnees_Click(sender As Object, e As EventArgs) Handles MenuACP.Click, MenuAFC.Click,
             MenuCAHMesures.Click, MenuCAHCorrespondances.Click, ToolStripMenuItem13.Click
         TypeAnalyseDesDonnees = CStr(CType(sender, ToolStripMenuItem).Tag)
-        Multiv.InitialiserMultiv()
+        ' GroupBox23 takes the place of GroupBox9 (AfficherCadreAnalyseMultivariee): read with the
+        ' panel unscrolled, or the scroll left by the last analysis moves GroupBox23 out of view.
+        FluxDroite.AutoScrollPosition = New Point(0, 0)
         Multiv.AfficherCadreAnalyseMultivariee()
+        Multiv.InitialiserMultiv()
         FluxDroite.ScrollControlIntoView(GroupBox23)
     End Sub
 
@@ -134,6 +139,13 @@ Public Class Form1
     Private Sub Button67_Click(sender As Object, e As EventArgs) Handles Button67.Click
         GroupBox24.Hide()
         PictureBox3.Show()
+    End Sub
+
+    ' Export of the results into a folder (RepertoireSortie): Button13 as on screen, Button66 for
+    ' print (EnregistrementGraphique), on the background of RadioButton49 / RadioButton50.
+    Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click, Button66.Click
+        EnregistrementGraphique = (sender Is Button66)
+        Multiv.RepertoireSortie()
     End Sub
 
 #End Region
@@ -397,6 +409,47 @@ Public Class Form1
         If e.KeyChar = Chr(13) Then
             e.Handled = True
             ControleBoutonPresser = 1
+        End If
+    End Sub
+
+#End Region
+
+#Region "Analyses"
+
+    ' SQL panel (Panel48, opened with the exploration windows by ExploInitialiser): each list puts
+    ' its word in the query (ConstruireRequete); the colour COULn comes first, then the rest of
+    ' the panel shows. Enter in the query runs it on the base (ExecuterRequeteSql).
+    Private Sub ComboBox7_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox7.SelectedIndexChanged
+        If ComboBox7.SelectedIndex <= 0 Then Exit Sub
+        SQL.ConstruireRequete("COUL" & ComboBox7.SelectedIndex, "couleur")
+        For Each Controle As Control In {Label72, ComboBox4, Label73, ComboBox5, Label74, ComboBox6, Label76, ComboBox8, CheckBox32}
+            Controle.Show()
+        Next
+    End Sub
+
+    Private Sub ComboBox6_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox6.SelectedIndexChanged
+        SQL.ConstruireRequete(CStr(ComboBox6.SelectedItem), "instruction")
+    End Sub
+
+    Private Sub ComboBox4_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox4.SelectedIndexChanged
+        SQL.ConstruireRequete(CStr(ComboBox4.SelectedItem), "variable")
+        SQL.CalculerParamVarRequete()
+    End Sub
+
+    Private Sub ComboBox5_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox5.SelectedIndexChanged
+        SQL.ConstruireRequete(CStr(ComboBox5.SelectedItem), "operateur")
+    End Sub
+
+    ' The values read "p25 : 12.5": the number is put in the query.
+    Private Sub ComboBox8_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox8.SelectedIndexChanged
+        If ComboBox8.SelectedIndex < 0 Then Exit Sub
+        SQL.ConstruireRequete(CStr(ComboBox8.SelectedItem).Split(" "c).Last(), "valeur")
+    End Sub
+
+    Private Sub RichTextBox2_KeyDown(sender As Object, e As KeyEventArgs) Handles RichTextBox2.KeyDown
+        If e.KeyCode = Keys.Return Then
+            e.SuppressKeyPress = True
+            SQL.ExecuterRequeteSql()
         End If
     End Sub
 

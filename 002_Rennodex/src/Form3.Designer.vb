@@ -26,6 +26,9 @@ Partial Class Form3
         Me.CheckBox1 = New System.Windows.Forms.CheckBox()
         Me.CheckBox2 = New System.Windows.Forms.CheckBox()
         Me.CheckBox3 = New System.Windows.Forms.CheckBox()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.Button9 = New System.Windows.Forms.Button()
+        Me.RadioButton1 = New System.Windows.Forms.RadioButton()
         Me.RadioButton2 = New System.Windows.Forms.RadioButton()
         Me.RadioButton3 = New System.Windows.Forms.RadioButton()
         Me.RadioButton4 = New System.Windows.Forms.RadioButton()
@@ -35,7 +38,9 @@ Partial Class Form3
         Me.NumericUpDown1 = New System.Windows.Forms.NumericUpDown()
         Me.NumericUpDown2 = New System.Windows.Forms.NumericUpDown()
         Me.GroupeRadiosAffichage = New System.Windows.Forms.Panel()
+        Me.GroupeRadiosFond = New System.Windows.Forms.Panel()
         Me.GroupeRadiosAffichage.SuspendLayout()
+        Me.GroupeRadiosFond.SuspendLayout()
         Me.SuspendLayout()
         '
         'PictureBox1
@@ -43,21 +48,19 @@ Partial Class Form3
         Me.PictureBox1.Location = New System.Drawing.Point(6, 230)
         Me.PictureBox1.Size = New System.Drawing.Size(600, 420)
         Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.BackColor = System.Drawing.Color.White
+        Me.PictureBox1.BackColor = System.Drawing.Color.Black
         '
         'ListBox1
         '
-        Me.ListBox1.Location = New System.Drawing.Point(160, 185)
-        Me.ListBox1.Size = New System.Drawing.Size(300, 95)
+        Me.ListBox1.Location = New System.Drawing.Point(610, 4)
+        Me.ListBox1.Size = New System.Drawing.Size(140, 45)
         Me.ListBox1.Name = "ListBox1"
-        Me.ListBox1.Visible = False
         '
         'ListBox2
         '
-        Me.ListBox2.Location = New System.Drawing.Point(6, 284)
-        Me.ListBox2.Size = New System.Drawing.Size(300, 95)
+        Me.ListBox2.Location = New System.Drawing.Point(610, 54)
+        Me.ListBox2.Size = New System.Drawing.Size(140, 45)
         Me.ListBox2.Name = "ListBox2"
-        Me.ListBox2.Visible = False
         '
         'ListBox3
         '
@@ -96,42 +99,65 @@ Partial Class Form3
         Me.CheckBox3.Location = New System.Drawing.Point(314, 103)
         Me.CheckBox3.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox3.Name = "CheckBox3"
-        Me.CheckBox3.Text = "CheckBox3"
+        Me.CheckBox3.Text = "Exclure les points"
+        '
+        'Button1
+        '
+        Me.Button1.Location = New System.Drawing.Point(470, 101)
+        Me.Button1.Size = New System.Drawing.Size(136, 23)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Text = "annuler couleurs"
+        '
+        'Button9
+        '
+        Me.Button9.Location = New System.Drawing.Point(610, 101)
+        Me.Button9.Size = New System.Drawing.Size(140, 23)
+        Me.Button9.Name = "Button9"
+        Me.Button9.Text = "enregistrer"
+        '
+        'RadioButton1
+        '
+        Me.RadioButton1.Location = New System.Drawing.Point(6, 4)
+        Me.RadioButton1.Size = New System.Drawing.Size(100, 20)
+        Me.RadioButton1.Name = "RadioButton1"
+        Me.RadioButton1.Text = "fond blanc"
         '
         'RadioButton2
         '
         Me.RadioButton2.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton2.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton2.Name = "RadioButton2"
-        Me.RadioButton2.Text = "RadioButton2"
+        Me.RadioButton2.Text = "résidus en 5 classes"
+        Me.RadioButton2.Checked = True
         '
         'RadioButton3
         '
-        Me.RadioButton3.Location = New System.Drawing.Point(160, 4)
-        Me.RadioButton3.Size = New System.Drawing.Size(150, 20)
+        Me.RadioButton3.Location = New System.Drawing.Point(110, 4)
+        Me.RadioButton3.Size = New System.Drawing.Size(100, 20)
         Me.RadioButton3.Name = "RadioButton3"
-        Me.RadioButton3.Text = "RadioButton3"
+        Me.RadioButton3.Text = "fond noir"
+        Me.RadioButton3.Checked = True
         '
         'RadioButton4
         '
-        Me.RadioButton4.Location = New System.Drawing.Point(314, 4)
+        Me.RadioButton4.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton4.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton4.Name = "RadioButton4"
-        Me.RadioButton4.Text = "RadioButton4"
+        Me.RadioButton4.Text = "résidus en 7 classes"
         '
         'Label1
         '
         Me.Label1.Location = New System.Drawing.Point(80, 161)
-        Me.Label1.Size = New System.Drawing.Size(150, 16)
+        Me.Label1.Size = New System.Drawing.Size(300, 32)
         Me.Label1.Name = "Label1"
-        Me.Label1.Text = "Label1"
+        Me.Label1.Text = ""
         '
         'Label7
         '
-        Me.Label7.Location = New System.Drawing.Point(234, 161)
+        Me.Label7.Location = New System.Drawing.Point(390, 161)
         Me.Label7.Size = New System.Drawing.Size(300, 16)
         Me.Label7.Name = "Label7"
-        Me.Label7.Text = "Label7"
+        Me.Label7.Text = ""
         '
         'Label14
         '
@@ -143,7 +169,7 @@ Partial Class Form3
         '
         'NumericUpDown1
         '
-        Me.NumericUpDown1.Location = New System.Drawing.Point(484, 127)
+        Me.NumericUpDown1.Location = New System.Drawing.Point(610, 130)
         Me.NumericUpDown1.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown1.Name = "NumericUpDown1"
         Me.NumericUpDown1.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
@@ -160,22 +186,32 @@ Partial Class Form3
         'GroupeRadiosAffichage
         '
         Me.GroupeRadiosAffichage.Controls.Add(Me.RadioButton2)
-        Me.GroupeRadiosAffichage.Controls.Add(Me.RadioButton3)
         Me.GroupeRadiosAffichage.Controls.Add(Me.RadioButton4)
         Me.GroupeRadiosAffichage.Location = New System.Drawing.Point(6, 127)
-        Me.GroupeRadiosAffichage.Size = New System.Drawing.Size(474, 30)
+        Me.GroupeRadiosAffichage.Size = New System.Drawing.Size(320, 30)
         Me.GroupeRadiosAffichage.Name = "GroupeRadiosAffichage"
+        '
+        'GroupeRadiosFond (background of the graph, as in the triangular diagram)
+        '
+        Me.GroupeRadiosFond.Controls.Add(Me.RadioButton1)
+        Me.GroupeRadiosFond.Controls.Add(Me.RadioButton3)
+        Me.GroupeRadiosFond.Location = New System.Drawing.Point(330, 127)
+        Me.GroupeRadiosFond.Size = New System.Drawing.Size(220, 30)
+        Me.GroupeRadiosFond.Name = "GroupeRadiosFond"
         '
         'Form3
         '
-        Me.ClientSize = New System.Drawing.Size(620, 660)
+        Me.ClientSize = New System.Drawing.Size(760, 660)
         Me.Controls.Add(Me.ListBox3)
         Me.Controls.Add(Me.ListBox4)
         Me.Controls.Add(Me.ListBox5)
         Me.Controls.Add(Me.CheckBox1)
         Me.Controls.Add(Me.CheckBox2)
         Me.Controls.Add(Me.CheckBox3)
+        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.Button9)
         Me.Controls.Add(Me.GroupeRadiosAffichage)
+        Me.Controls.Add(Me.GroupeRadiosFond)
         Me.Controls.Add(Me.NumericUpDown1)
         Me.Controls.Add(Me.NumericUpDown2)
         Me.Controls.Add(Me.Label1)
@@ -187,6 +223,7 @@ Partial Class Form3
         Me.Name = "Form3"
         Me.Text = "Graphique bivarié"
         Me.GroupeRadiosAffichage.ResumeLayout(False)
+        Me.GroupeRadiosFond.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -201,6 +238,9 @@ Partial Class Form3
     Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox3 As System.Windows.Forms.CheckBox
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Button9 As System.Windows.Forms.Button
+    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton3 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton4 As System.Windows.Forms.RadioButton
@@ -210,4 +250,5 @@ Partial Class Form3
     Friend WithEvents NumericUpDown1 As System.Windows.Forms.NumericUpDown
     Friend WithEvents NumericUpDown2 As System.Windows.Forms.NumericUpDown
     Friend WithEvents GroupeRadiosAffichage As System.Windows.Forms.Panel
+    Friend WithEvents GroupeRadiosFond As System.Windows.Forms.Panel
 End Class

@@ -137,9 +137,9 @@ Public Class Form4
     End Sub
     ''' <summary>
     ''' The box is read-only and steps through 2, 4, 6, 8 and 10 pixels. Each change redraws the
-    ''' diagram with the new point size.
+    ''' diagram with the new point size; so does a change of background (RadioButton1 / RadioButton2).
     ''' </summary>
-    Private Sub NumericUpDown1_ValueChanged(sender As Object, e As EventArgs) Handles NumericUpDown1.ValueChanged
+    Private Sub NumericUpDown1_ValueChanged(sender As Object, e As EventArgs) Handles NumericUpDown1.ValueChanged, RadioButton1.CheckedChanged
         DiagTriExploReinitialiserZoom("")
         If YaDiagTriExplo Then
             DiagTriExploInitialiserVariables()

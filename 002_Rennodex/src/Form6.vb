@@ -1,7 +1,9 @@
 Public Class Form6
 
+    ' Form6 is shown modally (InitialiserCoadjacences): it is closed, not hidden, or under Mono the
+    ' main window stays disabled.
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Me.Hide()
+        Me.Close()
         RichTextBox1.Clear()
     End Sub
 
@@ -13,7 +15,7 @@ Public Class Form6
         ' Resets the store to a single slot and a zero map count.
         CoadjacencesChoro = New String(0) {}
         nCartesCoadjacencesChoro = 0
-        Me.Hide()
+        Me.Close()
         RichTextBox1.Clear()
         Fform1.CheckBox25.Checked = False
         Application.DoEvents()

@@ -103,6 +103,100 @@ Partial Public Class FormMGO
 
     End Sub
 
+    ' Permutation of the rows (matrix, PictureBox1) or columns (their names, PictureBox2) picked:
+    ' a first click selects, a shift-click extends the block, another click picks the place
+    ' (PermuterLignes / PermuterColonnes); Button1 permutes, Button2 cancels the selection.
+    Private Sub PictureBox1_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseClick, PictureBox2.MouseClick
+        Dim Ligne, Colonne As Long
+        If sender Is PictureBox2 Then
+            RechercheIndexMGO(New PointF(e.X, PileCarresMGO(1, 1).Y + 1), Ligne, Colonne)
+        Else
+            RechercheIndexMGO(New PointF(e.X, e.Y), Ligne, Colonne)
+        End If
+        If Ligne = 0 Then
+            ErreurIndexClicMGO()
+            Exit Sub
+        End If
+        If sender Is PictureBox2 Then
+            IndexLigneDebutSelect = 0 : IndexLigneFinSelect = 0 : IndexLigneTransfertSelect = 0
+            If IndexColonneDebutSelect = 0 Then
+                IndexColonneDebutSelect = Colonne
+            ElseIf ModifierKeys = Keys.Shift Then
+                IndexColonneFinSelect = Colonne
+            Else
+                IndexColonneTransfertSelect = Colonne
+                PermuterColonnes()
+            End If
+        Else
+            IndexColonneDebutSelect = 0 : IndexColonneFinSelect = 0 : IndexColonneTransfertSelect = 0
+            If IndexLigneDebutSelect = 0 Then
+                IndexLigneDebutSelect = Ligne
+            ElseIf ModifierKeys = Keys.Shift Then
+                IndexLigneFinSelect = Ligne
+            Else
+                IndexLigneTransfertSelect = Ligne
+                PermuterLignes()
+            End If
+        End If
+        If IndexLigneDebutSelect + IndexColonneDebutSelect = 0 Then Exit Sub
+        TracerMGO(HauteurCarreMGO, "Ecran")
+        Button2.Show()
+        If TypePermutation <> "" Then Button1.Show()
+    End Sub
+
+    Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseMove
+        PointeurSourisSurMGO(New PointF(e.X, e.Y))
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
+        PermuterParSecondClic()
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
+        TypePermutation = ""
+        ErreurIndexClicMGO()
+    End Sub
+
+    ' Action précédente / suivante, and Button5 makes the current state the start of the history.
+    Private Sub Button4_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button4.Click
+        AnnulerPermutation()
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button3.Click
+        RejouerPermutation()
+    End Sub
+
+    Private Sub Button5_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button5.Click
+        ReinitialiserHistorique()
+    End Sub
+
+    ' Rows then columns put next to their nearest neighbours on the PCA of the bars (the distances
+    ' read its coordinates, as PostOrdonnerLignesParCouleursMGO computes them); the journal
+    ' replays it (PREORDONNER).
+    Private Sub Button8_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button8.Click
+        Dim Matrice(NumLignesMGO, NumVarMGO) As Double
+        Dim ErreurACP As Boolean = False
+        For Ligne As Long = 1 To NumLignesMGO
+            For Colonne As Long = 1 To NumVarMGO
+                Matrice(Ligne, Colonne) = HauteurCarreMGO(Ligne, Colonne)
+            Next
+        Next
+        ACPPROG_MGO(IdenVariablesMGO, IdenMGO, Matrice, New Double(CInt(NumLignesMGO)) {}, New Double(CInt(NumVarMGO)) {}, NumLignesMGO, NumVarMGO, NnomsMGO, ErreurACP)
+        If ErreurACP Then Exit Sub
+        TexteJournal &= "PreOrdonner" & vbCrLf & vbCrLf
+        PreOrdonnerLignesMGO()
+        PreOrdonnerColonnesMGO()
+        If YaJournalEnCours = False Then UndoEnregistrerMGO()
+    End Sub
+
+    Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
+        If BitmapMGO IsNot Nothing Then Clipboard.SetImage(BitmapMGO)
+    End Sub
+
+    Private Sub Button10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button10.Click
+        RejouerJournal()
+    End Sub
+
     Private Sub Button14_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button14.Click
 
         ' Selecting item 0 raises ListBox1_SelectedIndexChanged when it was not already selected.

@@ -50,7 +50,7 @@ Partial Public Class FormMGO
     ''' The width at the start of a drag is kept here so that ResizeEnd can work out how much the
     ''' window grew.
     ''' </summary>
-    Private Sub FormMGO_ResizeBegin(sender As Object, e As EventArgs)
+    Private Sub FormMGO_ResizeBegin(sender As Object, e As EventArgs) Handles MyBase.ResizeBegin
         YaResizeBeginMGO = True
         WindowGrow = Width
     End Sub
@@ -58,7 +58,7 @@ Partial Public Class FormMGO
     ''' Runs only after a matching ResizeBegin, so that WindowGrow holds a start width and not an
     ''' old difference.
     ''' </summary>
-    Private Sub FormMGO_ResizeEnd(sender As Object, e As EventArgs)
+    Private Sub FormMGO_ResizeEnd(sender As Object, e As EventArgs) Handles MyBase.ResizeEnd
         If YaResizeBeginMGO = True Then
             Try
                 ' The width change is added to each widening control. For example, a drag from 800
@@ -79,7 +79,7 @@ Partial Public Class FormMGO
         YaResizeBeginMGO = False
     End Sub
 
-    Private Sub FormMGO_Closed(sender As Object, e As EventArgs)
+    Private Sub FormMGO_Closed(sender As Object, e As EventArgs) Handles MyBase.FormClosed
         ' Each cleanup call has its own Try, so a failure in one does not skip the rest or the
         ' menu restore below.
         Try : CreerJournalMGO("", "")
@@ -112,7 +112,7 @@ Partial Public Class FormMGO
         Application.DoEvents()
     End Sub
 
-    Private Sub FormMGO_Load(sender As Object, e As EventArgs)
+    Private Sub FormMGO_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Button1.Text = RechercheResource("R927")
         Button2.Text = RechercheResource("R071")
         Button5.Text = RechercheResource("R928")

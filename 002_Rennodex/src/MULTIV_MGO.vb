@@ -85,6 +85,9 @@ Partial Module MULTIV_MGO
             UndoCouleursClassesMGO(i, 3, 1) = "0" ' couleur case
         Next i
 
+        ' Cells of 20 pixels: the bars of CalculerHauteurCarre go up to 20, a height TracerMGO lays out.
+        HauteurCelluleMGO = 20
+        LargeurCelluleMGO = 20
         ReCalculerReAfficherMGO()
         FormMGO.Show()
         FormMGO.TopMost = True

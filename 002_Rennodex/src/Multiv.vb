@@ -1104,7 +1104,8 @@ Etik3:
         Fform1.PictureBox17.Image = BmpFacteur
         If TypeAffichage = "MetaFile" Then
             If StCourant <> "" Then
-                ' Disposing releases the metafile written to StCourant.
+                ' Disposing its Graphics writes the metafile, then disposing it releases StCourant.
+                GBmpFacteur.Dispose()
                 MFFacteur.Dispose()
             End If
         End If
@@ -1151,10 +1152,12 @@ Etik3:
         Fform1.Button13.Left = Fform1.Button13.Left + k - 60
         Fform1.Button66.Left = Fform1.Button66.Left + k
         Fform1.Button67.Left = Fform1.Button67.Left + k + 60
-        Fform1.RadioButton50.Top = Fform1.Button13.Top + Fform1.RadioButton13.Height + 2
-        Fform1.RadioButton50.Left = Fform1.Button66.Left - 40
-        Fform1.RadioButton49.Top = Fform1.Button13.Top + Fform1.RadioButton13.Height + 2
-        Fform1.RadioButton49.Left = Fform1.Button66.Left + Fform1.Button66.Width - Fform1.RadioButton49.Width + 40
+        ' RadioButton49 and RadioButton50 sit in GroupeRadiosMultiv3, placed under Button66.
+        Fform1.GroupeRadiosMultiv3.SetBounds(Fform1.Button66.Left - 40, Fform1.Button13.Top + Fform1.RadioButton13.Height + 2, Fform1.Button66.Width + 80, Fform1.RadioButton49.Height)
+        Fform1.RadioButton50.Top = 0
+        Fform1.RadioButton50.Left = 0
+        Fform1.RadioButton49.Top = 0
+        Fform1.RadioButton49.Left = Fform1.GroupeRadiosMultiv3.Width - Fform1.RadioButton49.Width
         Fform1.Panel37.Top = Fform1.Button13.Top - 5 - Fform1.Panel37.Height
         k = (Fform1.Width - Fform1.Panel37.Width) / 2
         If k > 0 Then

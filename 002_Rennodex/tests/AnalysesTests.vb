@@ -51,9 +51,9 @@ Public Class AnalysesTests
     <Fact>
     Public Sub MatriceMGO_LigneDeplaceeEtClasseurEnregistre()
         Table({"A", "B"}, {"TypeRapport", "TypeRapport"}, {New Double() {10, 20, 30, 40}, New Double() {40, 30, 20, 10}})
-        Rennodex.My.MyProject.Forms.FormMGO.CheckBox1.Checked = False
         Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
         Assert.True(Rennodex.My.MyProject.Forms.FormMGO.Visible)
+        Rennodex.My.MyProject.Forms.FormMGO.CheckBox1.Checked = False   ' no sound file here
 
         ' Row 1 moved in front of row 4, as a click on row 1 then on row 4 does.
         IndexLigneDebutSelect = 1 : IndexLigneFinSelect = 1 : IndexLigneTransfertSelect = 4
@@ -81,6 +81,30 @@ Public Class AnalysesTests
         Assert.Equal("TypeNominal", TypeStat(v))
         Assert.Equal({"Red", "Black", "Black", "Black"}, Enumerable.Range(1, 4).Select(Function(i) TabloStat(i).ValeurStat(v)).ToArray())
         Rennodex.My.MyProject.Forms.FormMGO.Hide()
+    End Sub
+
+    <Fact>
+    Public Sub MatriceMGO_BoutonsPreordonnerEtActionPrecedente()
+        Table({"A", "B", "T"}, {"TypeRapport", "TypeRapport", "TypeNominal"},
+              {New Double() {1, 9, 2, 8}, New Double() {2, 8, 1, 9}, New Double() {1, 2, 1, 2}})
+        ' A window left open by another test is closed, so that this one loads afresh.
+        If Rennodex.My.MyProject.Forms.FormMGO.Created Then Rennodex.My.MyProject.Forms.FormMGO.Close()
+        Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
+        Dim F As FormMGO = Rennodex.My.MyProject.Forms.FormMGO
+        F.CheckBox1.Checked = False
+        ' The window's Load lists the nominal variables; the cells are drawn 20 pixels wide.
+        Assert.Equal("T", CStr(F.ListBox1.Items(1)))
+        Assert.Equal(20, PileCarresMGO(1, 2).X - PileCarresMGO(1, 1).X)
+
+        F.Button8.PerformClick()
+        ' Nearest neighbours follow each other: 1 next to 2 (values 1 and 2), 8 next to 9.
+        Dim Rang = Function(Iden As String) Array.IndexOf(IdenMGO, Iden)
+        Assert.Equal(1, Math.Abs(Rang("U1") - Rang("U3")))
+        Assert.Equal(1, Math.Abs(Rang("U2") - Rang("U4")))
+        Assert.Contains("PreOrdonner", TexteJournal)
+        F.Button4.PerformClick()
+        Assert.Equal({"U1", "U2", "U3", "U4"}, IdenMGO.Skip(1).ToArray())
+        F.Close()
     End Sub
 
     ' --- PCA, correspondence analysis, classification -------------------------------------------
@@ -148,6 +172,8 @@ Public Class AnalysesTests
         Assert.Equal("TypeNominal", TypeStat(v))
         Assert.Equal({"01", "01", "01", "02", "02", "02"}, Enumerable.Range(1, 6).Select(Function(i) TabloStat(i).ValeurStat(v)).ToArray())
         Assert.NotNull(Fform1.PictureBox17.Image)
+        ' The classes can be mapped at once: the variable is in the colour list.
+        Assert.Contains("CAH_2", Fform1.ListBox1.Items.Cast(Of String))
     End Sub
 
     <Fact>
@@ -218,7 +244,8 @@ Public Class AnalysesTests
 
     ' --- Neighbourhoods and autocorrelation ---------------------------------------------------
 
-    ' Four unit squares in a row, U1 to U4, on the matched surface layer "ZONES.S".
+    ' Four unit squares in a row, U1 to U4, on the matched surface layer "ZONES.S"; as the AI
+    ' reader leaves them, the outlines start at index 1 and index 0 stays at (0,0).
     Private Shared Sub CalqueEnLigne()
         NumCalquesAI = 1
         ReDim FondAI(1)
@@ -228,7 +255,7 @@ Public Class AnalysesTests
         ReDim FondAI(1).DataCalque(4)
         For k As Integer = 1 To 4
             FondAI(1).DataCalque(k).Iden = "U" & k
-            FondAI(1).DataCalque(k).CoordAI = {New PointF(k - 1, 0), New PointF(k, 0), New PointF(k, 1), New PointF(k - 1, 1), New PointF(k - 1, 0)}
+            FondAI(1).DataCalque(k).CoordAI = {New PointF(0, 0), New PointF(k - 1, 0), New PointF(k, 0), New PointF(k, 1), New PointF(k - 1, 1), New PointF(k - 1, 0)}
             FondAI(1).DataCalque(k).Stat = TabloStat(k)
         Next
     End Sub
@@ -275,6 +302,140 @@ Public Class AnalysesTests
         ' I = 0, and Geary's c = (2 / 8) x 4 / 2 = 0.5.
         Assert.Equal(0.0, AutoCorrMoran(1), 9)
         Assert.Equal(0.5, AutoCorrGeary(1), 9)
+    End Sub
+
+    ' --- Exploration windows and SQL, opened from the menu on a map ----------------------------
+
+    ' Four squares in a row, U1 to U4, and a table of three quantities, a ratio and a nominal
+    ' variable, opened as a macro's FOND and STATIS lines open them.
+    Private Sub OuvrirCarreaux()
+        YaExplo = False
+        OKFichierGPKG = "NON"
+        FichierCarteMacro = ""
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(zones.S) Ln"}
+        For k As Integer = 1 To 4
+            Dim x As Integer = 500 * k
+            Ai.AddRange({$"{x} 0 m", $"{x} 500 L", $"{x + 500} 500 L", $"{x + 500} 0 L", $"{x} 0 L", "f", $"/AdobeNoteAttribute (U{k}) XT"})
+        Next
+        Ai.Add("%AI5_EndLayer--")
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "A_Q_" & vbTab & "B_Q_" & vbTab & "C_Q_" & vbTab & "V_R_" & vbTab & "TYPE_N_",
+                               "U1" & vbTab & "80" & vbTab & "10" & vbTab & "10" & vbTab & "1" & vbTab & "rural",
+                               "U2" & vbTab & "10" & vbTab & "80" & vbTab & "10" & vbTab & "2" & vbTab & "urbain",
+                               "U3" & vbTab & "10" & vbTab & "10" & vbTab & "80" & vbTab & "3" & vbTab & "rural",
+                               "U4" & vbTab & "34" & vbTab & "33" & vbTab & "33" & vbTab & "4" & vbTab & "urbain")
+        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & Stat)
+        YaMacroEnCours = False
+    End Sub
+
+    ' Exploration colours of U1 to U4, in the variable the exploration made.
+    Private Shared Function CouleursExplo() As String()
+        Return {"U1", "U2", "U3", "U4"}.Select(Function(u) TabloStat(Array.IndexOf(TabIdentifiantsDonneesEnCours, u)).ValeurStat(NumVarSelectCouleur)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub DiagrammeTriangulaire_DepuisLeMenuPartitionneLesUnitesDeLaCarte()
+        OuvrirCarreaux()
+        Fform1.MenuDiagrammeTriangulaire.PerformClick()
+        Try
+            ' The exploration colours go in a new nominal variable, mapped with every unit at "000".
+            Assert.Equal(RechercheResource("T0374") & " n°1", NomVarStatSansType(NumVarSelectCouleur))
+            Assert.Equal("TypeNominal", TypeStat(NumVarSelectCouleur))
+            Assert.Equal("Choro_VariableNominale", TypeCarteEnCours)
+            Assert.Equal({"000", "000", "000", "000"}, CouleursExplo())
+
+            Formulaire4.ListBox1.SelectedIndex = 0 : Formulaire4.ListBox2.SelectedIndex = 1 : Formulaire4.ListBox3.SelectedIndex = 2
+            Formulaire4.Button2.PerformClick()
+            ' Four triangles: each corner unit in its own, U4 (a third of each) in the middle one.
+            Dim c = CouleursExplo()
+            Assert.DoesNotContain("000", c)
+            Assert.Equal(4, c.Distinct().Count())
+        Finally
+            Formulaire4.Close()
+            YaExplo = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GraphiqueBivarie_DepuisLeMenuColorieTransformeEtExclut()
+        OuvrirCarreaux()
+        Fform1.MenuGraphiqueBivarie.PerformClick()
+        Dim F3 As Form3 = Rennodex.My.MyProject.Forms.Form3
+        Try
+            F3.ListBox3.SelectedItem = "A" : F3.ListBox4.SelectedItem = "V"
+            F3.CheckBox1.Checked = True
+            F3.ListBox1.SelectedItem = "log10(x)"
+            Assert.StartsWith("y=", GraphBivarExploRegressionEcrireEquation())
+            Assert.Contains("log10(x)", GraphBivarExploRegressionEcrireEquation())
+            F3.CheckBox1.Checked = False
+
+            ' The nominal variables are offered; TYPE colours the units by its categories.
+            Assert.Equal({RechercheResource("R334"), "TYPE"}, F3.ListBox5.Items.Cast(Of String).ToArray())
+            F3.ListBox5.SelectedIndex = 1
+            Assert.Equal({"001", "002", "001", "002"}, CouleursExplo())
+
+            ' Ticked then unticked, the exclusion gives every point back, uncoloured.
+            F3.CheckBox3.Checked = True
+            F3.CheckBox3.Checked = False
+            Assert.Equal({"000", "000", "000", "000"}, CouleursExplo())
+        Finally
+            F3.Close()
+            YaExplo = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SQL_RequeteColorieLesUnitesQuElleSelectionne()
+        OuvrirCarreaux()
+        Fform1.MenuGraphiqueBivarie.PerformClick()
+        Try
+            ' The SQL panel opens with the exploration; its lists build the query.
+            Assert.True(Fform1.Panel48.Visible)
+            Fform1.RichTextBox2.Clear()
+            Fform1.ComboBox7.SelectedIndex = 3
+            Fform1.ComboBox6.SelectedItem = "SELECT * FROM BDD WHERE"
+            Fform1.ComboBox4.SelectedItem = "V"
+            Fform1.ComboBox5.SelectedItem = ">"
+            Fform1.RichTextBox2.AppendText(" 2")
+            Assert.Equal("COUL3 SELECT * FROM BDD WHERE V > 2", String.Join(" ", Fform1.RichTextBox2.Text.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)))
+
+            ExecuterRequeteSql()
+            Assert.Equal({"000", "000", "003", "003"}, CouleursExplo())
+        Finally
+            Rennodex.My.MyProject.Forms.Form3.Close()
+            YaExplo = False
+        End Try
+    End Sub
+
+    ' --- Multivariate panel and co-adjacency -----------------------------------------------------
+
+    <Fact>
+    Public Sub AnalyseMultivariee_LePanneauResteVisibleQuandLaListeADefile()
+        Table({"X", "Y"}, {"TypeRapport", "TypeRapport"}, {New Double() {1, 2, 3}, New Double() {3, 1, 2}})
+        Fform1.MenuACP.PerformClick()
+        Fform1.FluxDroite.AutoScrollPosition = New Point(0, 900)
+        Fform1.MenuACP.PerformClick()
+        Assert.True(Fform1.GroupBox23.Visible)
+        Assert.InRange(Fform1.GroupBox23.Top, 0, Fform1.GroupBox23.Parent.Height)
+    End Sub
+
+    Protected Overrides Function Repondre(Fenetre As Form) As Boolean
+        If TypeOf Fenetre Is Form6 Then
+            CType(Fenetre, Form6).Button3.PerformClick()
+            Return True
+        End If
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub Coadjacence_EffacerFermeLaFenetreModale()
+        CoadjacencesChoro = {"", "TAUX [Q6]&", "DENS [Q6]&"}
+        nCartesCoadjacencesChoro = 2
+        Fform1.ToolStripMenuItem12.Visible = True
+        Fform1.ToolStripMenuItem12.PerformClick()
+        ' Erased and closed: the main window takes the hand again.
+        Assert.Equal(0L, nCartesCoadjacencesChoro)
+        Assert.False(Rennodex.My.MyProject.Forms.Form6.Visible)
+        Assert.True(Fform1.Enabled)
     End Sub
 
     ' --- Calculator ---------------------------------------------------------------------------
