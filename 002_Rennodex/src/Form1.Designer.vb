@@ -981,7 +981,7 @@ Partial Class Form1
         Me.CheckBox20.Location = New System.Drawing.Point(6, 152)
         Me.CheckBox20.Size = New System.Drawing.Size(200, 20)
         Me.CheckBox20.Name = "CheckBox20"
-        Me.CheckBox20.Text = "CheckBox20"
+        Me.CheckBox20.Text = "Rangs"
         '
         'CheckBox21
         '
@@ -1002,14 +1002,14 @@ Partial Class Form1
         Me.CheckBox23.Location = New System.Drawing.Point(6, 378)
         Me.CheckBox23.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox23.Name = "CheckBox23"
-        Me.CheckBox23.Text = "CheckBox23"
+        Me.CheckBox23.Text = "Identifiants"
         '
         'CheckBox24
         '
         Me.CheckBox24.Location = New System.Drawing.Point(160, 378)
         Me.CheckBox24.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox24.Name = "CheckBox24"
-        Me.CheckBox24.Text = "CheckBox24"
+        Me.CheckBox24.Text = "±3 écarts-types"
         '
         'CheckBox25
         '
@@ -2613,35 +2613,35 @@ Partial Class Form1
         Me.RadioButton37.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton37.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton37.Name = "RadioButton37"
-        Me.RadioButton37.Text = "RadioButton37"
+        Me.RadioButton37.Text = "Profils"
         '
         'RadioButton38
         '
         Me.RadioButton38.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton38.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton38.Name = "RadioButton38"
-        Me.RadioButton38.Text = "RadioButton38"
+        Me.RadioButton38.Text = "Arbre"
         '
         'RadioButton39
         '
         Me.RadioButton39.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton39.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton39.Name = "RadioButton39"
-        Me.RadioButton39.Text = "RadioButton39"
+        Me.RadioButton39.Text = "Variables"
         '
         'RadioButton40
         '
         Me.RadioButton40.Location = New System.Drawing.Point(6, 22)
         Me.RadioButton40.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton40.Name = "RadioButton40"
-        Me.RadioButton40.Text = "RadioButton40"
+        Me.RadioButton40.Text = "Observations"
         '
         'RadioButton41
         '
         Me.RadioButton41.Location = New System.Drawing.Point(6, 40)
         Me.RadioButton41.Size = New System.Drawing.Size(180, 20)
         Me.RadioButton41.Name = "RadioButton41"
-        Me.RadioButton41.Text = "RadioButton41"
+        Me.RadioButton41.Text = "Observations et variables"
         '
         'RadioButton42
         '
