@@ -309,6 +309,11 @@ Module FICHIER_LIRE_AI
             CarteLargeur = CarteLargeur * fform1.NumericUpDown19.Value
             CarteHauteur = CarteHauteur * fform1.NumericUpDown19.Value
         End If
+        ' A frame of the multiple display is half as wide and 0.45 as high (DefinirEspaceGraphique).
+        If YaAffichageMultiple Then
+            CarteLargeur = CarteLargeur / 2
+            CarteHauteur = CarteHauteur * 0.45
+        End If
 
         dx = XmaxTousCalques - XminTousCalques
         dy = YmaxTousCalques - YminTousCalques

@@ -493,6 +493,13 @@ Module FICHIER_UTILITAIRES
         Dim i As Long, AA As String, NumVarCouleur As Long, NumVarPoids As Long
         Fform1.ListBox1.Items.Clear()
         Fform1.ListBox4.Items.Clear()
+        ' Several symbol variables can be chosen again once no line layer is joined (a joined line
+        ' layer leaves ListBox4 to one choice, JointureVerifier2).
+        Dim CalqueLignesJoint As Boolean = False
+        For i = 1 To NumCalquesAI
+            If FondAI(i).MatchData = 1 AndAlso FondAI(i).TypeCalque = ".L" Then CalqueLignesJoint = True
+        Next
+        If Not CalqueLignesJoint Then Fform1.ListBox4.SelectionMode = SelectionMode.MultiExtended
         ' The counters start at -1, so the first variable of each kind lands at index 0, the same
         ' index as in its list box. Quantity variables go to ListBox4 and also serve as circle
         ' variables; every other type goes to ListBox1.

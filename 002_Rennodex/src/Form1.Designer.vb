@@ -796,7 +796,7 @@ Partial Class Form1
         Me.Button59.Location = New System.Drawing.Point(6, 18)
         Me.Button59.Size = New System.Drawing.Size(100, 23)
         Me.Button59.Name = "Button59"
-        Me.Button59.Text = "Button59"
+        Me.Button59.Text = "Vue 3D"
         '
         'Button66
         '
@@ -859,7 +859,7 @@ Partial Class Form1
         Me.Button98.Location = New System.Drawing.Point(6, 18)
         Me.Button98.Size = New System.Drawing.Size(100, 23)
         Me.Button98.Name = "Button98"
-        Me.Button98.Text = "Button98"
+        Me.Button98.Text = "Tracer"
         Me.Button98.Visible = False
         '
         'Button104
@@ -1094,14 +1094,16 @@ Partial Class Form1
         Me.CheckBox38.Location = New System.Drawing.Point(6, 90)
         Me.CheckBox38.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox38.Name = "CheckBox38"
-        Me.CheckBox38.Text = "CheckBox38"
+        Me.CheckBox38.Text = "Isolignes"
+        Me.CheckBox38.Checked = True
         '
         'CheckBox39
         '
         Me.CheckBox39.Location = New System.Drawing.Point(160, 90)
         Me.CheckBox39.Size = New System.Drawing.Size(150, 20)
         Me.CheckBox39.Name = "CheckBox39"
-        Me.CheckBox39.Text = "CheckBox39"
+        Me.CheckBox39.Text = "Mailles colorées"
+        Me.CheckBox39.Checked = True
         '
         'CheckBox41
         '
@@ -1129,6 +1131,7 @@ Partial Class Form1
         Me.CheckedListBox2.Location = New System.Drawing.Point(6, 42)
         Me.CheckedListBox2.Size = New System.Drawing.Size(300, 95)
         Me.CheckedListBox2.Name = "CheckedListBox2"
+        Me.CheckedListBox2.CheckOnClick = True
         '
         'CheckedListBox3
         '
@@ -1147,6 +1150,7 @@ Partial Class Form1
         Me.ComboBox2.Location = New System.Drawing.Point(160, 114)
         Me.ComboBox2.Size = New System.Drawing.Size(150, 21)
         Me.ComboBox2.Name = "ComboBox2"
+        Me.ComboBox2.Text = "2"
         '
         'ComboBox3
         '
@@ -1516,6 +1520,7 @@ Partial Class Form1
         'GroupBox38
         '
         Me.GroupBox38.Location = New System.Drawing.Point(6, 18)
+        Me.GroupBox38.Enabled = False
         Me.GroupBox38.Size = New System.Drawing.Size(60, 30)
         Me.GroupBox38.Name = "GroupBox38"
         Me.GroupBox38.Text = "GroupBox38"
@@ -1860,6 +1865,7 @@ Partial Class Form1
         Me.NumericUpDown5.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown5.Name = "NumericUpDown5"
         Me.NumericUpDown5.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown5.Value = New Decimal(New Integer() {5, 0, 0, 0})
         '
         'NumericUpDown6
         '
@@ -1867,6 +1873,7 @@ Partial Class Form1
         Me.NumericUpDown6.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown6.Name = "NumericUpDown6"
         Me.NumericUpDown6.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown6.Value = New Decimal(New Integer() {40, 0, 0, 0})
         '
         'NumericUpDown7
         '
@@ -1874,6 +1881,7 @@ Partial Class Form1
         Me.NumericUpDown7.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown7.Name = "NumericUpDown7"
         Me.NumericUpDown7.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown7.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'NumericUpDown9
         '
@@ -1881,6 +1889,7 @@ Partial Class Form1
         Me.NumericUpDown9.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown9.Name = "NumericUpDown9"
         Me.NumericUpDown9.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown9.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'NumericUpDown10
         '
@@ -1888,6 +1897,7 @@ Partial Class Form1
         Me.NumericUpDown10.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown10.Name = "NumericUpDown10"
         Me.NumericUpDown10.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown10.Value = New Decimal(New Integer() {30, 0, 0, 0})
         '
         'NumericUpDown13
         '
@@ -1932,6 +1942,7 @@ Partial Class Form1
         Me.NumericUpDown18.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown18.Name = "NumericUpDown18"
         Me.NumericUpDown18.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown18.Value = New Decimal(New Integer() {4, 0, 0, 0})
         '
         'NumericUpDown19
         '
@@ -1939,6 +1950,7 @@ Partial Class Form1
         Me.NumericUpDown19.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown19.Name = "NumericUpDown19"
         Me.NumericUpDown19.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown19.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'NumericUpDown20
         '
@@ -1946,6 +1958,7 @@ Partial Class Form1
         Me.NumericUpDown20.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown20.Name = "NumericUpDown20"
         Me.NumericUpDown20.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown20.Value = New Decimal(New Integer() {2, 0, 0, 0})
         '
         'NumericUpDown21
         '
@@ -1960,6 +1973,7 @@ Partial Class Form1
         Me.NumericUpDown22.Size = New System.Drawing.Size(70, 20)
         Me.NumericUpDown22.Name = "NumericUpDown22"
         Me.NumericUpDown22.Maximum = New Decimal(New Integer() {100000, 0, 0, 0})
+        Me.NumericUpDown22.Value = New Decimal(New Integer() {5, 0, 0, 0})
         '
         'NumericUpDown23
         '
@@ -2213,20 +2227,21 @@ Partial Class Form1
         'Panel54
         '
         Me.Panel54.Location = New System.Drawing.Point(6, 141)
-        Me.Panel54.Size = New System.Drawing.Size(60, 30)
+        Me.Panel54.Size = New System.Drawing.Size(230, 30)
         Me.Panel54.Name = "Panel54"
         '
         'Panel56
         '
         Me.Panel56.Location = New System.Drawing.Point(6, 249)
-        Me.Panel56.Size = New System.Drawing.Size(60, 30)
+        Me.Panel56.Size = New System.Drawing.Size(330, 530)
         Me.Panel56.Name = "Panel56"
         Me.Panel56.Visible = False
         '
         'Panel57
         '
-        Me.Panel57.Location = New System.Drawing.Point(70, 249)
-        Me.Panel57.Size = New System.Drawing.Size(60, 30)
+        Me.Panel57.Location = New System.Drawing.Point(6, 283)
+        Me.Panel57.Size = New System.Drawing.Size(300, 150)
+        Me.Panel57.AutoScroll = True
         Me.Panel57.Name = "Panel57"
         '
         'Panel58
@@ -2354,7 +2369,7 @@ Partial Class Form1
         '
         'PictureBox32
         '
-        Me.PictureBox32.Location = New System.Drawing.Point(6, 283)
+        Me.PictureBox32.Location = New System.Drawing.Point(0, 24)
         Me.PictureBox32.Size = New System.Drawing.Size(300, 150)
         Me.PictureBox32.Name = "PictureBox32"
         '
@@ -2398,14 +2413,15 @@ Partial Class Form1
         Me.RadioButton6.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton6.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton6.Name = "RadioButton6"
-        Me.RadioButton6.Text = "RadioButton6"
+        Me.RadioButton6.Text = "Triangulation"
+        Me.RadioButton6.Checked = True
         '
         'RadioButton8
         '
         Me.RadioButton8.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton8.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton8.Name = "RadioButton8"
-        Me.RadioButton8.Text = "RadioButton8"
+        Me.RadioButton8.Text = "Surface de tendance"
         '
         'RadioButton9
         '
@@ -2658,28 +2674,28 @@ Partial Class Form1
         Me.RadioButton44.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton44.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton44.Name = "RadioButton44"
-        Me.RadioButton44.Text = "RadioButton44"
+        Me.RadioButton44.Text = "Cadre 1"
         '
         'RadioButton45
         '
         Me.RadioButton45.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton45.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton45.Name = "RadioButton45"
-        Me.RadioButton45.Text = "RadioButton45"
+        Me.RadioButton45.Text = "Cadre 2"
         '
         'RadioButton46
         '
         Me.RadioButton46.Location = New System.Drawing.Point(6, 28)
         Me.RadioButton46.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton46.Name = "RadioButton46"
-        Me.RadioButton46.Text = "RadioButton46"
+        Me.RadioButton46.Text = "Cadre 3"
         '
         'RadioButton47
         '
         Me.RadioButton47.Location = New System.Drawing.Point(160, 28)
         Me.RadioButton47.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton47.Name = "RadioButton47"
-        Me.RadioButton47.Text = "RadioButton47"
+        Me.RadioButton47.Text = "Cadre 4"
         '
         'RadioButton48
         '
@@ -2837,28 +2853,29 @@ Partial Class Form1
         Me.RadioButton73.Location = New System.Drawing.Point(6, 4)
         Me.RadioButton73.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton73.Name = "RadioButton73"
-        Me.RadioButton73.Text = "RadioButton73"
+        Me.RadioButton73.Text = "Moyenne"
         '
         'RadioButton74
         '
         Me.RadioButton74.Location = New System.Drawing.Point(160, 4)
         Me.RadioButton74.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton74.Name = "RadioButton74"
-        Me.RadioButton74.Text = "RadioButton74"
+        Me.RadioButton74.Text = "Médiane"
+        Me.RadioButton74.Checked = True
         '
         'RadioButton75
         '
         Me.RadioButton75.Location = New System.Drawing.Point(6, 28)
         Me.RadioButton75.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton75.Name = "RadioButton75"
-        Me.RadioButton75.Text = "RadioButton75"
+        Me.RadioButton75.Text = "Jenks"
         '
         'RadioButton86
         '
-        Me.RadioButton86.Location = New System.Drawing.Point(6, 4)
+        Me.RadioButton86.Location = New System.Drawing.Point(160, 28)
         Me.RadioButton86.Size = New System.Drawing.Size(150, 20)
         Me.RadioButton86.Name = "RadioButton86"
-        Me.RadioButton86.Text = "RadioButton86"
+        Me.RadioButton86.Text = "Rangs"
         '
         'RadioButton87
         '
@@ -2988,7 +3005,7 @@ Partial Class Form1
         '
         'TextBox10
         '
-        Me.TextBox10.Location = New System.Drawing.Point(70, 141)
+        Me.TextBox10.Location = New System.Drawing.Point(160, 18)
         Me.TextBox10.Size = New System.Drawing.Size(140, 20)
         Me.TextBox10.Name = "TextBox10"
         '
@@ -3114,7 +3131,7 @@ Partial Class Form1
         'ToolStripMenuItem17
         '
         Me.ToolStripMenuItem17.Name = "ToolStripMenuItem17"
-        Me.ToolStripMenuItem17.Text = "ToolStripMenuItem17"
+        Me.ToolStripMenuItem17.Text = "Rapports local / global…"
         '
         'ToolStripMenuItem18
         '
@@ -3125,7 +3142,7 @@ Partial Class Form1
         'ToolStripMenuItem20
         '
         Me.ToolStripMenuItem20.Name = "ToolStripMenuItem20"
-        Me.ToolStripMenuItem20.Text = "ToolStripMenuItem20"
+        Me.ToolStripMenuItem20.Text = "Koroskop…"
         '
         'ToolStripMenuItem21
         '
@@ -3223,7 +3240,7 @@ Partial Class Form1
         '
         'GroupeRadiosRangs
         '
-        Me.GroupeRadiosRangs.Controls.Add(Me.RadioButton86)
+        Me.GroupeRadiosBandes.Controls.Add(Me.RadioButton86)
         Me.GroupeRadiosRangs.Location = New System.Drawing.Point(6, 495)
         Me.GroupeRadiosRangs.Size = New System.Drawing.Size(166, 30)
         Me.GroupeRadiosRangs.Name = "GroupeRadiosRangs"
@@ -3531,30 +3548,29 @@ Partial Class Form1
         '
         'Groupe_CARTES_BANDES
         '
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Button98)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupBox29)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupBox30)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupBox31)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupBox32)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupBox33)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupBox34)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupBox35)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Label85)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Label86)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Label89)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Label90)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.ListBox10)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.NumericUpDown18)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.NumericUpDown19)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.NumericUpDown20)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.NumericUpDown21)
+        Me.Panel56.Controls.Add(Me.Button98)
+        Me.Panel56.Controls.Add(Me.GroupBox29)
+        Me.Panel56.Controls.Add(Me.GroupBox30)
+        Me.Panel56.Controls.Add(Me.GroupBox31)
+        Me.Panel56.Controls.Add(Me.GroupBox32)
+        Me.Panel56.Controls.Add(Me.GroupBox33)
+        Me.Panel56.Controls.Add(Me.GroupBox34)
+        Me.Panel56.Controls.Add(Me.GroupBox35)
+        Me.Panel56.Controls.Add(Me.Label85)
+        Me.Panel56.Controls.Add(Me.Label86)
+        Me.Panel56.Controls.Add(Me.Label89)
+        Me.Panel56.Controls.Add(Me.Label90)
+        Me.Panel56.Controls.Add(Me.ListBox10)
+        Me.Panel56.Controls.Add(Me.NumericUpDown18)
+        Me.Panel56.Controls.Add(Me.NumericUpDown19)
+        Me.Panel56.Controls.Add(Me.NumericUpDown20)
+        Me.Panel56.Controls.Add(Me.NumericUpDown21)
         Me.Groupe_CARTES_BANDES.Controls.Add(Me.Panel56)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Panel57)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Panel58)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.Panel60)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.PictureBox32)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupeRadiosBandes)
-        Me.Groupe_CARTES_BANDES.Controls.Add(Me.GroupeRadiosRangs)
+        Me.Panel56.Controls.Add(Me.Panel57)
+        Me.Panel56.Controls.Add(Me.Panel58)
+        Me.Panel60.Controls.Add(Me.PictureBox32)
+        Me.Panel56.Controls.Add(Me.GroupeRadiosBandes)
+        Me.Panel56.Controls.Add(Me.GroupeRadiosRangs)
         Me.Groupe_CARTES_BANDES.Location = New System.Drawing.Point(6, 3579)
         Me.Groupe_CARTES_BANDES.Size = New System.Drawing.Size(336, 531)
         Me.Groupe_CARTES_BANDES.Name = "Groupe_CARTES_BANDES"
@@ -3813,10 +3829,11 @@ Partial Class Form1
         Me.Controls.Add(Me.GroupBox13)
         Me.Controls.Add(Me.GroupBox18)
         Me.Controls.Add(Me.GroupBox27)
-        Me.Controls.Add(Me.Panel45)
         Me.Controls.Add(Me.PictureBox3)
         Me.Controls.Add(Me.GroupBox3)
         Me.Controls.Add(Me.MenuStrip1)
+        Me.Controls.Add(Me.Panel60)
+        Me.Controls.Add(Me.Panel45)
         Me.MainMenuStrip = Me.MenuStrip1
         Me.Name = "Form1"
         Me.Text = "Rennodex"

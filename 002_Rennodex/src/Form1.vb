@@ -211,8 +211,18 @@ Public Class Form1
         TracerTypeCarte("Lissages")
     End Sub
 
+    ' The Huff panel first lists "no hierarchy level" (T0433), then the variables whose values can
+    ' restrict the centres (C9g); a kept estimate (CheckBox33) is listed with the variables.
     Private Sub Button50_Click(sender As Object, e As EventArgs) Handles Button50.Click
+        If ComboBox3.Items.Count <> NumVarStat + 1 Then
+            ComboBox3.Items.Clear()
+            ComboBox3.Items.Add(RechercheResource("T0433"))
+            TRACER_LISSAGES_NIVEAUX_HUFF.C9g_HuffListerVariablesNiveauxHierarchiques()
+            ComboBox3.SelectedIndex = 0
+        End If
+        Dim Estimer As Boolean = CheckBox33.Checked
         TracerTypeCarte("Huff")
+        If Estimer Then ListerVariablesEnGardantLesChoix()
     End Sub
 
     ' Band maps: the interface lists the ratio variables; Button98 appears once some are ticked.
@@ -398,6 +408,71 @@ Public Class Form1
             e.Handled = True
             ControleBoutonPresser = 1
         End If
+    End Sub
+
+#End Region
+
+#Region "Cartes (2)"
+
+    ' As AjouterVariable does for a new variable: the lists are made again and their choices kept.
+    Private Sub ListerVariablesEnGardantLesChoix()
+        Dim Couleur As Integer = ListBox1.SelectedIndex, Cercle As Integer = ListBox4.SelectedIndex
+        StatListerVariables()
+        If Couleur <> -1 Then ListBox1.SetSelected(Couleur, True)
+        If Cercle <> -1 Then ListBox4.SetSelected(Cercle, True)
+    End Sub
+
+    ' A hierarchy variable lists its values in Panel30, to tick the centres kept.
+    Private Sub ComboBox3_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox3.SelectedIndexChanged
+        TRACER_LISSAGES_NIVEAUX_HUFF.C9g_HuffListerNiveauxHierarchiques()
+    End Sub
+
+    ' The perspective of the smoothed (or Huff) grid; DistribuerCartes draws it again as "3D".
+    Private Sub Button59_Click(sender As Object, e As EventArgs) Handles Button59.Click
+        TypeCarteEnCours = "3D"
+        PERSPECTIVE.Initialiser3D()
+    End Sub
+
+    ' Locating units: the list of the table's units and the marker colours are made when the
+    ' user comes to the group; Enter in the search box ticks and marks the units that match, and a
+    ' unit ticked by hand is marked.
+    Private Sub Groupe_OU_SUR_CARTE_Enter(sender As Object, e As EventArgs) Handles Groupe_OU_SUR_CARTE.Enter
+        OU_SUR_CARTE.RemplirCheckedListBox()
+        If Panel54.Controls.Count = 0 Then OU_SUR_CARTE.TriangleLocalisationCouleurFond()
+    End Sub
+
+    Private Sub TextBox10_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox10.KeyPress
+        If e.KeyChar = Chr(13) Then
+            e.Handled = True
+            OU_SUR_CARTE.RechercherDansCheckedListBox()
+        End If
+    End Sub
+
+    Private Sub CheckedListBox2_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles CheckedListBox2.ItemCheck
+        If e.NewValue = CheckState.Checked Then
+            OU_SUR_CARTE.LocaliserSurCarteCheckedListbox(CheckedListBox2.Items(e.Index).ToString)
+        End If
+    End Sub
+
+    ' Frames 1 to 4 of the multiple display (PictureBox19 to 22): the next map is drawn in the
+    ' frame chosen, as a macro's CADRE line chooses it.
+    Private Sub Cadre_Click(sender As Object, e As EventArgs) Handles RadioButton44.Click,
+            RadioButton45.Click, RadioButton46.Click, RadioButton47.Click
+        If Not YaAffichageMultiple Then
+            YaAffichageMultiple = True
+            AI_CalculCoordEcran()
+        End If
+    End Sub
+
+    ' Analyses: the local/global ratios of two quantities (Form5), and the Koroskop of the
+    ' choropleth on screen (Form11, one box a class, the map in frame 3).
+    Private Sub ToolStripMenuItem17_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem17.Click
+        LOCAL_GLOBAL_ATM.InitialiserLocalGlobalATM()
+        Form5.Show()
+    End Sub
+
+    Private Sub ToolStripMenuItem20_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem20.Click
+        KOROSCKOP.Koroskop_Initialiser()
     End Sub
 
 #End Region

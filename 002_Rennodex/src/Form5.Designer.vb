@@ -129,7 +129,7 @@ Partial Class Form5
         Me.Button1.Location = New System.Drawing.Point(6, 103)
         Me.Button1.Size = New System.Drawing.Size(100, 23)
         Me.Button1.Name = "Button1"
-        Me.Button1.Text = "Button1"
+        Me.Button1.Text = "Calculer"
         '
         'NumericUpDown1
         '
@@ -140,7 +140,7 @@ Partial Class Form5
         '
         'Form5
         '
-        Me.ClientSize = New System.Drawing.Size(460, 300)
+        Me.ClientSize = New System.Drawing.Size(460, 456)
         Me.Controls.Add(Me.Panel1)
         Me.Controls.Add(Me.Panel2)
         Me.Controls.Add(Me.Panel3)

@@ -129,6 +129,13 @@ Module KOROSCKOP
 
         AjouterVariableKoroskop()
 
+        'Carte des modalités cochées (nominale KOROSKOP) : la liste des modalités à montrer
+        '(CheckedListBox3) est faite pour elle, puis laissée vide pour les cartes suivantes
+        TypeCarteEnCours = "Choro_VariableNominale"
+        Fform1.CheckedListBox3.Items.Clear()
+        DistribuerCartes(TypeAffichage, 1)
+        Fform1.CheckedListBox3.Items.Clear()
+
         Application.DoEvents()
 
     End Sub
@@ -155,7 +162,40 @@ Module KOROSCKOP
             Iden(i) = TabKoroskop(i).Iden
             If TabKoroskop(i).ModaliteCroiseeKoroskop = "" Then Valeurs(i) = StringManquant Else Valeurs(i) = TabKoroskop(i).ModaliteCroiseeKoroskop
         Next i
-        AjouterVariableCalculee("KOROSKOP", "TypeNominal", Iden, Valeurs, n)
+        NumVarSelectCouleur = AjouterVariableCalculee("KOROSKOP", "TypeNominal", Iden, Valeurs, n)
+    End Sub
+
+    ''' <summary>
+    ''' The Koroskop of the choropleth on screen: TabKoroskop takes each unit with its class (the
+    ''' line L) and the colour of its class (C); Form11.Panel2 gets one box a class, painted in its
+    ''' colour, whose Tag "L:...C:..." is what CaseACocherKoroskop_CheckedChanged reads.
+    ''' </summary>
+    Public Sub Koroskop_Initialiser()
+        Dim Unites As New Dictionary(Of String, Long)
+        For k As Long = 1 To UBound(CarteChoro)
+            If CarteChoro(k).ClasseStatCouleur >= 1 AndAlso Not Unites.ContainsKey(CarteChoro(k).IdenChoro) Then
+                Unites.Add(CarteChoro(k).IdenChoro, CLng(CarteChoro(k).ClasseStatCouleur))
+            End If
+        Next
+        ReDim TabKoroskop(Unites.Count)
+        Dim n As Long = 0
+        For Each Unite In Unites
+            n += 1
+            TabKoroskop(n).Iden = Unite.Key
+            TabKoroskop(n).KoroDiscret1 = Unite.Value.ToString
+            TabKoroskop(n).KoroDiscret2 = (PinceauxChoro(Unite.Value).Color.ToArgb() And &HFFFFFF).ToString
+        Next
+        Form11.Panel2.Controls.Clear()
+        For Classe As Long = 1 To UBound(PinceauxChoro)
+            Dim CaseKoroskop As New CheckBox
+            CaseKoroskop.Text = RechercheResource("T0308") & " " & Classe.ToString
+            CaseKoroskop.BackColor = PinceauxChoro(Classe).Color
+            CaseKoroskop.Tag = "L:" & Classe.ToString & "C:" & (PinceauxChoro(Classe).Color.ToArgb() And &HFFFFFF).ToString
+            CaseKoroskop.Top = CInt((Classe - 1) * 22)
+            CaseKoroskop.Width = 200
+            Form11.Panel2.Controls.Add(CaseKoroskop)
+        Next
+        Form11.Show()
     End Sub
 
 End Module

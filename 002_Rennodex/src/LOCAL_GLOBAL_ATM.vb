@@ -113,5 +113,35 @@ Module LOCAL_GLOBAL_ATM
 
     End Sub
 
+    ''' <summary>
+    ''' The ratio of each unit (numerator over denominator) against the global ratio (sum of the
+    ''' numerators over sum of the denominators), 100 being the global ratio, written as a ratio
+    ''' variable "numerator/denominator local/global"; a unit with a missing value or no
+    ''' denominator gets the missing value.
+    ''' </summary>
+    Sub CalculerRapportsLocalGlobalATM()
+
+        Dim NbZones As Long = UBound(IdenGlobalLocal)
+        Dim SommeNum, SommeDen As Double
+
+        For I As Long = 1 To NbZones
+            If NumerateurGlobalLocal(I) <> -1.0E+99 Then
+                SommeNum += NumerateurGlobalLocal(I)
+                SommeDen += DenominateurGlobalLocal(I)
+            End If
+        Next I
+
+        Dim Valeurs(NbZones) As String
+        For I As Long = 1 To NbZones
+            If NumerateurGlobalLocal(I) = -1.0E+99 Or DenominateurGlobalLocal(I) = 0 Or SommeNum = 0 Or SommeDen = 0 Then
+                Valeurs(I) = StringManquant
+            Else
+                Valeurs(I) = Trim(Str(Math.Round(100 * (NumerateurGlobalLocal(I) / DenominateurGlobalLocal(I)) / (SommeNum / SommeDen), 4)))
+            End If
+        Next I
+
+        AjouterVariableCalculee(Form5.ListBox1.SelectedItem & "/" & Form5.ListBox2.SelectedItem & " local/global", "TypeRapport", IdenGlobalLocal, Valeurs, NbZones)
+
+    End Sub
 
 End Module

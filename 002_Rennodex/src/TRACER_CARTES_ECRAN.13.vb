@@ -436,6 +436,9 @@ Partial Module TRACER_CARTES_ECRAN
         'Retour à Fform1
         If IsNothing(MetaFichier) Then
         Else
+            ' The map's Graphics draws into the metafile: it is released first (Mono's GDI+
+            ' otherwise closes the file twice when it collects it).
+            AffichageCarte.Dispose()
             MetaFichier.Dispose()
             ' This clears only the parameter. The caller's reference is unchanged.
             MetaFichier = Nothing

@@ -346,6 +346,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         ' Disposing the metafile ends the recording. FichierMF is empty for screen output, so
         ' nothing is disposed then.
         If TypeAffichage = "MetaFile" AndAlso FichierMF <> "" Then
+            AffichageCarte.Dispose()
             MetaFichier.Dispose()
             Fform1.Text = "Carte métafile enregistrée..."
             If YaAffichageMultiple = False Then

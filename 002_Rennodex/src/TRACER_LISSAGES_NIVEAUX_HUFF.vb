@@ -61,6 +61,8 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                     MsgBox(RechercheResource("T0431") & vbCrLf & RechercheResource("T0442"), MsgBoxStyle.Critical, "Rennodex")
                     Exit Sub
                 End If
+                'Isolignes de la surface de tendance
+                C8c_LissagesCalculCarroyage()
                 GoTo C8e_debut
 
             Case "triangulation"
@@ -374,9 +376,19 @@ C8e_debut:
 
         'MODULE 8d - Définition du Maillage : LissagesDefinirMaillage
         Select Case TypeLissage
-            ' For AST and Huff, Maillage is already built. Only the cell count is taken and no
-            ' contour levels are computed here.
-            Case "AST", "Huff"
+            ' The trend surface keeps the cells of C8t and C8q; its isolines follow the values of
+            ' their centres, triangulated.
+            Case "AST"
+                PointList1 = New PointList
+                For kTemp As Long = 1 To nCellules
+                    PointList1.AddVertex(MaillageElement(kTemp).X + MaillageElement(kTemp).Width / 2, MaillageElement(kTemp).Y + MaillageElement(kTemp).Height / 2, MaillageValeur(kTemp))
+                Next kTemp
+                Triangles.Initialise(PointList1)
+                TriangleMesh1 = Triangles.GetTriangleMesh()
+
+            ' For Huff, Maillage is already built. Only the cell count is taken and no contour
+            ' levels are computed here.
+            Case "Huff"
                 nCellules = Maillage.QuadCount
                 Exit Sub
 

@@ -1363,14 +1363,16 @@ Sortir:
                         ' background brush, the others the variable's colour. With 4 stripes per
                         ' variable and "2***12.5", stripes 1 and 2 are coloured and stripes 3 and
                         ' 4 stay in the background colour. Class 0 leaves all four in background.
+                        ' Each piece takes a brush of its own: Mono's GDI+ fills a region black when
+                        ' the brush of the region before fills it again.
                         If Val(Mid(BandesNombreBandes(Resultat).ValeurStat(NumVarLue), 1, 1)) < NumBandeCherchee Then
                             Try
-                                AffichageCarte.FillRegion(Pinceau, PileUSBandes(iBande).PileUSBandesIntersect)
+                                AffichageCarte.FillRegion(New SolidBrush(Pinceau.Color), PileUSBandes(iBande).PileUSBandesIntersect)
                             Catch
                             End Try
                         Else
                             Try
-                                AffichageCarte.FillRegion(BrushesCouleur(NumVarLue), PileUSBandes(iBande).PileUSBandesIntersect)
+                                AffichageCarte.FillRegion(New SolidBrush(BrushesCouleur(NumVarLue).Color), PileUSBandes(iBande).PileUSBandesIntersect)
                             Catch
                             End Try
                         End If
@@ -2304,10 +2306,11 @@ Sanatise:
                         Try
                             ' v2 is a one-character string compared with a number, so "0" counts
                             ' as zero through implicit conversion.
+                            ' A brush per piece, as in BandesAfficherCarte (Mono's GDI+).
                             If v2 <> 0 Then
-                                AffichageCarte.FillRegion(BrushesCouleur(Val(v2)), PileUSBandes(iBande).PileUSBandesIntersect)
+                                AffichageCarte.FillRegion(New SolidBrush(BrushesCouleur(Val(v2)).Color), PileUSBandes(iBande).PileUSBandesIntersect)
                             Else
-                                AffichageCarte.FillRegion(Pinceau, PileUSBandes(iBande).PileUSBandesIntersect)
+                                AffichageCarte.FillRegion(New SolidBrush(Pinceau.Color), PileUSBandes(iBande).PileUSBandesIntersect)
                                 ' TotalValide records that at least one piece got the no-data
                                 ' brush. Only then does BandesLegendeRangs draw the no-data
                                 ' symbol.

@@ -82,6 +82,192 @@ Public Class ScreenMapsTests
         DistribuerCartes("Ecran", 1)
     End Sub
 
+    ' --- maps on screen (2): each job started from its control with the window's defaults ---
+
+    <Fact>
+    Public Sub Lissages_Button40_TracentMaillesEnClassesIsolignesEtLegende()
+        OuvrirFondEtStatistiques()
+        Fform1.RadioButton6.Checked = True    ' by triangulation
+        Fform1.ListBox1.SelectedItem = "TAUX"
+
+        Fform1.Button40.PerformClick()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Classes = Enumerable.Range(1, CInt(nCellules)).Where(Function(k) MaillageElementDoitTracer(k)).Select(Function(k) MaillageElementClasse(k)).Distinct().ToList()
+        Assert.True(Classes.Count > 1)
+        Assert.All(Classes, Sub(c) Assert.InRange(c, 1L, CLng(Fform1.NumericUpDown5.Value)))
+        Assert.NotEmpty(ListArrayX)           ' isolines
+        Assert.True(Born(0) < Born(UBound(Born)))   ' the legend's bounds
+    End Sub
+
+    <Fact>
+    Public Sub LissagesAST_TracentAussiLesIsolignesDeLaSurface()
+        ' Nine towns (the four of the other maps are too few for the surfaces of order 2 to 4).
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(villes.P) Ln"}
+        Dim Lignes As New List(Of String) From {"Iden" & vbTab & "TAUX_R_"}
+        For k = 0 To 8
+            Ai.AddRange({$"{1000 + 500 * (k Mod 3) + 37 * k Mod 90} {1000 + 500 * (k \ 3) + 53 * k Mod 90} m", $"/AdobeNoteAttribute (V{k}) XT"})
+            Lignes.Add($"V{k}" & vbTab & (1 + k))
+        Next
+        Ai.Add("%AI5_EndLayer--")
+        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("stat.txt", Lignes.ToArray()))
+        YaMacroEnCours = False
+        AfficherTypesCartes()
+        ListArrayX.Clear()
+        Fform1.RadioButton8.Checked = True    ' trend surface
+        Fform1.ListBox1.SelectedItem = "TAUX"
+
+        Fform1.Button40.PerformClick()
+        Fform1.RadioButton6.Checked = True
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.True(Enumerable.Range(1, CInt(nCellules)).Select(Function(k) MaillageElementClasse(k)).Distinct().Count() > 1)
+        Assert.NotEmpty(ListArrayX)
+    End Sub
+
+    <Fact>
+    Public Sub Huff_Button50_ListeLesNiveauxEtLaVariableEstimee()
+        OuvrirFondEtStatistiques(PopA4:="800")
+        Fform1.ListBox4.SelectedItem = "POP"
+        Fform1.CheckBox33.Checked = True      ' keep the estimate as a variable
+
+        Fform1.Button50.PerformClick()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(RechercheResource("T0433"), Fform1.ComboBox3.Items(0))
+        Assert.Contains("Huff Exp.2 POP", Fform1.ListBox1.Items.Cast(Of String)())
+    End Sub
+
+    <Fact>
+    Public Sub Perspective_Button59_DessineLaGrilleLisseeEnClasses()
+        OuvrirFondEtStatistiques()
+        Fform1.RadioButton6.Checked = True
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        Fform1.Button40.PerformClick()
+
+        Fform1.Button59.PerformClick()
+
+        Assert.Equal("3D", TypeCarteEnCours)
+        Dim Couleurs = Enumerable.Range(1, UBound(PinceauxChoro)).Select(Function(k) PinceauxChoro(k).Color.ToArgb()).ToList()
+        Dim Facettes = 0
+        For x = 0 To CarteBitmap.Width - 1 Step 4
+            For y = 0 To CarteBitmap.Height - 1 Step 4
+                If Couleurs.Contains(CarteBitmap.GetPixel(x, y).ToArgb()) Then Facettes += 1
+            Next
+        Next
+        Assert.True(Facettes > 100)
+    End Sub
+
+    <Fact>
+    Public Sub Bandes_Button96Et98_TracentDansLaFenetreEtLeurVersionEnRangs()
+        OuvrirFondEtStatistiques()
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        Fform1.Button96.PerformClick()
+        Fform1.Panel57.Controls.OfType(Of CheckBox)().Last().Checked = True   ' DENS as well
+
+        Fform1.Button98.PerformClick()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Same(Fform1, Fform1.Panel60.Parent)
+        Assert.True(Fform1.PictureBox32.Visible)
+        ' A4 has the highest TAUX (class 2 of 2 by the median): its TAUX stripes (whole ones, off
+        ' the outline) are all coloured.
+        Using g = Graphics.FromImage(New Bitmap(1, 1))
+            For Each p In PileUSBandes.Skip(1).Take(CInt(nUSBandes)).Where(Function(b) b.PileUSBandesIden = "A4" AndAlso b.PileUSBandesNumVar = 1)
+                Dim r = p.PileUSBandesIntersect.GetBounds(g)
+                If r.Width < 4 Then Continue For
+                Assert.Equal(BrushesCouleur(1).Color.ToArgb(), CarteBitmap.GetPixel(CInt(r.X + r.Width / 2), CInt(r.Y + r.Height / 2)).ToArgb())
+            Next
+        End Using
+
+        Fform1.RadioButton86.Checked = True   ' ranks
+        Fform1.Button98.PerformClick()
+        Fform1.RadioButton74.Checked = True
+
+        ' A1: DENS (10) before TAUX (2.5).
+        Assert.Equal({"2***", "1***"}, BandesNombreBandes.Single(Function(l) l.Iden = "A1").ValeurStat.Skip(1).Take(2))
+    End Sub
+
+    <Fact>
+    Public Sub Localiser_LaRechercheCocheEtMarqueLUnite()
+        OuvrirFondEtStatistiques()
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        Fform1.Button5.PerformClick()
+        Fform1.TextBox10.Focus()              ' the group fills its list and its colours
+        Fform1.TextBox10.Text = "A3"
+
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(Fform1.TextBox10, {New KeyPressEventArgs(ChrW(13))})
+
+        Assert.Equal({" | A3"}, Fform1.CheckedListBox2.CheckedItems.Cast(Of String)())
+        Dim Ville = FondAI(CalqueCarteCercle).DataCalque(Rang(CalqueCarteCercle, "A3")).CoordEcran(1)
+        Assert.Equal(Color.Blue.ToArgb(), CarteBitmap.GetPixel(CInt(Ville.X), CInt(Ville.Y) - 2).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub AffichageMultiple_UneMacroAvecCadresRemplitUnCadreParCarte()
+        OuvrirFondEtStatistiques()
+
+        ExecuterLignesMacro("FOND=" & Path.Combine(Dossier, "fond.ai"), "STATIS=" & Path.Combine(Dossier, "stat.txt"), "DISCRET=5",
+                            "CADRE=1", "CHORO", "VARCOULEURS=TAUX", "ENREGISTRERCARTE=0",
+                            "CADRE=2", "CHORO", "VARCOULEURS=DENS", "ENREGISTRERCARTE=0")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.True(YaAffichageMultiple)
+        Assert.True(Fform1.Panel45.Visible)
+        Assert.NotNull(Fform1.PictureBox19.Image)
+        Assert.NotNull(Fform1.PictureBox20.Image)
+        Assert.NotSame(Fform1.PictureBox19.Image, Fform1.PictureBox20.Image)
+        ' The map is scaled to its frame: every commune lies inside it.
+        Assert.All(CarteChoro.Skip(1), Sub(c) Assert.InRange(c.XmaxPolyEcran, 0, Fform1.PictureBox20.Width))
+    End Sub
+
+    <Fact>
+    Public Sub Koroskop_LesClassesCocheesFontLaCarteDuCadre3()
+        OuvrirFondEtStatistiques()
+        Nclas = 3
+        TypeDiscret = 5                       ' equal amplitude: A4 (4) alone in class 3
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        Fform1.Button5.PerformClick()
+
+        Fform1.ToolStripMenuItem20.PerformClick()
+        Dim Koroskop = Rennodex.My.MyProject.Forms.Form11
+        Dim Cases = Koroskop.Panel2.Controls.OfType(Of CheckBox)().ToList()
+        Cases(2).Checked = True
+        Koroskop.Hide()
+
+        Assert.Equal(3, Cases.Count)
+        Dim NumVar = Variable("KOROSKOP")
+        Assert.Equal(CStr(Cases(2).Tag), TabloStat.Single(Function(l) l.Iden = "A4").ValeurStat(NumVar))
+        Assert.Equal(StringManquant, TabloStat.Single(Function(l) l.Iden = "A2").ValeurStat(NumVar))
+        Assert.NotNull(Fform1.PictureBox21.Image)
+    End Sub
+
+    <Fact>
+    Public Sub LocalGlobal_CalculeLeRapportDeChaqueUniteAuRapportGlobal()
+        OuvrirFondEtStatistiques(PopA4:="800")
+        Fform1.ToolStripMenuItem17.PerformClick()
+        Dim Fenetre = Rennodex.My.MyProject.Forms.Form5
+        Fenetre.ListBox1.SelectedItem = "POP"   ' numerator
+        Fenetre.ListBox2.SelectedItem = "EMP"   ' denominator
+
+        Fenetre.Button1.PerformClick()
+
+        ' A1: 1200 / 600 = 2 against 7300 / 3400 for the whole map.
+        Dim NumVar = Variable("POP/EMP local/global")
+        Assert.Contains("POP/EMP local/global", Fform1.ListBox1.Items.Cast(Of String)())
+        Assert.Equal(100 * 2 / (7300 / 3400), Val(TabloStat.Single(Function(l) l.Iden = "A1").ValeurStat(NumVar)), 3)
+    End Sub
+
+    <Fact>
+    Public Sub ListBox4_UnTableauSansLignesRendLeChoixDePlusieursVariables()
+        Fform1.ListBox4.SelectionMode = SelectionMode.One   ' as a links table leaves it
+
+        OuvrirFondEtStatistiques()
+
+        Assert.Equal(SelectionMode.MultiExtended, Fform1.ListBox4.SelectionMode)
+    End Sub
+
     ' --- one test a map type ---
 
     <Fact>
