@@ -53,7 +53,7 @@ Public Class AnalysesTests
         Table({"A", "B"}, {"TypeRapport", "TypeRapport"}, {New Double() {10, 20, 30, 40}, New Double() {40, 30, 20, 10}})
         Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
         Assert.True(Rennodex.My.MyProject.Forms.FormMGO.Visible)
-        Rennodex.My.MyProject.Forms.FormMGO.CheckBox1.Checked = False   ' no sound file here
+        Rennodex.My.MyProject.Forms.FormMGO.CheckBox1.Checked = False
 
         ' Row 1 moved in front of row 4, as a click on row 1 then on row 4 does.
         IndexLigneDebutSelect = 1 : IndexLigneFinSelect = 1 : IndexLigneTransfertSelect = 4
@@ -80,7 +80,7 @@ Public Class AnalysesTests
         Assert.True(v > 0)
         Assert.Equal("TypeNominal", TypeStat(v))
         Assert.Equal({"Red", "Black", "Black", "Black"}, Enumerable.Range(1, 4).Select(Function(i) TabloStat(i).ValeurStat(v)).ToArray())
-        Rennodex.My.MyProject.Forms.FormMGO.Hide()
+        Rennodex.My.MyProject.Forms.FormMGO.Close()
     End Sub
 
     <Fact>
