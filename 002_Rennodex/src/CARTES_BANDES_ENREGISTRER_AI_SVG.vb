@@ -668,10 +668,8 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                     ' in one step does not stop the next.
                     If System.IO.Path.GetExtension(NomFichierAI) = ".svgz" Then
 
-                        ' The whole path is upper-cased, so "C:\Maps\carte.svgz" becomes
-                        ' "C:\MAPS\CARTE.SVG". On a case-insensitive Windows file system this is
-                        ' the same folder.
-                        Dim NomFichierSVG As Object = Replace(UCase(NomFichierAI), ".SVGZ", ".SVG")
+                        ' Only the extension changes: "C:\Maps\carte.svgz" gives "C:\Maps\carte.svg".
+                        Dim NomFichierSVG As Object = System.IO.Path.ChangeExtension(NomFichierAI, ".svg")
 
                         Try
                             System.IO.File.Copy(NomFichierAI, NomFichierSVG, True)

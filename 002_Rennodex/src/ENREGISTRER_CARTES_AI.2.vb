@@ -306,6 +306,9 @@ SautClasseVideLN:
             LegendeLastYPost = LegendeLastYPost - 220
         End If
 
+        ' "LB" closes the legend's layer (C1b_ChoroRapportLegendeAI), which holds the histogram.
+        FileStreamAI.WriteLine("LB" & vbCrLf & "%AI5_EndLayer--")
+
     End Sub
 
     Public Function NommerFichierAI() As String

@@ -278,12 +278,8 @@ Partial Module ENREGISTRER_CARTES_AI
 
         End If
 
-        ' "LB" closes the layer opened with %AI5_BeginLayer, and every path and text above falls
-        ' between the two.
-        Dim FinLayer As String = "%AI5_EndLayer--"
-        FinLayer = "LB" & vbCrLf &
-                      FinLayer
-        FileStreamAI.WriteLine(FinLayer)
+        ' The layer opened with %AI5_BeginLayer stays open: the histogram that follows
+        ' (C1d_ChoroRapportHistogrammeAI) is drawn in it and closes it.
 
         LegendeLastXPost = XX
 

@@ -237,10 +237,7 @@ Partial Module ENREGISTRER_CARTES_AI
             C2c_ChoroNominaleLegendeCaissonAI(Xdebut, Ydebut, BorneTexte, LigneTexte)
         End If
 
-        Dim s1 As String = "%AI5_EndLayer--"
-        s1 = "LB" & vbCrLf & s1
-        FileStreamAI.WriteLine(s1)
-
+        ' The layer stays open for the bar chart (C2d_ChoroNominaleDiagramBatonsAI), which closes it.
         LegendeLastXPost = Xdebut
         ' The bar chart that runs next starts from this point, so it must be set before C2d is
         ' called. The +5 raises it slightly above the next free box slot.
@@ -384,6 +381,9 @@ Partial Module ENREGISTRER_CARTES_AI
         Next
         ' This moves the next legend block 190 points below the chart.
         LegendeLastYPost -= 190
+
+        ' "LB" closes the legend's layer (C2b_ChoroNominaleLegendeAI), which holds the chart.
+        FileStreamAI.WriteLine("LB" & vbCrLf & "%AI5_EndLayer--")
 
     End Sub
 #End Region

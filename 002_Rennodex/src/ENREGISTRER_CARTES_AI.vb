@@ -38,6 +38,9 @@ Partial Module ENREGISTRER_CARTES_AI
                 Call EnregistrerMacroAuto(FichierCarteEnregistree)
 
             Case "Cercles"
+                ' The circles are drawn again on screen first, so that the names asked for since
+                ' the last drawing (CheckBox27/28/29/34) are placed (LocIdentifiant, TousLesNoms).
+                C3a_CerclesLancer("Ecran", 3)
                 Call C3a_CerclesTracerAI(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
                 Call EcrireCMD_CERCLES()
@@ -114,6 +117,11 @@ Partial Module ENREGISTRER_CARTES_AI
             Case "CerclesMultiples"
                 Call C20a_CerclesMultiplesTracerAI()
                 If FichierCarteEnregistree = "" Then Exit Sub
+
+            ' The band map is drawn into a temporary EMF that Metafile2AIorSVG converts; it asks
+            ' for the file name itself.
+            Case "Bandes"
+                DistribuerCartes("AI", 3)
 
         End Select
 
@@ -376,10 +384,6 @@ Partial Module ENREGISTRER_CARTES_AI
         Call CarteHabillageAI()
         Call C1b_ChoroRapportLegendeAI()
         Call C1d_ChoroRapportHistogrammeAI()
-
-        t2 = "%AI5_EndLayer--"
-        t2 = "LB" & vbCrLf & t2
-        FileStreamAI.WriteLine(t2)
 
         Select Case TypeCarteEnCours
             Case "Choro_VariableRapport"

@@ -48,6 +48,8 @@ Partial Module ENREGISTRER_CARTES_SVG
                 End If
 
             Case "Cercles"
+                ' As for AI: the names asked for since the last drawing are placed on screen first.
+                C3a_CerclesLancer("Ecran", 3)
                 C3a_CerclesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then
                     Exit Sub
@@ -144,6 +146,11 @@ Partial Module ENREGISTRER_CARTES_SVG
                 C20a_CerclesMultiplesTracerSVG()
                 If FichierCarteEnregistree = "" Then Exit Sub
 
+            ' As for AI: the band map goes through a temporary EMF (Metafile2AIorSVG), which
+            ' writes Temp.svg with YaInkscape or asks for the file name.
+            Case "Bandes"
+                DistribuerCartes("ENREGISTRER_CARTES_SVG", 3)
+
             Case Else
 
         End Select
@@ -164,9 +171,8 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' The drawing routines wrote plain SVG text under the .svgz name. The comparison is
         ' case-sensitive, so only a lowercase ".svgz" is compressed.
         If System.IO.Path.GetExtension(FichierCarteEnregistree) = ".svgz" Then
-            ' UCase applies to the whole path, e.g. "C:\Cartes\a.svgz" becomes "C:\CARTES\A.SVG".
-            ' Windows paths ignore case, so this is the same folder.
-            Dim FichierSVG = Replace(UCase(FichierCarteEnregistree), ".SVGZ", ".SVG")
+            ' Only the extension changes: "C:\Cartes\a.svgz" gives the plain copy "C:\Cartes\a.svg".
+            Dim FichierSVG = Path.ChangeExtension(FichierCarteEnregistree, ".svg")
             ' Each step has its own Try so that a failure does not stop the later steps. A failed
             ' step can leave the .svgz uncompressed or the .svg copy on disk.
             Try
@@ -586,6 +592,43 @@ Partial Module ENREGISTRER_CARTES_SVG
         FileStreamAI.WriteLine("id=""tspan2162""")
         FileStreamAI.WriteLine("x=""" & Str(XX) & """")
         FileStreamAI.WriteLine("y=""" & Str(YY + 2) & """>" & Texte & "</tspan></text>")
+
+    End Sub
+
+    ''' <summary>
+    ''' Shows the map in Inkscape, as AfficherCarteDansGoogleEarthPro does in Google Earth: with
+    ''' YaInkscape every SVG writer puts the map in Temp.svg of the Rennodex alias folder without a
+    ''' dialog, and Inkscape opens it. Where Inkscape is not installed the user is told so and the
+    ''' menu item is turned off.
+    ''' </summary>
+    Public Sub AfficherCarteDansInkscape()
+
+        Dim pathInkscape As String
+        ' GetValue returns Nothing when the key is missing, which compares equal to "".
+        pathInkscape = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\inkscape.exe", "", Nothing)
+
+        If pathInkscape = "" Then
+            MsgBox("Inkscape n'est pas installé sur cet ordinateur." +
+                            vbCrLf + vbCrLf + "Téléchargement :" + vbCrLf +
+                            "https://inkscape.org/release/", MsgBoxStyle.Exclamation, "Rennodex")
+            Fform1.ToolStripMenuItem30.Enabled = False
+            YaInkscape = False
+            Application.DoEvents()
+            Exit Sub
+        End If
+
+        Try
+            YaInkscape = True
+            EnregistrerCarteSVG()
+            Dim path As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\Rennodex alias\Temp.svg"
+            System.Diagnostics.Process.Start(pathInkscape, """" + path + """")
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Rennodex")
+        End Try
+        ' The flag is reset so that later exports ask for a file name again.
+        YaInkscape = False
+
+        Application.DoEvents()
 
     End Sub
 

@@ -3119,7 +3119,7 @@ Partial Class Form1
         'ToolStripMenuItem18
         '
         Me.ToolStripMenuItem18.Name = "ToolStripMenuItem18"
-        Me.ToolStripMenuItem18.Text = "ToolStripMenuItem18"
+        Me.ToolStripMenuItem18.Text = "Copier la carte dans le presse-papiers"
         Me.ToolStripMenuItem18.Enabled = False
         '
         'ToolStripMenuItem20
@@ -3141,7 +3141,7 @@ Partial Class Form1
         'ToolStripMenuItem30
         '
         Me.ToolStripMenuItem30.Name = "ToolStripMenuItem30"
-        Me.ToolStripMenuItem30.Text = "ToolStripMenuItem30"
+        Me.ToolStripMenuItem30.Text = "Afficher dans Inkscape"
         Me.ToolStripMenuItem30.Enabled = False
         '
         'ToolStripMenuItem31

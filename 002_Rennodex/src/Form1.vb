@@ -55,16 +55,32 @@ Public Class Form1
     End Sub
 
     ' The tracers ask for the .emf file name themselves (FichierMetaFile) when drawn as "MetaFile".
+    ' In multiple display, the EMF, AI and SVG items save the four frames into a chosen folder.
     Private Sub ToolStripMenuItem4_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem4.Click
-        DistribuerCartes("MetaFile", 3)
+        If YaAffichageMultiple Then
+            ENREGISTRER_CARTES_AI.EnregistrerCarteMultiple("EMF")
+        Else
+            ' The name kept from an earlier save (FichierCarteMacro, a macro's file) would be used
+            ' without a dialog and overwritten, so the EMF save asks for its own.
+            FichierCarteMacro = ""
+            DistribuerCartes("MetaFile", 3)
+        End If
     End Sub
 
     Private Sub ToolStripMenuItem5_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem5.Click
-        ENREGISTRER_CARTES_AI.EnregistrerCarteAI()
+        If YaAffichageMultiple Then
+            ENREGISTRER_CARTES_AI.EnregistrerCarteMultiple("AI")
+        Else
+            ENREGISTRER_CARTES_AI.EnregistrerCarteAI()
+        End If
     End Sub
 
     Private Sub ToolStripMenuItem15_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem15.Click
-        ENREGISTRER_CARTES_SVG.EnregistrerCarteSVG()
+        If YaAffichageMultiple Then
+            ENREGISTRER_CARTES_AI.EnregistrerCarteMultiple("ENREGISTRER_CARTES_SVG")
+        Else
+            ENREGISTRER_CARTES_SVG.EnregistrerCarteSVG()
+        End If
     End Sub
 
     Private Sub ToolStripMenuItem23_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem23.Click
@@ -398,6 +414,18 @@ Public Class Form1
             e.Handled = True
             ControleBoutonPresser = 1
         End If
+    End Sub
+
+#End Region
+
+#Region "Enregistrer"
+
+    Private Sub ToolStripMenuItem18_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem18.Click
+        TRACER_CARTES_ECRAN.CopierCarteDansPressePapiers()
+    End Sub
+
+    Private Sub ToolStripMenuItem30_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem30.Click
+        ENREGISTRER_CARTES_SVG.AfficherCarteDansInkscape()
     End Sub
 
 #End Region

@@ -146,10 +146,10 @@ Partial Module TRACER_CARTES_ECRAN
                             PointsAleatoires.Y = Yecran
 
                             ' Screen to export coordinates, with Y flipped because screen Y grows
-                            ' downward. Example: Xecran=230, XminEcranTousCalques=30, Facteur=2
-                            ' gives 200/2+30=130. Yecran=100, CentrageY=20, YmaxTousCalques=100
-                            ' gives (80-200)*-1/2=60.
-                            Dim XAI As Double = (Xecran - XminEcranTousCalques) / Facteur + 30
+                            ' downward. Example: Xecran=230, XminEcranTousCalques=30, Facteur=2,
+                            ' XminTousCalques=1000 gives 200/2+1000=1100. Yecran=100, CentrageY=20,
+                            ' YmaxTousCalques=100 gives (80-200)*-1/2=60.
+                            Dim XAI As Double = (Xecran - XminEcranTousCalques) / Facteur + XminTousCalques
                             Dim YAI As Double = ((Yecran - CentrageY) - YmaxTousCalques * Facteur) * -1 / Facteur
                             Dim PointDansZone As Boolean = RegionCalque.IsVisible(PointsAleatoires)
                             Select Case PointDansZone

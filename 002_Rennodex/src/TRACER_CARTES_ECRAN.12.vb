@@ -274,12 +274,12 @@ SuitePoint:
                         PointTmp.X = CSng(XPointEcran)
                         PointTmp.Y = CSng(YPointEcran)
 
-                        ' Screen to working-plane conversion with a 30 offset in X and Y flipped.
-                        ' Example: screen X 530, XminEcranTousCalques 30 and Facteur 2 give
-                        ' (530-30)/2+30 = 280. Screen Y 400, CentrageY 20 and
+                        ' Screen to map coordinates, the inverse of the screen conversion of the
+                        ' units (FICHIER_LIRE_AI), with Y flipped. Example: screen X 530,
+                        ' XminEcranTousCalques 30, Facteur 2 and XminTousCalques 1000 give
+                        ' (530-30)/2+1000 = 1250. Screen Y 400, CentrageY 20 and
                         ' YmaxTousCalques*Facteur 1000 give -(400-20-1000)/2 = 310.
-                        Dim XPointAI As Double = (XPointEcran - XminEcranTousCalques) / Facteur + 30 'Trouver la coordonnée X du point à créer sur le plan de travail d'Illustrator
-                        'Car entre plan de travail AI et coordonnées écran, il y a un décalage de la valeur de la cadre en X (2 cm) et en Y (2 cm + le nombre corresopndant à la cadre de titre)
+                        Dim XPointAI As Double = (XPointEcran - XminEcranTousCalques) / Facteur + XminTousCalques 'Trouver la coordonnée X du point à créer sur le plan de travail d'Illustrator
                         Dim YPointAI As Double = (YPointEcran - CentrageY - (YmaxTousCalques * Facteur)) * -1 / Facteur 'Trouver la coordonnée Y du point à créer sur le plan de travail d'Illustrator
 
                         ' Candidates are drawn over the bounding box and kept only if they fall

@@ -455,4 +455,22 @@ Partial Module TRACER_CARTES_ECRAN
             End If
         End If
     End Function
+
+    ''' <summary>
+    ''' Copies the map to the clipboard: with YaCarteClipboard the tracers draw it into
+    ''' clipboard.emf of the documents folder without a dialog (FichierMetaFile), and that metafile
+    ''' goes to the clipboard. A name kept from an earlier save (FichierCarteMacro) would take its
+    ''' place, so it is cleared first.
+    ''' </summary>
+    Public Sub CopierCarteDansPressePapiers()
+        FichierCarteMacro = ""
+        YaCarteClipboard = True
+        DistribuerCartes("MetaFile", 3)
+        YaCarteClipboard = False
+        Try
+            Clipboard.SetData(DataFormats.EnhancedMetafile, New Imaging.Metafile(CheminMesDocuments & "\clipboard.emf"))
+        Catch ex As Exception
+            MsgBox("La carte n'a pas pu être copiée dans le presse-papiers :" & vbCrLf & CheminMesDocuments & "\clipboard.emf" & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Rennodex")
+        End Try
+    End Sub
 End Module

@@ -386,7 +386,9 @@ Partial Module TRACER_CARTES_ECRAN
         Else
 
             'on affiche les noms
-
+            ' The size of the names is the one chosen in NumericUpDown17 (6, 8, 10 or 12, as the
+            ' macro sets it); the AI and SVG exports read it again from SizeNom.
+            SizeNom = Fform1.NumericUpDown17.Value
             lCerclesUnAfficher = (SizeNom)
             If lCerclesUnAfficher = 6 Then
                 lCerclesUnAfficher = 7

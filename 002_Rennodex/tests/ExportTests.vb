@@ -83,6 +83,15 @@ Public Class ExportTests
 
         Dim Carte = FichierEcrit("choro.ai")
         Assert.EndsWith("%%EOF", File.ReadAllText(Carte).TrimEnd())
+        ' Each layer begins and ends once, and every path (the legend's histogram too) lies in one.
+        Dim Profondeur = 0
+        For Each Ligne In File.ReadLines(Carte).Select(Function(l) l.Trim())
+            If Ligne = "%AI5_BeginLayer" Then Profondeur += 1
+            If Ligne = "%AI5_EndLayer--" Then Profondeur -= 1
+            Assert.InRange(Profondeur, 0, 1)
+            If Ligne.EndsWith(" m") Then Assert.Equal(1, Profondeur)
+        Next
+        Assert.Equal(0, Profondeur)
         ' The saved map is itself a base map: its first layer holds the three units by identifier.
         AI_LireFichier(Carte)
         Assert.Equal("TAUX", FondAI(1).NomCalqueAI)
@@ -230,5 +239,172 @@ Public Class ExportTests
         Assert.Single(Messages)
         Assert.False(Fform1.ToolStripMenuItem31.Enabled)
         Assert.False(YaGoogleEarthPro)
+    End Sub
+
+    <Fact>
+    Public Sub AfficherDansInkscape_SansInkscape_LeDitEtEteintLeMenu()
+        Fform1.ToolStripMenuItem30.Enabled = True
+
+        Fform1.ToolStripMenuItem30.PerformClick()
+
+        Assert.Single(Messages)
+        Assert.False(Fform1.ToolStripMenuItem30.Enabled)
+        Assert.False(YaInkscape)
+    End Sub
+
+    ' Saves the drawn map from the window's menu item; in macro mode the tracers take the file
+    ' name from FichierCarteMacro instead of their save dialog.
+    Private Sub EnregistrerPar(Menu As ToolStripMenuItem, Fichier As String)
+        YaMacroEnCours = True
+        FichierCarteMacro = Path.Combine(Dossier, Fichier)
+        Try
+            Menu.PerformClick()
+        Finally
+            YaMacroEnCours = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EnregistrerEnSVG_UnFichierSvgzEstCompresseEnGzip()
+        ExecuterCarte("CHORO", Nothing)
+
+        EnregistrerPar(Fform1.ToolStripMenuItem15, "choro.svgz")
+
+        Dim Octets = File.ReadAllBytes(Path.Combine(Dossier, "choro.svgz"))
+        Assert.Equal({&H1F, &H8B}, Octets.Take(2).Select(Function(b) CInt(b)))
+        Using Flux As New GZipStream(New MemoryStream(Octets), CompressionMode.Decompress)
+            Assert.Contains("[TAUX=", New StreamReader(Flux).ReadToEnd())
+        End Using
+        ' The plain copy made for the compression is gone.
+        Assert.False(File.Exists(Path.Combine(Dossier, "choro.svg")))
+    End Sub
+
+    <Fact>
+    Public Sub CarteDesNuages_ChaquePointExporteTombeDansSonUnite()
+        ExecuterCarte("NUAGES", Nothing)
+
+        ' CoordNuagesAI are the dots the AI and SVG exports write; the units start at x = 1000.
+        Dim Unites = CarteChoro.Skip(1).Where(Function(u) u.NumPointsNuages > 0).ToList()
+        Assert.NotEmpty(Unites)
+        For Each u In Unites
+            Dim Contour = u.CoordChoroAI.Take(CInt(u.NumCoordAI)).ToList()
+            For Each p In u.CoordNuagesAI.Skip(1).Take(CInt(u.NumPointsNuages))
+                Assert.InRange(p.X, Contour.Min(Function(c) c.X), Contour.Max(Function(c) c.X))
+                Assert.InRange(p.Y, Contour.Min(Function(c) c.Y), Contour.Max(Function(c) c.Y))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CerclesAvecTableDesIdentifiants_SEnregistrentEnSVGEtEnAIAvecIdenXls()
+        ExecuterCarte("CERCLES", Nothing)
+        ' The identifiers table is asked for after the plain circles map was drawn.
+        Fform1.CheckBox34.Checked = True
+        Try
+            EnregistrerPar(Fform1.ToolStripMenuItem15, "cercles.svg")
+            EnregistrerPar(Fform1.ToolStripMenuItem5, "cercles.ai")
+        Finally
+            Fform1.CheckBox34.Checked = False
+        End Try
+
+        ' Each circle is numbered beside its marker, in SVG text and in Illustrator text.
+        Dim Textes = XDocument.Load(Path.Combine(Dossier, "cercles.svg")).Descendants(XName.Get("tspan", "http://www.w3.org/2000/svg")).Select(Function(t) t.Value)
+        Assert.Equal({"1", "2", "3"}, Textes.OrderBy(Function(t) t))
+        Dim Ai = File.ReadAllText(Path.Combine(Dossier, "cercles.ai"))
+        For Each n In {"1", "2", "3"}
+            Assert.Contains("(" & n & ") Tx", Ai)
+        Next
+        Assert.True(File.Exists(Path.Combine(Dossier, "Iden.xls")))
+    End Sub
+
+    <Fact>
+    Public Sub CopierDansLePressePapiers_TraceLaCarteDansClipboardEmfSansDialogue()
+        ExecuterCarte("CHORO", Nothing)
+        ' A name kept from an earlier save must not receive the drawing.
+        Dim Ancien = EcrireTexte("ancien.ai", "ancien")
+        FichierCarteMacro = Ancien
+        Dim Documents = CheminMesDocuments
+        CheminMesDocuments = Directory.CreateDirectory(Path.Combine(Dossier, "docs")).FullName
+        Dim Avant = Messages.Count
+        Try
+            Fform1.ToolStripMenuItem18.PerformClick()
+        Finally
+            CheminMesDocuments = Documents
+            ' The map's Graphics on the metafile is let go here, not by Mono's finalizer at exit.
+            AffichageCarte.Dispose()
+        End Try
+
+        Assert.Equal("ancien", File.ReadAllText(Ancien).Trim())
+        Assert.False(YaCarteClipboard)
+        ' (Mono's GDI+ takes the name with its backslash as it is.)
+        Assert.NotEmpty(Directory.GetFiles(Dossier, "*clipboard.emf", SearchOption.AllDirectories))
+        ' Mono's GDI+ writes an empty EMF (README): then a message says why nothing was copied.
+        Assert.True(Clipboard.ContainsData(DataFormats.EnhancedMetafile) OrElse Messages.Count = Avant + 1)
+    End Sub
+
+    Private DossierChoisi As String
+
+    ' Mono's folder dialog is a CommonDialog form: the folder is chosen, then OK.
+    Protected Overrides Function Repondre(Fenetre As Form) As Boolean
+        Dim Champ = Fenetre.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim Dialogue = TryCast(Champ?.GetValue(Fenetre), FolderBrowserDialog)
+        If Dialogue Is Nothing Then Return False
+        Dialogue.SelectedPath = DossierChoisi
+        Fenetre.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+        Return True
+    End Function
+
+    <Fact>
+    Public Sub AffichageMultiple_EnregistrerEnEMF_CopieLesQuatreCadresDansLeDossierChoisi()
+        ' The metafiles of the four frames, as the multiple display leaves them.
+        Directory.CreateDirectory(DossierAlias)
+        Dim Cadres = Enumerable.Range(1, 4).Select(Function(i) Path.Combine(DossierAlias, "CarteMetafile" & i & ".emf")).ToList()
+        For i = 0 To 3
+            File.WriteAllText(Cadres(i), "cadre " & (i + 1))
+        Next
+        DossierChoisi = Path.Combine(Dossier, "multiple")
+        YaAffichageMultiple = True
+        Fform1.ToolStripMenuItem4.Enabled = True
+        Try
+            Fform1.ToolStripMenuItem4.PerformClick()
+        Finally
+            YaAffichageMultiple = False
+            Cadres.ForEach(Sub(f) File.Delete(f))
+        End Try
+
+        For i = 1 To 4
+            Assert.Equal("cadre " & i, File.ReadAllText(Path.Combine(DossierChoisi, RechercheResource("T0101") & " n°" & i & ".emf")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CarteEnBandes_EnregistrerEnSVG_PasseParLaConversionDuMetafichier()
+        ExecuterCarte("CHORO", Nothing)
+        ' The band options are set by hand, then the band map is drawn (Button98).
+        Fform1.Button96.PerformClick()
+        Fform1.NumericUpDown18.Value = 4
+        Fform1.NumericUpDown20.Value = 2
+        Fform1.NumericUpDown19.Value = 1
+        Fform1.RadioButton74.Checked = True
+        Fform1.Panel57.Controls.OfType(Of CheckBox)().ToList().ForEach(Sub(c) c.Checked = True)
+        Fform1.Button98.PerformClick()
+        Assert.Equal("Bandes", TypeCarteEnCours)
+        Dim Temp = Path.Combine(DossierAlias, "Temp.svg")
+        Directory.CreateDirectory(DossierAlias)
+        File.Delete(Temp)
+
+        ' As the Inkscape item asks it: Temp.svg without a dialog.
+        YaInkscape = True
+        Try
+            ' Mono's GDI+ leaves the temporary EMF empty (README), so the conversion stops at its
+            ' first record here; the file it converts into is opened first.
+            Record.Exception(Sub() Fform1.ToolStripMenuItem15.PerformClick())
+        Finally
+            YaInkscape = False
+            AffichageCarte.Dispose()
+        End Try
+
+        Assert.True(File.Exists(Temp))
+        File.Delete(Temp)
     End Sub
 End Class
