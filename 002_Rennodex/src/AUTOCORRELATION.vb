@@ -128,6 +128,7 @@ SuivantJ:
         Threading.Thread.Sleep(300)
         Application.DoEvents()
         Form5.Panel3.Hide()
+        Form5.Panel2.Show()
         Form5.Hide()
         Form5.Cursor = Cursors.Arrow
         Application.DoEvents()
