@@ -712,10 +712,11 @@ Public Class ScreenMapsTests
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         ' Q6 classes: U3, U4, U5 share a class, as U6 and U7 do; U3-U5 touch at a corner, U4-U5 on
-        ' a side.
+        ' a side, U6 and U7 do not touch.
         Dim Liens = CoadjacencesChoro(nCartesCoadjacencesChoro)
         Assert.Contains("#U3§U5§ 0#", Liens)
         Assert.Contains("#U4§U5§ 0#", Liens)
+        Assert.DoesNotContain("U6§U7", Liens)
     End Sub
 
     <Fact>
@@ -729,8 +730,9 @@ Public Class ScreenMapsTests
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         ' Orders 1 to the calculator's order (Form2's NumericUpDown1), each with its Moran and Geary values.
         Assert.Equal(CLng(Fform2.NumericUpDown1.Value), OrdreVoisinageEnCours)
-        Assert.NotEqual(-1.0E+99, AutoCorrMoran(1))
-        Assert.NotEqual(-1.0E+99, AutoCorrGeary(1))
+        ' Order 1 by hand, units touching by a side or a corner: Moran 0.2201, Geary 0.4857.
+        Assert.Equal(0.2201, AutoCorrMoran(1), 4)
+        Assert.Equal(0.4857, AutoCorrGeary(1), 4)
     End Sub
 
     <Fact>
