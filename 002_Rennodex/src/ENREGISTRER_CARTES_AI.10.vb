@@ -103,7 +103,7 @@ Partial Module ENREGISTRER_CARTES_AI
 
             Try
 
-                FichierMacro = DocumentsFolder + "\Rennodex Alias\" + NumeroMacro + ".txt"
+                FichierMacro = DocumentsFolder + "\Rennodex alias\" + NumeroMacro + ".txt"
                 FileStreamMacro = New System.IO.StreamReader(FichierMacro, System.Text.Encoding.Default)
                 TexteMacro = FileStreamMacro.ReadToEnd
                 FileStreamMacro.Dispose()
@@ -152,13 +152,13 @@ Partial Module ENREGISTRER_CARTES_AI
 
                 ' The source was read with Encoding.Default, which is UTF-8 on .NET. The copy is
                 ' written as UTF-16.
-                Dim sw As New System.IO.StreamWriter(DocumentsFolder + "\Rennodex Alias\MacroCopy.txt", False, System.Text.Encoding.Unicode)
+                Dim sw As New System.IO.StreamWriter(DocumentsFolder + "\Rennodex alias\MacroCopy.txt", False, System.Text.Encoding.Unicode)
                 sw.Write(TexteMacro)
                 sw.Dispose()
 
                 ' The panel's own macro file is left untouched. Only the rewritten copy is pointed
                 ' to.
-                FichierMacro = DocumentsFolder + "\Rennodex Alias\MacroCopy.txt"
+                FichierMacro = DocumentsFolder + "\Rennodex alias\MacroCopy.txt"
                 ' Each panel is made the only bordered one and has its radio button checked before
                 ' its replay. It is hidden while the replay runs.
                 Select Case I

@@ -628,7 +628,7 @@ Partial Class Form1
         'Button11
         '
         Me.Button11.Location = New System.Drawing.Point(6, 18)
-        Me.Button11.Size = New System.Drawing.Size(100, 23)
+        Me.Button11.Size = New System.Drawing.Size(165, 23)
         Me.Button11.Name = "Button11"
         Me.Button11.Text = "Pas personnalisés"
         '
@@ -3441,7 +3441,7 @@ Partial Class Form1
         Me.Groupe_MACRO_EXECUTER.Location = New System.Drawing.Point(6, 696)
         Me.Groupe_MACRO_EXECUTER.Size = New System.Drawing.Size(336, 337)
         Me.Groupe_MACRO_EXECUTER.Name = "Groupe_MACRO_EXECUTER"
-        Me.Groupe_MACRO_EXECUTER.Text = "Macro"
+        Me.Groupe_MACRO_EXECUTER.Text = "Options de la carte"
         '
         'Groupe_MULTIV
         '

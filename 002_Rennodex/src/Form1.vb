@@ -581,6 +581,17 @@ Public Class Form1
         End If
     End Sub
 
+    ' The frame left keeps the macro of its map (Macro19 to Macro22 in the documents folder),
+    ' which the multiple save replays into its files.
+    Private Sub Cadre_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton44.CheckedChanged,
+            RadioButton45.CheckedChanged, RadioButton46.CheckedChanged, RadioButton47.CheckedChanged
+        Dim Rang As Integer = Array.IndexOf({RadioButton44, RadioButton45, RadioButton46, RadioButton47}, sender)
+        If Not CType(sender, RadioButton).Checked AndAlso YaAffichageMultiple AndAlso
+                {PictureBox19, PictureBox20, PictureBox21, PictureBox22}(Rang).Image IsNot Nothing Then
+            AffichageMultipleEnregistrerCMD("Macro" & (19 + Rang))
+        End If
+    End Sub
+
     ' Analyses: the local/global ratios of two quantities (Form5), and the Koroskop of the
     ' choropleth on screen (Form11, one box a class, the map in frame 3).
     Private Sub ToolStripMenuItem17_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem17.Click

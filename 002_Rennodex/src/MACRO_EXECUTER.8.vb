@@ -413,48 +413,48 @@ FinLecture:
         Try
             ' Each delete has its own Try so that one failure does not stop the rest. Windows
             ' paths ignore case, so this is the folder written to as "Rennodex alias".
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\Macro19.txt")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\Macro19.txt")
         Catch
         End Try
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\CarteMetafile1.emf")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\CarteMetafile1.emf")
         Catch
         End Try
         Try
             ' MacroGo, MacroCopy and Temp.svg are shared files, also deleted by
             ' SupprimerMacro20DossierAlias.
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\MacroGo.txt")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\MacroGo.txt")
         Catch
         End Try
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\MacroCopy.txt")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\MacroCopy.txt")
         Catch
         End Try
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\Temp.svg")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\Temp.svg")
         Catch
         End Try
     End Sub
     Public Sub SupprimerMacro20DossierAlias()
         Dim DossierAlias$ = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments)
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\Macro20.txt")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\Macro20.txt")
         Catch
         End Try
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\CarteMetafile2.emf")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\CarteMetafile2.emf")
         Catch
         End Try
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\MacroGo.txt")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\MacroGo.txt")
         Catch
         End Try
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\MacroCopy.txt")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\MacroCopy.txt")
         Catch
         End Try
         Try
-            IO.File.Delete(DossierAlias & "\Rennodex Alias\Temp.svg")
+            IO.File.Delete(DossierAlias & "\Rennodex alias\Temp.svg")
         Catch
         End Try
     End Sub

@@ -8,27 +8,27 @@ Partial Module MACRO_EXECUTER
         dox = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
         Dim helpFilePath As String
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\Macro21.txt")
+            System.IO.File.Delete(dox + "\Rennodex alias\Macro21.txt")
         Catch
         End Try
 
         helpFilePath = String.Concat(dox, "\Rennodex alias\CarteMetafile3.emf")
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\CarteMetafile3.emf")
+            System.IO.File.Delete(dox + "\Rennodex alias\CarteMetafile3.emf")
         Catch
         End Try
 
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\MacroGo.txt")
+            System.IO.File.Delete(dox + "\Rennodex alias\MacroGo.txt")
         Catch
         End Try
 
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\MacroCopy.txt")
+            System.IO.File.Delete(dox + "\Rennodex alias\MacroCopy.txt")
         Catch
         End Try
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\Temp.svg")
+            System.IO.File.Delete(dox + "\Rennodex alias\Temp.svg")
         Catch
         End Try
     End Sub
@@ -41,26 +41,26 @@ Partial Module MACRO_EXECUTER
         Dim dox As String
         dox = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\Macro22.txt")
+            System.IO.File.Delete(dox + "\Rennodex alias\Macro22.txt")
         Catch
         End Try
 
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\CarteMetafile4.emf")
+            System.IO.File.Delete(dox + "\Rennodex alias\CarteMetafile4.emf")
         Catch
         End Try
 
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\MacroGo.txt")
+            System.IO.File.Delete(dox + "\Rennodex alias\MacroGo.txt")
         Catch
         End Try
 
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\MacroCopy.txt")
+            System.IO.File.Delete(dox + "\Rennodex alias\MacroCopy.txt")
         Catch
         End Try
         Try
-            System.IO.File.Delete(dox + "\Rennodex Alias\Temp.svg")
+            System.IO.File.Delete(dox + "\Rennodex alias\Temp.svg")
         Catch
         End Try
     End Sub

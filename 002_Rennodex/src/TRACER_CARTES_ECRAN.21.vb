@@ -245,7 +245,7 @@ Partial Friend Module TRACER_CARTES_ECRAN
         If Fform1.PictureBox19.Image IsNot Nothing Then
 
             ' FichierMacro is shared and keeps the last path checked.
-            FichierMacro = CheminDocuments & "\" & "Rennodex Alias" & "\" & "Macro19.txt"
+            FichierMacro = CheminDocuments & "\" & "Rennodex alias" & "\" & "Macro19.txt"
 
             If File.Exists(FichierMacro) = False Then
                 AffichageMultipleEnregistrerCMD("Macro19")
@@ -258,7 +258,7 @@ Partial Friend Module TRACER_CARTES_ECRAN
 
         If Fform1.PictureBox20.Image IsNot Nothing Then
 
-            FichierMacro = CheminDocuments & "\" & "Rennodex Alias" & "\" & "Macro20.txt"
+            FichierMacro = CheminDocuments & "\" & "Rennodex alias" & "\" & "Macro20.txt"
 
             If File.Exists(FichierMacro) = False Then
                 AffichageMultipleEnregistrerCMD("Macro20")
@@ -269,7 +269,7 @@ Partial Friend Module TRACER_CARTES_ECRAN
 
         If Fform1.PictureBox21.Image IsNot Nothing Then
 
-            FichierMacro = CheminDocuments & "\" & "Rennodex Alias" & "\" & "Macro21.txt"
+            FichierMacro = CheminDocuments & "\" & "Rennodex alias" & "\" & "Macro21.txt"
 
             If File.Exists(FichierMacro) = False Then
                 AffichageMultipleEnregistrerCMD("Macro21")
@@ -280,7 +280,7 @@ Partial Friend Module TRACER_CARTES_ECRAN
 
         If Fform1.PictureBox22.Image IsNot Nothing Then
 
-            FichierMacro = CheminDocuments & "\" & "Rennodex Alias" & "\" & "Macro22.txt"
+            FichierMacro = CheminDocuments & "\" & "Rennodex alias" & "\" & "Macro22.txt"
 
             If File.Exists(FichierMacro) = False Then
                 AffichageMultipleEnregistrerCMD("Macro22")
