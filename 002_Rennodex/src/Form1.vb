@@ -1,9 +1,3 @@
-Imports Rennodex.FICHIER_UTILITAIRES
-Imports Rennodex.GESTION_DIALOGUES
-Imports Rennodex.TRACER_CARTES_ECRAN
-Imports Rennodex.MACRO_EXECUTER
-Imports Rennodex.DISCRETISATIONS
-
 ''' <summary>
 ''' The main window. Every module reaches it through Fform1; each handler hands on to the routine of
 ''' the module that does the job.

@@ -1,5 +1,3 @@
-Imports Rennodex.EXPLO
-
 ''' <summary>
 ''' The bivariate graph of the exploration (EXPLO): X in ListBox3, Y in ListBox4, the nominal
 ''' colouring variable in ListBox5, the transformations of X and Y in ListBox1 and ListBox2, the
