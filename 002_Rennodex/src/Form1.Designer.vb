@@ -1667,7 +1667,7 @@ Partial Class Form1
         Me.Label71.Location = New System.Drawing.Point(0, 126)
         Me.Label71.Size = New System.Drawing.Size(300, 36)
         Me.Label71.Name = "Label71"
-        Me.Label71.Text = "Label71"
+        Me.Label71.Text = ""
         Me.Label71.Visible = False
         '
         'Label72
@@ -1675,35 +1675,35 @@ Partial Class Form1
         Me.Label72.Location = New System.Drawing.Point(0, 42)
         Me.Label72.Size = New System.Drawing.Size(150, 16)
         Me.Label72.Name = "Label72"
-        Me.Label72.Text = "Label72"
+        Me.Label72.Text = "Variable"
         '
         'Label73
         '
         Me.Label73.Location = New System.Drawing.Point(155, 42)
         Me.Label73.Size = New System.Drawing.Size(150, 16)
         Me.Label73.Name = "Label73"
-        Me.Label73.Text = "Label73"
+        Me.Label73.Text = "Opérateur"
         '
         'Label74
         '
         Me.Label74.Location = New System.Drawing.Point(155, 0)
         Me.Label74.Size = New System.Drawing.Size(150, 16)
         Me.Label74.Name = "Label74"
-        Me.Label74.Text = "Label74"
+        Me.Label74.Text = "Instruction"
         '
         'Label75
         '
         Me.Label75.Location = New System.Drawing.Point(0, 0)
         Me.Label75.Size = New System.Drawing.Size(150, 16)
         Me.Label75.Name = "Label75"
-        Me.Label75.Text = "Label75"
+        Me.Label75.Text = "Couleur"
         '
         'Label76
         '
         Me.Label76.Location = New System.Drawing.Point(0, 84)
         Me.Label76.Size = New System.Drawing.Size(150, 16)
         Me.Label76.Name = "Label76"
-        Me.Label76.Text = "Label76"
+        Me.Label76.Text = "Valeur"
         '
         'Label77
         '

@@ -164,7 +164,7 @@ Partial Class Form3
         Me.Label14.Location = New System.Drawing.Point(6, 185)
         Me.Label14.Size = New System.Drawing.Size(150, 16)
         Me.Label14.Name = "Label14"
-        Me.Label14.Text = "Label14"
+        Me.Label14.Text = ""
         Me.Label14.Visible = False
         '
         'NumericUpDown1
