@@ -29,19 +29,19 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim CouchePresente19 As Boolean = True
 
 
-        ' The panel with a FixedSingle border is the selected one, and its macro is saved first.
-        ' If several have that border, the first match wins. If none has it,
-        ' DerniereFenetreMultiple keeps its previous value.
-        If Fform1.PictureBox19.BorderStyle = BorderStyle.FixedSingle Then
+        ' The panel with a Fixed3D border (TransfererGraphicsVersPictureBox marks the one drawn
+        ' last, whose map TexteMacro holds) is the selected one, and its macro is saved first.
+        ' If none has it, DerniereFenetreMultiple keeps its previous value.
+        If Fform1.PictureBox19.BorderStyle = BorderStyle.Fixed3D Then
             AffichageMultipleEnregistrerCMD("Macro19")
             DerniereFenetreMultiple = 19
-        ElseIf Fform1.PictureBox20.BorderStyle = BorderStyle.FixedSingle Then
+        ElseIf Fform1.PictureBox20.BorderStyle = BorderStyle.Fixed3D Then
             AffichageMultipleEnregistrerCMD("Macro20")
             DerniereFenetreMultiple = 20
-        ElseIf Fform1.PictureBox21.BorderStyle = BorderStyle.FixedSingle Then
+        ElseIf Fform1.PictureBox21.BorderStyle = BorderStyle.Fixed3D Then
             AffichageMultipleEnregistrerCMD("Macro21")
             DerniereFenetreMultiple = 21
-        ElseIf Fform1.PictureBox22.BorderStyle = BorderStyle.FixedSingle Then
+        ElseIf Fform1.PictureBox22.BorderStyle = BorderStyle.Fixed3D Then
             AffichageMultipleEnregistrerCMD("Macro22")
             DerniereFenetreMultiple = 22
         End If
@@ -220,6 +220,9 @@ Partial Module ENREGISTRER_CARTES_AI
                         Fform1.PictureBox22.Show()
                         YaMacroEnCours = False
                 End Select
+                ' TexteMacro now holds the map of the frame replayed last, the one whose macro
+                ' EnregistrerMacroMultiple (EcrireMacroMultiple) writes again.
+                DerniereFenetreMultiple = 18 + I
 
             Catch
             End Try
@@ -394,7 +397,7 @@ Partial Module ENREGISTRER_CARTES_AI
                 writer.close()
                 writer.Dispose()
                 ' The count reports replayed panels, not the number of files merged.
-                EntreeMC = RechercheResource("T0123") + " " + CompteurObjets.ToString + " " + RechercheResource("T1094")
+                EntreeMC = RechercheResource("T1093") + " " + CompteurObjets.ToString + " " + RechercheResource("T1094")
                 MsgBox(EntreeMC, vbInformation, "Rennodex")
                 Exit Sub
 

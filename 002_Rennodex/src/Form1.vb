@@ -582,12 +582,14 @@ Public Class Form1
     End Sub
 
     ' The frame left keeps the macro of its map (Macro19 to Macro22 in the documents folder),
-    ' which the multiple save replays into its files.
+    ' which the multiple save replays into its files. TexteMacro holds the map drawn last, the one
+    ' of the frame that TransfererGraphicsVersPictureBox marks Fixed3D: another frame left (or one
+    ' the save unmarks to replay the next) keeps the file it has.
     Private Sub Cadre_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton44.CheckedChanged,
             RadioButton45.CheckedChanged, RadioButton46.CheckedChanged, RadioButton47.CheckedChanged
         Dim Rang As Integer = Array.IndexOf({RadioButton44, RadioButton45, RadioButton46, RadioButton47}, sender)
         If Not CType(sender, RadioButton).Checked AndAlso YaAffichageMultiple AndAlso
-                {PictureBox19, PictureBox20, PictureBox21, PictureBox22}(Rang).Image IsNot Nothing Then
+                {PictureBox19, PictureBox20, PictureBox21, PictureBox22}(Rang).BorderStyle = BorderStyle.Fixed3D Then
             AffichageMultipleEnregistrerCMD("Macro" & (19 + Rang))
         End If
     End Sub

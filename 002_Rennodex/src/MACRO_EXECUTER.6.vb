@@ -22,11 +22,15 @@ Partial Module MACRO_EXECUTER
         Dim FlagVariablesCouleursDirecte As Boolean = False
         Dim FlagVariablesCerclesDirecte As Boolean = False
 
-        ' These module-level values outlive a run, so they are reset before each one.
+        ' These module-level values outlive a run, so they are reset before each one, with the
+        ' lists whose selection sets the variables (in multiple display ResetMacro, which clears
+        ' them, is skipped, and a variable still selected would not be chosen again).
         YaQuadrant = False
         NumVarSelectCouleur = 0
         NumVarSelectCercle = 0
         NumCarteQuadrant = 0
+        Fform1.ListBox1.ClearSelected()
+        Fform1.ListBox4.ClearSelected()
 
         ' Stays 1 unless a PAUSE line gives another value.
         Dim DureePauseMacro As Long = 1

@@ -378,6 +378,36 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub AffichageMultiple_EnregistrerEnSVG_RejoueChaqueCadreAvecSaCarte()
+        ExecuterCarte("CHORO", Nothing)
+        DossierChoisi = Path.Combine(Dossier, "multiple")
+        ' Frames 3 and 4 stay empty (other tests draw in them).
+        Fform1.PictureBox21.Image = Nothing
+        Fform1.PictureBox22.Image = Nothing
+        Try
+            Fform1.RadioButton44.PerformClick()
+            Fform1.ListBox1.SelectedItem = "TAUX"
+            Fform1.Button5.PerformClick()
+            Fform1.RadioButton45.PerformClick()
+            Fform1.ListBox4.SelectedItem = "POP"
+            Fform1.Button6.PerformClick()
+            Fform1.ToolStripMenuItem15.PerformClick()
+        Finally
+            YaAffichageMultiple = False
+        End Try
+
+        ' One file a frame, each with its own map, and the merged file holding both.
+        Dim Cadre1 = File.ReadAllText(Path.Combine(DossierChoisi, RechercheResource("T0101") & " n°1.svg"))
+        Dim Cadre2 = File.ReadAllText(Path.Combine(DossierChoisi, RechercheResource("T0101") & " n°2.svg"))
+        Assert.Contains("[TAUX=  12.5]", Cadre1)
+        Assert.Contains("[POP=  5000]", Cadre2)
+        Assert.DoesNotContain("[TAUX=", Cadre2)
+        Dim Profils = File.ReadAllText(Path.Combine(DossierChoisi, RechercheResource("T0285") & ".svg"))
+        Assert.Contains("[TAUX=  12.5]", Profils)
+        Assert.Contains("[POP=  5000]", Profils)
+    End Sub
+
+    <Fact>
     Public Sub CarteEnBandes_EnregistrerEnSVG_PasseParLaConversionDuMetafichier()
         ExecuterCarte("CHORO", Nothing)
         ' The band options are set by hand, then the band map is drawn (Button98).
