@@ -297,23 +297,31 @@ Partial Module EXPLO
             End If
         Next i
 
-        ' The colouring list: entry 0 for no variable, then the nominal variables.
-        Form4.ListBox4.Items.Clear()
-        Form4.ListBox4.Items.Add(RechercheResource("R334"))
+        ListerVariablesColoriageExplo(Form4.ListBox4)
+
+        ' Lets the form repaint the refilled lists before the caller continues.
+        System.Windows.Forms.Application.DoEvents()
+
+    End Sub
+
+    ''' <summary>
+    ''' The colouring list of an exploration window: entry 0 for no variable, then the nominal
+    ''' variables, whose numbers RangVariablesColoriageDiagTriExplo keeps by list index.
+    ''' </summary>
+    Public Sub ListerVariablesColoriageExplo(Liste As ListBox)
+        Dim i As Int64
+        Dim NumVar As Int64 = 0
+        Liste.Items.Clear()
+        Liste.Items.Add(RechercheResource("R334"))
         ReDim RangVariablesColoriageDiagTriExplo(0)
-        NumVar = 0
         For i = 1 To NumVarStat
             If TypeStat(CInt(i)) = "TypeNominal" Then
-                Form4.ListBox4.Items.Add(NomVarStatSansType(CInt(i)))
+                Liste.Items.Add(NomVarStatSansType(CInt(i)))
                 NumVar += 1
                 ReDim Preserve RangVariablesColoriageDiagTriExplo(NumVar)
                 RangVariablesColoriageDiagTriExplo(NumVar) = i
             End If
         Next i
-
-        ' Lets the form repaint the refilled lists before the caller continues.
-        System.Windows.Forms.Application.DoEvents()
-
     End Sub
 
     ''' <summary>

@@ -50,20 +50,9 @@ Partial Module EXPLO
             End If
         Next i
 
-        ' The colouring list, as the triangular diagram's: entry 0 for no variable, then the
-        ' nominal variables (GraphBivarExploColorierAvecVariableNominale reads the same ranks).
-        Form3.ListBox5.Items.Clear()
-        Form3.ListBox5.Items.Add(RechercheResource("R334"))
-        ReDim RangVariablesColoriageDiagTriExplo(0)
-        nVar = 0
-        For i As Long = 1 To NumVarStat
-            If TypeStat(CInt(i)) = "TypeNominal" Then
-                Form3.ListBox5.Items.Add(NomVarStatSansType(CInt(i)))
-                nVar += 1
-                ReDim Preserve RangVariablesColoriageDiagTriExplo(nVar)
-                RangVariablesColoriageDiagTriExplo(nVar) = i
-            End If
-        Next i
+        ' The colouring list, as the triangular diagram's (GraphBivarExploColorierAvecVariableNominale
+        ' reads the same ranks).
+        ListerVariablesColoriageExplo(Form3.ListBox5)
 
         Application.DoEvents()
     End Sub
