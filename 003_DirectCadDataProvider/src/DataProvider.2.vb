@@ -306,6 +306,8 @@ Partial Public Class DataProvider
             Clone.Source = Source
         End Function
         Sub Initialize()
+            nv = 0
+            nUV = 0
             MaxVert = 10
             ReDim Vert(0 To MaxVert)   'coordinate World in DWG
             ReDim UV(0 To MaxVert)      'coordinate Windows

@@ -1190,8 +1190,8 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
     End Sub
 
     ''' <summary>
-    ''' Gift-wrapping hull starting at the vertex with the smallest x. The result is closed, with
-    ''' that start vertex both first and last, and each hull vertex keeps its original t. Returns
+    ''' Gift-wrapping hull starting at the vertex with the smallest x. Each hull vertex is listed
+    ''' once, clockwise, ending with that start vertex, and keeps its original t. Returns
     ''' Nothing for an empty list.
     ''' </summary>
     Public Function GetConvexHull() As PointList
@@ -1236,11 +1236,17 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                     If I <> i0 Then   'compute if this angle is smaller then the previuos one calculated
                         Dx = Vert(I).x - Vert(i0).x
                         Dy = Vert(I).y - Vert(i0).y
-                        If Dy = 0 Then GoTo VerticalCase
                         ' The angle is measured clockwise from the +y axis and brought into the
                         ' range 0 to 2π. Dx=1,Dy=1 gives π/4; Dx=1,Dy=-1 gives 3π/4; Dx=-1,Dy=-1
-                        ' gives 5π/4; Dx=-1,Dy=1 gives 7π/4.
-                        Theta = Math.Atan(Dx / Dy)
+                        ' gives 5π/4; Dx=-1,Dy=1 gives 7π/4; Dx=1,Dy=0 gives π/2, Dx=-1,Dy=0 3π/2.
+                        If Dy = 0 Then
+                            ' a point at the same y: horizontal case (a coincident point is never picked)
+                            If Dx > 0 Then Theta = 3.14159265358979 / 2
+                            If Dx < 0 Then Theta = 3.14159265358979 * 3 / 2
+                            If Dx = 0 Then Theta = 999
+                        Else
+                            Theta = Math.Atan(Dx / Dy)
+                        End If
                         If Dy < 0 Then
                             Theta += 3.14159265358979
                         End If
@@ -1301,13 +1307,6 @@ HullFailed:
             GetConvexHull = hulfin
             hulfin = Nothing
             Exit Function
-VerticalCase:
-            ' unpredictable region...
-            ' it indicates that there's probably a bug
-            ' or a pathological case...
-            If Dx > 0 Then Theta = 3.14159265358979 / 2
-            If Dx < 0 Then Theta = 3.14159265358979 * 3 / 2
-            If Dx = 0 Then Theta = 999
         End If
 
     End Function

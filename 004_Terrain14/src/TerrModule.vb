@@ -233,6 +233,7 @@ Module TerrModule
     ''' Because this is a Structure, assigning it copies only the array and Collection references.
     ''' Both copies then share the same arrays and Levels.
     ''' </summary>
+    <Serializable()>
     Structure MemorySave
         Dim Model As Triangulator.cEnumModel ' Modello geometrico
         Dim GroupCount As Integer

@@ -1,6 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports System.Runtime.InteropServices
+Imports System.Runtime.Serialization.Formatters.Binary
 Imports DirectCadDataProvider.DataProvider
 
 Partial Public Class TriangleMesh
@@ -351,14 +352,10 @@ Partial Public Class TriangleMesh
                 ReDim .grp(grp.Length)
                 .grp = grp
             End If
-            ' The byte array is exactly Marshal.SizeOf(MeshMemory) long. The unmanaged block is
-            ' freed before returning.
-            tmp = Marshal.SizeOf(MeshMemory)
-            ReDim mB(tmp - 1)
-            Dim ptr As IntPtr = Marshal.AllocHGlobal(tmp)
-            Marshal.StructureToPtr(MeshMemory, ptr, True)
-            Marshal.Copy(ptr, mB, 0, tmp)
-            Marshal.FreeHGlobal(ptr)
+            ' The byte array is MeshMemory serialized, the form LoadFromBinary reads back.
+            Dim ms As New System.IO.MemoryStream
+            Call New BinaryFormatter().Serialize(ms, MeshMemory)
+            mB = ms.ToArray()
             Return mB
         End With
     End Function

@@ -2,6 +2,7 @@ Imports Terrain14.Triangulator
 Imports DirectCadDataProvider
 Imports DirectCadDataProvider.DataProvider
 Imports System.Runtime.InteropServices
+Imports System.Runtime.Serialization.Formatters.Binary
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 <ProgId("TriangleMesh_NET.TriangleMesh")>
@@ -196,8 +197,8 @@ Partial Public Class TriangleMesh
                 TemplateProperties.Color = icolor
                 For j = 1 To 3
                     TemplateProperties.AddVertex(Polyg(j).x, Polyg(j).y)
-                    Call mBuffer.Add(TemplateProperties)
                 Next
+                Call mBuffer.Add(TemplateProperties)
             End With
         Next
         GetDrawingBuffer = mBuffer
@@ -713,11 +714,9 @@ End Function
     Function LoadFromBinary(ByVal File As String) As Boolean
         Dim buffer() As Byte
         buffer = System.IO.File.ReadAllBytes(File)
-        Dim size As Integer = Marshal.SizeOf(MeshMemory)
-        Dim pnt As IntPtr = Marshal.AllocHGlobal(size)
-        System.Runtime.InteropServices.Marshal.Copy(pnt, buffer, 0, size)
-        System.Runtime.InteropServices.Marshal.PtrToStructure(pnt, MeshMemory.GetType())
-        Marshal.FreeHGlobal(pnt)
+        MeshMemory = CType(New BinaryFormatter().Deserialize(New System.IO.MemoryStream(buffer)), MemorySave)
+        MemoryToMesh()
+        Return True
     End Function
 
     'rebuilds the point array and the extents from the triangles

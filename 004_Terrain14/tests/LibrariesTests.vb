@@ -158,6 +158,54 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Mesh_saved_to_binary_loads_back_the_same_triangles()
+        Dim m = Triangulate(SpikePoints())
+        Dim f = Path.GetTempFileName()
+        Try
+            m.SaveToBinary(f)
+            Dim m2 As New TriangleMesh
+            Assert.True(m2.LoadFromBinary(f))
+            Assert.Equal(m.TriangleCount, m2.TriangleCount)
+            Dim a(8), b(8) As Double
+            For i = 1 To m.TriangleCount
+                m.GetTriangle(i, a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8))
+                m2.GetTriangle(i, b(0), b(1), b(2), b(3), b(4), b(5), b(6), b(7), b(8))
+                Assert.Equal(a, b)
+            Next
+        Finally
+            File.Delete(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Drawing_buffer_holds_one_record_a_triangle()
+        Dim m = Triangulate(SpikePoints())
+        Dim b = m.GetDrawingBuffer(New Rec)
+        Assert.Equal(m.TriangleCount, b.nObj)
+        For i = 1 To b.nObj
+            Assert.Equal(3, b.Obj(i).nv)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Convex_hull_of_points_that_share_a_y()
+        Dim pl As New PointList
+        For Each p In {({0, 0}), ({10, 0}), ({10, 10}), ({0, 10}), ({5, 5})}
+            pl.AddVertex(p(0), p(1), 0)
+        Next
+        Dim h = pl.GetConvexHull()
+        ' Clockwise, up the left side first, ending with the vertex of least x.
+        Assert.Equal(4, h.Count)
+        Dim x, y, z As Double
+        Dim got As New List(Of String)
+        For i = 1 To h.Count
+            h.GetPoint(i, x, y, z)
+            got.Add(x & "," & y)
+        Next
+        Assert.Equal({"0,10", "10,10", "10,0", "0,0"}, got.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub DirectCad_buffer_saves_and_loads()
         Dim b As New ObjectsBuffer
         b.Add(Record("Courbes", 1, 2))
