@@ -274,7 +274,6 @@ Partial Public Class TriangleMesh
     End Sub
 
     Private Function CopyMeshToMemory() As Byte()
-        Dim tmp As Integer
         Dim mB As Byte()
         With MeshMemory
             .TriangleCount = TriangleCount
