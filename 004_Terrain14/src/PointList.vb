@@ -5,6 +5,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 ''' A list of 3D vertices that Model interprets as points, a polyline, a polygon, a hull or a hole,
 ''' with per-vertex and list-wide properties. Exposed to COM under the ProgId shown.
 ''' </summary>
+<Serializable()>
 <System.Runtime.InteropServices.ProgId("PointList_NET.PointList")> Public Class PointList
     Implements IDisposable
     Dim disposedValue As Boolean ' To detect redundant calls

@@ -160,6 +160,8 @@ Public Class LibrariesTests
     <Fact>
     Public Sub Mesh_saved_to_binary_loads_back_the_same_triangles()
         Dim m = Triangulate(SpikePoints())
+        ' With contour levels traced: the saved mesh holds them as PointLists.
+        Assert.NotNull(m.InterpolateCurveLevel(10, 0))
         Dim f = Path.GetTempFileName()
         Try
             m.SaveToBinary(f)
