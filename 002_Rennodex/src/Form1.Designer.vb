@@ -439,8 +439,6 @@ Partial Class Form1
         Me.Separateur1 = New System.Windows.Forms.ToolStripSeparator()
         Me.Separateur2 = New System.Windows.Forms.ToolStripSeparator()
         Me.MenuEnregistrerMacro = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Separateur3 = New System.Windows.Forms.ToolStripSeparator()
-        Me.MenuQuitter = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuGraphiqueBivarie = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuDiagrammeTriangulaire = New System.Windows.Forms.ToolStripMenuItem()
         Me.GroupBox1.SuspendLayout()
@@ -3058,7 +3056,7 @@ Partial Class Form1
         '
         'ToolStripMenuItem1
         '
-        Me.ToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuOuvrir, Me.MenuChangerStatistiques, Me.MenuFusionner, Me.MenuEnregistrerDonnees, Me.MenuExecuterMacro, Me.Separateur1, Me.ToolStripMenuItem4, Me.ToolStripMenuItem5, Me.ToolStripMenuItem15, Me.ToolStripMenuItem23, Me.ToolStripMenuItem31, Me.ToolStripMenuItem18, Me.ToolStripMenuItem30, Me.Separateur2, Me.MenuEnregistrerMacro, Me.MenuSupprimerAlias, Me.Separateur3, Me.MenuQuitter})
+        Me.ToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuOuvrir, Me.MenuChangerStatistiques, Me.MenuFusionner, Me.MenuEnregistrerDonnees, Me.MenuExecuterMacro, Me.Separateur1, Me.ToolStripMenuItem4, Me.ToolStripMenuItem5, Me.ToolStripMenuItem15, Me.ToolStripMenuItem23, Me.ToolStripMenuItem31, Me.ToolStripMenuItem18, Me.ToolStripMenuItem30, Me.Separateur2, Me.MenuEnregistrerMacro, Me.MenuSupprimerAlias})
         Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
         Me.ToolStripMenuItem1.Text = "Fichier"
         '
@@ -3830,15 +3828,6 @@ Partial Class Form1
         Me.MenuEnregistrerMacro.Name = "MenuEnregistrerMacro"
         Me.MenuEnregistrerMacro.Text = "Enregistrer la macro…"
         '
-        'Separateur3
-        '
-        Me.Separateur3.Name = "Separateur3"
-        '
-        'MenuQuitter
-        '
-        Me.MenuQuitter.Name = "MenuQuitter"
-        Me.MenuQuitter.Text = "Quitter"
-        '
         'MenuGraphiqueBivarie
         '
         Me.MenuGraphiqueBivarie.Name = "MenuGraphiqueBivarie"
@@ -4418,8 +4407,6 @@ Partial Class Form1
     Friend WithEvents Separateur1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents Separateur2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents MenuEnregistrerMacro As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Separateur3 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents MenuQuitter As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuGraphiqueBivarie As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuDiagrammeTriangulaire As System.Windows.Forms.ToolStripMenuItem
 End Class

@@ -50,10 +50,6 @@ Public Class Form1
         FICHIER_FUSION.FusionnerStatistiques()
     End Sub
 
-    Private Sub MenuQuitter_Click(sender As Object, e As EventArgs) Handles MenuQuitter.Click
-        Me.Close()
-    End Sub
-
     ' The tracers ask for the .emf file name themselves (FichierMetaFile) when drawn as "MetaFile".
     ' In multiple display, the EMF, AI and SVG items save the four frames into a chosen folder.
     Private Sub ToolStripMenuItem4_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem4.Click
@@ -168,7 +164,10 @@ Public Class Form1
 
 #Region "Variables et types de cartes"
 
+    ' The check list of the nominal values (CheckedListBox3) is filled only while empty: a new
+    ' colour variable lists its own.
     Private Sub ListBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox1.SelectedIndexChanged
+        CheckedListBox3.Items.Clear()
         NumVarSelectCouleur = NumVarSelectListe(1)
         AfficherTypesCartes()
     End Sub
@@ -179,7 +178,9 @@ Public Class Form1
     End Sub
 
     ' Grille: the circles stand on a grid of points over the surface units (C3g_GrillePointsDefinir).
+    ' The panel of a band map (Panel60) would cover the map.
     Private Sub TracerTypeCarte(TypeCarte As String, Optional Grille As Boolean = False)
+        Panel60.Hide()
         YaGrillePoints = Grille
         TypeCarteEnCours = TypeCarte
         DistribuerCartes("Ecran", 1)
@@ -569,6 +570,7 @@ Public Class Form1
     ' frame chosen, as a macro's CADRE line chooses it.
     Private Sub Cadre_Click(sender As Object, e As EventArgs) Handles RadioButton44.Click,
             RadioButton45.Click, RadioButton46.Click, RadioButton47.Click
+        Panel60.Hide()
         If Not YaAffichageMultiple Then
             YaAffichageMultiple = True
             AI_CalculCoordEcran()
