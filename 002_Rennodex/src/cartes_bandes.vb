@@ -448,6 +448,7 @@ Sortir:
             For i As Long = 1 To CLng(Fform1.NumericUpDown21.Value)
                 TailleModule += i
             Next
+            TailleModuleRangs = TailleModule
         Else
             TailleModule = BandesNvarGrille * BandesNombreBandesParVariable
         End If
@@ -1743,8 +1744,8 @@ Sortir:
             'Partie technique du calcul commune avec la procédure TRACER CARTES BANDES
             If Fform1.RadioButton86.Checked = True Then
                 ' TailleModuleRangs = 1+2+…+nRang stripes per module; for example, 3 ranks give 6.
-                ' BandesLegendeRangs divides by this value, so it must have been set here in rank
-                ' mode first.
+                ' BandesLegendeRangs divides by this value, which BandesIntersectUS sets again
+                ' for the drawing.
                 Dim nRang As Long = CLng(Fform1.NumericUpDown21.Value)
                 TailleModuleRangs = 0
                 For i As Long = 1 To nRang

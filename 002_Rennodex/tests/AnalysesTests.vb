@@ -384,6 +384,22 @@ Public Class AnalysesTests
     End Sub
 
     <Fact>
+    Public Sub Bandes_RangsChoisisApresLaVariable_LegendeDiviseParLeModule()
+        OuvrirCarreaux()
+        AfficherTypesCartes()
+        Fform1.ListBox1.SelectedItem = "V"
+        Fform1.Button96.PerformClick()   ' V ticked in the list of ratios
+        Fform1.RadioButton86.Checked = True   ' ranks, chosen after the variable
+        Try
+            Fform1.Button98.PerformClick()
+            ' One rank: the module holds one stripe, all of it rank 1 (100 % in the legend).
+            Assert.Equal(1L, TailleModuleRangs)
+        Finally
+            Fform1.RadioButton74.Checked = True
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SQL_RequeteColorieLesUnitesQuElleSelectionne()
         OuvrirCarreaux()
         Fform1.MenuGraphiqueBivarie.PerformClick()
