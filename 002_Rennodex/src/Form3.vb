@@ -78,8 +78,8 @@ Public Class Form3
             SelectionRegion.Dispose()
             DistribuerCartes("Ecran", 1)
             CouleursSelectionEnregistrer()
-            GraphBivarExploTracer("Ecran", "")
             SelecteursAfficherCouleurExplo()
+            If CheckBox3.Checked Then TracerGraphique() Else GraphBivarExploTracer("Ecran", "")
         End If
         PointDepartLasso = Nothing
     End Sub

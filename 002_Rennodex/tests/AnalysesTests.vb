@@ -384,6 +384,31 @@ Public Class AnalysesTests
     End Sub
 
     <Fact>
+    Public Sub GraphiqueBivarie_LassoExcluantRecalculeLaRegression()
+        OuvrirCarreaux()
+        Fform1.MenuGraphiqueBivarie.PerformClick()
+        Dim F3 As Form3 = Rennodex.My.MyProject.Forms.Form3
+        Try
+            F3.ListBox3.SelectedItem = "A" : F3.ListBox4.SelectedItem = "V"
+            F3.CheckBox1.Checked = True
+            F3.CheckBox3.Checked = True
+            ' A lasso drawn round U1 (80, 1), as the mouse draws it.
+            Dim p As Point = PointExploClic(Array.IndexOf(IdenExplo, "U1"))
+            For Each Etape In {Tuple.Create("OnMouseDown", -8, -8), Tuple.Create("OnMouseMove", 8, -8), Tuple.Create("OnMouseMove", 8, 8), Tuple.Create("OnMouseMove", -8, 8), Tuple.Create("OnMouseUp", -8, 8)}
+                GetType(Control).GetMethod(Etape.Item1, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(F3.PictureBox1, {New MouseEventArgs(MouseButtons.Left, 1, p.X + Etape.Item2, p.Y + Etape.Item3, 0)})
+            Next
+            ' The line of the points left, (10, 2), (10, 3) and (34, 4): y = 0.0625 x + 1.875.
+            Assert.Equal(0.0625, CoeffA, 9)
+            Assert.Equal(1.875, CoeffB, 9)
+        Finally
+            F3.CheckBox3.Checked = False
+            F3.Close()
+            YaExplo = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Bandes_RangsChoisisApresLaVariable_LegendeDiviseParLeModule()
         OuvrirCarreaux()
         AfficherTypesCartes()
