@@ -81,6 +81,14 @@ Module FICHIER_LIRE_AI
         AI_InitialiserMinMaxTousCalques()
         NumCalquesAI = 0
         ReDim FondAI(0)
+        ' Un nouveau fond (ou le même relu avec un autre tableau) : la carte en cours, les
+        ' voisinages, les graphes de contiguïté et les frontières des discontinuités du précédent
+        ' repartent de zéro, comme au démarrage (InitialiserDonnées).
+        TypeCarteEnCours = ""
+        OrdreVoisinageEnCours = 0
+        nCartesCoadjacencesChoro = 0
+        ReDim CoadjacencesChoro(0)
+        ReDim FondDisc(0)
         Fform1.GroupBox2.Text = RechercheResource("T0484") & " : " & IO.Path.GetFileName(FichierFondCarte)
         BarreInitialiser_Form1(Len(ChaineFichier))
 

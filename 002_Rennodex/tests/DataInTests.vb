@@ -10,8 +10,22 @@ Public Class DataInTests
         OKFichierGPKG = "NON"
     End Sub
 
-    ' The DBF field choice (Form7) takes the identifier field and closes as "Valider" does.
+    ' Files for the open dialogs, in the order they ask for them.
+    Private ReadOnly Fichiers As New Queue(Of String)
+
+    ' The DBF field choice (Form7) takes the identifier field and closes as "Valider" does; an open
+    ' dialog takes the next file.
     Protected Overrides Function Repondre(Fenetre As Form) As Boolean
+        If Fichiers.Count > 0 AndAlso Fenetre.AcceptButton IsNot Nothing Then
+            Dim Champs = New Stack(Of Control)(Fenetre.Controls.Cast(Of Control))
+            Do While Champs.Count > 0
+                Dim c = Champs.Pop()
+                If c.GetType() Is GetType(ComboBox) AndAlso c.Text = "" Then c.Text = Fichiers.Dequeue() : Exit Do
+                For Each e As Control In c.Controls : Champs.Push(e) : Next
+            Loop
+            Fenetre.AcceptButton.PerformClick()
+            Return True
+        End If
         If Fenetre.GetType().Name <> "Form7" Then Return False
         CType(Fenetre.Controls.Find("ListBox2", True)(0), ListBox).Items.Add("CODE")
         Fenetre.Close()
@@ -349,5 +363,86 @@ Public Class DataInTests
         Assert.Equal({"TypeNominal", "TypeQuantité", "TypeQuantité", "TypeNominal"}, TypeStat.Skip(1))
         Assert.False(TypesVariablesDansNomsVariables)
         Assert.Equal({"A3", "A3", "5000"}, {TabloStat(3).Iden, TabloStat(3).ValeurStat(1), TabloStat(3).ValeurStat(2)})
+    End Sub
+
+    ' --- a new base map or table after a map, from the Fichier menu ---
+
+    ' Columns x Lignes touching squares of 100, named Prefixe1... row by row from the bottom left,
+    ' and their centres (where the graph draws its arcs).
+    Private Function GrilleAI(Colonnes As Integer, Lignes As Integer, Prefixe As String) As String
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(grille.S) Ln"}
+        Dim Centres As New List(Of String) From {"%AI5_EndLayer--", "%AI5_BeginLayer", "(centres.P) Ln"}
+        For k = 0 To Colonnes * Lignes - 1
+            Dim x = 1000 + (k Mod Colonnes) * 100, y = 1000 + (k \ Colonnes) * 100
+            Ai.AddRange({$"{x} {y} m", $"{x} {y + 100} L", $"{x + 100} {y + 100} L", $"{x + 100} {y} L", $"{x} {y} L", "f", $"/AdobeNoteAttribute ({Prefixe}{k + 1}) XT"})
+            Centres.AddRange({$"{x + 50} {y + 50} m", $"/AdobeNoteAttribute ({Prefixe}{k + 1}) XT"})
+        Next
+        Centres.Add("%AI5_EndLayer--")
+        Return EcrireTexte(Prefixe & ".ai", Ai.Concat(Centres).ToArray())
+    End Function
+
+    ' A table of these rows for the units Prefixe1, Prefixe2...
+    Private Function Tableau(Nom As String, Variables As String, Prefixe As String, ParamArray Lignes As String()) As String
+        Return EcrireTexte(Nom, {"Iden" & vbTab & Variables}.Concat(Lignes.Select(Function(v, k) $"{Prefixe}{k + 1}" & vbTab & v)).ToArray())
+    End Function
+
+    ' A menu item of Fichier, its open dialogs given these files; then a choropleth of Variable.
+    Private Sub OuvrirEtTracer(Menu As ToolStripMenuItem, Variable As String, ParamArray Chemins As String())
+        Array.ForEach(Chemins, AddressOf Fichiers.Enqueue)
+        Menu.PerformClick()
+        Fform1.ListBox1.SelectedItem = Variable
+        Fform1.Button5.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub ChangerLeTableau_ApresUneChoroplethe_LaFenetreResteEtTraceLesCartesDuNouveau()
+        OuvrirEtTracer(Fform1.MenuOuvrir, "TAUX", GrilleAI(3, 3, "U"), Tableau("t.txt", "POP_Q_" & vbTab & "TAUX_R_", "U", Enumerable.Range(1, 9).Select(Function(k) k & vbTab & k * k).ToArray()))
+        Fichiers.Enqueue(Tableau("part.txt", "PART_R_", "U", "9", "1", "8", "2", "7", "3", "6", "4", "5"))
+        Fform1.MenuChangerStatistiques.PerformClick()
+
+        ' Before a variable of the new table is chosen: a discretisation, the mouse over the map.
+        Fform1.Button14.PerformClick()
+        Dim U5 = FondAI(1).DataCalque(5).CoordEcran(1)
+        Dim Survoler = Sub() GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Fform1.PictureBox3, {New MouseEventArgs(MouseButtons.None, 0, CInt(U5.X) + 5, CInt(U5.Y) - 5, 0)})
+        Survoler()
+        Fform1.ListBox1.SelectedItem = "PART"
+        Fform1.Button5.PerformClick()
+        Survoler()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal({9.0, 1, 8, 2, 7, 3, 6, 4, 5}, CarteChoro.Skip(1).OrderBy(Function(c) c.IdenChoro).Select(Function(c) c.ValeurStatChoro))
+        Assert.Equal("U5 [PART= 7]", Fform1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub OuvrirUnAutreFond_GrapheAutocorrelationEtDiscontinuitesSuiventSesUnites()
+        Fform1.CheckBox19.Checked = True      ' autocorrelation table
+        Fform1.CheckBox25.Checked = True      ' contiguity graph
+        Fform1.CheckBox41.Checked = True      ' discontinuities
+        OuvrirEtTracer(Fform1.MenuOuvrir, "TAUX", GrilleAI(3, 3, "U"), Tableau("t33.txt", "TAUX_R_", "U", "2", "4", "5", "7", "10", "12", "15", "18", "30"))
+
+        OuvrirEtTracer(Fform1.MenuOuvrir, "TAUX", GrilleAI(4, 3, "V"), Tableau("t43.txt", "TAUX_R_", "V", "1", "1", "2", "8", "1", "2", "3", "9", "4", "5", "9", "9"))
+        Fform1.CheckBox19.Checked = False
+        Fform1.CheckBox25.Checked = False
+        Fform1.CheckBox41.Checked = False
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' By hand on the 4 x 3 grid, 29 pairs of units touch by a side or a corner: Moran 0.3699,
+        ' Geary 0.5113 at order 1.
+        Assert.Equal(0.3699, AutoCorrMoran(1), 4)
+        Assert.Equal(0.5113, AutoCorrGeary(1), 4)
+        ' The graph links touching units of a class (V1, V2, V5 at 1; V8, V11, V12 at 9), only them.
+        Dim Touchent = Function(Paire As String())
+                           Dim a = CInt(Paire(0).Substring(1)) - 1, b = CInt(Paire(1).Substring(1)) - 1
+                           Return Paire(0)(0) = "V"c AndAlso Paire(1)(0) = "V"c AndAlso Math.Abs(a Mod 4 - b Mod 4) <= 1 AndAlso Math.Abs(a \ 4 - b \ 4) <= 1
+                       End Function
+        Dim Arcs = CoadjacencesChoro(nCartesCoadjacencesChoro).Split("#"c).Skip(1).Where(Function(a) a <> "").Select(Function(a) a.Split("§"c)).ToList()
+        Assert.Subset(Arcs.Select(Function(a) a(0) & "§" & a(1)).ToHashSet(), {"V1§V2", "V1§V5", "V2§V5", "V11§V8", "V12§V8", "V11§V12"}.ToHashSet())
+        Assert.All(Arcs, Sub(a) Assert.True(Touchent(a), String.Join("§", a)))
+        ' The discontinuities lie on its 17 sides shared by two squares (3 x 3 across, 4 x 2 up),
+        ' each kept once from either side.
+        Dim Frontieres = FondDisc(0).DataCalque.Skip(1).Take(CInt(FondDisc(0).NumUnitesCalqueAI)).Select(Function(f) {f.IdenDiscA, f.IdenDiscB}).ToList()
+        Assert.Equal(34, Frontieres.Count)
+        Assert.All(Frontieres, Sub(f) Assert.True(Touchent(f), String.Join("§", f)))
     End Sub
 End Class
