@@ -400,11 +400,14 @@ Public Class DataInTests
         Fichiers.Enqueue(Tableau("part.txt", "PART_R_", "U", "9", "1", "8", "2", "7", "3", "6", "4", "5"))
         Fform1.MenuChangerStatistiques.PerformClick()
 
-        ' Before a variable of the new table is chosen: a discretisation, the mouse over the map.
+        ' Before a variable of the new table is chosen: [Q6], the mouse over the map,
+        ' Choroplèthe and Histogramme (hidden until a variable is chosen).
         Fform1.Button14.PerformClick()
         Dim U5 = FondAI(1).DataCalque(5).CoordEcran(1)
         Dim Survoler = Sub() GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Fform1.PictureBox3, {New MouseEventArgs(MouseButtons.None, 0, CInt(U5.X) + 5, CInt(U5.Y) - 5, 0)})
         Survoler()
+        Fform1.Button5.PerformClick()
+        Fform1.Button32.PerformClick()
         Fform1.ListBox1.SelectedItem = "PART"
         Fform1.Button5.PerformClick()
         Survoler()
