@@ -45,13 +45,15 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim Indice As Long = 0
 
         For i = 1 To TailleGrille
-            Dim MaillageMinX = XminEcranTousCalques + Ltx * i
-            Dim MaillageMaxX = MaillageMinX + Ltx
+            Dim MaillageMinX = XminEcranTousCalques + Ltx * (i - 1)
+            Dim MaillageMaxX = If(i = TailleGrille, XmaxEcranTousCalques, XminEcranTousCalques + Ltx * i)
             For j = 1 To TailleGrille
-                Dim MaillageMinY = YminEcranTousCalques + HauteurMaille * j
-                Dim MaillageMaxY = MaillageMinY + HauteurMaille
+                Dim MaillageMinY = YminEcranTousCalques + HauteurMaille * (j - 1)
+                Dim MaillageMaxY = If(j = TailleGrille, YmaxEcranTousCalques, YminEcranTousCalques + HauteurMaille * j)
                 Indice += 1
-                MaillageElement(Indice) = New Rectangle(MaillageMinX, MaillageMinY, Ltx, HauteurMaille)
+                ' Whole pixels from the map's first one, each cell ending where the next starts; the
+                ' last column and row also take the map's last pixel, so every point of it is in a cell.
+                MaillageElement(Indice) = Rectangle.FromLTRB(Math.Floor(MaillageMinX), Math.Floor(MaillageMinY), Math.Floor(MaillageMaxX) + i \ TailleGrille, Math.Floor(MaillageMaxY) + j \ TailleGrille)
                 Dim MinX = C8m_LissagesCalculMaillePost_X(MaillageMinX)
                 Dim MaxX = C8m_LissagesCalculMaillePost_X(MaillageMaxX)
                 Dim MinY = C8n_LissagesCalculMaillePost_Y(MaillageMinY)

@@ -490,6 +490,48 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Huff_EstimeChaqueVilleDUneCarte4x3_ADeuxTaillesDeFenetre()
+        ' Twelve touching squares, 4 x 3, and a town at every corner, side middle and centre of them.
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(carres.S) Ln"}
+        For k = 0 To 11
+            Ai.AddRange(Carre(1000 + 500 * (k Mod 4), 1000 + 500 * (k \ 4), 500))
+            Ai.Add($"/AdobeNoteAttribute (C{k}) XT")
+        Next
+        Ai.AddRange({"%AI5_EndLayer--", "%AI5_BeginLayer", "(villes.P) Ln"})
+        Dim Lignes As New List(Of String) From {"Iden" & vbTab & "POP_Q_"}
+        For k = 0 To 62
+            Ai.AddRange({$"{1000 + 250 * (k Mod 9)} {1000 + 250 * (k \ 9)} m", $"/AdobeNoteAttribute (V{k}) XT"})
+            Lignes.Add($"V{k}" & vbTab & (100 + k))
+        Next
+        Ai.Add("%AI5_EndLayer--")
+        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("stat.txt", Lignes.ToArray()))
+        YaMacroEnCours = False
+        AfficherTypesCartes()
+        Fform1.ComboBox3.Items.Clear()
+        Fform1.ComboBox3.Items.Add(RechercheResource("T0433"))
+        Fform1.ComboBox3.SelectedIndex = 0
+        Fform1.ComboBox2.Text = "2"
+        Fform1.NumericUpDown10.Value = 30
+        Dim Etat = Fform1.WindowState, Taille = Fform1.Size
+        Try
+            ' Maps drawn at 802 x 602 and 602 x 571.
+            For Each T In {New Size(1604, 731), New Size(1204, 700)}
+                Fform1.WindowState = FormWindowState.Normal
+                Fform1.Size = T
+                AI_CalculCoordEcran()
+                Fform1.CheckBox33.Checked = True
+                Tracer("Huff", "", "POP")
+
+                Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+                Assert.All(FondAI(CalqueCarteCercle).DataCalque.Skip(1), Sub(u) Assert.True(Val(u.Stat.ValeurStat(NumVarStat)) > 0, u.Iden & " at " & T.ToString()))
+            Next
+        Finally
+            Fform1.Size = Taille
+            Fform1.WindowState = Etat
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Bandes_CoupentLesCommunesEnBandesColoreesParVariable()
         OuvrirFondEtStatistiques()
         BandesAfficherInterface()
