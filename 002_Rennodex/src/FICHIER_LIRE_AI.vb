@@ -89,9 +89,9 @@ Module FICHIER_LIRE_AI
         nCartesCoadjacencesChoro = 0
         ReDim CoadjacencesChoro(0)
         ReDim FondDisc(0)
-        ' Mono's ListBox raises no SelectedIndexChanged when the variables are cleared: the map
-        ' types and the discretisations of the previous variable are hidden here (no layer is
-        ' read yet) until a new one is chosen.
+        ' La ListBox de Mono ne lève pas SelectedIndexChanged quand on vide la liste des variables :
+        ' les types de cartes et les discrétisations de la variable précédente sont cachés ici
+        ' (aucun calque n'est encore lu) jusqu'au choix d'une nouvelle.
         AfficherTypesCartes()
         Fform1.GroupBox2.Text = RechercheResource("T0484") & " : " & IO.Path.GetFileName(FichierFondCarte)
         BarreInitialiser_Form1(Len(ChaineFichier))
