@@ -1289,6 +1289,7 @@ caro:
                 GammeCouleurNumeroBtn(OldGammeCouleur)   ' rappelle le  bouton qui etait selectione
                 OldGammeCouleur = 0 ' Reset variable
             End If
+            ChangeCouleur = 0
             Fform1.CheckBox1.Show()
         End If
 Suite6:

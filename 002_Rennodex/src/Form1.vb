@@ -340,10 +340,12 @@ Public Class Form1
         If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 2)
     End Sub
 
-    ' The bound typed in TextBox6 is applied when CheckBox2 is ticked.
+    ' The bound typed in TextBox6 is applied when CheckBox2 is ticked: the map is discretised again,
+    ' as with Button1, and the discretisation applies it. Without a map or a colour variable there
+    ' is nothing to apply.
     Private Sub Button77_Click(sender As Object, e As EventArgs) Handles Button77.Click
-        BorneZeroArbitraire()
-        If TypeCarteEnCours <> "" Then DistribuerCartes("Ecran", 3)
+        If ListBox1.SelectedItem Is Nothing OrElse TypeCarteEnCours = "" Then Exit Sub
+        DistribuerCartes("Ecran", 2)
     End Sub
 
     ' Bounds of the histogram (TypeDiscret 7; macro BORNES): the histogram takes the place of the

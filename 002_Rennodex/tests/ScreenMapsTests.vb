@@ -692,6 +692,59 @@ Public Class ScreenMapsTests
         Assert.Equal(Fonce, {Gamme(1, 1), Gamme(1, 2), Gamme(1, 3)})
     End Sub
 
+    ' Borne de divergence: CheckBox2 with its bound in TextBox6, applied by Button77 (Appliquer).
+    <Fact>
+    Public Sub BorneDivergence_AppliquerSansVariableDeCouleurNeFaitRien()
+        OuvrirFondEtStatistiques()
+        Fform1.Button77.PerformClick()        ' a new table, no variable chosen yet
+        Tracer("Cercles", "", "POP")
+        Fform1.Button77.PerformClick()        ' a circles map has no colour variable
+        Assert.Equal(4, UBound(CarteEnCercles))
+    End Sub
+
+    <Fact>
+    Public Sub BorneDivergence_AppliquerDiscretiseDeNouveauLaCarte()
+        OuvrirFondEtStatistiques()
+        Nclas = 3
+        TypeDiscret = 5
+        Fform1.CheckBox42.Checked = True
+        Fform1.CheckBox2.Checked = False
+        Tracer("Choro_VariableRapport", "TAUX", "")
+        Dim ClasseA3 = Function() CarteChoro.Skip(1).Single(Function(c) c.IdenChoro = "A3").ClasseStatCouleur
+        Assert.Equal(1.0, ClasseA3())         ' 1.25 in 0.5 to 1.67
+
+        Fform1.CheckBox2.Checked = True
+        Fform1.TextBox6.Text = "1"
+        Fform1.Button77.PerformClick()
+
+        Assert.Equal(1.0, Born(1))
+        Assert.Equal(2.0, ClasseA3())         ' now above the bound of 1
+        Fform1.TextBox6.Text = ""
+        Fform1.RadioButton35.Checked = True   ' Gamme 1 again for the next tests
+    End Sub
+
+    <Fact>
+    Public Sub BorneDivergence_DecocherRendLaGammePrecedenteAChaqueFois()
+        OuvrirFondEtStatistiques()
+        Nclas = 3
+        TypeDiscret = 5
+        Fform1.CheckBox42.Checked = True
+        Fform1.CheckBox2.Checked = False
+        Fform1.TextBox6.Text = "1"
+        Tracer("Choro_VariableRapport", "TAUX", "")
+        Fform1.RadioButton33.Checked = True   ' Gamme 9, once a map is drawn (as the user clicks it)
+        For Cycle = 1 To 2
+            Fform1.CheckBox2.Checked = True
+            Fform1.Button77.PerformClick()
+            Assert.True(Fform1.RadioButton30.Checked, "Gamme 17, cycle " & Cycle)
+            Fform1.CheckBox2.Checked = False
+            Fform1.Button77.PerformClick()
+            Assert.True(Fform1.RadioButton33.Checked, "Gamme 9, cycle " & Cycle)
+        Next
+        Fform1.CheckBox2.Checked = True
+        Fform1.TextBox6.Text = ""
+    End Sub
+
     ' --- discretisation, overlays, dot density on a grid, nominal colours ---
 
     ' Nine squares of 100 in a 3 x 3 grid, U1 to U9 row by row from the bottom left, a town at the
