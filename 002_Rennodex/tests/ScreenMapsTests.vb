@@ -45,15 +45,19 @@ Public Class ScreenMapsTests
             Next
             Ai.Add("%AI5_EndLayer--")
         End If
-        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_" & vbTab & "TAUX_R_" & vbTab & "TYPE_N_" & vbTab & "DENS_R_" & vbTab & "EMP_Q_",
+        OuvrirFondEtTableau(Ai, {"Iden" & vbTab & "POP_Q_" & vbTab & "TAUX_R_" & vbTab & "TYPE_N_" & vbTab & "DENS_R_" & vbTab & "EMP_Q_",
                                   "A1" & vbTab & "1200" & vbTab & "2.5" & vbTab & "rural" & vbTab & "10" & vbTab & "600",
                                   "A2" & vbTab & "300" & vbTab & "0.5" & vbTab & "mixte" & vbTab & "40" & vbTab & "100",
                                   "A3" & vbTab & "5000" & vbTab & "1.25" & vbTab & "urbain" & vbTab & "20" & vbTab & "2500",
                                   "A4" & vbTab & PopA4 & vbTab & TauxA4 & vbTab & "rural" & vbTab & "30" & vbTab & "200",
                                   "L1" & vbTab & "40" & vbTab & "1.5" & vbTab & "mixte" & vbTab & "5" & vbTab & "4",
-                                  "L2" & vbTab & "10" & vbTab & "3" & vbTab & "rural" & vbTab & "6" & vbTab & "1")
-        ' Opened as a macro's FOND and STATIS lines open them (the open dialogs' job without dialogs).
-        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & Stat)
+                                  "L2" & vbTab & "10" & vbTab & "3" & vbTab & "rural" & vbTab & "6" & vbTab & "1"})
+    End Sub
+
+    ' Base map and table opened as a macro's FOND and STATIS lines open them (the open dialogs' job
+    ' without dialogs), into fond.ai and stat.txt.
+    Private Sub OuvrirFondEtTableau(Ai As List(Of String), Stat As IEnumerable(Of String))
+        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("stat.txt", Stat.ToArray()))
         YaMacroEnCours = False
         AfficherTypesCartes()
     End Sub
@@ -110,9 +114,7 @@ Public Class ScreenMapsTests
             Lignes.Add($"V{k}" & vbTab & (1 + k))
         Next
         Ai.Add("%AI5_EndLayer--")
-        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("stat.txt", Lignes.ToArray()))
-        YaMacroEnCours = False
-        AfficherTypesCartes()
+        OuvrirFondEtTableau(Ai, Lignes)
         ListArrayX.Clear()
         Fform1.RadioButton8.Checked = True    ' trend surface
         Fform1.ListBox1.SelectedItem = "TAUX"
@@ -504,9 +506,7 @@ Public Class ScreenMapsTests
             Lignes.Add($"V{k}" & vbTab & (100 + k))
         Next
         Ai.Add("%AI5_EndLayer--")
-        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("stat.txt", Lignes.ToArray()))
-        YaMacroEnCours = False
-        AfficherTypesCartes()
+        OuvrirFondEtTableau(Ai, Lignes)
         Fform1.ComboBox3.Items.Clear()
         Fform1.ComboBox3.Items.Add(RechercheResource("T0433"))
         Fform1.ComboBox3.SelectedIndex = 0
@@ -764,9 +764,7 @@ Public Class ScreenMapsTests
         Ai.Add("%AI5_EndLayer--")
         Ai.AddRange(Villes)
         Ai.Add("%AI5_EndLayer--")
-        ExecuterLignesMacro("FOND=" & EcrireTexte("grille.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("grille.txt", Stat.ToArray()))
-        YaMacroEnCours = False
-        AfficherTypesCartes()
+        OuvrirFondEtTableau(Ai, Stat)
         Fform1.CheckBox42.Checked = True
     End Sub
 
