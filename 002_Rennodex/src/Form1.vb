@@ -207,7 +207,6 @@ Public Class Form1
     End Sub
 
     Private Sub Button27_Click(sender As Object, e As EventArgs) Handles Button27.Click
-        YaGrillePoints = False
         TracerTypeCarte("Nuages")
     End Sub
 
@@ -216,7 +215,6 @@ Public Class Form1
     End Sub
 
     Private Sub Button41_Click(sender As Object, e As EventArgs) Handles Button41.Click
-        YaGrillePoints = False
         TracerTypeCarte("NuagesColores")
     End Sub
 
@@ -466,7 +464,7 @@ Public Class Form1
 
 #End Region
 
-#Region "Cartes (1)"
+#Region "Couleurs des valeurs nominales"
 
     ' Colours of the nominal values from a workbook (macro FICHIERCOULEURSMOD): RadioButton67 reads
     ' it (a macro has read it already), RadioButton68 goes back to the colours of the legend; the
@@ -485,7 +483,7 @@ Public Class Form1
 
 #End Region
 
-#Region "Analyses"
+#Region "Panneau SQL"
 
     ' SQL panel (Panel48, opened with the exploration windows by ExploInitialiser): each list puts
     ' its word in the query (ConstruireRequete); the colour COULn comes first, then the rest of
@@ -526,7 +524,7 @@ Public Class Form1
 
 #End Region
 
-#Region "Cartes (2)"
+#Region "Huff, 3D, localisation, cadres et analyses"
 
     ' As AjouterVariable does for a new variable: the lists are made again and their choices kept.
     Private Sub ListerVariablesEnGardantLesChoix()

@@ -1,7 +1,8 @@
 Module KOROSCKOP
     ''' <summary>
-    ''' One unit of the Koroskop table: its identifier, its class on each of the two crossed
-    ''' variables, and the crossed category kept when its box is ticked in Form11 ("" otherwise).
+    ''' One unit of the Koroskop table: its identifier, its class (KoroDiscret1, the "L:" of the boxes'
+    ''' Tag), the RGB code of that class's colour (KoroDiscret2, the "C:"), and the crossed category
+    ''' kept when its box is ticked in Form11 ("" otherwise).
     ''' </summary>
     Structure LigneKoroskop
         Dim Iden As String

@@ -1,4 +1,4 @@
-' Class bounds set on the histogram (HISTOGRAMMES, J16): the main window's Button32 shows the
+' Class bounds set on the histogram (HISTOGRAMMES): the main window's Button32 shows the
 ' histogram of the choropleth in place of the discretisation box, and a bound typed for the picked
 ' bar (TextBox11) cuts the classes again.
 Imports System.Windows.Forms

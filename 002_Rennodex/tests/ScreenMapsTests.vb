@@ -86,7 +86,7 @@ Public Class ScreenMapsTests
         DistribuerCartes("Ecran", 1)
     End Sub
 
-    ' --- maps on screen (2): each job started from its control with the window's defaults ---
+    ' --- maps on screen: each job started from its control with the window's defaults ---
 
     <Fact>
     Public Sub Lissages_Button40_TracentMaillesEnClassesIsolignesEtLegende()
