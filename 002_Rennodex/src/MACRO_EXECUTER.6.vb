@@ -35,25 +35,25 @@ Partial Module MACRO_EXECUTER
         ' Stays 1 unless a PAUSE line gives another value.
         Dim DureePauseMacro As Long = 1
 
-        Dim TexteVariableMPourUCase As String = ""
-        Dim NumVariableM As Long = 0
-        Dim NomVariableCouleurs As String = ""
-        Dim TexteVariableSPourUCase As String = ""
-        Dim NumVariableS As Long = 0
-        Dim NomVariableSymboles As String = ""
+        Dim NomVariableIterationCouleurs As String = ""
+        Dim NbVariablesCouleurs As Long = 0
+        Dim ListeVarCouleurs As String = ""
+        Dim NomVariableIterationCercles As String = ""
+        Dim NbVariablesCercles As Long = 0
+        Dim ListeVarCercles As String = ""
 
         FichierCarteMacro = ""
 
-        Dim TexteVariableStatsPourUCase As String = ""
+        Dim ParametreMacro As String = ""
         Dim TexteLigneMacro As String = ""
-        Dim TexteVariableM As String = ""
-        Dim TexteVariableS As String = ""
+        Dim CommandeMacro As String = ""
+        Dim TypeCarteMacro As String = ""
 
         Dim NomFichierFondMacro As String = ""
         Dim NomFichierStatsMacro As String = ""
 
         Dim CoupureLigneM As String
-        Dim PosTiret As Long
+        Dim PosDiese As Long
         Dim NumVarSelectMacro As Long
         Dim dm As Double
         Dim dv As Double
@@ -135,9 +135,9 @@ Partial Module MACRO_EXECUTER
 
 lirevar:
 
-                ExtraireCommandeParametreLigneMacro(TexteLigneMacro, TexteVariableM, TexteVariableStatsPourUCase)
+                ExtraireCommandeParametreLigneMacro(TexteLigneMacro, CommandeMacro, ParametreMacro)
 
-                Select Case TexteVariableM
+                Select Case CommandeMacro
 
                     Case Is = "FOND", "MAPFILE", "ARCHIVOMAPA", "ARQUIVOMAPA", "KARTENDATEI", "MAPPAFILE", "FISIERHARTA"
 
@@ -148,13 +148,13 @@ lirevar:
                             Exit Select
                         End If
 
-                        NomFichierFondMacro = TexteVariableStatsPourUCase
+                        NomFichierFondMacro = ParametreMacro
 
                         ' Both names are passed each time. The statistics name is still empty
                         ' if FOND comes first.
                         NomsFichiersFondEtStatsMacro(NomFichierFondMacro, NomFichierStatsMacro)
 
-                        Form8.Label2.Text = TexteVariableStatsPourUCase
+                        Form8.Label2.Text = ParametreMacro
 
                     Case Is = "STATIS", "DATAFILE", "ARCHIVODATOS", "ARQUIVODADOS", "DATENDATEI", "STATISTICIFILE", "FISIERDATE"
 
@@ -163,18 +163,18 @@ lirevar:
                         If YaFondEtStatsOuverts = False Then
 
                             'Traitement de la ligne precedente pour sortir le nom de fichier
-                            NomFichierStatsMacro = TexteVariableStatsPourUCase
+                            NomFichierStatsMacro = ParametreMacro
                             NomsFichiersFondEtStatsMacro(NomFichierFondMacro, NomFichierStatsMacro)
 
                             'Normalisation de la propriete FileName en debarassant le nom de toute info de couleur eventuelle
-                            PosTiret = InStr(1, TexteVariableStatsPourUCase, "#")
-                            If PosTiret > 0 Then
+                            PosDiese = InStr(1, ParametreMacro, "#")
+                            If PosDiese > 0 Then
                                 ' TexteLigneMacro is reused as scratch here; the original line
                                 ' was already added to TexteEnteMacro.
-                                TexteLigneMacro = Mid(TexteVariableStatsPourUCase, 1, PosTiret - 1)
+                                TexteLigneMacro = Mid(ParametreMacro, 1, PosDiese - 1)
                             Else
                                 'Au cas ou rien n'est repere, ce qui ne devrait pas arriver...
-                                TexteLigneMacro = TexteVariableStatsPourUCase
+                                TexteLigneMacro = ParametreMacro
                             End If
                             Form8.Label4.Text = TexteLigneMacro
 
@@ -208,12 +208,12 @@ lirevar:
                 CList.checked = CheckState.Unchecked
             Next
 
-            NumVariableM = 0
-            NumVariableS = 0
+            NbVariablesCouleurs = 0
+            NbVariablesCercles = 0
             NumCarteMacro = 0
             VariablesDirectes = False
 
-' Each pass adds 1 to NumCarteMacro, so the first replay runs with 1. TexteVariableS still holds
+' Each pass adds 1 to NumCarteMacro, so the first replay runs with 1. TypeCarteMacro still holds
 ' the map type from the previous pass, and that type decides which counter ends the repeat. On the
 ' first pass it is still empty, so nothing here matches.
 lireLigneM:
@@ -221,20 +221,20 @@ lireLigneM:
             NumCarteMacro += 1
 
             ' Only the map types that can repeat over variables are checked here.
-            Select Case TexteVariableS
+            Select Case TypeCarteMacro
 
                 Case Is = "CHORO"
 
                     Select Case NumCarteMacro
 
-                        ' For example, with NumVariableM = 3, passes 1 to 3 replay the file
+                        ' For example, with NbVariablesCouleurs = 3, passes 1 to 3 replay the file
                         ' and pass 4 jumps to the end.
-                        Case Is > NumVariableM
+                        Case Is > NbVariablesCouleurs
 
                             VariablesDirectes = False
                             GoTo Lecture_fichier_macro_termine
 
-                        Case Is <= NumVariableM
+                        Case Is <= NbVariablesCouleurs
 
                     End Select
 
@@ -247,12 +247,12 @@ lireLigneM:
 
                     Select Case NumCarteMacro
 
-                        Case Is > NumVariableS
+                        Case Is > NbVariablesCercles
 
                             VariablesDirectes = False
                             GoTo Lecture_fichier_macro_termine
 
-                        Case Is <= NumVariableS
+                        Case Is <= NbVariablesCercles
 
                     End Select
 
@@ -270,16 +270,16 @@ lireLigneM:
 
                         ' Colour and symbol variables are paired by position. Three and three
                         ' gives three maps; three and two terminates the program.
-                        If NumVariableS = NumVariableM Then
+                        If NbVariablesCercles = NbVariablesCouleurs Then
 
                             Select Case NumCarteMacro
 
-                                Case Is > NumVariableS
+                                Case Is > NbVariablesCercles
 
                                     VariablesDirectes = False
                                     GoTo Lecture_fichier_macro_termine
 
-                                Case Is <= NumVariableS
+                                Case Is <= NbVariablesCercles
 
                                     'rien
 
@@ -334,9 +334,9 @@ lireLigneM:
                     PauseMacro(DureePauseMacro)
                 End If
 
-                ExtraireCommandeParametreLigneMacro(TexteLigneMacro, TexteVariableM, TexteVariableStatsPourUCase)
+                ExtraireCommandeParametreLigneMacro(TexteLigneMacro, CommandeMacro, ParametreMacro)
 
-                Select Case TexteVariableM
+                Select Case CommandeMacro
 
                     ' These were handled in the first pass, including the header.
                     Case Is = "MACRORENNODEX", "RENNODEX", "MACRO", "RENNODEXMACRO",
@@ -351,12 +351,12 @@ lireLigneM:
                         ' InvalidCastException, and a value outside the control's
                         ' Minimum..Maximum throws ArgumentOutOfRangeException. Both end in the
                         ' Catch.
-                        Fform1.NumericUpDown23.Value = TexteVariableStatsPourUCase
+                        Fform1.NumericUpDown23.Value = ParametreMacro
 
                     Case Is = "LISTE", "LIST", "LISTA"
 
                         ' Only "1" turns the trace on; any other value turns it off.
-                        If UCase(TexteVariableStatsPourUCase) = "1" Then
+                        If UCase(ParametreMacro) = "1" Then
                             YaTraceMacro = True
                         Else
                             YaTraceMacro = False
@@ -367,11 +367,11 @@ lireLigneM:
                         YaPauseMacro = True
 
                         ' A PAUSE without a value means 1. Non-numeric text makes CLng throw.
-                        If TexteVariableStatsPourUCase = "" Then
-                            TexteVariableStatsPourUCase = "1"
+                        If ParametreMacro = "" Then
+                            ParametreMacro = "1"
                         End If
 
-                        DureePauseMacro = CLng(TexteVariableStatsPourUCase)
+                        DureePauseMacro = CLng(ParametreMacro)
 
                     Case Is = "RESETMACRO"
 
@@ -379,39 +379,39 @@ lireLigneM:
 
                     Case Is = "CHORO"
 
-                        TexteVariableS = "CHORO"
+                        TypeCarteMacro = "CHORO"
 
                     Case Is = "CHORO_CERCLES", "CHORO_CIRCLES", "CHORO_CIRCULOS", "CHORO_KREISE", "CHORO_CERCHI", "CHORO_CERCURI"
 
-                        TexteVariableS = "CHORO_CERCLES"
+                        TypeCarteMacro = "CHORO_CERCLES"
 
                     Case Is = "VARCOULEURS", "COLORSVAR", "VARCOLORES", "VARFARBEN", "VARCOLORI", "VARCULORI"
 
-                        Select Case UCase(TexteVariableStatsPourUCase)
+                        Select Case UCase(ParametreMacro)
 
                             Case Is = "TOUTES", "ALL", "TODAS", "ALLE", "TUTTI", "TOATE"
 
                                 ' The helper rewrites the parameter to the current variable
                                 ' name. An empty result means no variable is left, and the
                                 ' replay stops.
-                                SelectToutesVariablesCouleursMacro(TexteVariableStatsPourUCase, NumVariableM, NomVariableCouleurs, TexteVariableMPourUCase, VariablesDirectes)
+                                SelectToutesVariablesCouleursMacro(ParametreMacro, NbVariablesCouleurs, ListeVarCouleurs, NomVariableIterationCouleurs, VariablesDirectes)
 
-                                If TexteVariableStatsPourUCase = "" Then
+                                If ParametreMacro = "" Then
                                     Exit Do
                                 End If
 
                             Case Else
 
                                 'Selecteur d'intervalle de variables
-                                NumVarSelectMacro = CompterDieseMacro(TexteVariableStatsPourUCase)
+                                NumVarSelectMacro = CompterDieseMacro(ParametreMacro)
                                 ' An interval needs exactly one '#'. Exit Select leaves only
                                 ' this inner Select, so the name lookup below still runs on
                                 ' the rewritten name.
                                 If NumVarSelectMacro = 1 Then
-                                    PosTiret = InStr(1, TexteVariableStatsPourUCase, "#")
-                                    If PosTiret > 0 Then
-                                        SelectIntervalleVariableCouleursMacro(PosTiret, TexteVariableStatsPourUCase, NumVariableM, NomVariableCouleurs, TexteVariableMPourUCase, VariablesDirectes)
-                                        If TexteVariableStatsPourUCase = "" Then
+                                    PosDiese = InStr(1, ParametreMacro, "#")
+                                    If PosDiese > 0 Then
+                                        SelectIntervalleVariableCouleursMacro(PosDiese, ParametreMacro, NbVariablesCouleurs, ListeVarCouleurs, NomVariableIterationCouleurs, VariablesDirectes)
+                                        If ParametreMacro = "" Then
                                             Exit Do
                                         End If
                                         Exit Select
@@ -419,14 +419,14 @@ lireLigneM:
                                 End If
 
                                 'Selecteur de serie de variables
-                                NumVarSelectMacro = CompterEtCommercialMacro(TexteVariableStatsPourUCase)
+                                NumVarSelectMacro = CompterEtCommercialMacro(ParametreMacro)
                                 ' This is the only place that sets
                                 ' FlagVariablesCouleursDirecte, which the two-variable map
                                 ' check needs.
                                 If NumVarSelectMacro >= 1 Then
-                                    SelectSerieVariablesCouleursMacro(NumVarSelectMacro, TexteVariableStatsPourUCase, NumVariableM, NomVariableCouleurs, TexteVariableMPourUCase, VariablesDirectes)
+                                    SelectSerieVariablesCouleursMacro(NumVarSelectMacro, ParametreMacro, NbVariablesCouleurs, ListeVarCouleurs, NomVariableIterationCouleurs, VariablesDirectes)
                                     FlagVariablesCouleursDirecte = True
-                                    If TexteVariableStatsPourUCase = "" Then
+                                    If ParametreMacro = "" Then
                                         Exit Do
                                     End If
                                 End If
@@ -434,7 +434,7 @@ lireLigneM:
                         End Select
 
                         ' Kept for ENREGISTRERCARTE, which uses it to name the saved map.
-                        TexteVariableMPourUCase = TexteVariableStatsPourUCase
+                        NomVariableIterationCouleurs = ParametreMacro
 
                         'Boucle de recherche du nom de la variable choisie dans la liste de variables
                         Dim nbl As Long = Fform1.ListBox1.Items.Count
@@ -444,7 +444,7 @@ lireLigneM:
                         ' below trims both sides.
                         For k As Long = 0 To nbl - 1 Step 1
 
-                            If UCase(TexteVariableStatsPourUCase) = UCase(Fform1.ListBox1.Items.Item(k).ToString) Then
+                            If UCase(ParametreMacro) = UCase(Fform1.ListBox1.Items.Item(k).ToString) Then
                                 VariableTrouveeDansFichierCouleurs = True
                             End If
 
@@ -454,34 +454,34 @@ lireLigneM:
                         ' Lecture_fichier_macro_termine. If VariablesDirectes is True, the
                         ' next pass still starts.
                         If VariableTrouveeDansFichierCouleurs = False Then
-                            MsgBox(RechercheResource("T0719") & TexteVariableStatsPourUCase & RechercheResource("T0720") &
+                            MsgBox(RechercheResource("T0719") & ParametreMacro & RechercheResource("T0720") &
                                 vbCrLf & vbCrLf & RechercheResource("T0721") & vbCrLf & RechercheResource("T0722") & vbCrLf & vbCrLf _
                                 & RechercheResource("T0570"), MsgBoxStyle.Critical, "Rennodex")
                             Fform1.RadioButton48.PerformClick()  'Clic sur le bouton radio SansRef
                             Exit Do
                         End If
 
-                        SelectVariableCouleurMacro(TexteVariableStatsPourUCase)
+                        SelectVariableCouleurMacro(ParametreMacro)
 
                         ' The map type comes from the last CHORO/CERCLES/NUAGES/LIGNES-style
                         ' command, so that command must appear before the variable line for
                         ' its type to be applied.
-                        ClicIconeTypeCarteMacro(TexteVariableS)
+                        ClicIconeTypeCarteMacro(TypeCarteMacro)
 
                     Case Is = "DISCRET", "CLASSIF", "EINSTUFUNG"
 
-                        ClicIconDiscretisationMacro(TexteVariableStatsPourUCase)
+                        ClicIconDiscretisationMacro(ParametreMacro)
 
                     Case Is = "NOMBRECLASSES", "CLASSESNUMBER", "NUMEROCLASES", "NUMEROCLASSES", "KLASSENNUMMER", "NUMEROCLASSI", "NUMARCLASE"
 
-                        Fform1.NumericUpDown1.Value = TexteVariableStatsPourUCase
-                        ActiverNombreClassesMacro(TexteVariableStatsPourUCase)
+                        Fform1.NumericUpDown1.Value = ParametreMacro
+                        ActiverNombreClassesMacro(ParametreMacro)
 
                     Case Is = "ZEROMANQUANT", "ZEROMISSING", "CEROFALTA", "ZEROFALTA", "NULLFEHLT", "ZEROMANCANTE", "ZEROLIPSESTE"
 
                         ' The string is compared numerically. Non-numeric text throws, and
                         ' values other than 0 or 1 leave CheckBox35 unchanged.
-                        Select Case TexteVariableStatsPourUCase
+                        Select Case ParametreMacro
 
                             Case Is = 0
 
@@ -496,9 +496,9 @@ lireLigneM:
                     Case Is = "BORNES", "CLASSESBOUNDS", "LIMITESCLASES", "LIMITESCLASSES", "KLASSENGRENZEN", "LIMITICLASSI", "LIMITECLASE"
 
                         ' Kept for the rest of the run and cleared when the macro ends.
-                        BornesMacro = TexteVariableStatsPourUCase
+                        BornesMacro = ParametreMacro
 
-                        AffecterBornesMacro(TexteVariableStatsPourUCase)
+                        AffecterBornesMacro(ParametreMacro)
 
                         ' The map is redrawn first, then discretisation types 6 and 7 get
                         ' their button handling.
@@ -519,11 +519,11 @@ lireLigneM:
 
                     Case Is = "COULEURS", "COLORS", "COLORES", "FARBEN", "COLORI", "CULORI"
 
-                        ClicBoutonCouleurMacro(TexteVariableStatsPourUCase)
+                        ClicBoutonCouleurMacro(ParametreMacro)
 
                     Case Is = "INVERSIONCOULEURS", "COLORSINVERSION", "INVERSIONCOLORES", "INVERSAOCOLORES", "FARBENINVERSION", "INVERSIONECOLORI", "INVERSIUNECULORI"
 
-                        If TexteVariableStatsPourUCase = "1" Then
+                        If ParametreMacro = "1" Then
                             Fform1.CheckBox1.Checked = True
                         Else
                             Fform1.CheckBox1.Checked = False
@@ -531,22 +531,22 @@ lireLigneM:
 
                     Case Is = "TRAMES", "PATTERNS", "TRAMAS", "FLACHENMUSTER", "TRATTEGGI", "HASURI"
 
-                        ClicChoixTrameMacro(TexteVariableStatsPourUCase)
+                        ClicChoixTrameMacro(ParametreMacro)
 
                     Case Is = "BORNEDIVERGENCE", "DIVERGENCEBOUND", "LIMITEDIVERGENCIA", "DIVERGENZGRENZE",
                         "LIMITEDIVERGENZA", "LIMITADIVERGENTA"
 
-                        ClicBorneDivergenceMacro(TexteVariableStatsPourUCase)
+                        ClicBorneDivergenceMacro(ParametreMacro)
 
                     Case Is = "GRAPHE", "GRAPH", "GRAFO", "GRAFIK", "GRAF"
 
-                        If TexteVariableStatsPourUCase = "1" Then
+                        If ParametreMacro = "1" Then
                             Fform1.CheckBox25.Checked = True
                         Else
                             Fform1.CheckBox25.Checked = False
                         End If
 
-                        If TexteVariableStatsPourUCase = "1" Then
+                        If ParametreMacro = "1" Then
                             Fform1.CheckBox26.Checked = True
                         Else
                             Fform1.CheckBox26.Checked = False
@@ -554,7 +554,7 @@ lireLigneM:
 
                     Case Is = "AUTOCOR", "AUTOKOR"
 
-                        If TexteVariableStatsPourUCase = "1" Then
+                        If ParametreMacro = "1" Then
                             Fform1.CheckBox19.Checked = True
                         Else
                             Fform1.CheckBox19.Checked = False
@@ -562,12 +562,12 @@ lireLigneM:
 
                     Case Is = "MODALCOULEUR", "MODALCOLOR", "MODALFARBE", "MODALCOLORE", "MODALCULOARE"
 
-                        AffecterCouleursModalesMacro(TexteVariableStatsPourUCase)
+                        AffecterCouleursModalesMacro(ParametreMacro)
 
                     Case Is = "NFILTRES", "NFILTERS", "NFILTROS", "NFILTER", "NFILTRI", "NFILTRE"
 
                         ' Any positive count gives a single click of Button94.
-                        If Val(TexteVariableStatsPourUCase) > 0 Then
+                        If Val(ParametreMacro) > 0 Then
                             Fform1.Button94.PerformClick()
                         End If
 
@@ -576,13 +576,13 @@ lireLigneM:
 
                     Case Is = "FILTRE", "FILTER", "FILTRO", "FILTRU"
 
-                        ClicFiltreModalitesDiscretesMacro(TexteVariableStatsPourUCase)
+                        ClicFiltreModalitesDiscretesMacro(ParametreMacro)
 
                     Case Is = "ORDREMODAL", "MODALORDER", "ORDENMODAL", "ORDEMMODAL", "MODALEREIHENFOLGE", "ORDINEMODAL"
 
                         ' CDbl throws on non-numeric text. Zero selects RadioButton65 and any
                         ' other number RadioButton66.
-                        If CDbl(TexteVariableStatsPourUCase) = 0 Then
+                        If CDbl(ParametreMacro) = 0 Then
                             Fform1.RadioButton65.PerformClick()
                         Else
                             Fform1.RadioButton66.PerformClick()
@@ -593,7 +593,7 @@ lireLigneM:
                         ' "0#0" clears the discrete colour file. Otherwise the text is split
                         ' at the first '#' into file and sheet: "couleurs.xls#Feuil1" gives
                         ' "couleurs.xls" and "Feuil1". Text without '#' changes nothing.
-                        If TexteVariableStatsPourUCase = "0#0" Then
+                        If ParametreMacro = "0#0" Then
 
                             Fform1.RadioButton68.PerformClick()
 
@@ -602,10 +602,10 @@ lireLigneM:
                             YaNouvelleGammeCouleursDiscretes = False
                         Else
 
-                            PosTiret = InStr(1, TexteVariableStatsPourUCase, "#")
-                            If PosTiret > 0 Then
-                                FichierCouleursDiscretes = Mid(TexteVariableStatsPourUCase, 1, PosTiret - 1)
-                                NomFeuilleCouleursModal = Mid(TexteVariableStatsPourUCase, PosTiret + 1)
+                            PosDiese = InStr(1, ParametreMacro, "#")
+                            If PosDiese > 0 Then
+                                FichierCouleursDiscretes = Mid(ParametreMacro, 1, PosDiese - 1)
+                                NomFeuilleCouleursModal = Mid(ParametreMacro, PosDiese + 1)
 
                                 SelectionFeuilleCouleursDiscretes = True
                                 ' Set to True before opening, so the new palette is applied
@@ -631,7 +631,7 @@ lireLigneM:
                     Case Is = "DISCONTINUITES", "DISCONTINUITIES", "DISCONTINUIDADES", "DESCONTINUIDADES", "DISKONTINUITATEN", "DISCONTINUITA", "DISCONTINUITATI"
 
                         ' Unlike ZEROMANQUANT, any value other than 1 clears CheckBox41.
-                        Select Case TexteVariableStatsPourUCase
+                        Select Case ParametreMacro
 
                             Case Is = 0
 
@@ -649,12 +649,12 @@ lireLigneM:
 
                     Case Is = "COULEURDISCONTINUITES", "DISCONTINUITIESCOLOUR", "COLORDISCONTINUIDADES", "CORDESCONTINUIDADES", "DISKONTINUITATENFARBE", "COLOREDISCONTINUITA", "CULOAREDISCONTINUITATI"
 
-                        ClicBoutonRadioCouleursDiscontinuitesMacro(TexteVariableStatsPourUCase)
+                        ClicBoutonRadioCouleursDiscontinuitesMacro(ParametreMacro)
 
                     Case Is = "VOIRCHOROPLETHE", "SEECHOROPLETH", "VERCHOROPLETICO", "SEHENCHOROPLETHEN", "VEDERCOROPLETA", "VADCOROPLETA"
 
                         ' Any value other than 0 checks CheckBox42.
-                        Select Case TexteVariableStatsPourUCase
+                        Select Case ParametreMacro
 
                             Case Is = 0
 
@@ -674,7 +674,7 @@ lireLigneM:
                         "ESPESSURADISCONTINUIDADESMAX", "MAXDICKEDISKONTINUITÄTEN", "SPESSOREDISCONTINUITAMAX", "GROSIMEDISCONTINUITATIMAX"
 
                         ' The value is clamped to 0..15: "20" gives 15 and "-3" gives 0.
-                        dm = Val(TexteVariableStatsPourUCase)
+                        dm = Val(ParametreMacro)
 
                         If dm <= 0 Then
                             dm = 0
@@ -693,7 +693,7 @@ lireLigneM:
                         ' maximum. With a maximum of 4, "6" gives 4; with a maximum of 0 it
                         ' gives 0. The maximum command must therefore come first for the new
                         ' maximum to apply.
-                        dm = Val(TexteVariableStatsPourUCase)
+                        dm = Val(ParametreMacro)
 
                         If dm < 1 Then
                             dm = 1
@@ -709,48 +709,48 @@ lireLigneM:
 
                     Case Is = "CERCLES", "CIRCLES", "CIRCULOS", "KREISE", "CERCHI", "CERCURI"
 
-                        TexteVariableS = "CERCLES"
+                        TypeCarteMacro = "CERCLES"
 
                     Case Is = "DENSITEPOINTSGRILLE", "DOTSDENSITYGRID", "DENSIDADEPUNTOSCUADRICULA", "DENSIDADEPONTOSGRADE", "PUNKTDICHTEGITTER", "DENSITAPUNTIGRIGLIA", "DENSITATEPUNCTEGRILA"
 
-                        TexteVariableS = "DENSITEPOINTSGRILLE"
+                        TypeCarteMacro = "DENSITEPOINTSGRILLE"
 
                     Case Is = "CERCLES_COLORES", "COLORED_CIRCLES", "CIRCULOS_COLORIDOS", "FARBIGE_KREISE", "CERCHI_COLORATI", "CERCURI_COLORATE"
 
-                        TexteVariableS = "CERCLES_COLORES"
+                        TypeCarteMacro = "CERCLES_COLORES"
 
                     Case Is = "LIGNES", "LINES", "LINEAS", "LINHAS", "LINIEN", "LINEE", "LINII"
 
-                        TexteVariableS = "LIGNES"
+                        TypeCarteMacro = "LIGNES"
 
                     Case Is = "LIGNES_COLOREES", "COLORED_LINES", "LINEAS_COLORIDAS", "LINHAS_COLORIDAS", "FARBIGE_LINIEN", "LINEE_COLORATE", "LINII_COLORATE"
 
-                        TexteVariableS = "LIGNES_COLOREES"
+                        TypeCarteMacro = "LIGNES_COLOREES"
 
                     Case Is = "VARSYMBOLES", "SYMBOLSVAR", "VARSIMBOLOS", "VARSYMBOLE", "VARSIMBOLI", "VARSIMBOLURI"
 
-                        Select Case UCase(TexteVariableStatsPourUCase)
+                        Select Case UCase(ParametreMacro)
 
                             Case Is = "TOUTES", "ALL", "TODAS", "ALLE", "TUTTI", "TOATE"
 
-                                SelectToutesVariablesSymbolesMacro(TexteVariableStatsPourUCase, NumVariableS, NomVariableSymboles, TexteVariableSPourUCase, VariablesDirectes)
+                                SelectToutesVariablesSymbolesMacro(ParametreMacro, NbVariablesCercles, ListeVarCercles, NomVariableIterationCercles, VariablesDirectes)
 
-                                If TexteVariableStatsPourUCase = "" Then
+                                If ParametreMacro = "" Then
                                     Exit Do
                                 End If
 
                             Case Else
 
                                 'Selecteur d'intervalle de variables
-                                NumVarSelectMacro = CompterDieseMacro(TexteVariableStatsPourUCase)
+                                NumVarSelectMacro = CompterDieseMacro(ParametreMacro)
 
                                 If NumVarSelectMacro = 1 Then
 
-                                    PosTiret = InStr(1, TexteVariableStatsPourUCase, "#")
+                                    PosDiese = InStr(1, ParametreMacro, "#")
 
-                                    SelectIntervalleVariableSymbolesMacro(PosTiret, TexteVariableStatsPourUCase, NumVariableS, NomVariableSymboles, TexteVariableSPourUCase, VariablesDirectes)
+                                    SelectIntervalleVariableSymbolesMacro(PosDiese, ParametreMacro, NbVariablesCercles, ListeVarCercles, NomVariableIterationCercles, VariablesDirectes)
 
-                                    If TexteVariableStatsPourUCase = "" Then
+                                    If ParametreMacro = "" Then
                                         Exit Do
                                     End If
 
@@ -759,13 +759,13 @@ lireLigneM:
                                 End If
 
                                 'Selecteur de serie de variables
-                                NumVarSelectMacro = CompterEtCommercialMacro(TexteVariableStatsPourUCase)
+                                NumVarSelectMacro = CompterEtCommercialMacro(ParametreMacro)
                                 If NumVarSelectMacro >= 1 Then
-                                    SelectSerieVariablesSymbolesMacro(NumVarSelectMacro, TexteVariableStatsPourUCase, NumVariableS, NomVariableSymboles, TexteVariableSPourUCase, VariablesDirectes)
+                                    SelectSerieVariablesSymbolesMacro(NumVarSelectMacro, ParametreMacro, NbVariablesCercles, ListeVarCercles, NomVariableIterationCercles, VariablesDirectes)
                                     ' This is the only place that sets
                                     ' FlagVariablesCerclesDirecte.
                                     FlagVariablesCerclesDirecte = True
-                                    If TexteVariableStatsPourUCase = "" Then
+                                    If ParametreMacro = "" Then
                                         Exit Do
                                     End If
                                 End If
@@ -773,33 +773,33 @@ lireLigneM:
                         End Select
 
                         ' Kept in upper case for ENREGISTRERCARTE.
-                        TexteVariableSPourUCase = UCase(TexteVariableStatsPourUCase)
+                        NomVariableIterationCercles = UCase(ParametreMacro)
 
                         'Boucle de recherche du nom de la variable choisie dans la liste de variables
                         Dim nbs As Long = Fform1.ListBox4.Items.Count
                         VariableTrouveeDansFichierSymboles = False
 
                         For k As Long = 0 To nbs - 1 Step 1
-                            If Trim(UCase(TexteVariableStatsPourUCase)) = Trim(UCase(Fform1.ListBox4.Items.Item(k).ToString)) Then
+                            If Trim(UCase(ParametreMacro)) = Trim(UCase(Fform1.ListBox4.Items.Item(k).ToString)) Then
                                 VariableTrouveeDansFichierSymboles = True
                             End If
                         Next
 
                         If VariableTrouveeDansFichierSymboles = False Then
-                            MsgBox(RechercheResource("T0719") & TexteVariableStatsPourUCase & RechercheResource("T0723") &
+                            MsgBox(RechercheResource("T0719") & ParametreMacro & RechercheResource("T0723") &
                                 vbCrLf & vbCrLf & RechercheResource("T0721") & vbCrLf & RechercheResource("T0724") _
                                 & vbCrLf & vbCrLf & RechercheResource("T0570"), MsgBoxStyle.Critical, "Rennodex")
                             Fform1.RadioButton48.PerformClick()  'Clic sur le bouton radio SansRef
                             Exit Do
                         End If
 
-                        SelectVariableSymboleMacro(TexteVariableStatsPourUCase)
+                        SelectVariableSymboleMacro(ParametreMacro)
 
-                        ClicIconeTypeCarteMacro(TexteVariableS)
+                        ClicIconeTypeCarteMacro(TypeCarteMacro)
 
                     Case Is = "CARTEIDENT", "IDENTMAP", "MAPAIDENT", "IDENTKARTE", "MAPPAIDENT", "HARTAIDENT"
 
-                        ClicCarteIdentifiantsMacro(TexteVariableStatsPourUCase)
+                        ClicCarteIdentifiantsMacro(ParametreMacro)
 
                     Case Is = "CERCLE", "CIRCLE", "CIRCULO", "KREIS", "CERCHIO", "CERC"
 
@@ -809,7 +809,7 @@ lireLigneM:
 
                         ' The comparison is numeric: 1 selects the sphere, any other number
                         ' the circle, and non-numeric text throws.
-                        If TexteVariableStatsPourUCase = 1 Then
+                        If ParametreMacro = 1 Then
                             Fform1.RadioButton52.Checked = True
                         Else
                             Fform1.RadioButton51.Checked = True
@@ -819,103 +819,103 @@ lireLigneM:
 
                         ' Val only takes '.' as the decimal separator, whatever the culture.
                         ' "12,5" becomes 12.5 here; without the Replace, Val would return 12.
-                        TexteVariableStatsPourUCase = Replace(TexteVariableStatsPourUCase, ",", ".")
+                        ParametreMacro = Replace(ParametreMacro, ",", ".")
 
-                        dv = CDbl(Val(TexteVariableStatsPourUCase))
+                        dv = CDbl(Val(ParametreMacro))
                         Fform1.NumericUpDown3.Value = dv
 
                     Case Is = "EPAISSEURLIGNEMAX", "MAXLINETHICKNESS", "ESPESORLINEAMAX", "ESPESSURALINHAMAX", "MAXLINIEDICKE", "SPESSORELINEAMAX", "GROSIMELINIEMAX"
 
                         ' Same ',' to '.' rule as the circle radius. The line thickness shares
                         ' NumericUpDown3 with the maximum circle radius.
-                        TexteVariableStatsPourUCase = Replace(TexteVariableStatsPourUCase, ",", ".")
+                        ParametreMacro = Replace(ParametreMacro, ",", ".")
 
-                        dv = CDbl(Val(TexteVariableStatsPourUCase))
+                        dv = CDbl(Val(ParametreMacro))
                         Fform1.NumericUpDown3.Value = dv
 
                     Case Is = "VALEURCERCLEVIDE", "EMPTYCIRCLEVALUE", "VALORCIRCULOVACIO", "VALORCIRCULOVAZIO", "LEERERKREISWERT", "VALORECERCHIOVUOTO", "VALOARECERCGOL"
 
-                        ClicValeurCercleVideMacro(TexteVariableStatsPourUCase)
+                        ClicValeurCercleVideMacro(ParametreMacro)
 
                     Case Is = "VALEURCERCLEMAX", "MAXCIRCLEVALUE", "VALORCIRCULOMAX", "MAXKREISWERT", "VALORECERCHIOMAX", "VALOARECERCMAX"
 
-                        ClicValeurCercleMaxMacro(TexteVariableStatsPourUCase)
+                        ClicValeurCercleMaxMacro(ParametreMacro)
 
                     Case Is = "VALEURLIGNEMAX", "MAXLINEVALUE", "VALORLINEAMAX", "VALORLINHAMAX", "MAXLINIEWERT", "VALORELINEAMAX", "VALOARELINIEMAX"
 
                         ' Shares the circle maximum handler.
-                        ClicValeurCercleMaxMacro(TexteVariableStatsPourUCase)
+                        ClicValeurCercleMaxMacro(ParametreMacro)
 
                     Case Is = "COULEURDISC", "DISKCOLOR", "COLORDISCO", "SCHEIBENFARBE", "COLOREDISCO", "CULOAREDISC"
 
-                        ClicCouleurDisquesMacro(TexteVariableStatsPourUCase)
+                        ClicCouleurDisquesMacro(ParametreMacro)
 
                     Case Is = "COULEURCIRC", "CIRCUMCOLOR", "COLORCIRCUM", "KREISUMFANGSFARBE", "COLORECIRCON", "CULOARECIRCUMF"
 
-                        ClicCouleurCirconferencesEtLignesMacro(TexteVariableStatsPourUCase)
+                        ClicCouleurCirconferencesEtLignesMacro(ParametreMacro)
 
                     Case Is = "COULEURLIGNE", "LINECOLOR", "COLORLINEA", "COLORLINHA", "LINIENFARBE", "COLORELINEA", "CULOARELINIE"
 
                         ' Shares the circumference colour handler.
-                        ClicCouleurCirconferencesEtLignesMacro(TexteVariableStatsPourUCase)
+                        ClicCouleurCirconferencesEtLignesMacro(ParametreMacro)
 
                     Case Is = "VALEURSLEGENDE", "LEGENDVALUES", "VALORESLEGENDA", "LEGENDENWERTE", "VALORILEGENDA"
 
-                        ClicValeursCerclesLegendeMacro(TexteVariableStatsPourUCase)
+                        ClicValeursCerclesLegendeMacro(ParametreMacro)
 
                     Case Is = "NUAGES", "CLOUDS", "NUBENS", "NUVENS", "WOLKEN", "NUVOLE", "NORI", "DENSITEPOINTS", "DOTSDENSITY",
                             "DENSIDADEPUNTOS", "DENSIDADEPONTOS", "PUNKTDICHTE", "DENSITAPUNTI", "DENSITATEPUNCTE"
 
-                        TexteVariableS = "NUAGES"
+                        TypeCarteMacro = "NUAGES"
 
                     Case Is = "NUAGES_COLORES", "COLORED_CLOUDS", "NUBENS_COLORIDAS", "NUVENS_COLORIDAS", "FARBIGE_WOLKEN", "NUVOLE_COLORATE", "NORI_COLORATI",
                             "DENSITEPOINTS_COLORES", "COLORED_DOTSDENSITY", "DENSIDADEPUNTOS_COLORIDOS", "DENSIDADEPONTOS_COLORIDOS", "FARBIGE_PUNKTDICHTE", "DENSITAPUNTI_COLORATI", "DENSITATEPUNCTE_COLORATE"
 
-                        TexteVariableS = "NUAGES_COLORES"
+                        TypeCarteMacro = "NUAGES_COLORES"
 
                     Case Is = "DENSITEPOINTSCOLORGRILLE", "COLORDOTSDENSITYGRID", "DENSIDADEPUNTOSCOLORCUADRICULA", "DENSIDADEPONTOSCOLORGRADE", "FARBIGPUNKTDICHTEGITTER", "DENSITAPUNTICOLOGRIGLIA", "DENSITATEPUNCTECULOAREGRILA"
 
-                        TexteVariableS = "DENSITEPOINTSCOLORGRILLE"
+                        TypeCarteMacro = "DENSITEPOINTSCOLORGRILLE"
 
                     Case Is = "VALEURPOINT", "POINTVALUE", "VALORPUNTO", "VALORPONTO", "PUNKTWERT", "VALOREPUNTO", "VALOAREPUNCT"
 
-                        Fform1.TextBox2.Text = TexteVariableStatsPourUCase
+                        Fform1.TextBox2.Text = ParametreMacro
                         ' Button4 applies TextBox1 and TextBox2. The value per point and the
                         ' number of points both go through it.
                         Fform1.Button4.PerformClick()
 
                     Case Is = "NOMBREPOINTS", "POINTSNUMBER", "NUMEROPUNTOS", "NUMEROPONTOS", "PUNKTANZAHL", "NUMEROPUNTI", "NUMARPUNCTE"
 
-                        Fform1.TextBox1.Text = TexteVariableStatsPourUCase
+                        Fform1.TextBox1.Text = ParametreMacro
                         Fform1.Button4.PerformClick()
 
                     Case Is = "TAILLEPOINT", "POINTSIZE", "TAMANOPUNTO", "TAMANHOPONTO", "PUNKTGROSSE", "DIMENSIONEPUNTO", "DIMENSIUNEPUNCT"
 
                         ' The same ',' to '.' rule applies.
-                        TexteVariableStatsPourUCase = Replace(TexteVariableStatsPourUCase, ",", ".")
+                        ParametreMacro = Replace(ParametreMacro, ",", ".")
 
-                        dv = CDbl(Val(TexteVariableStatsPourUCase))
+                        dv = CDbl(Val(ParametreMacro))
                         Fform1.NumericUpDown4.Value = dv
 
                     Case Is = "COULEURPOINT", "POINTCOLOR", "COLORPUNTO", "COLORPONTO", "PUNKTFARBE", "COLOREPUNTO", "CULOAREPUNCT"
 
-                        ClicCouleurPointsMacro(TexteVariableStatsPourUCase)
+                        ClicCouleurPointsMacro(ParametreMacro)
 
                     Case Is = "COULEURFOND", "MAPFILLCOLOR", "COLORFONDO", "COLORFUNDO", "HINTERGRUNDFARBE", "COLORESFONDO", "CULOAREFOND"
 
-                        ClicCouleurFondMacro(TexteVariableStatsPourUCase)
+                        ClicCouleurFondMacro(ParametreMacro)
 
                     Case Is = "HABILLAGE", "DRESSING", "REVESTIMIENTO", "REVESTIMENTO", "VORDERGRUND", "CONTORNIAGGIUNTIVI", "CONTURURISUPLIMENTARE"
 
-                        ClicCalqueHabillageMacro(TexteVariableStatsPourUCase)
+                        ClicCalqueHabillageMacro(ParametreMacro)
 
                     Case Is = "COULEURSURFACEHABILLAGE", "DRESSINGFILLCOLOR", "COLORREVESTIMIENTO", "COLORREVESTIMENTO", "VORDERGRUNDFARBE", "COLORESFONDOCONTORNIAGGIUNTIVI", "CULOAREFONDCONTURURISUPLIMENTARE"
 
-                        CouleurSurfaceHabillageMacro(TexteVariableStatsPourUCase)
+                        CouleurSurfaceHabillageMacro(ParametreMacro)
 
                     Case Is = "CONTOURS", "CONTORNOS", "KONTUREN", "CONTORNI", "CONTURURI"
 
-                        If TexteVariableStatsPourUCase = "1" Then
+                        If ParametreMacro = "1" Then
                             Fform1.CheckBox3.Checked = True
                         Else
                             Fform1.CheckBox3.Checked = False
@@ -932,50 +932,50 @@ lireLigneM:
                             NumCarteQuadrant = num
                         End If
 
-                        Select Case TexteVariableS
+                        Select Case TypeCarteMacro
 
                             Case Is = "CHORO"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, TexteVariableMPourUCase, "", NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, NomVariableIterationCouleurs, "", NumCarteMacro)
 
                             Case Is = "CERCLES"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, "", TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, "", NomVariableIterationCercles, NumCarteMacro)
 
                             ' Grid variants are saved under their base type. Single-variable
                             ' types pass an empty colour name, and NumCarteMacro numbers the
                             ' output of each pass.
                             Case Is = "DENSITEPOINTSGRILLE"
 
-                                EnregistrerCarteMacro("CERCLES", TexteVariableStatsPourUCase, VariablesDirectes, "", TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro("CERCLES", ParametreMacro, VariablesDirectes, "", NomVariableIterationCercles, NumCarteMacro)
 
                             Case Is = "CERCLES_COLORES"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, TexteVariableMPourUCase, TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, NomVariableIterationCouleurs, NomVariableIterationCercles, NumCarteMacro)
 
                             Case Is = "DENSITEPOINTSCOLORGRILLE"
 
-                                EnregistrerCarteMacro("CERCLES_COLORES", TexteVariableStatsPourUCase, VariablesDirectes, TexteVariableMPourUCase, TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro("CERCLES_COLORES", ParametreMacro, VariablesDirectes, NomVariableIterationCouleurs, NomVariableIterationCercles, NumCarteMacro)
 
                             Case Is = "CHORO_CERCLES"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, TexteVariableMPourUCase, TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, NomVariableIterationCouleurs, NomVariableIterationCercles, NumCarteMacro)
 
                             Case Is = "NUAGES"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, "", TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, "", NomVariableIterationCercles, NumCarteMacro)
 
                             Case Is = "NUAGES_COLORES"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, TexteVariableMPourUCase, TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, NomVariableIterationCouleurs, NomVariableIterationCercles, NumCarteMacro)
 
                             Case Is = "LIGNES"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, "", TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, "", NomVariableIterationCercles, NumCarteMacro)
 
                             Case Is = "LIGNES_COLOREES"
 
-                                EnregistrerCarteMacro(TexteVariableS, TexteVariableStatsPourUCase, VariablesDirectes, TexteVariableMPourUCase, TexteVariableSPourUCase, NumCarteMacro)
+                                EnregistrerCarteMacro(TypeCarteMacro, ParametreMacro, VariablesDirectes, NomVariableIterationCouleurs, NomVariableIterationCercles, NumCarteMacro)
 
                         End Select
 
@@ -985,7 +985,7 @@ lireLigneM:
                         ' counter is still raised.
                         NumTypeQuadrant = 0
 
-                        Select Case TexteVariableStatsPourUCase
+                        Select Case ParametreMacro
 
                             Case Is = "1"
                                 Fform1.RadioButton44.PerformClick()
@@ -1013,7 +1013,7 @@ lireLigneM:
                         TexteLigneMacro = RechercheResource("T0573")
                         ' An unknown command only warns; the replay continues with the next
                         ' line.
-                        TexteLigneMacro = TexteLigneMacro & vbCrLf & vbCrLf & TexteVariableM & vbCrLf & vbCrLf
+                        TexteLigneMacro = TexteLigneMacro & vbCrLf & vbCrLf & CommandeMacro & vbCrLf & vbCrLf
                         TexteLigneMacro &= RechercheResource("T0574")
                         MsgBox(TexteLigneMacro, MsgBoxStyle.Exclamation, "Rennodex")
 
@@ -1047,7 +1047,7 @@ Lecture_fichier_macro_termine:
         Catch ex As Exception
 
             TexteEnteErreurMacro = RechercheResource("T0579") & vbCrLf & vbCrLf
-            TexteEnteCommandeMacro = RechercheResource("T0580") & " " & TexteVariableM & vbCrLf & vbCrLf
+            TexteEnteCommandeMacro = RechercheResource("T0580") & " " & CommandeMacro & vbCrLf & vbCrLf
             TexteAnnulerMacro = RechercheResource("T1027")     'Annuler
             MessageErreurMacro = ex.Message & vbCrLf
 
