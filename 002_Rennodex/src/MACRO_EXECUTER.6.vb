@@ -10,9 +10,6 @@ Partial Module MACRO_EXECUTER
     ''' </summary>
     Public Sub ExecuterMacro()
 
-        ' Serves only as the True case label in the error handler's Select on
-        ' YaAffichageMultiple.
-        Dim ValeurDefautMacro As Boolean = True
         Dim NumTypeQuadrant As Long = 0
 
         'Flags : variable trouvee dans fichier couleurs / symboles
@@ -821,7 +818,7 @@ lireLigneM:
                         ' "12,5" becomes 12.5 here; without the Replace, Val would return 12.
                         ParametreMacro = Replace(ParametreMacro, ",", ".")
 
-                        dv = CDbl(Val(ParametreMacro))
+                        dv = Val(ParametreMacro)
                         Fform1.NumericUpDown3.Value = dv
 
                     Case Is = "EPAISSEURLIGNEMAX", "MAXLINETHICKNESS", "ESPESORLINEAMAX", "ESPESSURALINHAMAX", "MAXLINIEDICKE", "SPESSORELINEAMAX", "GROSIMELINIEMAX"
@@ -830,7 +827,7 @@ lireLigneM:
                         ' NumericUpDown3 with the maximum circle radius.
                         ParametreMacro = Replace(ParametreMacro, ",", ".")
 
-                        dv = CDbl(Val(ParametreMacro))
+                        dv = Val(ParametreMacro)
                         Fform1.NumericUpDown3.Value = dv
 
                     Case Is = "VALEURCERCLEVIDE", "EMPTYCIRCLEVALUE", "VALORCIRCULOVACIO", "VALORCIRCULOVAZIO", "LEERERKREISWERT", "VALORECERCHIOVUOTO", "VALOARECERCGOL"
@@ -894,7 +891,7 @@ lireLigneM:
                         ' The same ',' to '.' rule applies.
                         ParametreMacro = Replace(ParametreMacro, ",", ".")
 
-                        dv = CDbl(Val(ParametreMacro))
+                        dv = Val(ParametreMacro)
                         Fform1.NumericUpDown4.Value = dv
 
                     Case Is = "COULEURPOINT", "POINTCOLOR", "COLORPUNTO", "COLORPONTO", "PUNKTFARBE", "COLOREPUNTO", "CULOAREPUNCT"
@@ -1051,13 +1048,12 @@ Lecture_fichier_macro_termine:
             TexteAnnulerMacro = RechercheResource("T1027")     'Annuler
             MessageErreurMacro = ex.Message & vbCrLf
 
-            ' This is compared with ValeurDefautMacro, which is always True. In multiple
-            ' display the error is shown, the current frame's picture is cleared, and Exit Sub
-            ' skips the cleanup after End Try, so YaMacroEnCours and the trace, pause and
+            ' In multiple display the error is shown, the current frame's picture is cleared, and
+            ' Exit Sub skips the cleanup after End Try, so YaMacroEnCours and the trace, pause and
             ' frame flags keep their values. Otherwise End terminates the process.
             Select Case YaAffichageMultiple
 
-                Case ValeurDefautMacro
+                Case True
 
                     MsgBox(TexteEnteErreurMacro & TexteEnteCommandeMacro & MessageErreurMacro, MsgBoxStyle.Critical, "Rennodex")
 
