@@ -19,7 +19,6 @@ Partial Module MACRO_EXECUTER
 
     Public Function NettoyerCMDMacro(ByVal CMD As String) As String
         Dim j As Long
-        Dim nca As String
 
         ' Tabs are removed first so the trims below also clear indentation made of tabs.
         CMD = Replace(CMD, Chr(9), "")
@@ -30,35 +29,23 @@ Partial Module MACRO_EXECUTER
             j = InStr(1, CMD, "*", CompareMethod.Binary)
             If j > 0 Then
                 CMD = Mid(CMD, 1, j - 1)
-            Else
-                CMD = CMD
             End If
             CMD = LTrim(CMD)
             CMD = RTrim(CMD)
-
-            nca = CMD
         ElseIf InStr(1, UCase(CMD), RechercheResource("T0605")) > 0 Then
             j = InStr(1, CMD, "*", CompareMethod.Binary)
             If j > 0 Then
                 CMD = Mid(CMD, 1, j - 1)
-            Else
-                CMD = CMD
             End If
             CMD = LTrim(CMD)
             CMD = RTrim(CMD)
-
-            nca = CMD
         ElseIf InStr(1, UCase(CMD), RechercheResource("T0641")) > 0 Then
             j = InStr(1, CMD, "*", CompareMethod.Binary)
             If j > 0 Then
                 CMD = Mid(CMD, 1, j - 1)
-            Else
-                CMD = CMD
             End If
             CMD = LTrim(CMD)
             CMD = RTrim(CMD)
-
-            nca = CMD
         Else
             ' For other lines, "*" cuts the text first. The apostrophe is only looked for when
             ' there is no "*".
@@ -66,32 +53,23 @@ Partial Module MACRO_EXECUTER
             If j > 0 Then
                 CMD = Mid(CMD, 1, j - 1)
             Else
-                CMD = CMD
                 j = InStr(1, CMD, "'", CompareMethod.Binary)
                 If j > 0 Then
                     CMD = Mid(CMD, 1, j - 1)
-                Else
-                    CMD = CMD
                 End If
             End If
             CMD = LTrim(CMD)
             CMD = RTrim(CMD)
-
-            nca = CMD
         End If
 
-        Return nca
+        Return CMD
 
     End Function
 
     Public Function LireLigneMacro(ByVal FileStreamReader As StreamReader) As String
 
-        Dim nca As String
-
         ' Returns Nothing at end of stream, so callers must test for it before cleaning the line.
-        nca = FileStreamReader.ReadLine
-
-        Return nca
+        Return FileStreamReader.ReadLine
 
     End Function
 
