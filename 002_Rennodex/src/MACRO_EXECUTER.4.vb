@@ -341,9 +341,9 @@ Partial Module MACRO_EXECUTER
         Dim CodeColor As String
 
         'Déclarations
-        Dim NomPan1 As Object
+        Dim ControlesPanel1 As Object
         Dim t As Double
-        Dim GroupBox1 As Object
+        Dim BoutonsPanel2 As Object
         Dim VarColChoro As Boolean = False
         Dim z As Long
 
@@ -389,10 +389,10 @@ Partial Module MACRO_EXECUTER
 
                 'Cliquer sur la couleur dans Panel1
                 'Aller chercher la couleur dans Panel2
-                NomPan1 = Fform1.Panel1.Controls
-                GroupBox1 = Fform1.Panel2.Controls
+                ControlesPanel1 = Fform1.Panel1.Controls
+                BoutonsPanel2 = Fform1.Panel2.Controls
                 t = 0
-                For Each owner In NomPan1
+                For Each owner In ControlesPanel1
                     t = t + 1
                     ' t counts controls from 1, and t / 2 <> t \ 2 holds only for odd t, so Panel1
                     ' is read as pairs: the odd control carries the variable name, and the even
@@ -416,7 +416,7 @@ Partial Module MACRO_EXECUTER
                             ' Only the first Panel2 button with the same colour name is clicked.
                             ' This Exit For leaves the inner loop only, so every matching pair in
                             ' Panel1 is still handled.
-                            For Each BT In GroupBox1
+                            For Each BT In BoutonsPanel2
                                 If BT.backcolor.name = CodeColor Then
                                     'Désélectionner le bouton de la couleur si elle existe dans la zone 2
                                     BT.performclick()
