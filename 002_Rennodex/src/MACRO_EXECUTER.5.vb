@@ -33,7 +33,6 @@ Partial Module MACRO_EXECUTER
 		If kIterCartesCouleurs = 0 Then
 			' mettre la serie de n noms de variable dans ListeVarcouleurs
 			ListeVarCouleurs = ""
-			Dim Check As Boolean = False
 			Value1 = Param
 			' The trailing "&" lets InStr find the last name like the others.
 			Value1 = Value1 & "&"
@@ -179,8 +178,6 @@ Partial Module MACRO_EXECUTER
 		If kIterCartesCercles = 0 Then
 			' mettre la serie de n noms de variable dans ListeVarCercles
 			ListeVarCercles = ""
-			ListeVarCercles = ""
-			Dim Check As Boolean = False
 			Value1 = Param
 			Value1 = Value1 & "&"
 			Dim v As String = ""
@@ -257,7 +254,7 @@ Partial Module MACRO_EXECUTER
 		' A different count overrides Nclas and the numeric control so that they match the values
 		' given.
 		If nd <> Nclas Then
-			MsgBox(Replace(Replace(Replace(RechercheResource("T0581") & vbCrLf & vbCrLf, "XYXYXY", CStr(nd + 1.ToString), 1, -1, CompareMethod.Binary), "YZYZYZ", Nclas.ToString, 1, -1, CompareMethod.Binary), "AZAZAZ", CStr(Nclas + 1.ToString), 1, -1, CompareMethod.Binary) & RechercheResource("T0582") & " " & nd.ToString, MsgBoxStyle.Exclamation, "Rennodex")
+			MsgBox(Replace(Replace(Replace(RechercheResource("T0581") & vbCrLf & vbCrLf, "XYXYXY", (nd + 1).ToString, 1, -1, CompareMethod.Binary), "YZYZYZ", Nclas.ToString, 1, -1, CompareMethod.Binary), "AZAZAZ", (Nclas + 1).ToString, 1, -1, CompareMethod.Binary) & RechercheResource("T0582") & " " & nd.ToString, MsgBoxStyle.Exclamation, "Rennodex")
 			Nclas = nd
 			Fform1.NumericUpDown1.Value = Nclas
 		End If
