@@ -6,9 +6,8 @@ Partial Module MACRO_EXECUTER
         Fform1.Label79.Text = ""
         Fform1.Label79.Left = 0
         Fform1.Label79.Top = Fform1.Height - Fform1.Label79.Height - 32
-        ' The width reduces to GroupBox3.Left, and the label sits 32 pixels above the form's
-        ' bottom edge.
-        Fform1.Label79.Width = Fform1.Width - (Fform1.Width - Fform1.GroupBox3.Left)
+        ' The label sits 32 pixels above the form's bottom edge and is as wide as GroupBox3.Left.
+        Fform1.Label79.Width = Fform1.GroupBox3.Left
         Fform1.Label79.Show()
         Fform1.Label79.Text = Texte
 
