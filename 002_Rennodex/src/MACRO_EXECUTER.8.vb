@@ -166,7 +166,7 @@ FinLecture:
         FileStreamCMD.Write(TexteMacro)
         FileStreamCMD.Close()
     End Sub
-    Public Sub SupprimersMacroDossierAlias()
+    Public Sub SupprimerMacrosDossierAlias()
         SupprimerMacro19DossierAlias()
         SupprimerMacro20DossierAlias()
         SupprimerMacro21DossierAlias()
