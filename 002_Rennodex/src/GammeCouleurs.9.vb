@@ -24,24 +24,20 @@ Partial Module GAMMES_COULEURS
         ' scale. Slots 1 to NclassesFroides are blue, deepening toward slot 1. The remaining slots
         ' up to Nb run from yellow to red, deepening toward slot Nb. NclassesFroides stays set
         ' after this sub returns.
-        Dim i, Nb As Integer
-        Dim nombretotal As Long
+        Dim Nb As Integer
         Dim element As Object
         'Calcul du nombre de classes
         If Fform1.GroupBox38.Enabled = True Then
             ' The class count and the cold-class count are taken from the legend panel only while
             ' GroupBox38 is enabled.
             Nb = Fform1.NumericUpDown22.Value
-            element = Fform1.Panel64.Controls
+            Dim controles As Object = Fform1.Panel64.Controls
             ' NclassesFroides is shared, so it is reset before counting. Otherwise negatives from
             ' an earlier legend would add to this count.
             NclassesFroides = 0
-            ' The collection is evaluated once before the loop starts, so reusing element as the
-            ' loop variable still visits every control of Panel64. Every control is counted
-            ' whatever its type. The late-bound .text call requires Option Strict Off.
-            For Each element In element
-                ' compte du nombre total d'éléments (classes de légende)
-                nombretotal = nombretotal + 1
+            ' Every control is checked whatever its type. The late-bound .text call requires
+            ' Option Strict Off.
+            For Each element In controles
                 'compte le nombre de classes froides
                 If Val(element.text) < 0 Then
                     NclassesFroides = NclassesFroides + 1
