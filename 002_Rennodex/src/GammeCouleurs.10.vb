@@ -14,23 +14,17 @@ Partial Module GAMMES_COULEURS
             ' This is the total number of classes to colour, and it is also the palette row that
             ' will be written.
             NclassesTotale = Fform1.NumericUpDown22.Value
-            Dim c As Object
-            Dim i As Long
-            c = Fform1.Panel64.Controls
             ' The count restarts at zero on every call that reads the boxes, so classes from an
             ' earlier run are never added in.
             NclassesFroides = 0
             ' Every child control of Panel64 is read through late binding, whatever its type. Any
             ' control placed in that panel whose text starts with a negative number is counted as
             ' a cold class.
-            For Each element In c
-                i = i + 1
-                Dim e As Object
-                e = element
+            For Each element In Fform1.Panel64.Controls
                 ' Val reads only the leading number and takes the period as the decimal separator.
                 ' An empty or non-numeric box reads as 0 and is not counted. Text such as "-0,5"
                 ' stops at the comma, reads as zero and is not counted either.
-                If Val(e.text) < 0 Then
+                If Val(element.text) < 0 Then
                     NclassesFroides = NclassesFroides + 1
                 End If
             Next
