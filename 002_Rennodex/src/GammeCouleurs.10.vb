@@ -40,16 +40,15 @@ Partial Module GAMMES_COULEURS
         ' rows of that size. The smaller side uses only the lower, paler columns of its row, so a
         ' class the same number of steps from the boundary gets a similar shade depth on either
         ' side. For example, 10 classes with 3 cold gives 7 warm, so NclassesPourGamme is 7.
-        Dim NclassesFroidesInverse, NclassesChaudesInverse, NclassesPourGamme As Integer
-        NclassesFroidesInverse = NclassesFroides
+        Dim NclassesChaudes, NclassesPourGamme As Integer
         ' The warm side takes whatever the cold side leaves, so the two counts always add up to
         ' NclassesTotale.
-        NclassesChaudesInverse = NclassesTotale - NclassesFroidesInverse
+        NclassesChaudes = NclassesTotale - NclassesFroides
         ' When both sides are equal, either branch gives the same value.
-        If NclassesFroidesInverse > NclassesChaudesInverse Then
-            NclassesPourGamme = NclassesFroidesInverse
+        If NclassesFroides > NclassesChaudes Then
+            NclassesPourGamme = NclassesFroides
         Else
-            NclassesPourGamme = NclassesChaudesInverse
+            NclassesPourGamme = NclassesChaudes
         End If
 
         ' Every dimension runs from 0 to 20. The first index is the size of the table and the
@@ -306,7 +305,7 @@ Partial Module GAMMES_COULEURS
         CouleurFroid_G(NclassesTotale, 0) = 255
         CouleurFroid_B(NclassesTotale, 0) = 255
         ' Unlike the warm table, the cold table is chosen by NclassesPourGamme itself, and only
-        ' columns 1 to NclassesFroidesInverse are read.
+        ' columns 1 to NclassesFroides are read.
         Select Case NclassesPourGamme
             ' Each cold row runs from pale yellow-green to dark green as the column rises.
             Case Is = 20
@@ -550,11 +549,11 @@ Partial Module GAMMES_COULEURS
 
         'les chaudes
         Dim ii, jj As Int64
-        ' Warm classes come after the cold ones, at positions NclassesFroidesInverse + 1 up to
+        ' Warm classes come after the cold ones, at positions NclassesFroides + 1 up to
         ' NclassesTotale.
-        ii = NclassesFroidesInverse
+        ii = NclassesFroides
         ' With no warm classes the loop does not run and only the cold positions are filled.
-        For jj = 1 To NclassesChaudesInverse
+        For jj = 1 To NclassesChaudes
             ' The warm row holds one more shade than the larger side, and reading from column jj +
             ' 1 skips its palest entry (column 1). For example, with 10 classes of which 3 are
             ' cold, NclassesPourGamme is 7, so columns 2 to 8 of warm row 8 fill positions 4 to
@@ -567,10 +566,10 @@ Partial Module GAMMES_COULEURS
         'les froides
         ii = 0
         ' The cold loop runs backwards, so position 1 gets the darkest green used and position
-        ' NclassesFroidesInverse gets the palest. The greens therefore lighten towards the
+        ' NclassesFroides gets the palest. The greens therefore lighten towards the
         ' boundary with the warm side. With 3 cold classes out of 10, columns 3, 2 and 1 of cold
         ' row 7 go to positions 1, 2 and 3.
-        For jj = NclassesFroidesInverse To 1 Step -1
+        For jj = NclassesFroides To 1 Step -1
             ii = ii + 1
             CouleurLissage_R(NclassesTotale, ii) = CouleurFroid_R(NclassesPourGamme, jj)
             CouleurLissage_G(NclassesTotale, ii) = CouleurFroid_G(NclassesPourGamme, jj)
