@@ -6,7 +6,8 @@ Partial Module GAMMES_COULEURS
     Public Sub GammeHuffCouleursOpposeesVertRouge()
 
         ' Slot 0 is grey and sits outside the green-to-red run in slots 1 to 20.
-        ' InverserCouleursLissage only reorders slots 1 to Nclas, so slot 0 keeps this colour.
+        ' InverserCouleursLissage only reorders slots 1 to NclasLissage, so slot 0 keeps this
+        ' colour.
         CouleurLissage_R(20, 0) = 138
         CouleurLissage_G(20, 0) = 138
         CouleurLissage_B(20, 0) = 138
@@ -83,7 +84,7 @@ Partial Module GAMMES_COULEURS
         '*** Compter le nombre de couleurs négatives dans le dessin
         '
 
-        Dim i As Long, Nclas As Integer
+        Dim i As Long, NclasLissage As Integer
 
         ' For Huff maps nothing is counted and both arguments come back unchanged.
         Select Case TypeCarteEnCours
@@ -94,14 +95,14 @@ Partial Module GAMMES_COULEURS
                 ' InverserCouleursLissage always reads NumericUpDown5.
                 If Fform1.GroupBox38.Enabled = True Then
                     'lissage barres
-                    Nclas = System.Convert.ToInt32(Fform1.NumericUpDown22.Value)
+                    NclasLissage = System.Convert.ToInt32(Fform1.NumericUpDown22.Value)
                 Else
-                    Nclas = System.Convert.ToInt32(Fform1.NumericUpDown5.Value)
+                    NclasLissage = System.Convert.ToInt32(Fform1.NumericUpDown5.Value)
                 End If
 
                 '*** Borne négative
-                For i = 0 To Nclas
-                    ' The loop checks bounds 0 to Nclas, which is Nclas + 1 values.
+                For i = 0 To NclasLissage
+                    ' The loop checks bounds 0 to NclasLissage, which is NclasLissage + 1 values.
                     If Born(i) < 0 Then
                         'compter les couleurs négatives
                         NclasNegatives = NclasNegatives + 1
@@ -109,8 +110,8 @@ Partial Module GAMMES_COULEURS
                 Next
 
                 'avertissement : toutes les classes sont négatives => mettre ToutesNegatives=1
-                If NclasNegatives = Nclas + 1 Then
-                    ' Set only when every one of the Nclas + 1 bounds is negative.
+                If NclasNegatives = NclasLissage + 1 Then
+                    ' Set only when every one of the NclasLissage + 1 bounds is negative.
                     ToutesNegatives = 1
                 End If
 
@@ -120,7 +121,7 @@ Partial Module GAMMES_COULEURS
 
     Public Sub InverserCouleursLissage()
 
-        Dim i As Long, j As Long, Nclas As Integer
+        Dim i As Long, j As Long, NclasLissage As Integer
         Dim LissR(,) As Integer, LissV(,) As Integer, LissB(,) As Integer
 
         Select Case TypeCarteEnCours
@@ -128,30 +129,30 @@ Partial Module GAMMES_COULEURS
             Case Else
 
                 ' Inverser les couleurs du lissage
-                Nclas = System.Convert.ToInt32(Fform1.NumericUpDown5.Value)
-                ' Only row Nclas of these arrays is used.
-                ReDim LissR(Nclas, Nclas), LissV(Nclas, Nclas), LissB(Nclas, Nclas)
+                NclasLissage = System.Convert.ToInt32(Fform1.NumericUpDown5.Value)
+                ' Only row NclasLissage of these arrays is used.
+                ReDim LissR(NclasLissage, NclasLissage), LissV(NclasLissage, NclasLissage), LissB(NclasLissage, NclasLissage)
 
                 ' copier les couleurs de lissage et inverser
                 '
                 i = 0
-                ' The colours are copied out first because reversing in place would overwrite
-                ' slots before they are read. With Nclas = 5, new slot 1 takes old slot 5 and slot
+                ' The colours are copied out first because reversing in place would overwrite slots
+                ' before they are read. With NclasLissage = 5, new slot 1 takes old slot 5 and slot
                 ' 2 takes old slot 4. Running it twice restores the order.
-                For j = Nclas To 1 Step -1
+                For j = NclasLissage To 1 Step -1
                     i = i + 1
-                    LissR(Nclas, i) = CouleurLissage_R(Nclas, j)
-                    LissV(Nclas, i) = CouleurLissage_G(Nclas, j)
-                    LissB(Nclas, i) = CouleurLissage_B(Nclas, j)
+                    LissR(NclasLissage, i) = CouleurLissage_R(NclasLissage, j)
+                    LissV(NclasLissage, i) = CouleurLissage_G(NclasLissage, j)
+                    LissB(NclasLissage, i) = CouleurLissage_B(NclasLissage, j)
 
                 Next j
 
                 ' écrire les couleurs de lissage inversées
                 '
-                For j = 1 To Nclas
-                    CouleurLissage_R(Nclas, j) = LissR(Nclas, j)
-                    CouleurLissage_G(Nclas, j) = LissV(Nclas, j)
-                    CouleurLissage_B(Nclas, j) = LissB(Nclas, j)
+                For j = 1 To NclasLissage
+                    CouleurLissage_R(NclasLissage, j) = LissR(NclasLissage, j)
+                    CouleurLissage_G(NclasLissage, j) = LissV(NclasLissage, j)
+                    CouleurLissage_B(NclasLissage, j) = LissB(NclasLissage, j)
                 Next
 
         End Select
