@@ -106,21 +106,22 @@ Partial Module GAMMES_COULEURS
 	End Sub
 	''' <summary>
 	''' Builds one diverging scale in row Classes of the shared CouleurLissage tables. Classes 1 to
-	''' NCF get greens, darkest at class 1 and lightest next to the split. Classes NCF+1 to Classes
-	''' get yellows to browns, lightest next to the split and darkest at class Classes.
+	''' NclassesFroides get greens, darkest at class 1 and lightest next to the split. Classes
+	''' NclassesFroides+1 to Classes get yellows to browns, lightest next to the split and darkest
+	''' at class Classes.
 	''' </summary>
 	Public Sub CouleurLissagesOpposeesMarronVert()
 		' With Option Strict Off, the Decimal value of the NumericUpDown is converted to Integer
 		' implicitly.
 		Dim Classes As Integer = Fform1.NumericUpDown5.Value
-		Dim NCF As Integer = NclassesFroides
-		Dim NCC As Integer = Classes - NCF
+		Dim NclassesChaudes As Integer = Classes - NclassesFroides
 		Dim Nclassesmax As Integer
 		' Both halves are read from the palette row sized for the longer side, so the shorter side
-		' takes only the light end of that longer scale. For example, with Classes 7 and NCF 2,
-		' NCC is 5 and Nclassesmax is 5, so the greens come from green row 5, entries 2 and 1.
-		If NCF > NCC Then Nclassesmax = NCF Else Nclassesmax = NCC
-		Dim I As Integer, J As Long, j2 As Long
+		' takes only the light end of that longer scale. For example, with Classes 7 and
+		' NclassesFroides 2, NclassesChaudes is 5 and Nclassesmax is 5, so the greens come from green
+		' row 5, entries 2 and 1.
+		If NclassesFroides > NclassesChaudes Then Nclassesmax = NclassesFroides Else Nclassesmax = NclassesChaudes
+		Dim J As Long, j2 As Long
 		Dim coulR(,), coulG(,), coulB(,) As Integer
 		' These local palettes stop at index 10, so Classes and Nclassesmax must stay within 0 to
 		' 10. A larger value raises IndexOutOfRangeException when the rows are indexed.
@@ -262,23 +263,23 @@ Partial Module GAMMES_COULEURS
 		CouleurLissage_R(Classes, 0) = 255
 		CouleurLissage_G(Classes, 0) = 255
 		CouleurLissage_B(Classes, 0) = 255
-		' The warm classes start right after the last cold class. With NCF 2 and NCC 5, warm
-		' entries 1 to 5 land in classes 3 to 7, so class 3 gets (255,255,212) and class 7 gets
-		' (153,52,4).
-		I = NCF
-		' If NCC is zero or negative, this loop does not run and no warm colours are written.
-		For J = 1 To NCC
-			CouleurLissage_R(Classes, J + I) = coulR(Nclassesmax, J)
-			CouleurLissage_G(Classes, J + I) = coulG(Nclassesmax, J)
-			CouleurLissage_B(Classes, J + I) = coulB(Nclassesmax, J)
+		' The warm classes start right after the last cold class. With NclassesFroides 2 and
+		' NclassesChaudes 5, warm entries 1 to 5 land in classes 3 to 7, so class 3 gets (255,255,212)
+		' and class 7 gets (153,52,4).
+		' If NclassesChaudes is zero or negative, this loop does not run and no warm colours are
+		' written.
+		For J = 1 To NclassesChaudes
+			CouleurLissage_R(Classes, J + NclassesFroides) = coulR(Nclassesmax, J)
+			CouleurLissage_G(Classes, J + NclassesFroides) = coulG(Nclassesmax, J)
+			CouleurLissage_B(Classes, J + NclassesFroides) = coulB(Nclassesmax, J)
 
 		Next
 		j2 = 0
 		' This loop walks the green row backwards, so the darkest green lands in class 1 and the
-		' palest sits at class NCF, beside the first warm class. With NCF 2 and Nclassesmax 5,
-		' class 1 gets (186,226,179) and class 2 gets (237,250,233). The two loops write separate
-		' class ranges, so their order does not matter.
-		For J = NCF To 1 Step -1
+		' palest sits at class NclassesFroides, beside the first warm class. With NclassesFroides 2
+		' and Nclassesmax 5, class 1 gets (186,226,179) and class 2 gets (237,250,233). The two loops
+		' write separate class ranges, so their order does not matter.
+		For J = NclassesFroides To 1 Step -1
 			j2 = j2 + 1
 			CouleurLissage_R(Classes, j2) = coulR2(Nclassesmax, J)
 			CouleurLissage_G(Classes, j2) = coulG2(Nclassesmax, J)
