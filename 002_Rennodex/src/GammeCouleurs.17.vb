@@ -122,140 +122,140 @@ Partial Module GAMMES_COULEURS
 		' row 5, entries 2 and 1.
 		If NclassesFroides > NclassesChaudes Then Nclassesmax = NclassesFroides Else Nclassesmax = NclassesChaudes
 		Dim J As Long, j2 As Long
-		Dim coulR(,), coulG(,), coulB(,) As Integer
+		Dim MarronR(,), MarronG(,), MarronB(,) As Integer
 		' These local palettes stop at index 10, so Classes and Nclassesmax must stay within 0 to
 		' 10. A larger value raises IndexOutOfRangeException when the rows are indexed.
-		ReDim coulR(10, 10), coulG(10, 10), coulB(10, 10)
-		coulR(Classes, 0) = 255 : coulG(Classes, 0) = 255 : coulB(Classes, 0) = 255
+		ReDim MarronR(10, 10), MarronG(10, 10), MarronB(10, 10)
+		MarronR(Classes, 0) = 255 : MarronG(Classes, 0) = 255 : MarronB(Classes, 0) = 255
 		' Brown palette. Row n holds n colours, from entry 1 (pale yellow) to entry n (dark
 		' brown).
 		Select Case Nclassesmax
 			Case 10
-				coulR(10, 1) = 255 : coulG(10, 1) = 255 : coulB(10, 1) = 228
-				coulR(10, 2) = 255 : coulG(10, 2) = 246 : coulB(10, 2) = 189
-				coulR(10, 3) = 254 : coulG(10, 3) = 226 : coulB(10, 3) = 146
-				coulR(10, 4) = 253 : coulG(10, 4) = 197 : coulB(10, 4) = 80
-				coulR(10, 5) = 254 : coulG(10, 5) = 151 : coulB(10, 5) = 42
-				coulR(10, 6) = 235 : coulG(10, 6) = 111 : coulB(10, 6) = 19
-				coulR(10, 7) = 203 : coulG(10, 7) = 75 : coulB(10, 7) = 3
-				coulR(10, 8) = 154 : coulG(10, 8) = 51 : coulB(10, 8) = 3
-				coulR(10, 9) = 103 : coulG(10, 9) = 36 : coulB(10, 9) = 5
-				coulR(10, 10) = 59 : coulG(10, 10) = 29 : coulB(10, 10) = 9
+				MarronR(10, 1) = 255 : MarronG(10, 1) = 255 : MarronB(10, 1) = 228
+				MarronR(10, 2) = 255 : MarronG(10, 2) = 246 : MarronB(10, 2) = 189
+				MarronR(10, 3) = 254 : MarronG(10, 3) = 226 : MarronB(10, 3) = 146
+				MarronR(10, 4) = 253 : MarronG(10, 4) = 197 : MarronB(10, 4) = 80
+				MarronR(10, 5) = 254 : MarronG(10, 5) = 151 : MarronB(10, 5) = 42
+				MarronR(10, 6) = 235 : MarronG(10, 6) = 111 : MarronB(10, 6) = 19
+				MarronR(10, 7) = 203 : MarronG(10, 7) = 75 : MarronB(10, 7) = 3
+				MarronR(10, 8) = 154 : MarronG(10, 8) = 51 : MarronB(10, 8) = 3
+				MarronR(10, 9) = 103 : MarronG(10, 9) = 36 : MarronB(10, 9) = 5
+				MarronR(10, 10) = 59 : MarronG(10, 10) = 29 : MarronB(10, 10) = 9
 			Case 9
-				coulR(9, 1) = 255 : coulG(9, 1) = 255 : coulB(9, 1) = 229
-				coulR(9, 2) = 255 : coulG(9, 2) = 247 : coulB(9, 2) = 188
-				coulR(9, 3) = 254 : coulG(9, 3) = 227 : coulB(9, 3) = 145
-				coulR(9, 4) = 254 : coulG(9, 4) = 196 : coulB(9, 4) = 79
-				coulR(9, 5) = 254 : coulG(9, 5) = 153 : coulB(9, 5) = 41
-				coulR(9, 6) = 236 : coulG(9, 6) = 112 : coulB(9, 6) = 20
-				coulR(9, 7) = 204 : coulG(9, 7) = 76 : coulB(9, 7) = 2
-				coulR(9, 8) = 153 : coulG(9, 8) = 52 : coulB(9, 8) = 4
-				coulR(9, 9) = 102 : coulG(9, 9) = 37 : coulB(9, 9) = 6
+				MarronR(9, 1) = 255 : MarronG(9, 1) = 255 : MarronB(9, 1) = 229
+				MarronR(9, 2) = 255 : MarronG(9, 2) = 247 : MarronB(9, 2) = 188
+				MarronR(9, 3) = 254 : MarronG(9, 3) = 227 : MarronB(9, 3) = 145
+				MarronR(9, 4) = 254 : MarronG(9, 4) = 196 : MarronB(9, 4) = 79
+				MarronR(9, 5) = 254 : MarronG(9, 5) = 153 : MarronB(9, 5) = 41
+				MarronR(9, 6) = 236 : MarronG(9, 6) = 112 : MarronB(9, 6) = 20
+				MarronR(9, 7) = 204 : MarronG(9, 7) = 76 : MarronB(9, 7) = 2
+				MarronR(9, 8) = 153 : MarronG(9, 8) = 52 : MarronB(9, 8) = 4
+				MarronR(9, 9) = 102 : MarronG(9, 9) = 37 : MarronB(9, 9) = 6
 			Case 8
-				coulR(8, 1) = 255 : coulG(8, 1) = 255 : coulB(8, 1) = 229
-				coulR(8, 2) = 255 : coulG(8, 2) = 247 : coulB(8, 2) = 188
-				coulR(8, 3) = 254 : coulG(8, 3) = 227 : coulB(8, 3) = 145
-				coulR(8, 4) = 254 : coulG(8, 4) = 196 : coulB(8, 4) = 79
-				coulR(8, 5) = 254 : coulG(8, 5) = 153 : coulB(8, 5) = 41
-				coulR(8, 6) = 236 : coulG(8, 6) = 112 : coulB(8, 6) = 20
-				coulR(8, 7) = 204 : coulG(8, 7) = 76 : coulB(8, 7) = 2
-				coulR(8, 8) = 140 : coulG(8, 8) = 45 : coulB(8, 8) = 4
+				MarronR(8, 1) = 255 : MarronG(8, 1) = 255 : MarronB(8, 1) = 229
+				MarronR(8, 2) = 255 : MarronG(8, 2) = 247 : MarronB(8, 2) = 188
+				MarronR(8, 3) = 254 : MarronG(8, 3) = 227 : MarronB(8, 3) = 145
+				MarronR(8, 4) = 254 : MarronG(8, 4) = 196 : MarronB(8, 4) = 79
+				MarronR(8, 5) = 254 : MarronG(8, 5) = 153 : MarronB(8, 5) = 41
+				MarronR(8, 6) = 236 : MarronG(8, 6) = 112 : MarronB(8, 6) = 20
+				MarronR(8, 7) = 204 : MarronG(8, 7) = 76 : MarronB(8, 7) = 2
+				MarronR(8, 8) = 140 : MarronG(8, 8) = 45 : MarronB(8, 8) = 4
 			Case 7
-				coulR(7, 1) = 255 : coulG(7, 1) = 255 : coulB(7, 1) = 212
-				coulR(7, 2) = 254 : coulG(7, 2) = 227 : coulB(7, 2) = 145
-				coulR(7, 3) = 254 : coulG(7, 3) = 196 : coulB(7, 3) = 79
-				coulR(7, 4) = 254 : coulG(7, 4) = 153 : coulB(7, 4) = 41
-				coulR(7, 5) = 236 : coulG(7, 5) = 112 : coulB(7, 5) = 20
-				coulR(7, 6) = 204 : coulG(7, 6) = 76 : coulB(7, 6) = 2
-				coulR(7, 7) = 140 : coulG(7, 7) = 45 : coulB(7, 7) = 4
+				MarronR(7, 1) = 255 : MarronG(7, 1) = 255 : MarronB(7, 1) = 212
+				MarronR(7, 2) = 254 : MarronG(7, 2) = 227 : MarronB(7, 2) = 145
+				MarronR(7, 3) = 254 : MarronG(7, 3) = 196 : MarronB(7, 3) = 79
+				MarronR(7, 4) = 254 : MarronG(7, 4) = 153 : MarronB(7, 4) = 41
+				MarronR(7, 5) = 236 : MarronG(7, 5) = 112 : MarronB(7, 5) = 20
+				MarronR(7, 6) = 204 : MarronG(7, 6) = 76 : MarronB(7, 6) = 2
+				MarronR(7, 7) = 140 : MarronG(7, 7) = 45 : MarronB(7, 7) = 4
 			Case 6
-				coulR(6, 1) = 255 : coulG(6, 1) = 255 : coulB(6, 1) = 212
-				coulR(6, 2) = 254 : coulG(6, 2) = 227 : coulB(6, 2) = 145
-				coulR(6, 3) = 254 : coulG(6, 3) = 196 : coulB(6, 3) = 79
-				coulR(6, 4) = 254 : coulG(6, 4) = 153 : coulB(6, 4) = 41
-				coulR(6, 5) = 217 : coulG(6, 5) = 95 : coulB(6, 5) = 14
-				coulR(6, 6) = 153 : coulG(6, 6) = 52 : coulB(6, 6) = 4
+				MarronR(6, 1) = 255 : MarronG(6, 1) = 255 : MarronB(6, 1) = 212
+				MarronR(6, 2) = 254 : MarronG(6, 2) = 227 : MarronB(6, 2) = 145
+				MarronR(6, 3) = 254 : MarronG(6, 3) = 196 : MarronB(6, 3) = 79
+				MarronR(6, 4) = 254 : MarronG(6, 4) = 153 : MarronB(6, 4) = 41
+				MarronR(6, 5) = 217 : MarronG(6, 5) = 95 : MarronB(6, 5) = 14
+				MarronR(6, 6) = 153 : MarronG(6, 6) = 52 : MarronB(6, 6) = 4
 			Case 5
-				coulR(5, 1) = 255 : coulG(5, 1) = 255 : coulB(5, 1) = 212
-				coulR(5, 2) = 254 : coulG(5, 2) = 217 : coulB(5, 2) = 142
-				coulR(5, 3) = 254 : coulG(5, 3) = 153 : coulB(5, 3) = 41
-				coulR(5, 4) = 217 : coulG(5, 4) = 95 : coulB(5, 4) = 14
-				coulR(5, 5) = 153 : coulG(5, 5) = 52 : coulB(5, 5) = 4
+				MarronR(5, 1) = 255 : MarronG(5, 1) = 255 : MarronB(5, 1) = 212
+				MarronR(5, 2) = 254 : MarronG(5, 2) = 217 : MarronB(5, 2) = 142
+				MarronR(5, 3) = 254 : MarronG(5, 3) = 153 : MarronB(5, 3) = 41
+				MarronR(5, 4) = 217 : MarronG(5, 4) = 95 : MarronB(5, 4) = 14
+				MarronR(5, 5) = 153 : MarronG(5, 5) = 52 : MarronB(5, 5) = 4
 			Case 4
-				coulR(4, 1) = 255 : coulG(4, 1) = 255 : coulB(4, 1) = 212
-				coulR(4, 2) = 254 : coulG(4, 2) = 217 : coulB(4, 2) = 142
-				coulR(4, 3) = 254 : coulG(4, 3) = 153 : coulB(4, 3) = 41
-				coulR(4, 4) = 204 : coulG(4, 4) = 76 : coulB(4, 4) = 2
+				MarronR(4, 1) = 255 : MarronG(4, 1) = 255 : MarronB(4, 1) = 212
+				MarronR(4, 2) = 254 : MarronG(4, 2) = 217 : MarronB(4, 2) = 142
+				MarronR(4, 3) = 254 : MarronG(4, 3) = 153 : MarronB(4, 3) = 41
+				MarronR(4, 4) = 204 : MarronG(4, 4) = 76 : MarronB(4, 4) = 2
 			Case 3
-				coulR(3, 1) = 255 : coulG(3, 1) = 247 : coulB(3, 1) = 188
-				coulR(3, 2) = 254 : coulG(3, 2) = 196 : coulB(3, 2) = 79
-				coulR(3, 3) = 217 : coulG(3, 3) = 95 : coulB(3, 3) = 14
+				MarronR(3, 1) = 255 : MarronG(3, 1) = 247 : MarronB(3, 1) = 188
+				MarronR(3, 2) = 254 : MarronG(3, 2) = 196 : MarronB(3, 2) = 79
+				MarronR(3, 3) = 217 : MarronG(3, 3) = 95 : MarronB(3, 3) = 14
 			Case 2
-				coulR(2, 1) = 254 : coulG(2, 1) = 246 : coulB(2, 1) = 188
-				coulR(2, 2) = 254 : coulG(2, 2) = 195 : coulB(2, 2) = 78
+				MarronR(2, 1) = 254 : MarronG(2, 1) = 246 : MarronB(2, 1) = 188
+				MarronR(2, 2) = 254 : MarronG(2, 2) = 195 : MarronB(2, 2) = 78
 			Case 1
-				coulR(1, 1) = 254 : coulG(1, 1) = 195 : coulB(1, 1) = 78
+				MarronR(1, 1) = 254 : MarronG(1, 1) = 195 : MarronB(1, 1) = 78
 		End Select
-		Dim coulR2(,), coulG2(,), coulB2(,) As Integer
-		ReDim coulR2(10, 10), coulG2(10, 10), coulB2(10, 10)
-		coulR2(Classes, 0) = 255 : coulG2(Classes, 0) = 255 : coulB2(Classes, 0) = 255
+		Dim VertR(,), VertG(,), VertB(,) As Integer
+		ReDim VertR(10, 10), VertG(10, 10), VertB(10, 10)
+		VertR(Classes, 0) = 255 : VertG(Classes, 0) = 255 : VertB(Classes, 0) = 255
 		' Green palette. Row n runs from pale at entry 1 to dark at entry n. Rows 2 to 9 repeat
 		' the values used by CouleurVert3.
 		Select Case Nclassesmax
 			Case 9
-				coulR2(9, 1) = 247 : coulG2(9, 1) = 251 : coulB2(9, 1) = 245
-				coulR2(9, 2) = 229 : coulG2(9, 2) = 244 : coulB2(9, 2) = 224
-				coulR2(9, 3) = 199 : coulG2(9, 3) = 231 : coulB2(9, 3) = 192
-				coulR2(9, 4) = 161 : coulG2(9, 4) = 215 : coulB2(9, 4) = 155
-				coulR2(9, 5) = 116 : coulG2(9, 5) = 197 : coulB2(9, 5) = 118
-				coulR2(9, 6) = 65 : coulG2(9, 6) = 170 : coulB2(9, 6) = 93
-				coulR2(9, 7) = 35 : coulG2(9, 7) = 140 : coulB2(9, 7) = 69
-				coulR2(9, 8) = 0 : coulG2(9, 8) = 110 : coulB2(9, 8) = 44
-				coulR2(9, 9) = 0 : coulG2(9, 9) = 69 : coulB2(9, 9) = 27
+				VertR(9, 1) = 247 : VertG(9, 1) = 251 : VertB(9, 1) = 245
+				VertR(9, 2) = 229 : VertG(9, 2) = 244 : VertB(9, 2) = 224
+				VertR(9, 3) = 199 : VertG(9, 3) = 231 : VertB(9, 3) = 192
+				VertR(9, 4) = 161 : VertG(9, 4) = 215 : VertB(9, 4) = 155
+				VertR(9, 5) = 116 : VertG(9, 5) = 197 : VertB(9, 5) = 118
+				VertR(9, 6) = 65 : VertG(9, 6) = 170 : VertB(9, 6) = 93
+				VertR(9, 7) = 35 : VertG(9, 7) = 140 : VertB(9, 7) = 69
+				VertR(9, 8) = 0 : VertG(9, 8) = 110 : VertB(9, 8) = 44
+				VertR(9, 9) = 0 : VertG(9, 9) = 69 : VertB(9, 9) = 27
 			Case 8
-				coulR2(8, 1) = 247 : coulG2(8, 1) = 251 : coulB2(8, 1) = 245
-				coulR2(8, 2) = 229 : coulG2(8, 2) = 243 : coulB2(8, 2) = 224
-				coulR2(8, 3) = 200 : coulG2(8, 3) = 233 : coulB2(8, 3) = 192
-				coulR2(8, 4) = 161 : coulG2(8, 4) = 218 : coulB2(8, 4) = 155
-				coulR2(8, 5) = 116 : coulG2(8, 5) = 197 : coulB2(8, 5) = 118
-				coulR2(8, 6) = 65 : coulG2(8, 6) = 170 : coulB2(8, 6) = 93
-				coulR2(8, 7) = 35 : coulG2(8, 7) = 137 : coulB2(8, 7) = 69
-				coulR2(8, 8) = 0 : coulG2(8, 8) = 92 : coulB2(8, 8) = 50
+				VertR(8, 1) = 247 : VertG(8, 1) = 251 : VertB(8, 1) = 245
+				VertR(8, 2) = 229 : VertG(8, 2) = 243 : VertB(8, 2) = 224
+				VertR(8, 3) = 200 : VertG(8, 3) = 233 : VertB(8, 3) = 192
+				VertR(8, 4) = 161 : VertG(8, 4) = 218 : VertB(8, 4) = 155
+				VertR(8, 5) = 116 : VertG(8, 5) = 197 : VertB(8, 5) = 118
+				VertR(8, 6) = 65 : VertG(8, 6) = 170 : VertB(8, 6) = 93
+				VertR(8, 7) = 35 : VertG(8, 7) = 137 : VertB(8, 7) = 69
+				VertR(8, 8) = 0 : VertG(8, 8) = 92 : VertB(8, 8) = 50
 			Case 7
-				coulR2(7, 1) = 237 : coulG2(7, 1) = 247 : coulB2(7, 1) = 233
-				coulR2(7, 2) = 200 : coulG2(7, 2) = 233 : coulB2(7, 2) = 192
-				coulR2(7, 3) = 161 : coulG2(7, 3) = 215 : coulB2(7, 3) = 155
-				coulR2(7, 4) = 116 : coulG2(7, 4) = 195 : coulB2(7, 4) = 118
-				coulR2(7, 5) = 65 : coulG2(7, 5) = 170 : coulB2(7, 5) = 93
-				coulR2(7, 6) = 35 : coulG2(7, 6) = 140 : coulB2(7, 6) = 69
-				coulR2(7, 7) = 0 : coulG2(7, 7) = 88 : coulB2(7, 7) = 50
+				VertR(7, 1) = 237 : VertG(7, 1) = 247 : VertB(7, 1) = 233
+				VertR(7, 2) = 200 : VertG(7, 2) = 233 : VertB(7, 2) = 192
+				VertR(7, 3) = 161 : VertG(7, 3) = 215 : VertB(7, 3) = 155
+				VertR(7, 4) = 116 : VertG(7, 4) = 195 : VertB(7, 4) = 118
+				VertR(7, 5) = 65 : VertG(7, 5) = 170 : VertB(7, 5) = 93
+				VertR(7, 6) = 35 : VertG(7, 6) = 140 : VertB(7, 6) = 69
+				VertR(7, 7) = 0 : VertG(7, 7) = 88 : VertB(7, 7) = 50
 			Case 6
-				coulR2(6, 1) = 237 : coulG2(6, 1) = 249 : coulB2(6, 1) = 233
-				coulR2(6, 2) = 199 : coulG2(6, 2) = 231 : coulB2(6, 2) = 192
-				coulR2(6, 3) = 161 : coulG2(6, 3) = 218 : coulB2(6, 3) = 155
-				coulR2(6, 4) = 116 : coulG2(6, 4) = 197 : coulB2(6, 4) = 118
-				coulR2(6, 5) = 49 : coulG2(6, 5) = 164 : coulB2(6, 5) = 84
-				coulR2(6, 6) = 0 : coulG2(6, 6) = 110 : coulB2(6, 6) = 44
+				VertR(6, 1) = 237 : VertG(6, 1) = 249 : VertB(6, 1) = 233
+				VertR(6, 2) = 199 : VertG(6, 2) = 231 : VertB(6, 2) = 192
+				VertR(6, 3) = 161 : VertG(6, 3) = 218 : VertB(6, 3) = 155
+				VertR(6, 4) = 116 : VertG(6, 4) = 197 : VertB(6, 4) = 118
+				VertR(6, 5) = 49 : VertG(6, 5) = 164 : VertB(6, 5) = 84
+				VertR(6, 6) = 0 : VertG(6, 6) = 110 : VertB(6, 6) = 44
 			Case 5
-				coulR2(5, 1) = 237 : coulG2(5, 1) = 250 : coulB2(5, 1) = 233
-				coulR2(5, 2) = 186 : coulG2(5, 2) = 226 : coulB2(5, 2) = 179
-				coulR2(5, 3) = 116 : coulG2(5, 3) = 194 : coulB2(5, 3) = 118
-				coulR2(5, 4) = 49 : coulG2(5, 4) = 164 : coulB2(5, 4) = 84
-				coulR2(5, 5) = 0 : coulG2(5, 5) = 110 : coulB2(5, 5) = 44
+				VertR(5, 1) = 237 : VertG(5, 1) = 250 : VertB(5, 1) = 233
+				VertR(5, 2) = 186 : VertG(5, 2) = 226 : VertB(5, 2) = 179
+				VertR(5, 3) = 116 : VertG(5, 3) = 194 : VertB(5, 3) = 118
+				VertR(5, 4) = 49 : VertG(5, 4) = 164 : VertB(5, 4) = 84
+				VertR(5, 5) = 0 : VertG(5, 5) = 110 : VertB(5, 5) = 44
 			Case 4
-				coulR2(4, 1) = 237 : coulG2(4, 1) = 247 : coulB2(4, 1) = 233
-				coulR2(4, 2) = 186 : coulG2(4, 2) = 229 : coulB2(4, 2) = 179
-				coulR2(4, 3) = 116 : coulG2(4, 3) = 198 : coulB2(4, 3) = 118
-				coulR2(4, 4) = 35 : coulG2(4, 4) = 141 : coulB2(4, 4) = 69
+				VertR(4, 1) = 237 : VertG(4, 1) = 247 : VertB(4, 1) = 233
+				VertR(4, 2) = 186 : VertG(4, 2) = 229 : VertB(4, 2) = 179
+				VertR(4, 3) = 116 : VertG(4, 3) = 198 : VertB(4, 3) = 118
+				VertR(4, 4) = 35 : VertG(4, 4) = 141 : VertB(4, 4) = 69
 			Case 3
-				coulR2(3, 1) = 229 : coulG2(3, 1) = 244 : coulB2(3, 1) = 224
-				coulR2(3, 2) = 161 : coulG2(3, 2) = 219 : coulB2(3, 2) = 155
-				coulR2(3, 3) = 49 : coulG2(3, 3) = 164 : coulB2(3, 3) = 84
+				VertR(3, 1) = 229 : VertG(3, 1) = 244 : VertB(3, 1) = 224
+				VertR(3, 2) = 161 : VertG(3, 2) = 219 : VertB(3, 2) = 155
+				VertR(3, 3) = 49 : VertG(3, 3) = 164 : VertB(3, 3) = 84
 			Case 2
-				coulR2(2, 1) = 229 : coulG2(2, 1) = 244 : coulB2(2, 1) = 223
-				coulR2(2, 2) = 115 : coulG2(2, 2) = 195 : coulB2(2, 2) = 119
+				VertR(2, 1) = 229 : VertG(2, 1) = 244 : VertB(2, 1) = 223
+				VertR(2, 2) = 115 : VertG(2, 2) = 195 : VertB(2, 2) = 119
 			Case 1
-				coulR2(1, 1) = 115 : coulG2(1, 1) = 195 : coulB2(1, 1) = 119
+				VertR(1, 1) = 115 : VertG(1, 1) = 195 : VertB(1, 1) = 119
 			Case 10
 
 		End Select
@@ -269,9 +269,9 @@ Partial Module GAMMES_COULEURS
 		' If NclassesChaudes is zero or negative, this loop does not run and no warm colours are
 		' written.
 		For J = 1 To NclassesChaudes
-			CouleurLissage_R(Classes, J + NclassesFroides) = coulR(Nclassesmax, J)
-			CouleurLissage_G(Classes, J + NclassesFroides) = coulG(Nclassesmax, J)
-			CouleurLissage_B(Classes, J + NclassesFroides) = coulB(Nclassesmax, J)
+			CouleurLissage_R(Classes, J + NclassesFroides) = MarronR(Nclassesmax, J)
+			CouleurLissage_G(Classes, J + NclassesFroides) = MarronG(Nclassesmax, J)
+			CouleurLissage_B(Classes, J + NclassesFroides) = MarronB(Nclassesmax, J)
 
 		Next
 		j2 = 0
@@ -281,9 +281,9 @@ Partial Module GAMMES_COULEURS
 		' write separate class ranges, so their order does not matter.
 		For J = NclassesFroides To 1 Step -1
 			j2 = j2 + 1
-			CouleurLissage_R(Classes, j2) = coulR2(Nclassesmax, J)
-			CouleurLissage_G(Classes, j2) = coulG2(Nclassesmax, J)
-			CouleurLissage_B(Classes, j2) = coulB2(Nclassesmax, J)
+			CouleurLissage_R(Classes, j2) = VertR(Nclassesmax, J)
+			CouleurLissage_G(Classes, j2) = VertG(Nclassesmax, J)
+			CouleurLissage_B(Classes, j2) = VertB(Nclassesmax, J)
 
 		Next
 	End Sub
