@@ -9,16 +9,16 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         ReDim MaillageValeur(nCellules)
 
         With Maillage
-            Dim X1 As Double, Y1 As Double, XC As Double, YC As Double,
-                              X2 As Double, Y2 As Double
-            Dim X3 As Double, Y3 As Double, XC1 As Double, YC1 As Double,
-                              X4 As Double, Y4 As Double
+            Dim X1 As Double, Y1 As Double, Z1 As Double, X2 As Double,
+                              Y2 As Double, Z2 As Double
+            Dim X3 As Double, Y3 As Double, Z3 As Double, X4 As Double,
+                              Y4 As Double, Z4 As Double
 
 
             ' The size of cell 10 is taken as the size of every cell, so all cells are assumed to
             ' share one width and height.
-            .GetQuad(10, X1, Y1, XC, YC, X2, Y2, X3, Y3, XC1, YC1, X4, Y4)
-            HauteurMaille = X4 - X2
+            .GetQuad(10, X1, Y1, Z1, X2, Y2, Z2, X3, Y3, Z3, X4, Y4, Z4)
+            HauteurMaille = Y4 - Y2
             Dim LargeurMaille As Double = X3 - X1
 
             Select Case TypeLissage
@@ -36,33 +36,33 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             Dim n As Long = 0
 
             For j As Long = 1 To nCellules
-                .GetQuad(j, X1, Y1, XC, YC, X2, Y2, X3, Y3, XC1, YC1, X4, Y4)
+                .GetQuad(j, X1, Y1, Z1, X2, Y2, Z2, X3, Y3, Z3, X4, Y4, Z4)
                 Select Case TypeLissage
                     Case "triangulation"
                         ' In triangulation mode the top edge coordinate is read from Y3 instead.
-                        X4 = Y3
+                        Y4 = Y3
                 End Select
                 ' A cell is kept only if it lies fully inside the screen extents of all layers.
                 If X1 >= XminEcranTousCalques And
                     X3 <= XmaxEcranTousCalques And
-                    X4 >= YminEcranTousCalques And
+                    Y4 >= YminEcranTousCalques And
                     Y1 <= YmaxEcranTousCalques Then
                     n += 1
 
-                    ' The screen rectangle starts at the rounded X1 and X4 and uses the shared
+                    ' The screen rectangle starts at the rounded X1 and Y4 and uses the shared
                     ' cell size.
                     MaillageElement(n) = New Rectangle(
-                        Math.Round(X1), Math.Round(X4), Math.Round(LargeurMaille), Math.Round(HauteurMaille))
+                        Math.Round(X1), Math.Round(Y4), Math.Round(LargeurMaille), Math.Round(HauteurMaille))
                     Dim X1Post As Double = C8m_LissagesCalculMaillePost_X(Math.Round(X1, 4))
                     Dim X3Post As Double = C8m_LissagesCalculMaillePost_X(Math.Round(X3, 4))
-                    Dim Y2Post As Double = C8n_LissagesCalculMaillePost_Y(Math.Round(X4 - HauteurMaille, 4))
-                    Dim Y4Post As Double = C8n_LissagesCalculMaillePost_Y(Math.Round(X4, 4))
+                    Dim Y2Post As Double = C8n_LissagesCalculMaillePost_Y(Math.Round(Y4 - HauteurMaille, 4))
+                    Dim Y4Post As Double = C8n_LissagesCalculMaillePost_Y(Math.Round(Y4, 4))
 
                     MaillageElementPost(n) = New System.Drawing.RectangleF(
                         X1Post, Y2Post, X3Post, Y4Post)
-                    ' The cell value is the mean of the four values returned as XC, Y2, XC1 and
-                    ' Y4. For example, 2, 4, 6 and 8 give 5.
-                    MaillageValeur(n) = (XC + Y2 + XC1 + Y4) / 4
+                    ' The cell value is the mean of the four values returned as Z1, Z2, Z3 and
+                    ' Z4. For example, 2, 4, 6 and 8 give 5.
+                    MaillageValeur(n) = (Z1 + Z2 + Z3 + Z4) / 4
                 End If
             Next
 
@@ -97,11 +97,6 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         Dim NombreClasses As Integer
 
-        Dim Ok As Boolean = True
-
-        Dim PinceauContours As New System.Drawing.Pen(Color.SlateGray)
-        CouleurContoursGdiToAI(PinceauContours.Color)
-        PinceauContours.Width = 1
         Dim FichierMF As String = ""
 
         Select Case TypeAffichage
@@ -196,12 +191,12 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 End If
 
 
-                Dim BorneMini, NombreClassesNegatives As Integer
+                Dim NombreBornesNegatives, ToutesNegatives As Integer
 
-                LissageCompterClassesNegatives(BorneMini, NombreClassesNegatives)
+                LissageCompterClassesNegatives(NombreBornesNegatives, ToutesNegatives)
                 ' The palette is reversed when every class bound is negative or when CheckBox17
                 ' asks for it.
-                If NombreClassesNegatives > 0 Or Fform1.CheckBox17.Checked = True Then
+                If ToutesNegatives > 0 Or Fform1.CheckBox17.Checked = True Then
                     InverserCouleursLissage()
                 End If
 
@@ -269,17 +264,14 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 If Rectangle.Y <= Fform1.Height - 130 Then
 
                     If TracerContourCompris = True Then
-                        ' Ok is always True here, so this test repeats the outer one.
-                        If TracerContourCompris = Ok Then
-                            ' A cell is drawn if any part of it falls inside the region, so edge
-                            ' cells can overhang the boundary.
-                            If RegionHabillage.IsVisible(MaillageElement(k)) Then
-                                AffichageCarte.FillRectangle(PinceauxChoro(iClasse), Rectangle)
-                                AffichageCarte.DrawRectangle(Pinceaux(iClasse), Rectangle)
-                                MaillageElementDoitTracer(k) = True
-                            Else
-                                MaillageElementDoitTracer(k) = False
-                            End If
+                        ' A cell is drawn if any part of it falls inside the region, so edge
+                        ' cells can overhang the boundary.
+                        If RegionHabillage.IsVisible(MaillageElement(k)) Then
+                            AffichageCarte.FillRectangle(PinceauxChoro(iClasse), Rectangle)
+                            AffichageCarte.DrawRectangle(Pinceaux(iClasse), Rectangle)
+                            MaillageElementDoitTracer(k) = True
+                        Else
+                            MaillageElementDoitTracer(k) = False
                         End If
                     Else
                         AffichageCarte.FillRectangle(PinceauxChoro(iClasse), Rectangle)
@@ -310,8 +302,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 If Fform1.CheckBox7.Checked = True Then
                     ' Influence limits are drawn only when the limit calculation raised no error.
                     ' Otherwise a message is shown.
-                    Dim ErreurDePasse As Boolean = ErreurCalculLimite
-                    If ErreurDePasse = True Then
+                    If ErreurCalculLimite = True Then
                         MsgBox(
                             RechercheResource("T0431") & Chr(13) & Chr(10) &
                             RechercheResource("T0511"),
@@ -355,13 +346,11 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             Fform1.Text = "Rennodex"
         End If
 
-        Dim psav1 As Integer = 1
         ' The label and text box are hidden when the selected item contains "DENSI" or "DICHT",
         ' whatever the case.
-        Dim ds As Long = InStr(psav1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
+        Dim ds As Long = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
         If ds = 0 Then
-            Dim ps1 As Integer = 1
-            ds = InStr(ps1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
+            ds = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
         End If
         If ds > 0 Then
             Fform1.Label22.Hide()
