@@ -20,7 +20,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim i As Long
         Dim NomCalque As String
         Dim NumCalqueSelect As Integer
-        Dim NbrePdtPois As Long
+        Dim NbPolygones As Long
         Dim NumOt As Long
         Dim GraphicsObject3 As Drawing2D.GraphicsPath
 
@@ -45,17 +45,16 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                     Case True
                         With FondAI(NumCalqueSelect)
                             'Projection du calque demandé en cours
-                            Dim vc As Object = FondAI(NumCalqueSelect).NumUnitesCalqueAI
-                            NbrePdtPois = 0
+                            NbPolygones = 0
                             With FondAI(NumCalqueSelect)
-                                For NumOt = 1 To vc
+                                For NumOt = 1 To .NumUnitesCalqueAI
                                     With .DataCalque(NumOt)
                                         If .NumCoordAI < 3 Then
                                             Continue For
                                         End If 'si au moins 3 points c'est un polygone
                                         GraphicsObject3 = New Drawing2D.GraphicsPath()
                                         GraphicsObject3.AddPolygon(.CoordEcran)
-                                        NbrePdtPois += 1
+                                        NbPolygones += 1
                                         ' The caller must pass a Region already created, since the
                                         ' polygons are merged into it; paths with fewer than 3
                                         ' points were skipped above.
@@ -68,7 +67,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
                             ' This only ever sets the flag to True; a True value passed in stays
                             ' True even when this layer gave no polygon.
-                            If NbrePdtPois > 0 Then YaRegionHabillage = True
+                            If NbPolygones > 0 Then YaRegionHabillage = True
 
                             ' Stops at the first ticked surface layer that leaves the flag True,
                             ' so later ticked layers are not merged.
@@ -132,18 +131,18 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim Hauteur As Integer
         Largeur = CInt(Fform1.Width * 0.5)
         Hauteur = Fform1.Height - 130
-        ' Example: a form 1200 wide gives Largeur 600, FacteurSize 24, LargeurCercle 16 and a
+        ' Example: a form 1200 wide gives Largeur 600, LargeurCarre 24, HauteurCarre 16 and a
         ' legend left edge of 660; multiple display halves these to 12, 8 and 330.
-        Dim FacteurSize As Double = Largeur / 100 * ConstanteCarte
-        Dim LargeurCercle As Double = FacteurSize / 3 * 2
+        Dim LargeurCarre As Double = Largeur / 100 * ConstanteCarte
+        Dim HauteurCarre As Double = LargeurCarre / 3 * 2
         Dim ValeurLeftLegende As Double = Fform1.Width * 0.55
         Dim ValeurTopLegende As Double = 15
 
         If YaAffichageMultiple Then
             Largeur = CInt(Largeur / 2)
             Hauteur = CInt(Hauteur / 2)
-            FacteurSize = FacteurSize / 2
-            LargeurCercle = LargeurCercle / 2
+            LargeurCarre = LargeurCarre / 2
+            HauteurCarre = HauteurCarre / 2
             ValeurLeftLegende = ValeurLeftLegende / 2
             ValeurTopLegende = 15
         End If
@@ -152,29 +151,29 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim ValeurTop As Integer = CInt(ValeurTopLegende)
 
         'Titre
-        Dim TitreMediane As String = ""
+        Dim TitreLegende As String = ""
 
         Select Case TypeCarteEnCours
             Case "Lissages"
-                TitreMediane = NomVarStatSansType(NumVarSelectCouleur)
+                TitreLegende = NomVarStatSansType(NumVarSelectCouleur)
             Case "Huff"
-                TitreMediane = NomVarStatSansType(NumVarSelectCercle)
+                TitreLegende = NomVarStatSansType(NumVarSelectCercle)
             Case "3D"
                 ' A 3D map takes its title from the map type shown before it.
                 Select Case TypeCarteEnCoursOld
                     Case "Lissages"
-                        TitreMediane = NomVarStatSansType(NumVarSelectCouleur)
+                        TitreLegende = NomVarStatSansType(NumVarSelectCouleur)
                     Case "Huff"
-                        TitreMediane = NomVarStatSansType(NumVarSelectCercle)
+                        TitreLegende = NomVarStatSansType(NumVarSelectCercle)
                 End Select
         End Select
 
         'Titre
-        AffichageCarte.DrawString(TitreMediane, TitreFont, BrushBlack, ValeurLeft, ValeurTop)
+        AffichageCarte.DrawString(TitreLegende, TitreFont, BrushBlack, ValeurLeft, ValeurTop)
         'Création de la valeur et boucle sur toutes les classes
         ValeurLeftLegende = ValeurLeftLegende + 100
-        ValeurTop = CInt(ValeurTop + LargeurCercle * 1.2)
-        ValeurLeft = CInt(ValeurLeftLegende + FacteurSize * 1.2)
+        ValeurTop = CInt(ValeurTop + HauteurCarre * 1.2)
+        ValeurLeft = CInt(ValeurLeftLegende + LargeurCarre * 1.2)
         Dim Max As Integer
         ' Max is the class count; Born is read from index Max down to 0 and PinceauxChoro from Max
         ' down to 1.
@@ -202,19 +201,17 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         ' limit.
         For NumBorne As Long = Max To 1 Step -1
             'Color Box
-            ValeurLeft = CInt(ValeurLeftLegende + FacteurSize * 1.5)
-            ValeurTop = CInt(ValeurTopBorne + LargeurCercle * 0.7)
             ValeurLeft = CInt(ValeurLeftLegende)
-            ValeurTop = CInt(ValeurTopBorne + LargeurCercle * 0.5)
-            AffichageCarte.FillRectangle(PinceauxChoro(NumBorne), New Rectangle(ValeurLeft, ValeurTop, CInt(FacteurSize), CInt(LargeurCercle)))
+            ValeurTop = CInt(ValeurTopBorne + HauteurCarre * 0.5)
+            AffichageCarte.FillRectangle(PinceauxChoro(NumBorne), New Rectangle(ValeurLeft, ValeurTop, CInt(LargeurCarre), CInt(HauteurCarre)))
             'BorderColor
-            AffichageCarte.DrawRectangle(PenBlack, New Rectangle(ValeurLeft, ValeurTop, CInt(FacteurSize), CInt(LargeurCercle)))
+            AffichageCarte.DrawRectangle(PenBlack, New Rectangle(ValeurLeft, ValeurTop, CInt(LargeurCarre), CInt(HauteurCarre)))
 
             'Valeur
             'On recommence au dessus
-            ValeurTopBorne = CInt(ValeurTop + LargeurCercle * 1.2)
-            ValeurTop = CInt(ValeurTopBorne - LargeurCercle * 0.2)
-            ValeurLeft = CInt(ValeurLeftLegende + FacteurSize * 1.2)
+            ValeurTopBorne = CInt(ValeurTop + HauteurCarre * 1.2)
+            ValeurTop = CInt(ValeurTopBorne - HauteurCarre * 0.2)
+            ValeurLeft = CInt(ValeurLeftLegende + LargeurCarre * 1.2)
             Valeur = Born(NumBorne - 1)
             'on passe la mediane en valeurs exponentielles
             VariableEchelleLog = NomVarStatSansType(NumVarSelectCouleur)
