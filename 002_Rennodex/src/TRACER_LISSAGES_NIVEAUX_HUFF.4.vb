@@ -52,7 +52,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         Next nRow
 
-        ' The sums are built once for all 15 quartic terms. Because BXF orders its terms by
+        ' The sums are built once for all 15 quartic terms. Because RemplirMonomes orders its terms by
         ' degree, the leading 3×3, 6×6 and 10×10 blocks are exactly the linear, quadratic and
         ' cubic normal equations.
         For j = 1 To 15
@@ -65,7 +65,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         For nRow = 1 To ntr
             XC = Tab_XC(nRow)
             YC = Tab_Yc(nRow)
-            BXF(15, XC, YC)
+            RemplirMonomes(15, XC, YC)
             Zk = Tab_ValStat(nRow)
             For j = 1 To 15
                 For i = 1 To 15
@@ -218,7 +218,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
             XC = Tab_XC(nRow)
             YC = Tab_Yc(nRow)
-            BXF(6, XC, YC)
+            RemplirMonomes(6, XC, YC)
 
             For k = 2 To 6
                 Tab_Yck(nRow) = Tab_Yck(nRow) + (TrendY(k) * TrendB(k))
@@ -263,7 +263,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
             XC = Tab_XC(nRow)
             YC = Tab_Yc(nRow)
-            BXF(10, XC, YC)
+            RemplirMonomes(10, XC, YC)
 
             For k = 2 To 10
                 Tab_Yck(nRow) = Tab_Yck(nRow) + (TrendG(k) * TrendB(k))
@@ -308,7 +308,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
             XC = Tab_XC(nRow)
             YC = Tab_Yc(nRow)
-            BXF(15, XC, YC)
+            RemplirMonomes(15, XC, YC)
 
             For k = 2 To 15
                 Tab_Yck(nRow) = Tab_Yck(nRow) + (TrendH(k) * TrendB(k))
@@ -384,13 +384,12 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
     ''' <summary>
     ''' Evaluates the fitted surface of the given order at one point. It overwrites the shared
-    ''' TrendB through BXF.
+    ''' TrendB through RemplirMonomes.
     ''' </summary>
     Private Function C8r_LissagesCalculerTendance(XC As Double, YC As Double, OrdreSurface As Integer) As Double
         Dim LissageTrend As Double
 
-        Dim i As Integer = OrdreSurface
-        Select Case i
+        Select Case OrdreSurface
 
             Case 1
 
@@ -399,9 +398,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             Case 2
 
                 LissageTrend = TrendY(1)
-                Dim X = XC
-                Dim Y = YC
-                BXF(6, X, Y)
+                RemplirMonomes(6, XC, YC)
                 For k As Long = 2 To 6
                     LissageTrend = LissageTrend + (TrendY(k) * TrendB(k))
                 Next k
@@ -409,9 +406,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             Case 3
 
                 LissageTrend = TrendG(1)
-                Dim X = XC
-                Dim Y = YC
-                BXF(10, X, Y)
+                RemplirMonomes(10, XC, YC)
                 For k As Long = 2 To 10
                     LissageTrend = LissageTrend + (TrendG(k) * TrendB(k))
                 Next k
@@ -419,9 +414,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             Case 4
 
                 LissageTrend = TrendH(1)
-                Dim X = XC
-                Dim Y = YC
-                BXF(15, X, Y)
+                RemplirMonomes(15, XC, YC)
                 For k As Long = 2 To 15
                     LissageTrend = LissageTrend + (TrendH(k) * TrendB(k))
                 Next k
@@ -438,10 +431,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
     ''' 3, 4, 6, 9. Entries beyond Nsize keep their previous values, so callers read only 1 to
     ''' Nsize.
     ''' </summary>
-    Private Sub BXF(Nsize As Long, XT As Double, YT As Double)
-
-        Dim X = XT
-        Dim Y = YT
+    Private Sub RemplirMonomes(Nsize As Long, X As Double, Y As Double)
 
         TrendB(1) = 1
         TrendB(2) = X
