@@ -41,7 +41,6 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         'CODES DES ERREURS
         'False : aucune erreur
         'True : une erreur
-        Dim Pasoubli As Boolean = True
 
         'initialement dans l'btnAfficherGD_Click
         If kNiveau <> 3 Then
@@ -50,9 +49,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             ' When kNiveau is 3, the grid, values and classes from the previous run are only
             ' redrawn. Otherwise the steps run in order: select circles, build the grid, compute
             ' the values, then class them.
-            Dim TexteGrapheur As String = ""
-            TexteGrapheur = RechercheResource("T0430")
-            Fform1.GroupBox2.Text = TexteGrapheur
+            Fform1.GroupBox2.Text = RechercheResource("T0430")
 
             'REGLAGES DE BASE
             Fform1.NumericUpDown5.Value = 20 'grosseur du maillage
@@ -72,14 +69,13 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         RegionHabillage.MakeEmpty()
         YaRegionHabillage = False
         C8i_LissagesRegionHabillage(RegionHabillage, YaRegionHabillage)
-        ' ErreurCalculGradient is Boolean and Pasoubli is always True, so the second case is the
-        ' error branch. When the computation aborted, only the message is shown and nothing is
-        ' drawn.
+        ' When the computation aborted (ErreurCalculGradient True), only the message is shown and
+        ' nothing is drawn.
         Select Case ErreurCalculGradient
             Case False
                 'affichage de la surface coupee par la region d'lissage
                 C8f_LissagesTracer(TypeAffichage, RegionHabillage, YaRegionHabillage)
-            Case Pasoubli
+            Case True
                 MsgBox(RechercheResource("T0431") & vbCrLf & RechercheResource("T0432"), MsgBoxStyle.Critical, "Rennodex")
         End Select
 
@@ -260,9 +256,9 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                         Exit Sub 'pb
                     End If
                     Dim xdist As Double = Math.Sqrt(xdiffx2 + xdiffy2)
-                    Dim xdist2 As Double = xdist ^ idpower
+                    Dim PoidsDistance As Double = xdist ^ idpower
                     'ajout à somme totale
-                    xsommenume = xsommenume + (zFenetre(ai) * xdist2)
+                    xsommenume = xsommenume + (zFenetre(ai) * PoidsDistance)
                 Next
 
                 'parcours de la fenetre de parcours   (dst, val)
@@ -280,7 +276,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                         Exit Sub
                     End If
                     Dim xdist As Double = Math.Sqrt(xdiffx2 + xdiffy2)
-                    Dim xdist2 As Double = xdist ^ idpower
+                    Dim PoidsDistance As Double = xdist ^ idpower
                     '
                     'pour eviter div par zero
                     If xsommenume = 0.0# Then
@@ -292,9 +288,9 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                     ' 0.75 and 0.25, so the cell gets 0.75. Values above zero are the only ones
                     ' kept by C9b_HuffDefinir, so results lie between 0 and 1, which is what the
                     ' twenty bands assume.
-                    Dim xnumdenxnume As Double = (zFenetre(ai) * xdist2) / xsommenume
+                    Dim PartInfluence As Double = (zFenetre(ai) * PoidsDistance) / xsommenume
                     'maximum des influences
-                    xgradentCel = Math.Max(xgradentCel, xnumdenxnume)
+                    xgradentCel = Math.Max(xgradentCel, PartInfluence)
                 Next
 
                 '----resultat a cellule courante
