@@ -42,13 +42,11 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim XminEcran As Double, XmaxEcran As Double, YmaxEcran As Double, YminEcran As Double
         XminEcran = XminEcranTousCalques : XmaxEcran = XmaxEcranTousCalques : YminEcran = XminEcranTousCalques : YmaxEcran = YmaxEcranTousCalques
         ' Coefficient d'exposant
-        Dim Ncoef As Double
+        Dim Exposant As Double
         ' Val gives 0 for empty or non-numeric text, and that becomes the default exponent 2.
         ' Values above 5 are capped at 5.
-        Ncoef = Val(Fform1.ComboBox2.Text) : Select Case Ncoef : Case 0 : Ncoef = 2 : Case Is > 5 : Ncoef = 5
+        Exposant = Val(Fform1.ComboBox2.Text) : Select Case Exposant : Case 0 : Exposant = 2 : Case Is > 5 : Exposant = 5
         End Select
-        Dim Exposant As Double
-        Exposant = Ncoef
         '
         'Marge : Cote de la maille pour la recherche du sommet de l'inconu
         Dim MargeCvg As Double
@@ -333,7 +331,6 @@ L24:                    ' Si le rayon du cercle est inférieur à l'intervalle m
                             MarquageCarte = NItMilLimite / RayonCs
                         End If
                         If MarquageCarte = 0 Then ErreurCalculLimite = True : Exit Sub
-                        If MarquageCarte = 0 Then ErreurCalculLimite = True : Exit Sub
                         NbreItMil = (Int(360 * MarquageAngle / MarquageCarte) + 1)
 L25:                    ' On part du centre
                         ValeurB = 2
@@ -440,16 +437,16 @@ L25:                    ' On part du centre
         Dim Crayon As New Pen(Color.White)
         Crayon.Width = 1
         '
-        Dim MachinClecked As Object
+        Dim Controle As Object
         ' The pen takes the colour of the first checked control in Panel24. It stays white if none
         ' is checked. Checked and BackColor are resolved at run time.
-        For Each MachinClecked In Fform1.Panel24.Controls
-            If MachinClecked.checked = True Then
-                Crayon.Color = MachinClecked.backcolor
+        For Each Controle In Fform1.Panel24.Controls
+            If Controle.checked = True Then
+                Crayon.Color = Controle.backcolor
                 HuffPlumeLimitesPost = CouleurContoursGdiToAI(Crayon.Color)
                 Exit For
             End If
-        Next MachinClecked
+        Next Controle
         LimiteMax = UBound(Limites)
         Dim PointAA As New PointF
         If CBool(YaRegionHabillage And (Fform1.CheckBox11.CheckState = CheckState.Checked)) = True Then
