@@ -20,7 +20,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
     ''' </summary>
     Private Sub C8t_BatirCarroyage()
 
-        Fform1.CheckBox7.CheckState = 0
+        Fform1.CheckBox7.CheckState = CheckState.Unchecked
 
         Dim TailleGrille As Long
 
@@ -40,13 +40,13 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         Dim LongueurX = XmaxEcranTousCalques - XminEcranTousCalques
         Dim LongueurY = YmaxEcranTousCalques - YminEcranTousCalques
-        Dim Ltx = LongueurX / TailleGrille
+        Dim LargeurMaille = LongueurX / TailleGrille
         HauteurMaille = LongueurY / TailleGrille
         Dim Indice As Long = 0
 
         For i = 1 To TailleGrille
-            Dim MaillageMinX = XminEcranTousCalques + Ltx * (i - 1)
-            Dim MaillageMaxX = If(i = TailleGrille, XmaxEcranTousCalques, XminEcranTousCalques + Ltx * i)
+            Dim MaillageMinX = XminEcranTousCalques + LargeurMaille * (i - 1)
+            Dim MaillageMaxX = If(i = TailleGrille, XmaxEcranTousCalques, XminEcranTousCalques + LargeurMaille * i)
             For j = 1 To TailleGrille
                 Dim MaillageMinY = YminEcranTousCalques + HauteurMaille * (j - 1)
                 Dim MaillageMaxY = If(j = TailleGrille, YmaxEcranTousCalques, YminEcranTousCalques + HauteurMaille * j)
@@ -59,9 +59,9 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 Dim MinY = C8n_LissagesCalculMaillePost_Y(MaillageMinY)
                 Dim MaxY = C8n_LissagesCalculMaillePost_Y(MaillageMaxY)
                 MaillageElementPost(Indice) = New RectangleF(MinX, MinY, MaxX, MaxY)
-                ' -1.0E+99 marks a cell that has no value yet. C8e_LissageDiscretiserZBornes puts
-                ' such a cell in class 1 because it lies below any bound.
-                MaillageValeur(Indice) = -1.0E+99
+                ' VAL1 (-1.0E+99) marks a cell that has no value yet. C8e_LissageDiscretiserZBornes
+                ' puts such a cell in class 1 because it lies below any bound.
+                MaillageValeur(Indice) = VAL1
             Next j
         Next i
 
@@ -171,17 +171,17 @@ FinTestTypeDonnees:
 
         ' After sorting, equal values sit next to each other, so one pass keeps each distinct
         ' value once.
-        Dim DerniereValeur(NombreValeursPresentes) As String
+        Dim ValeursDistinctes(NombreValeursPresentes) As String
         n = 1
-        DerniereValeur(n) = ValString(1)
+        ValeursDistinctes(n) = ValString(1)
 
         For i = 2 To NombreValeursPresentes
-            If ValString(i) = DerniereValeur(n) Then Continue For
+            If ValString(i) = ValeursDistinctes(n) Then Continue For
             n = n + 1
-            DerniereValeur(n) = ValString(i)
+            ValeursDistinctes(n) = ValString(i)
         Next i
 
-        ReDim Preserve DerniereValeur(n)
+        ReDim Preserve ValeursDistinctes(n)
 
         Fform1.Panel30.Controls.Clear()
 
@@ -189,8 +189,8 @@ FinTestTypeDonnees:
 
             Dim ck As New CheckBox
             Fform1.Panel30.Controls.Add(ck)
-            ck.Text = DerniereValeur(i)
-            ck.CheckState = 1
+            ck.Text = ValeursDistinctes(i)
+            ck.CheckState = CheckState.Checked
             ck.Height = 16
             ck.Width = 150
             ' A 17-pixel step leaves a 1-pixel gap between 16-pixel boxes.
@@ -227,7 +227,7 @@ FinTestTypeDonnees:
         Dim Region(nCellules) As Region
         Dim chemin As New GraphicsPath
         Dim Indice As Long = 0
-        Dim NomFichier As String
+        Dim NomVariable As String
         Dim NumElementsTotal As Long
         Dim id2 As String
         Dim PointCentre As PointF
@@ -243,8 +243,8 @@ FinTestTypeDonnees:
 
         With FondAI(CalqueCarteCercle)
             Fform1.PictureBox3.Hide()
-            NomFichier = "Huff Exp." & Fform1.ComboBox2.Text & " " & NomVarStatSansType(NumVarSelectCercle)
-            Fform1.GroupBox2.Text = RechercheResource("T0541") & " " & RechercheResource("T1091") & " " & NomFichier
+            NomVariable = "Huff Exp." & Fform1.ComboBox2.Text & " " & NomVarStatSansType(NumVarSelectCercle)
+            Fform1.GroupBox2.Text = RechercheResource("T0541") & " " & RechercheResource("T1091") & " " & NomVariable
             BarreInitialiser_Form1(NumElementsEnCours)
             For Enreg = 1 To NumElementsEnCours
                 BarreMAJ_Form1(Enreg)
@@ -305,13 +305,13 @@ FinTestTypeDonnees:
         NumLignesFichierStat = NumElementsTotal
 
         For i = 1 To NumElementsEnCours
-            Dim NomEnCours = TabloIdentifiantsEnCours(i)
+            Dim IdenEnCours = TabloIdentifiantsEnCours(i)
             ' Values are rounded to 4 decimals, so 0.123456 becomes 0.1235.
             TabloValeurs(i) = Math.Round(TabloValeurs(i), 4)
-            MettreAJourVariableEstimHuff(NomEnCours, TabloValeurs(i))
+            MettreAJourVariableEstimHuff(IdenEnCours, TabloValeurs(i))
         Next i
 
-        Fform1.CheckBox33.CheckState = 0
+        Fform1.CheckBox33.CheckState = CheckState.Unchecked
 
         Application.DoEvents()
 
@@ -354,15 +354,15 @@ FinTestTypeDonnees:
     ''' contains it.
     ''' </summary>
     Private Function HuffProbPoint(ByVal PointCentre As PointF, ByVal Maillage() As Region) As Double
-        Dim SommeEnergies As Double = 0
+        Dim ValeurCellule As Double = 0
         Dim Indice As Long = 0
         While Indice < nCellules
             Indice += 1
             If Maillage(Indice).IsVisible(PointCentre) = False Then Continue While
-            SommeEnergies = MaillageValeur(Indice)
+            ValeurCellule = MaillageValeur(Indice)
             Exit While
         End While
-        Return SommeEnergies
+        Return ValeurCellule
     End Function
 
     ''' <summary>
@@ -371,11 +371,11 @@ FinTestTypeDonnees:
     ''' </summary>
     Public Sub C8e_LissageDiscretiserZBornes()
 
-        Dim TablEffectifs(20) As Long, TailleGrille As Integer
+        Dim TablEffectifs(20) As Long, NombreClasses As Integer
         ReDim MaillageElementClasse(nCellules)
 
-        TailleGrille = Fform1.NumericUpDown22.Value
-        ReDim Born(TailleGrille)
+        NombreClasses = Fform1.NumericUpDown22.Value
+        ReDim Born(NombreClasses)
 
         Dim ControlesBornes As Object = Fform1.Panel64.Controls
         Dim n As Long = -1
@@ -396,7 +396,7 @@ FinTestTypeDonnees:
         End If
 
         If Indice > 0 Then ' cas du log
-            For i = 0 To TailleGrille
+            For i = 0 To NombreClasses
                 Dim x = Born(i)
                 If x > 0.0 Then x = Math.Log(x)
                 Born(i) = x
@@ -412,12 +412,12 @@ FinTestTypeDonnees:
             ' A value equal to a bound falls in the lower class. With bounds 0, 10, 20, the value
             ' 10 goes to class 1 and 10.5 goes to class 2. Values below Born(0) go to class 1.
             Select Case Valeur
-                Case Is > Born(TailleGrille)
-                    Classe = TailleGrille
+                Case Is > Born(NombreClasses)
+                    Classe = NombreClasses
                 Case Is < Born(0)
                     Classe = 1
                 Case Else
-                    For i = 1 To TailleGrille
+                    For i = 1 To NombreClasses
                         If Valeur > Born(i) Then Continue For
                         Classe = i
                         Exit For
