@@ -15,8 +15,6 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim DistInterXD As Double
         Dim CoeffDirecteur As Double
 
-        PasIntermedPositif = PasIntermedPositif
-
         PasIntermedNegatif = PasIntermedPositif * -1
 
         NbrPointsTotal = Levels(NumNiveau).Count
@@ -258,11 +256,11 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim PinceauContourLegende As New Pen(Color.Black)
         Dim FirstCodeColor As Boolean = True
         Dim NumCoul As Integer
-        Dim EpaiCourbePrinc As Integer
+        Dim NombreClasses As Integer
         Dim PointDepart As PointF
         Dim PointArrivee As PointF
-        Dim ValeurNivInitiale As Long
-        Dim Declivite As Double
+        Dim NbPointsCourbe As Long
+        Dim Elevation As Double
         Dim IndiceNivInitial As Long
         Dim ListXPtsFlot() As Single
         Dim ListYPtsFlot() As Single
@@ -280,19 +278,19 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             End If
         Next
 
-        EpaiCourbePrinc = Convert.ToInt32(Fform1.NumericUpDown5.Value)
+        NombreClasses = Convert.ToInt32(Fform1.NumericUpDown5.Value)
 
         For icourb As Long = 0 To ListArrayX.Count() - 1
 
             ' These are the header values: the point count (X) and the elevation (Y).
-            ValeurNivInitiale = ListArrayX.Item(icourb).Get(0)
-            Declivite = ListArrayY.Item(icourb).Get(0)
+            NbPointsCourbe = ListArrayX.Item(icourb).Get(0)
+            Elevation = ListArrayY.Item(icourb).Get(0)
 
             ' The class is the first bound the elevation does not exceed. Example: Born =
             ' {10,20,30} and elevation 15 give class 1. If no bound matches, IndiceNivInitial
             ' keeps the value from the previous curve (0 for the first).
             For indexID As Long = 1 To UBound(Born)
-                If Declivite <= Born(indexID - 1) Then
+                If Elevation <= Born(indexID - 1) Then
                     IndiceNivInitial = indexID - 1
                     Exit For
                 End If
@@ -300,11 +298,11 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
             ' The colour tables are indexed by the number of classes (NumericUpDown5) and then by
             ' the class index.
-            PinceauContourLegende = New Pen(Color.FromArgb(CouleurLissage_R(EpaiCourbePrinc, IndiceNivInitial), CouleurLissage_G(EpaiCourbePrinc, IndiceNivInitial), CouleurLissage_B(EpaiCourbePrinc, IndiceNivInitial)))
+            PinceauContourLegende = New Pen(Color.FromArgb(CouleurLissage_R(NombreClasses, IndiceNivInitial), CouleurLissage_G(NombreClasses, IndiceNivInitial), CouleurLissage_B(NombreClasses, IndiceNivInitial)))
             PinceauContourLegende.Width = Fform1.NumericUpDown24.Value
 
-            ReDim ListXPtsFlot(ValeurNivInitiale)
-            ReDim ListYPtsFlot(ValeurNivInitiale)
+            ReDim ListXPtsFlot(NbPointsCourbe)
+            ReDim ListYPtsFlot(NbPointsCourbe)
 
             Dim Ind As Long
             Ind = -1
@@ -313,7 +311,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             ' count.
             For Each indexPtX As Double In ListArrayX.Item(icourb)
                 Ind += 1
-                If Ind > ValeurNivInitiale Then
+                If Ind > NbPointsCourbe Then
                     Exit For
                 End If
                 ListXPtsFlot(Ind) = Convert.ToSingle(indexPtX)
@@ -323,7 +321,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
             For Each indexPtY As Double In ListArrayY.Item(icourb)
                 Ind += 1
-                If Ind > ValeurNivInitiale Then
+                If Ind > NbPointsCourbe Then
                     Exit For
                 End If
                 ListYPtsFlot(Ind) = Convert.ToSingle(indexPtY)
@@ -418,14 +416,14 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Dim NomVariable As String = NomVarStatSansType(NumVarSelectCouleur) ' gere le cas ou l'utilisateur change de variable en cours de visualisation et que le timer verifiant l'inactivite dclenche de nouveau un affichage
         AffichageCarte.DrawString(NomVariable, FontBox, PinceauTexteLegende, TitreLegendeX, TitreLegendeY)
 
-        Dim NumIntervALLE As Integer
+        Dim NombreClasses As Integer
 
         ' The class count comes from NumericUpDown22 when GroupBox38 is enabled, otherwise from
         ' NumericUpDown5.
         If Fform1.GroupBox38.Enabled = True Then
-            NumIntervALLE = Fform1.NumericUpDown22.Value
+            NombreClasses = Fform1.NumericUpDown22.Value
         Else
-            NumIntervALLE = Fform1.NumericUpDown5.Value
+            NombreClasses = Fform1.NumericUpDown5.Value
         End If
 
         If YaAffichageMultiple = True Then
@@ -439,7 +437,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         ' Rows go from the highest class down to 1, each heightRect*0.9 below the previous one.
         ' Class 0 gets no row.
-        For NumCateg As Long = NumIntervALLE - 1 To 1 Step -1
+        For NumCateg As Long = NombreClasses - 1 To 1 Step -1
             TitreLegendeX = XLegende
             TitreLegendeY = BaseTitreLegendeY + heightRect * 0.9
 
@@ -448,37 +446,35 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             AffichageCarte.FillRectangle(PinceauxChoro(NumCateg), New Rectangle(TitreLegendeX, TitreLegendeY, widthRect, Convert.ToInt32(Fform1.NumericUpDown24.Value)))
 
             BaseTitreLegendeY = TitreLegendeY
-            TitreLegendeY = BaseTitreLegendeY
 
             TitreLegendeX = XLegende + widthRect * 1.2
 
             PinceauTexteLegende = New SolidBrush(Color.Black)
 
-            Dim ValeurStrEstim As Double = Born(NumCateg)
-            Dim NomVariable2 As String = NomVarStatSansType(NumVarSelectCouleur)
+            Dim ValeurBorne As Double = Born(NumCateg)
 
             Dim TestDensi As Long
             ' Variable names containing DENSI or DICHT have their bounds passed through Math.Exp
             ' before display.
-            TestDensi = InStr(1, UCase(NomVariable2), "DENSI")
+            TestDensi = InStr(1, UCase(NomVariable), "DENSI")
 
             If TestDensi = 0 Then
-                TestDensi = InStr(1, UCase(NomVariable2), "DICHT")
+                TestDensi = InStr(1, UCase(NomVariable), "DICHT")
             End If
 
             If TestDensi > 0 Then
                 Try
-                    ValeurStrEstim = Math.Exp(ValeurStrEstim)
+                    ValeurBorne = Math.Exp(ValeurBorne)
                 Catch
                 End Try
             End If
 
             ' Example: 3.14159 is shown as 3.14.
-            ValeurStrEstim = Math.Round(ValeurStrEstim, 2)
+            ValeurBorne = Math.Round(ValeurBorne, 2)
 
             ' The label is raised by a quarter of the swatch height so it lines up with the
             ' swatch.
-            AffichageCarte.DrawString(ValeurFormat(ValeurStrEstim), FontValeursBox, PinceauTexteLegende, TitreLegendeX, CInt(TitreLegendeY - heightRect / 4))
+            AffichageCarte.DrawString(ValeurFormat(ValeurBorne), FontValeursBox, PinceauTexteLegende, TitreLegendeX, CInt(TitreLegendeY - heightRect / 4))
 
         Next NumCateg
 
