@@ -34,7 +34,7 @@ Partial Module TRACER_CARTES_ECRAN
 
     Private Sub AfficherDataClic(ByVal PointClic As Drawing.PointF, ByVal IdenClic As String, ByVal NomClic As String, ByVal NomVarCouleur As String)
         ' au right clic de la souris
-        Dim NumVarCouleur As Long
+        Dim NumLigneClic As Long
 
         Dim NouvelleLigneVariable(NumVarStat) As String
         Dim NouvelleLigneValeurs(NumVarStat) As String
@@ -47,28 +47,27 @@ Partial Module TRACER_CARTES_ECRAN
             Fform1.ListBox9.Items.Add(IdenClic)
             If NomClic <> "" Then Fform1.ListBox9.Items.Add(NomClic)
 
-            ' First row whose Iden matches wins. With none, NumVarCouleur stays 0, the panel is
+            ' First row whose Iden matches wins. With none, NumLigneClic stays 0, the panel is
             ' hidden and nothing is copied.
             For KObs As Long = 1 To NumLignesFichierStat
                 If TabloStat(KObs).Iden = IdenClic Then
-                    NumVarCouleur = KObs : Exit For
+                    NumLigneClic = KObs : Exit For
                 End If
             Next
 
-            If NumVarCouleur <= 0 Then
+            If NumLigneClic <= 0 Then
                 Fform1.Panel49.Hide()
                 Exit Try
             End If
 
 
             Dim LigneNomsVariables As String = ""
-            Dim Decimal_Ou_Non As Object = False
             For KChamp As Long = 1 To NumVarStat
                 Dim [Type] As String = TypeStat(KChamp)
                 LigneNomsVariables = NomVarStatSansType(KChamp)
                 NouvelleLigneVariable(KChamp) = LigneNomsVariables
-                Dim ValTexte As String = TabloStat(NumVarCouleur).ValeurStat(KChamp)
-                Dim valResume As String = TabloStat(NumVarCouleur).ValeurStat(KChamp)
+                Dim ValTexte As String = TabloStat(NumLigneClic).ValeurStat(KChamp)
+                Dim valResume As String = TabloStat(NumLigneClic).ValeurStat(KChamp)
                 okVariableNom = False
                 okVariableNom = RechercheVariableNom(UCase(LigneNomsVariables))
                 If okVariableNom = False Then
@@ -78,13 +77,13 @@ Partial Module TRACER_CARTES_ECRAN
                         ' Ratio variables whose name contains DENSI or DICHT are passed through
                         ' Math.Exp before display.
                         If TypeStat(KChamp) = "TypeRapport" Then
-                            Dim zzz As Double = Val(ValTexte)
+                            Dim ValeurExp As Double = Val(ValTexte)
                             Dim p As Long = InStr(1, UCase(NomVarStat(KChamp)), "DENSI")
                             If p = 0 Then p = InStr(1, UCase(NomVarStat(KChamp)), "DICHT")
                             If p > 0 Then
                                 Try
-                                    zzz = Math.Exp(zzz)
-                                    ValTexte = zzz.ToString()
+                                    ValeurExp = Math.Exp(ValeurExp)
+                                    ValTexte = ValeurExp.ToString()
                                 Catch
                                 End Try
                             End If
@@ -100,11 +99,7 @@ Partial Module TRACER_CARTES_ECRAN
                         ValTexte = Str(val1)
                         Dim p3 As Long = InStr(1, ValTexte, ".")
                         If p3 = 0 Then
-                            If TypeStat(KChamp) <> "TypeRapport" Then
-                                ValTexte = ValTexte
-                            Else
-                                ValTexte &= ".00"
-                            End If
+                            If TypeStat(KChamp) = "TypeRapport" Then ValTexte &= ".00"
                         End If
                         If Len(ValTexte) = p3 + 1 Then ValTexte &= "0"
                     End If
@@ -115,7 +110,6 @@ Partial Module TRACER_CARTES_ECRAN
                 Else
                     NouvelleLigneValeurs(KChamp) = ValTexte
                 End If
-                LigneNomsVariables = NouvelleLigneValeurs(KChamp)
             Next
             Dim LigneVariable As String = "Iden"
             If NomClic <> "" Then LigneVariable &= vbTab & RechercheResource("T0602")
@@ -126,15 +120,14 @@ Partial Module TRACER_CARTES_ECRAN
             ' their data row under the existing text, building one table.
             If Clipboard.ContainsText() = False Then
                 Clipboard.SetText(LigneVariable)
-                LigneVariable = ""
             End If
             LigneVariable = IdenClic
             If NomClic <> "" Then LigneVariable &= vbTab & NomClic
             For K As Long = 1 To NumVarStat
                 ' Only the first dot becomes a comma. Str's leading space stays in the copied
                 ' value.
-                Dim aaa As String = Replace(NouvelleLigneValeurs(K), ".", ",", 1, 1)
-                LigneVariable &= vbTab & aaa
+                Dim ValeurCopiee As String = Replace(NouvelleLigneValeurs(K), ".", ",", 1, 1)
+                LigneVariable &= vbTab & ValeurCopiee
             Next
 
             LigneVariable = Clipboard.GetText() & vbCrLf & LigneVariable
