@@ -151,7 +151,7 @@ Partial Module TRACER_CARTES_ECRAN
             ixScreen = CInt(dXdebScreen)
             iyScreen = iy + HauteurCarre * 0.5
             AffichageCarte.FillRectangle(PinceauxChoro(NumPinceau), New Rectangle(ixScreen, iyScreen, LargeurCarre, HauteurCarre))
-            AffichageCarte.DrawRectangle(Stylo, New Rectangle(CInt(ixScreen), CInt(iyScreen), CInt(LargeurCarre), CInt(HauteurCarre)))
+            AffichageCarte.DrawRectangle(Stylo, New Rectangle(ixScreen, iyScreen, CInt(LargeurCarre), CInt(HauteurCarre)))
 
             iy = iyScreen + HauteurCarre * 1.2
             iyScreen = iy
@@ -181,7 +181,7 @@ Partial Module TRACER_CARTES_ECRAN
 
             ixScreen = CInt(dXdebScreen)
             iyScreen = CInt(iy + HauteurCarre * 0.5)
-            AffichageCarte.DrawRectangle(Stylo, New Rectangle(CInt(ixScreen), CInt(iyScreen), CInt(LargeurCarre), CInt(HauteurCarre)))
+            AffichageCarte.DrawRectangle(Stylo, New Rectangle(ixScreen, iyScreen, CInt(LargeurCarre), CInt(HauteurCarre)))
 
             iy = iyScreen + HauteurCarre * 1.2
             ' The label is raised 0.8 box heights above the new iy so that it sits level with the
