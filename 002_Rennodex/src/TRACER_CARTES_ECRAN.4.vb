@@ -65,7 +65,6 @@ Partial Module TRACER_CARTES_ECRAN
 
 
     Private Sub PointeurSurCarteChoro(ByVal PointClic As PointF)
-        Dim NumMultiple As Boolean = True
 
         If CarteChoro Is Nothing Then Exit Sub
         Dim NomVar As String = NomVarStatSansType(NumVarSelectCouleur)
@@ -93,7 +92,7 @@ Partial Module TRACER_CARTES_ECRAN
                     Select Case YaAffichageMultiple
                         ' With several maps shown at once (the True case), the title gets only the
                         ' identifier and name, with no statistic value.
-                        Case NumMultiple
+                        Case True
                             Fform1.Text = IdChoro
                             ' A path and a region are created for each area, so every branch
                             ' disposes them. Only the first area in array order that contains the
@@ -112,7 +111,7 @@ Partial Module TRACER_CARTES_ECRAN
                                 Case "TypeRapport"
 
                                     Dim ValeurStat As Double
-                                    ValeurStat = Round(CDbl(Val(.ValeurStatChoro)), 2)
+                                    ValeurStat = Round(Val(.ValeurStatChoro), 2)
 
                                     ' -1.0E+99 marks a missing value. Rounding to 2 decimals
                                     ' leaves it unchanged, so the comparison still matches.
@@ -132,9 +131,9 @@ Partial Module TRACER_CARTES_ECRAN
                                             ' This re-reads the unrounded value, so Exp is applied
                                             ' before rounding. Any exception is swallowed and
                                             ' whatever value was computed so far is shown.
-                                            ValeurStat = CDbl(Val(.ValeurStatChoro))
+                                            ValeurStat = Val(.ValeurStatChoro)
                                             ValeurStat = Exp(ValeurStat)
-                                            ValeurStat = CDbl(Round(ValeurStat, 2))
+                                            ValeurStat = Round(ValeurStat, 2)
                                         Catch ex As Exception
                                         End Try
                                     End If
@@ -180,7 +179,6 @@ Partial Module TRACER_CARTES_ECRAN
 
 
     Private Sub PointeurSurCarteCercles(ByVal PointClic As PointF)
-        Dim NumMultiple As Boolean = True
 
         If CarteEnCercles Is Nothing Then Exit Sub
         Dim Tolerance As Long = 3
@@ -209,7 +207,7 @@ Partial Module TRACER_CARTES_ECRAN
                     If .NomCercle <> "" Then IdCercle = IdCercle + " " + .NomCercle
 
                     Select Case YaAffichageMultiple
-                        Case NumMultiple
+                        Case True
                             Fform1.Text = IdCercle
                             ' The routine exits here, so the title-reset code at the end of the
                             ' routine is never reached after a hit.
@@ -237,7 +235,7 @@ Partial Module TRACER_CARTES_ECRAN
 
                                         Case "TypeRapport"
 
-                                            ValeurStat = Round(CDbl(Val(.ValeurStatCouleur)), 2)
+                                            ValeurStat = Round(Val(.ValeurStatCouleur), 2)
 
                                             If ValeurStat = -1.0E+99 Then
                                                 IdCercle = IdCercle + RechercheResource("T0283") + "]"
@@ -248,9 +246,9 @@ Partial Module TRACER_CARTES_ECRAN
                                             If i = 0 Then i = InStr(UCase(NomVarStat(NumVarSelectCouleur)), "DICHT")
                                             If i > 0 Then
                                                 Try
-                                                    ValeurStat = CDbl(Val(.ValeurStatCouleur))
+                                                    ValeurStat = Val(.ValeurStatCouleur)
                                                     ValeurStat = Exp(ValeurStat)
-                                                    ValeurStat = CDbl(Round(ValeurStat, 2))
+                                                    ValeurStat = Round(ValeurStat, 2)
                                                 Catch ex As Exception
                                                 End Try
                                             End If
@@ -291,7 +289,7 @@ Partial Module TRACER_CARTES_ECRAN
                                                 ' to 2 decimals, unlike the other branches, which
                                                 ' re-read the raw value.
                                                 ValeurStat = Exp(ValeurStat)
-                                                ValeurStat = CDbl(Round(ValeurStat, 2))
+                                                ValeurStat = Round(ValeurStat, 2)
                                             Catch ex As Exception
                                             End Try
                                         End If
