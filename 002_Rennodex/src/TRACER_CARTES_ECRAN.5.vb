@@ -111,7 +111,7 @@ Partial Module TRACER_CARTES_ECRAN
             End If
         Next
 
-        Dim [Event] As String = RechercheResource("T0219") ''Nombre de classes =
+        Dim TexteNombreClasses As String = RechercheResource("T0219") ''Nombre de classes =
         Dim s2 As String
         ' s2 takes whichever end of the sorted list has the larger magnitude, rounded after the
         ' shift. Ends of -12.3 and 8 give Str(13), which is " 13" with a leading space.
@@ -121,7 +121,7 @@ Partial Module TRACER_CARTES_ECRAN
             s2 = Str(Math.Round(Math.Abs(CarteEnCercles(NumCercle).ValeurStatCercleSignee + 1), 0))
         End If
 
-        Fform1.Label5.Text = [Event] & s2
+        Fform1.Label5.Text = TexteNombreClasses & s2
         Fform1.Label5.Show()
 
         If Fform1.CheckBox21.CheckState <> CheckState.Checked Then ''Ne pas redéfinir nclasses dans le mode Diapo
