@@ -1,12 +1,11 @@
 Partial Module TRACER_CARTES_ECRAN
 
     Private Sub C3c_CerclesCalibrer()
-        Dim Multi As Boolean = True
         Dim RefTaille As Double = FICHIER_UTILITAIRES.Fform1.NumericUpDown3.Value
         Dim RefAbs As Double
         ' Entries run from index 1 to the upper bound, so index 0 is never sized.
         Dim N As Long = UBound(CarteEnCercles)
-        If FICHIER_UTILITAIRES.Fform1.CheckBox22.CheckState = 0 Then
+        If FICHIER_UTILITAIRES.Fform1.CheckBox22.CheckState = CheckState.Unchecked Then
             ' Only the first and last entries are compared, so this is the largest value only when
             ' the array is ordered by value.
             If CarteEnCercles(N).ValeurStatCercleAbs < CarteEnCercles(1).ValeurStatCercleAbs Then
@@ -20,18 +19,10 @@ Partial Module TRACER_CARTES_ECRAN
         End If
 
         Dim RapportMax, RapportAbs As Double
-        Dim AxeYMulti As Integer
-        Dim Q As Double
         If FICHIER_UTILITAIRES.Fform1.RadioButton52.Checked = True Then
             RapportMax = RacineCubique(Math.Abs(RefAbs))
-            If AxeYMulti = 1 Then
-                RapportMax = RacineCubique(Math.Abs(Q))
-            End If
         Else
             RapportMax = Math.Sqrt(Math.Abs(RefAbs))
-            If AxeYMulti = 1 Then
-                RapportMax = Math.Sqrt(Math.Abs(Q))
-            End If
         End If
         ' A zero reference would divide by zero. With 1, each radius is the root of its value
         ' times the reference size.
@@ -55,9 +46,9 @@ Partial Module TRACER_CARTES_ECRAN
                         R = RapportAbs * RefTaille
                         .RayonCercleEcran = R
                         .RayonCercleAI = .RayonCercleEcran * Facteur_AI_EcranX
-                    ' Multi is True. The multiple-map radius uses the base size, and the screen
-                    ' and export radii use double that size.
-                    Case Multi
+                    ' The multiple-map radius uses the base size, and the screen and export radii
+                    ' use double that size.
+                    Case True
                         R = RapportAbs * RefTaille
                         .RayonCercleEcranMulti = R
                         R = RapportAbs * (RefTaille * 2)
