@@ -25,7 +25,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim collection, c, recup As Object
 
         Dim AiContoursBidon As String
-        Dim GdiContoursNoir As String
+        Dim AiContours As String
         Dim AiContoursBlanc, AiContoursNoirTitre As String
         Dim AiSurfacesBleues As String
         Dim AiSurfacesRouges As String
@@ -38,11 +38,11 @@ Partial Module TRACER_CARTES_ECRAN
         Dim Rayon As Double
         Dim xlg As Integer
         Dim ylg As Integer
-        Dim tempx As Double
+        Dim ValeurArrondie As Double
         Dim PosCercle As Long, RayonEcran As Double, Ecart As Double
         Dim Numero As Long
         Dim gfx As Object
-        Dim DX, DY, dgx As Integer
+        Dim HautCercle, GaucheCercle, DiametreCercle As Integer
 
         Dim I As Long
         Dim Cote As Double
@@ -110,7 +110,6 @@ Partial Module TRACER_CARTES_ECRAN
 
         ' These strings are the same colours in the form used for vector export, and they are
         ' stored per row in LegendeCarteCercle.
-        GdiContoursNoir = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(pencontour.Color)
         AiContoursBidon = "0 0 0 Xa"
         AiContoursBlanc = "1 1 1 Xa"
         AiContoursNoirTitre = "0 0 0 XA"
@@ -123,7 +122,7 @@ Partial Module TRACER_CARTES_ECRAN
         AiContoursRouges = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(penrouge.Color)
         AiSurfacesRougesCercles = ENREGISTRER_CARTES_AI.CouleurSurfacesGdiToAI(pencontourcercles.Color)
 
-        GdiContoursNoir = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(pencontour.Color)
+        AiContours = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(pencontour.Color)
         AiContoursNoirCercles = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(Quadrille.Color)
 
 
@@ -227,12 +226,12 @@ Partial Module TRACER_CARTES_ECRAN
         '
         ' Valeur maximale du cercle 1 (sans decimale)
         '
-        tempx = Round(CarteEnCercles(Numero).ValeurStatCercleAbs, 0)
+        ValeurArrondie = Round(CarteEnCercles(Numero).ValeurStatCercleAbs, 0)
 
         '
         ' Place d'écriture de la plus grande valeur
         ' 
-        gfx = AffichageCarte.MeasureString(RTrim(Str(tempx)), txt)
+        gfx = AffichageCarte.MeasureString(RTrim(Str(ValeurArrondie)), txt)
 
         If YaAffichageMultiple = False Then
 
@@ -288,9 +287,10 @@ Partial Module TRACER_CARTES_ECRAN
 
                 c = Fform1.Panel7.Controls(Posi)
 
-                ' The rounded signed value is kept in tempx for the text drawn after the circle.
-                tempx = Round(.ValeurStatCercleSignee, 0)
-                c.text = tempx
+                ' The rounded signed value is kept in ValeurArrondie for the text drawn after the
+                ' circle.
+                ValeurArrondie = Round(.ValeurStatCercleSignee, 0)
+                c.text = ValeurArrondie
 
 
                 c = Fform1.Panel7.Controls(Posi + 2)
@@ -305,7 +305,7 @@ Partial Module TRACER_CARTES_ECRAN
 
             ' The export data is filled for all six rows, even those whose check box is not set.
             LegendeCarteCercle(I).RayonCercleAI = CarteEnCercles(PosCercle).RayonCercleAI
-            LegendeCarteCercle(I).ValeurStatCercleSignee = tempx
+            LegendeCarteCercle(I).ValeurStatCercleSignee = ValeurArrondie
             LegendeCarteCercle(I).PositionCercle = PosCercle
             LegendeCarteCercle(I).NomCercle = txt2
             LegendeCarteCercle(I).Disque = CarteEnCercles(PosCercle).Disque
@@ -324,18 +324,16 @@ Partial Module TRACER_CARTES_ECRAN
 
             c = Fform1.Panel7.Controls(Posi)
 
-            ' A checkstate of 1 means checked. Unchecked rows draw no circle and do not move ylg
-            ' down.
-            If c.checkstate = 1 Then
+            ' Unchecked rows draw no circle and do not move ylg down.
+            If c.checkstate = CheckState.Checked Then
 
                 ylg += 6
-                DX = ylg
-                ' DX holds the vertical position and DY the horizontal one, so the drawing calls
-                ' take (DY, DX). Each circle is centred on the column xlg + Rayon. For example,
-                ' Rayon 40 and RayonEcran 10 give a left edge of xlg + 30 and a diameter of 20.
-                DY = xlg + Rayon - RayonEcran
+                HautCercle = ylg
+                ' Each circle is centred on the column xlg + Rayon. For example, Rayon 40 and
+                ' RayonEcran 10 give a left edge of xlg + 30 and a diameter of 20.
+                GaucheCercle = xlg + Rayon - RayonEcran
 
-                dgx = RayonEcran * 2
+                DiametreCercle = RayonEcran * 2
 
                 Select Case _INITIALISATIONS.Negatif_Positif_Cercles
                     Case 1
@@ -345,12 +343,12 @@ Partial Module TRACER_CARTES_ECRAN
                         If CarteEnCercles(PosCercle).Disque = True Then
                             If Fform1.RadioButton52.Checked = True Then
                                 graph_path2.Reset()
-                                graph_path2.AddEllipse(DY, DX, dgx, dgx)
+                                graph_path2.AddEllipse(GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
 
                                 ' afinement de la couleur du losange
                                 pathgradientbrush = New System.Drawing.Drawing2D.PathGradientBrush(graph_path2)
-                                centerpoint.X = DY
-                                centerpoint.Y = DX
+                                centerpoint.X = GaucheCercle
+                                centerpoint.Y = HautCercle
                                 pathgradientbrush.CenterPoint = centerpoint
                                 pathgradientbrush.CenterColor = Color.White
                                 pos(0) = pencontourcercles.Color
@@ -358,26 +356,26 @@ Partial Module TRACER_CARTES_ECRAN
                                 pathgradientbrush.SurroundColors = pos
 
                                 ' trace des cercles 
-                                AffichageCarte.FillEllipse(pathgradientbrush, DY, DX, dgx, dgx)
+                                AffichageCarte.FillEllipse(pathgradientbrush, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                 pathgradientbrush.Dispose()
 
                             Else
 
-                                AffichageCarte.FillEllipse(pencontourcercles, DY, DX, dgx, dgx)
+                                AffichageCarte.FillEllipse(pencontourcercles, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                 LegendeCarteCercle(I).CouleurDisquePost = AiSurfacesRougesCercles
 
                                 ' contours noirs fins
-                                AffichageCarte.DrawEllipse(pencontour, DY, DX, dgx, dgx)
-                                LegendeCarteCercle(I).CouleurCirconferencePost = GdiContoursNoir
+                                AffichageCarte.DrawEllipse(pencontour, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
+                                LegendeCarteCercle(I).CouleurCirconferencePost = AiContours
                             End If
 
                         Else
                             ' trace des cercles 
-                            AffichageCarte.FillEllipse(blanc, DY, DX, dgx, dgx)
+                            AffichageCarte.FillEllipse(blanc, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                             LegendeCarteCercle(I).CouleurDisquePost = AiContoursBlanc
 
                             ' contours noirs epais
-                            AffichageCarte.DrawEllipse(Quadrille, DY, DX, dgx, dgx)
+                            AffichageCarte.DrawEllipse(Quadrille, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                             LegendeCarteCercle(I).CouleurCirconferencePost = AiContoursNoirCercles
 
                         End If
@@ -388,13 +386,13 @@ Partial Module TRACER_CARTES_ECRAN
                         If Fform1.RadioButton52.Checked = True Then
 
                             graph_path2.Reset()
-                            graph_path2.AddEllipse(DY, DX, dgx, dgx)
+                            graph_path2.AddEllipse(GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
 
                             ' afinement de la couleur du losange
                             If _INITIALISATIONS.LegendeCarteCercle(I).ValeurStatCercleSignee >= 0 Then
                                 pathgradientbrush = New System.Drawing.Drawing2D.PathGradientBrush(graph_path2)
-                                centerpoint.X = DY
-                                centerpoint.Y = DX
+                                centerpoint.X = GaucheCercle
+                                centerpoint.Y = HautCercle
                                 pathgradientbrush.CenterPoint = centerpoint
                                 pathgradientbrush.CenterColor = Color.White
                                 pos(0) = rouge.Color
@@ -402,8 +400,8 @@ Partial Module TRACER_CARTES_ECRAN
 
                             Else
                                 pathgradientbrush = New System.Drawing.Drawing2D.PathGradientBrush(graph_path2)
-                                centerpoint.X = DY
-                                centerpoint.Y = DX
+                                centerpoint.X = GaucheCercle
+                                centerpoint.Y = HautCercle
                                 pathgradientbrush.CenterPoint = centerpoint
                                 pathgradientbrush.CenterColor = Color.White
                                 pos(0) = bleu.Color
@@ -411,32 +409,32 @@ Partial Module TRACER_CARTES_ECRAN
                             End If
 
                             ' trace des cercles 
-                            AffichageCarte.FillEllipse(pathgradientbrush, DY, DX, dgx, dgx)
+                            AffichageCarte.FillEllipse(pathgradientbrush, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                             pathgradientbrush.Dispose()
 
                             ' contours noirs fins
-                            AffichageCarte.DrawEllipse(pencontour, DY, DX, dgx, dgx)
+                            AffichageCarte.DrawEllipse(pencontour, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
 
                         Else
                             If CarteEnCercles(PosCercle).Disque = True Then
                                 If LegendeCarteCercle(I).ValeurStatCercleSignee >= 0 Then
 
                                     ' trace des cercles 
-                                    AffichageCarte.FillEllipse(rouge, DY, DX, dgx, dgx)
+                                    AffichageCarte.FillEllipse(rouge, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                     LegendeCarteCercle(I).CouleurDisquePost = AiSurfacesRouges
 
                                     ' contours noirs fins
-                                    AffichageCarte.DrawEllipse(pencontour, DY, DX, dgx, dgx)
-                                    LegendeCarteCercle(I).CouleurCirconferencePost = GdiContoursNoir
+                                    AffichageCarte.DrawEllipse(pencontour, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
+                                    LegendeCarteCercle(I).CouleurCirconferencePost = AiContours
 
                                 Else
                                     ' trace des cercles 
-                                    AffichageCarte.FillEllipse(bleu, DY, DX, dgx, dgx)
+                                    AffichageCarte.FillEllipse(bleu, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                     LegendeCarteCercle(I).CouleurDisquePost = AiSurfacesBleues
 
                                     ' contours noirs fins
-                                    AffichageCarte.DrawEllipse(pencontour, DY, DX, dgx, dgx)
-                                    LegendeCarteCercle(I).CouleurCirconferencePost = GdiContoursNoir
+                                    AffichageCarte.DrawEllipse(pencontour, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
+                                    LegendeCarteCercle(I).CouleurCirconferencePost = AiContours
 
                                 End If
 
@@ -445,7 +443,7 @@ Partial Module TRACER_CARTES_ECRAN
                                 ' Void
                                 If LegendeCarteCercle(I).ValeurStatCercleSignee >= 0 Then
                                     ' trace des cercles 
-                                    AffichageCarte.FillEllipse(blanc, DY, DX, dgx, dgx)
+                                    AffichageCarte.FillEllipse(blanc, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                     LegendeCarteCercle(I).CouleurDisquePost = AiContoursBlanc
                                     ' Outlines are thinner when several maps share the screen.
                                     If YaAffichageMultiple = False Then
@@ -455,12 +453,12 @@ Partial Module TRACER_CARTES_ECRAN
                                     End If
 
                                     ' contours rouges epais
-                                    AffichageCarte.DrawEllipse(penrouge, DY, DX, dgx, dgx)
+                                    AffichageCarte.DrawEllipse(penrouge, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                     LegendeCarteCercle(I).CouleurCirconferencePost = AiContoursRouges
 
                                 Else
                                     ' trace des cercles 
-                                    AffichageCarte.FillEllipse(blanc, DY, DX, dgx, dgx)
+                                    AffichageCarte.FillEllipse(blanc, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                     LegendeCarteCercle(I).CouleurDisquePost = AiContoursBlanc
                                     If YaAffichageMultiple = False Then
                                         penbleu.Width = 4
@@ -469,7 +467,7 @@ Partial Module TRACER_CARTES_ECRAN
                                     End If
 
                                     ' contours bleus epais
-                                    AffichageCarte.DrawEllipse(penbleu, DY, DX, dgx, dgx)
+                                    AffichageCarte.DrawEllipse(penbleu, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                                     LegendeCarteCercle(I).CouleurCirconferencePost = AiContoursBleus
 
                                 End If
@@ -485,16 +483,16 @@ Partial Module TRACER_CARTES_ECRAN
 
                 If CarteEnCercles(PosCercle).Disque = True Then
 
-                    AffichageCarte.FillEllipse(noir, DY, DX, dgx, dgx)
+                    AffichageCarte.FillEllipse(noir, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                     LegendeCarteCercle(I).CouleurDisquePost = AiContoursBidon
                     ' The pen is shared, so this width also stays in force for the circles drawn
                     ' in later rows.
                     pencontour.Width = 1
-                    AffichageCarte.DrawEllipse(pencontour, DY, DX, dgx, dgx)
-                    LegendeCarteCercle(I).CouleurCirconferencePost = GdiContoursNoir
+                    AffichageCarte.DrawEllipse(pencontour, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
+                    LegendeCarteCercle(I).CouleurCirconferencePost = AiContours
                 Else
                     pencontournoir.Width = 3
-                    AffichageCarte.DrawEllipse(pencontournoir, DY, DX, dgx, dgx)
+                    AffichageCarte.DrawEllipse(pencontournoir, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
                     LegendeCarteCercle(I).CouleurCirconferencePost = AiContoursNoirTitre
                 End If
 
@@ -505,23 +503,23 @@ Partial Module TRACER_CARTES_ECRAN
             Try
                 c = Fform1.Panel7.Controls(Posi)
                 If Not c Is Nothing Then
-                    If c.checkstate = 1 Then
-                        gfx = AffichageCarte.MeasureString(RTrim(Str(tempx)), txt)
+                    If c.checkstate = CheckState.Checked Then
+                        gfx = AffichageCarte.MeasureString(RTrim(Str(ValeurArrondie)), txt)
                         ' The value is right-aligned on xleg and placed level with the circle's
                         ' centre, 3 pixels higher.
                         Dim dec1 As Integer = xleg - gfx.width
 
-                        Dim txt3 As String = Str(tempx)
+                        Dim txt3 As String = Str(ValeurArrondie)
 
-                        AffichageCarte.DrawString(txt3, txt, noir, dec1, CInt(DX + RayonEcran - 3))
+                        AffichageCarte.DrawString(txt3, txt, noir, dec1, CInt(HautCercle + RayonEcran - 3))
 
                         ' Colons become spaces inside brackets, so "A:B" is written as " [A B]".
                         txt2 = Replace(txt2, ":", " ")
                         txt3 = " [" & txt2 & "]"
-                        AffichageCarte.DrawString(txt3, txt, noir, xleg + 2, CInt(DX + RayonEcran - 3))
+                        AffichageCarte.DrawString(txt3, txt, noir, xleg + 2, CInt(HautCercle + RayonEcran - 3))
 
                         ' The next row starts 6 pixels below the bottom of this circle.
-                        ylg = DX + dgx
+                        ylg = HautCercle + DiametreCercle
 
                     End If
                 End If
