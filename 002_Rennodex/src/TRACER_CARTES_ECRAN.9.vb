@@ -36,7 +36,7 @@ Partial Module TRACER_CARTES_ECRAN
             HauteurAffichage *= 0.45
         End If
 
-        CarteBitmap = New Bitmap(CInt(LargeurAffichage), CInt(HauteurAffichage))
+        CarteBitmap = New Bitmap(LargeurAffichage, HauteurAffichage)
         'le conteneur graphique:
         AffichageCarte = Graphics.FromImage(CarteBitmap)
 
@@ -303,7 +303,7 @@ Niveau3:
 
         Dim kVariable As String
         Dim kPosit As Long
-        Dim kCldMomentane As Integer
+        Dim NumCouleur As Integer
 
         kVariable = NomVarStatSansType(NumVarSelectCouleur)
         kPosit = InStr(1, kVariable, "CP1 [")
@@ -315,21 +315,21 @@ Niveau3:
         If kPosit = 0 Then kPosit = InStr(1, kVariable, "FAC3 [")
         If kPosit = 0 Then kPosit = InStr(1, kVariable, "FAC4 [")
         ' Only a name that starts with one of these prefixes counts.
-        Dim YaCp As Boolean = If(kPosit = 1, True, False)
+        Dim YaCp As Boolean = kPosit = 1
         ' This is the middle class: Nclas 5 gives 3, and Nclas 6 gives 4.
         Dim kClasseReserv As Integer = Nclas \ 2 + 1
 
         For i As Long = 1 To Nclas
-            Call CouleurChoroReperer(i, kCldMomentane)
+            Call CouleurChoroReperer(i, NumCouleur)
             ' For these variables under TypeDiscret 3, the middle class is drawn neutral instead
             ' of taking a colour from the range.
             If i = kClasseReserv And YaCp And TypeDiscret = 3 Then
                 PinceauxChoro(i) = New System.Drawing.SolidBrush(Color.WhiteSmoke)
             Else
                 ' CByte raises an overflow error if a range component lies outside 0 to 255.
-                PinceauxChoro(i) = New System.Drawing.SolidBrush(Color.FromArgb(CByte(GammeRapport(kCldMomentane, 1)),
-                                                                                CByte(GammeRapport(kCldMomentane, 2)),
-                                                                                CByte(GammeRapport(kCldMomentane, 3))))
+                PinceauxChoro(i) = New System.Drawing.SolidBrush(Color.FromArgb(CByte(GammeRapport(NumCouleur, 1)),
+                                                                                CByte(GammeRapport(NumCouleur, 2)),
+                                                                                CByte(GammeRapport(NumCouleur, 3))))
             End If
             PinceauxChoroPost(i) = CouleurSurfacesGdiToAI(PinceauxChoro(i).Color)
 
