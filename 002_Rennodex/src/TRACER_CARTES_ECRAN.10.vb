@@ -11,7 +11,6 @@ Partial Module TRACER_CARTES_ECRAN
     Public Sub C5c_CerclesColoresTracer(TypeAffichage As String)
 
         Fform1.Panel10.Show()                               'Bouton Terminer
-        Dim CtrlL As Object = Fform1.Panel9.Controls
 
         Dim col As Color
         Dim PinceauContourCercle As New SolidBrush(Color.Red)
@@ -20,7 +19,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim StyloCircumplex As New Pen(Color.Black)
 
         'Récuperation de la couleurbac de l'élément cliqué
-        For Each cb As Object In CtrlL
+        For Each cb As Object In Fform1.Panel9.Controls
             ' The first checked control sets the outline colour, and black stays if none is
             ' checked. Every control in Panel9 must expose Checked and BackColor, since the calls
             ' are late-bound.
@@ -307,14 +306,13 @@ SortieParErreur:
 #Region "C7. TRACER UNE CARTE DE NUAGES DE POINTS AVEC COULEURS STATISTIQUES FONCTION DU TYPE DE VARIABLES : RAPPORT OU NOMINALE"
     Public Sub C7a_NuagesColoresLancer(TypeAffichage As String, kNiveau As Long)
 
-        Dim intEffectifClasse As Integer, kniv As Long
-        Dim ValeurBool As Boolean = False
+        Dim intEffectifClasse As Integer
+        Dim ActionAbandonnee As Boolean = False
 
         Fform1.CheckBox25.Hide()
-        kniv = kNiveau        'Obligation : la supervariable est lissée donc niveau plus eleve pour la definition des variables
         ' The labels fall through. qniv2 defines, then calibrates, then draws. qniv1 calibrates,
         ' then draws. qniv3 only draws.
-        Select Case kniv
+        Select Case kNiveau
             Case 1 : GoTo qniv2   'Cas où le niveau de lissage doit être appliqué (on part de la variable de base)
             Case 2 : GoTo qniv1   'Cas où le niveau de lissage a deja été fait au cours d'une etape anterieure
             Case 3 : GoTo qniv3   'Cas où la calibration a deja été faite
@@ -335,10 +333,10 @@ qniv1:
                 ReDim EcartTypes(Nclas)
                 ReDim Minimas(Nclas)
                 ReDim Maximas(Nclas)
-                Discret_Initialiser(NumVarSelectCouleur, ValeurBool)
+                Discret_Initialiser(NumVarSelectCouleur, ActionAbandonnee)
                 ' If discretisation is abandoned, control goes back to the carto button and
                 ' nothing is drawn.
-                If ValeurBool = True Then ClicSurBoutonCarto() : Exit Sub
+                If ActionAbandonnee = True Then ClicSurBoutonCarto() : Exit Sub
                 AffecterClasse_1()
                 C7d_NuagesColoresAffecterCouleursRapport()
                 Fform1.GroupBox5.Left = Fform1.GroupBox4.Left
