@@ -110,7 +110,7 @@ Partial Module TRACER_CARTES_ECRAN
                     Continue For
                 End If
                 NuagesBrushCentral.Color = .CouleurPointNuages
-                Dim CouleurFond As System.Drawing.Color = NuagesBrushCentral.Color
+                Dim CouleurPoint As System.Drawing.Color = NuagesBrushCentral.Color
                 Dim NouveauPoint As Boolean = True
 
                 ' CoordNuagesEcran(0).X is a marker: -1 means no dots have been placed yet, so
@@ -161,7 +161,7 @@ Partial Module TRACER_CARTES_ECRAN
                                     ' Only the top-left pixel is tested. Landing on a pixel
                                     ' already in the dot colour counts as a collision, and the
                                     ' draw is retried.
-                                    If CarteBitmap.GetPixel(CInt(PointsAleatoires.X), CInt(PointsAleatoires.Y)) = CouleurFond Then
+                                    If CarteBitmap.GetPixel(CInt(PointsAleatoires.X), CInt(PointsAleatoires.Y)) = CouleurPoint Then
                                         NumPtsControles = NumPtsControles + 1
                                         ' Once more than 100 collisions happen in a row, the area
                                         ' counts as saturated: one last dot is placed and Exit For
@@ -449,12 +449,12 @@ Partial Module TRACER_CARTES_ECRAN
         AffichageCarte.FillRectangle(NoirBrush, New Rectangle(LegendeX, LegendeY, largeurpoint, largeurpoint))
 
         'affichage de la valeur du point central 
-        Dim XtextevernL As Integer = LegendeX + largeurpoint + 2
+        Dim XTexteValeurPoint As Integer = LegendeX + largeurpoint + 2
         Dim Textevaleurcentral = " " & RechercheResource("T0564") & " = "
         Textevaleurcentral = Textevaleurcentral & Str(ValeurPoint)
         ' Raises the text by 3 to line it up with the square.
         LegendeY = LegendeY - 3
-        AffichageCarte.DrawString(Textevaleurcentral, police2, NoirBrush, XtextevernL, LegendeY)
+        AffichageCarte.DrawString(Textevaleurcentral, police2, NoirBrush, XTexteValeurPoint, LegendeY)
         LegendeY = LegendeY + 15
 
         'affichage des 2 carrés de légende ansi que des libellésde la légende
@@ -475,15 +475,15 @@ Partial Module TRACER_CARTES_ECRAN
             End Select
 
             LegendeY = LegendeY + DecalageY1
-            Dim NuagesCarremunus_legendeCarte As String = ""
+            Dim LibelleCarre As String = ""
             Select Case i
                 ' Box 1 pairs T0290 with Rectangle2Brush, and box 2 pairs T0291 with
                 ' Rectangle1Brush.
-                Case Is = 1 : NuagesCarremunus_legendeCarte = RechercheResource("T0290")
-                Case Is = 2 : NuagesCarremunus_legendeCarte = RechercheResource("T0291")
+                Case Is = 1 : LibelleCarre = RechercheResource("T0290")
+                Case Is = 2 : LibelleCarre = RechercheResource("T0291")
             End Select
 
-            AffichageCarte.DrawString(NuagesCarremunus_legendeCarte, police2, NoirBrush, DeplacementLegende, LegendeY + 5)
+            AffichageCarte.DrawString(LibelleCarre, police2, NoirBrush, DeplacementLegende, LegendeY + 5)
             LegendeY = LegendeY + DecalageY
 
             Select Case i
