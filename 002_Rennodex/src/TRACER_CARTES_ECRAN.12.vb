@@ -72,8 +72,6 @@ NiveauTracer:
         'TypeAffichage = "Ecran" : affichage Ecran des variables colorées et/ou cercles proportionnels
         'TypeAffichage = "MetaFile" : sauvegarde en fichier Metafile (non tracé à l'écran)
 
-        Dim DerniereColonne As Boolean = True
-
         Dim pSolidBrushTexte = New SolidBrush(Color.Black) 'Objet SolidBrush: Texte
 
         Dim FillGdi_Point_PositifGdi As SolidBrush = New SolidBrush(Color.Black) 'Objet SolidBrush: points tracés
@@ -98,8 +96,8 @@ NiveauTracer:
         Dim DiamEcartGdi As Double
         Dim rPolyTmp As Region
 
-        Dim ObjetA As Object
-        Dim ObjetPlus As Object
+        Dim Controles As Object
+        Dim Controle As Object
 
         'Lire la variable utilisée pour colorier les points positifs
         CouleurPointPositifAI = CouleurSurfacesGdiToAI(CouleurPointPositifGdi.Color)
@@ -125,20 +123,20 @@ NiveauTracer:
         ' 2 and 3 choose the colour per area in the loop below.
         Select Case Negatif_PositifNuages
             Case 1
-                ObjetA = Fform1.Panel16.Controls
-                For Each ObjetPlus In ObjetA
-                    If ObjetPlus.checked = True Then
-                        FillGdi_Point_PositifGdi.Color = ObjetPlus.backcolor
+                Controles = Fform1.Panel16.Controls
+                For Each Controle In Controles
+                    If Controle.checked = True Then
+                        FillGdi_Point_PositifGdi.Color = Controle.backcolor
                         FillGdi_Point_PositifAI = CouleurSurfacesGdiToAI(FillGdi_Point_PositifGdi.Color)
                         Exit For
                     End If
                 Next
         End Select
 
-        ObjetA = Fform1.Panel15.Controls
-        For Each ObjetPlus In ObjetA
-            If ObjetPlus.checked = True Then
-                FillGdi_Masque_ChoroGdi.Color = ObjetPlus.backcolor
+        Controles = Fform1.Panel15.Controls
+        For Each Controle In Controles
+            If Controle.checked = True Then
+                FillGdi_Masque_ChoroGdi.Color = Controle.backcolor
                 CouleurFillAiMasqueChoro = CouleurSurfacesGdiToAI(FillGdi_Masque_ChoroGdi.Color)
                 Exit For
             End If
@@ -239,9 +237,9 @@ SuitePoint:
                     TestPoint = False
                 End If
 
-                ' DerniereColonne is always True, so points are generated only while slot 0 holds
-                ' the -1 marker. Every other call replays the stored points.
-                If TestPoint = DerniereColonne Then 'Calcul des points à l'intérieur des polygones choro
+                ' Points are generated only while slot 0 holds the -1 marker. Every other call
+                ' replays the stored points.
+                If TestPoint Then 'Calcul des points à l'intérieur des polygones choro
 
                     Dim graphPath As New GraphicsPath()
                     graphPath.AddPolygon(.CoordChoroEcran)  ' Add a polygon. 
@@ -256,7 +254,7 @@ SuitePoint:
                     'Création du semi de points
                     Dim CompteurPoint As Long = 0
                     Dim CompteurPointNonVisible As Long = 0
-                    Dim CompteurPointDouble As Long = 0
+                    Dim CompteurPointsPlaces As Long = 0
 
                     For iPt = 1 To NumPointsNuages
 
@@ -310,10 +308,10 @@ SuitePoint:
                                 If CompteurPoint > 100 Then
                                     'Tracer le point si le même n'a pas été déjà tracé (voir propriété BackColor)
                                     AffichageCarte.FillRectangle(FillGdi_Point_PositifGdi, rPtsTmp)
-                                    CompteurPointDouble += 1
-                                    .CoordNuagesEcran(CompteurPointDouble) = PointTmp
-                                    .CoordNuagesAI(CompteurPointDouble).X = XPointAI
-                                    .CoordNuagesAI(CompteurPointDouble).Y = YPointAI
+                                    CompteurPointsPlaces += 1
+                                    .CoordNuagesEcran(CompteurPointsPlaces) = PointTmp
+                                    .CoordNuagesAI(CompteurPointsPlaces).X = XPointAI
+                                    .CoordNuagesAI(CompteurPointsPlaces).Y = YPointAI
                                     CompteurPoint = 0
                                     CompteurPointNonVisible = 0
                                 Else
@@ -323,10 +321,10 @@ SuitePoint:
 
                                 'Tracer le point si le même n'a pas été déjà tracé (voir propriété BackColor)
                                 AffichageCarte.FillRectangle(FillGdi_Point_PositifGdi, rPtsTmp)
-                                CompteurPointDouble += 1
-                                .CoordNuagesEcran(CompteurPointDouble) = PointTmp
-                                .CoordNuagesAI(CompteurPointDouble).X = XPointAI
-                                .CoordNuagesAI(CompteurPointDouble).Y = YPointAI
+                                CompteurPointsPlaces += 1
+                                .CoordNuagesEcran(CompteurPointsPlaces) = PointTmp
+                                .CoordNuagesAI(CompteurPointsPlaces).X = XPointAI
+                                .CoordNuagesAI(CompteurPointsPlaces).Y = YPointAI
                                 CompteurPoint = 0
                                 CompteurPointNonVisible = 0
 
@@ -354,8 +352,8 @@ SuitePoint:
                     ' The requested count is replaced by the number actually placed. Writing that
                     ' count into slot 0 also clears the -1 marker, so later calls replay these
                     ' points.
-                    .NumPointsNuages = CompteurPointDouble
-                    .CoordNuagesEcran(0).X = CompteurPointDouble
+                    .NumPointsNuages = CompteurPointsPlaces
+                    .CoordNuagesEcran(0).X = CompteurPointsPlaces
 
 
                 Else    'Calcul exécuté à chaque fois
@@ -420,7 +418,7 @@ SuiteNuagesColores:
         'Regarder si le point est à l'intérieur d'un polygone choro
         Dim NomVar As String = NomVarStatSansType(NumVarSelectCouleur)
         Dim NomVar2 As String = NomVarStatSansType(NumVarSelectCercle)
-        Dim NomVar3 As String = ""
+        Dim TexteTitre As String = ""
 
         Dim ArrondirNuagesColores As Double
         Dim lPosit As Long
@@ -439,34 +437,34 @@ SuiteNuagesColores:
                 ' The first area containing the pointer wins. Exit For stops the search, so
                 ' overlapping later areas are never reported.
                 If rPolyTmp.IsVisible(PointClic) = True Then
-                    NomVar3 = .IdenChoro
+                    TexteTitre = .IdenChoro
                     If .NomChoro <> "" Then
-                        NomVar3 = NomVar3 & " " & .NomChoro
+                        TexteTitre = TexteTitre & " " & .NomChoro
                     End If
                     ' In multiple display the title shows only the identifier and name, without
                     ' values.
                     Select Case YaAffichageMultiple
                         Case True
-                            Fform1.Text = NomVar3
+                            Fform1.Text = TexteTitre
                         Case False
                             'Ajouter Variable Légende
-                            NomVar3 = NomVar3 & " [" & NomVar2 & "="
+                            TexteTitre = TexteTitre & " [" & NomVar2 & "="
                             ' Val reads only a period as the decimal separator, whatever the
                             ' culture. A value of -1.0E+99 is shown as the T0283 resource text
                             ' instead of a number.
                             ArrondirNuagesColores = Round(Val(.ValeurStatNuagesSignee), 2)
                             If ArrondirNuagesColores = -1.0E+99 Then
-                                NomVar3 = NomVar3 & RechercheResource("T0283") & "]"
+                                TexteTitre = TexteTitre & RechercheResource("T0283") & "]"
                             Else
                                 ' Str reserves a leading space for the sign, so positive values
                                 ' show with a space after "=".
-                                NomVar3 = NomVar3 & Str(ArrondirNuagesColores) & "]"
+                                TexteTitre = TexteTitre & Str(ArrondirNuagesColores) & "]"
                             End If
 
                             'Ajouter Variable Couleur
                             Select Case TypeCarteEnCours
                                 Case "NuagesColores"
-                                    NomVar3 = NomVar3 & " [" & NomVar & "="
+                                    TexteTitre = TexteTitre & " [" & NomVar & "="
 
                                     Select Case TypeStat(NumVarSelectCouleur)
                                         Case "TypeRapport"
@@ -474,7 +472,7 @@ SuiteNuagesColores:
                                             ArrondirNuagesColores = Round(Val(.ValeurStatChoro), 2)
 
                                             If ArrondirNuagesColores = -1.0E+99 Then
-                                                NomVar3 = NomVar3 & RechercheResource("T0283") & "]"
+                                                TexteTitre = TexteTitre & RechercheResource("T0283") & "]"
                                                 Exit Select
                                             End If
 
@@ -497,19 +495,19 @@ SuiteNuagesColores:
                                             End If
 
 
-                                            NomVar3 = NomVar3 & Str(ArrondirNuagesColores) & "]"
+                                            TexteTitre = TexteTitre & Str(ArrondirNuagesColores) & "]"
 
                                         Case "TypeNominal"
                                             If .ValeurModalChoro = StringManquant Then
-                                                NomVar3 = NomVar3 & RechercheResource("T0283") & "]"
+                                                TexteTitre = TexteTitre & RechercheResource("T0283") & "]"
                                             Else
-                                                NomVar3 = NomVar3 & .ValeurModalChoro & "]"
+                                                TexteTitre = TexteTitre & .ValeurModalChoro & "]"
                                             End If
                                     End Select
                             End Select
 
 
-                            Fform1.Text = NomVar3
+                            Fform1.Text = TexteTitre
                     End Select
                     graphPath.Dispose()
                     rPolyTmp.Dispose()
@@ -524,7 +522,7 @@ SuiteIchoro:
         Next 'Boucle iChoroChoro
 
         ' When no area is under the pointer, the window title is reset.
-        If NomVar3 = "" Then
+        If TexteTitre = "" Then
             'Choro non survolé
             Fform1.Text = "Rennodex"
         End If
@@ -533,21 +531,21 @@ SuiteIchoro:
 
     Public Function FichierMetaFileAffichageMultiple() As String
 
-        Dim ArgOpt As String = ""
+        Dim NomFichierMetaFile As String = ""
 
         ' Radio buttons 44 to 47 map to slots 1 to 4. If none is checked, the result is an empty
         ' name.
         If Fform1.RadioButton44.Checked = True Then
-            ArgOpt = CheminMesDocumentsRennodex & "CarteMetafile1.emf"
+            NomFichierMetaFile = CheminMesDocumentsRennodex & "CarteMetafile1.emf"
         ElseIf Fform1.RadioButton45.Checked = True Then
-            ArgOpt = CheminMesDocumentsRennodex & "CarteMetafile2.emf"
+            NomFichierMetaFile = CheminMesDocumentsRennodex & "CarteMetafile2.emf"
         ElseIf Fform1.RadioButton46.Checked = True Then
-            ArgOpt = CheminMesDocumentsRennodex & "CarteMetafile3.emf"
+            NomFichierMetaFile = CheminMesDocumentsRennodex & "CarteMetafile3.emf"
         ElseIf Fform1.RadioButton47.Checked = True Then
-            ArgOpt = CheminMesDocumentsRennodex & "CarteMetafile4.emf"
+            NomFichierMetaFile = CheminMesDocumentsRennodex & "CarteMetafile4.emf"
         End If
 
-        Return ArgOpt
+        Return NomFichierMetaFile
 
     End Function
 
@@ -650,7 +648,7 @@ SuiteIchoro:
 
     Private Sub C12a_ChoroGrapheContiguitesLancer()
 
-        Dim StatutAnnulerDicrot As Boolean = False
+        Dim StatutAnnulerDiscret As Boolean = False
 
         ' The graph's neighbours (ListeVoisins), when no neighbourhood has been computed yet.
         If OrdreVoisinageEnCours = 0 Then CalculerVoisinages()
@@ -668,10 +666,10 @@ SuiteIchoro:
             Minimas = New Double(Nclas) {}
             Maximas = New Double(Nclas) {}
 
-            Discret_Initialiser(NumVarSelectCouleur, StatutAnnulerDicrot)
+            Discret_Initialiser(NumVarSelectCouleur, StatutAnnulerDiscret)
 
             ' A cancelled discretisation returns to the map button handler and nothing is drawn.
-            If StatutAnnulerDicrot = True Then
+            If StatutAnnulerDiscret = True Then
                 ClicSurBoutonCarto()
                 Exit Sub
             End If
