@@ -7,7 +7,7 @@ Partial Module TRACER_CARTES_ECRAN
     ''' </summary>
     Private Sub C12b_ChoroGrapheContiguitesDefinir()
 
-        Dim NumUnites, NumNivel As Long
+        Dim NumUnites, NumCercle As Long
 
         ' On compte le nombre de cercles pour dimensionner CarteEnCercles
         NumUnites = FondAI(CalqueCarteCercle).NumUnitesCalqueAI
@@ -15,7 +15,7 @@ Partial Module TRACER_CARTES_ECRAN
         ' loop.
         ReDim CarteEnCercles(NumUnites)
 
-        NumNivel = 0
+        NumCercle = 0
         With FondAI(CalqueCarteCercle)
 
             'Pour tous les cercles
@@ -23,19 +23,19 @@ Partial Module TRACER_CARTES_ECRAN
 
                 'Seulement ceux qui sont appariés
                 If .DataCalque(n).Stat.Matched = 1 Then
-                    NumNivel += 1
-                    CarteEnCercles(NumNivel).IdenCercle = .DataCalque(n).Iden
-                    CarteEnCercles(NumNivel).NomCercle = .DataCalque(n).Stat.Nom
-                    CarteEnCercles(NumNivel).CoordCercleAI.X = .DataCalque(n).CoordAI(1).X
-                    CarteEnCercles(NumNivel).CoordCercleAI.Y = .DataCalque(n).CoordAI(1).Y
-                    CarteEnCercles(NumNivel).CoordCercleEcran.X = .DataCalque(n).CoordEcran(1).X
-                    CarteEnCercles(NumNivel).CoordCercleEcran.Y = .DataCalque(n).CoordEcran(1).Y
+                    NumCercle += 1
+                    CarteEnCercles(NumCercle).IdenCercle = .DataCalque(n).Iden
+                    CarteEnCercles(NumCercle).NomCercle = .DataCalque(n).Stat.Nom
+                    CarteEnCercles(NumCercle).CoordCercleAI.X = .DataCalque(n).CoordAI(1).X
+                    CarteEnCercles(NumCercle).CoordCercleAI.Y = .DataCalque(n).CoordAI(1).Y
+                    CarteEnCercles(NumCercle).CoordCercleEcran.X = .DataCalque(n).CoordEcran(1).X
+                    CarteEnCercles(NumCercle).CoordCercleEcran.Y = .DataCalque(n).CoordEcran(1).Y
                     If NumVarSelectCouleur > 0 Then
-                        CarteEnCercles(NumNivel).ValeurStatCouleur = .DataCalque(n).Stat.ValeurStat(NumVarSelectCouleur)
+                        CarteEnCercles(NumCercle).ValeurStatCouleur = .DataCalque(n).Stat.ValeurStat(NumVarSelectCouleur)
                     Else
                         ' With no colour variable selected, every unit gets an empty value, so in
                         ' the nominal map all matched neighbours compare equal.
-                        CarteEnCercles(NumNivel).ValeurStatCouleur = ""
+                        CarteEnCercles(NumCercle).ValeurStatCouleur = ""
                     End If
 
                 End If
@@ -45,7 +45,7 @@ Partial Module TRACER_CARTES_ECRAN
         End With
         ' Trims to the matched count. If no unit matched, only the unused slot 0 remains, and the
         ' drawing loops do nothing.
-        ReDim Preserve CarteEnCercles(NumNivel)
+        ReDim Preserve CarteEnCercles(NumCercle)
 
     End Sub
 
@@ -60,10 +60,8 @@ Partial Module TRACER_CARTES_ECRAN
         'Graphe sur ChoroCarto
         '=====================================================================
 
-        Dim BrushRectangle As New SolidBrush(Color.Red)
-        Dim PenRectangle As New Pen(Color.Black)
         Dim PenLigne As New Pen(Color.Black)
-        PenRectangle.Width = 1
+        PenLigne.Width = 1
         Dim NumCercleMax, NumContiguiteMax As Long
         Dim Listecercle() As String
         Dim Listeclasse() As Long
@@ -147,9 +145,9 @@ Partial Module TRACER_CARTES_ECRAN
                                 Select Case VisuCoadjacence
 
                                     Case 0
-                                        PenRectangle.Width = 2
+                                        PenLigne.Width = 2
                                     Case 1
-                                        PenRectangle.Width = 1
+                                        PenLigne.Width = 1
 
                                 End Select
 
@@ -170,7 +168,7 @@ Partial Module TRACER_CARTES_ECRAN
 
                                     CoordCercleArrivee = CarteEnCercles(NumLigneCentre).CoordCercleEcran
                                     'Tracer la ligne
-                                    AffichageCarte.DrawLine(PenRectangle, CoordCercleDepart, CoordCercleArrivee)
+                                    AffichageCarte.DrawLine(PenLigne, CoordCercleDepart, CoordCercleArrivee)
 
                                     ' The smaller identifier goes first, so A-B and B-A give the
                                     ' same key. Each pair is reached from both ends but is counted
@@ -208,7 +206,7 @@ Partial Module TRACER_CARTES_ECRAN
                                     CoordCercleArrivee = CarteEnCercles(NumLigneCentre).CoordCercleEcran
 
                                     'Tracer la ligne
-                                    AffichageCarte.DrawLine(PenRectangle, CoordCercleDepart, CoordCercleArrivee)
+                                    AffichageCarte.DrawLine(PenLigne, CoordCercleDepart, CoordCercleArrivee)
 
                                     If CercleDepart < CercleArrivee Then
                                         CoadjacenceTemp = CercleDepart & "§" & CercleArrivee & "§" & " 0"
@@ -369,7 +367,7 @@ Partial Module TRACER_CARTES_ECRAN
     ''' </summary>
     Sub IdentiteEcrireTexte()
 
-        Dim LargeurMesure, Pointure As Long
+        Dim Pointure As Long
         Dim DistanceX, DistanceY As Integer
         Dim ValeurTexte As String
         Dim DimX As Integer = Fform1.Width * 0.73
@@ -385,7 +383,6 @@ Partial Module TRACER_CARTES_ECRAN
         Dim FontExemple As New Font("Arial", Pointure, FontStyle.Regular, GraphicsUnit.Point)
         Dim BrushTexte As Object = New SolidBrush(Color.Black)
         ValeurTexte = RechercheResource("T0316") & " * " & System.DateTime.Now & " * https://cartographie.example"
-        Dim SizeSugg As SizeF = AffichageCarte.MeasureString(ValeurTexte, FontExemple, LargeurMesure)
 
         DistanceX = 10
         ' Example: a single display on an 800-high form gives DimY 660. The credit line is at 700
@@ -398,7 +395,6 @@ Partial Module TRACER_CARTES_ECRAN
             ValeurTexte = .TextBox9.Text
 
             If Len(ValeurTexte) > 0 Then
-                SizeSugg = AffichageCarte.MeasureString(ValeurTexte, FontExemple, LargeurMesure)
                 DistanceX = 10
                 ' Each caption moves up by the font size, and only when its box is non-empty, so
                 ' there are no blank gaps.
@@ -409,7 +405,6 @@ Partial Module TRACER_CARTES_ECRAN
             ValeurTexte = .TextBox8.Text
 
             If Len(ValeurTexte) > 0 Then
-                SizeSugg = AffichageCarte.MeasureString(ValeurTexte, FontExemple, LargeurMesure)
                 DistanceX = 10
                 DistanceY = DistanceY - Pointure
                 AffichageCarte.DrawString(ValeurTexte, FontExemple, BrushTexte, DistanceX, DistanceY)
@@ -418,7 +413,6 @@ Partial Module TRACER_CARTES_ECRAN
             ValeurTexte = .TextBox7.Text
 
             If Len(ValeurTexte) > 0 Then
-                SizeSugg = AffichageCarte.MeasureString(ValeurTexte, FontExemple, LargeurMesure)
                 DistanceX = 10
                 DistanceY = DistanceY - Pointure
                 AffichageCarte.DrawString(ValeurTexte, FontExemple, BrushTexte, DistanceX, DistanceY)
