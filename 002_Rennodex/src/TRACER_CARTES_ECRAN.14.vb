@@ -15,7 +15,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim NumLigneLegende As Long
         Dim NumColonneLegende As Integer
 
-        Dim PoidsMin As Long
+        Dim RangPremierNonNul As Long
         Dim PoidsMax As Double
         Dim Decompte As Object
         '-----------------------------------------------------
@@ -149,7 +149,7 @@ Partial Module TRACER_CARTES_ECRAN
 
                 ''''''''''''''''''''''
                 PoidsMax = -1 * 10 ^ 99
-                PoidsMin = 0
+                RangPremierNonNul = 0
                 ' Ends equal to NumLigneValide and becomes the upper bound of the legend ranks.
                 Decompte = 0
 
@@ -160,12 +160,12 @@ Partial Module TRACER_CARTES_ECRAN
                         PoidsMax = Math.Max(PoidsMax, .ValeurStatLigneAbs)
                         Decompte = Decompte + 1
 
-                        ' PoidsMin receives a rank, not a weight: the position of the first
-                        ' non-zero line in the sorted order. For example, sorted values 0, 0, 3, 8
-                        ' give PoidsMin = 3. It stays 0 when every line is zero.
-                        If (PoidsMin = 0) Then
+                        ' RangPremierNonNul is a rank, the position of the first non-zero line in
+                        ' the sorted order. For example, sorted values 0, 0, 3, 8 give
+                        ' RangPremierNonNul = 3. It stays 0 when every line is zero.
+                        If (RangPremierNonNul = 0) Then
                             If (.ValeurStatLigneAbs > 0) Then       'SINON c'EST LE ZERO - IL NE MARQUE PAS CAR LA TAILLE DOIT ÊTRE NULLE
-                                PoidsMin = NumLigne
+                                RangPremierNonNul = NumLigne
                             End If
                         End If
 
@@ -304,7 +304,7 @@ Partial Module TRACER_CARTES_ECRAN
                                     End If
 
                                 Case 1
-                                    .value = PoidsMin
+                                    .value = RangPremierNonNul
 
                                     If (_INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck) <> -1) Then
                                         .value = _INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck)
@@ -327,18 +327,18 @@ Partial Module TRACER_CARTES_ECRAN
 
     Private Sub C15c_LignesCalibrer()
         'définit la largeur des lignes
-        Dim Max As Double                   'le cercle le plus grand
+        Dim Max As Double                   'la plus grande valeur absolue
         Dim MaxVal As Double
-        Dim LigneSigneeEnCours As Double
-        Dim LargeurLimiteCercleCarte As Double  'la largeur du cercle le plus grand sur la carte
+        Dim EpaisseurCalculee As Double
+        Dim EpaisseurLigneMax As Double  'l'épaisseur de la ligne la plus large sur la carte
         Dim Ratio As Double                 'valeur du  ratio
         Dim LigneEchelleOption As Integer   'option d'échelle des lignes : 0 relative, 1 constante
 
         Fform1.Panel47.Hide()
 
-        LargeurLimiteCercleCarte = CType(Fform1.NumericUpDown3.Value, Double)   ' ICI LA VARIABLE EPAISSEUR LIGNE = VALEUR UTILISATEUR OU VALEUR N & N + 1 MOYENNE
+        EpaisseurLigneMax = CType(Fform1.NumericUpDown3.Value, Double)   ' ICI LA VARIABLE EPAISSEUR LIGNE = VALEUR UTILISATEUR OU VALEUR N & N + 1 MOYENNE
 
-        'recherche du plus grand cercle
+        'recherche de la plus grande valeur
         'donne le nombre de coordonnées
         Dim NumUnitesCalque As Long         'le nombre de coordonnées
         NumUnitesCalque = UBound(_INITIALISATIONS.CarteEnLignes)
@@ -355,17 +355,17 @@ Partial Module TRACER_CARTES_ECRAN
 
         ' Unchecked uses the largest value in the data. Checked uses the typed maximum, so several
         ' maps can share one scale. Val reads non-numeric text as 0.
-        If (Fform1.CheckBox22.CheckState = 0) Then
+        If (Fform1.CheckBox22.CheckState = CheckState.Unchecked) Then
             MaxVal = Max
         Else
             MaxVal = Val(Fform1.TextBox13.Text)
         End If
 
-        'évaluation du ratio de calcul pour fixer la largeur du cercle le plus grand
+        'évaluation du ratio de calcul pour fixer l'épaisseur de la ligne la plus large
         If (MaxVal > 0) Then
-            ' LargeurLimiteCercleCarte is the width given to MaxVal. For example, width 10 and
+            ' EpaisseurLigneMax is the width given to MaxVal. For example, width 10 and
             ' MaxVal 250 give Ratio 0.04, and a line of value 100 is drawn 4 wide.
-            Ratio = LargeurLimiteCercleCarte / MaxVal
+            Ratio = EpaisseurLigneMax / MaxVal
         Else
             Ratio = 1 / MaxVal
         End If
@@ -375,12 +375,12 @@ Partial Module TRACER_CARTES_ECRAN
             With _INITIALISATIONS.CarteEnLignes(NumUnite)
                 ' The absolute value is used, so a negative line is as wide as a positive one of
                 ' the same size.
-                LigneSigneeEnCours = .ValeurStatLigneAbs * Ratio
+                EpaisseurCalculee = .ValeurStatLigneAbs * Ratio
 
                 Select Case LigneEchelleOption
                     Case 0
                         'relative
-                        .EpaisseurLigneEcran = LigneSigneeEnCours
+                        .EpaisseurLigneEcran = EpaisseurCalculee
                     Case 1
                         'constante
                         .EpaisseurLigneEcran = 1
@@ -405,32 +405,33 @@ Partial Module TRACER_CARTES_ECRAN
 
         Dim NomFichier As String 'PDF eventuellement
 
-        Dim Pen0 As Pen      'couleur lignes
-        Dim Pen1 As Pen      'couleur fill
-        Dim Pen2 As Pen
+        Dim StyloLigne As Pen        'couleur lignes
+        Dim StyloNegatif As Pen      'lignes négatives (bleu)
+        Dim StyloPositif As Pen      'lignes positives (rouge)
 
         Dim CouleurLigneMetaFile As String
         Dim CouleurLigneMetaFileNegatif As String
         Dim CouleurLigneMetaFilePositif As String
 
         'un pen de couleur par couleur de pen
-        Pen0 = New Pen(Color.Black)
+        StyloLigne = New Pen(Color.Black)
         ' Round caps keep wide lines from ending in square corners.
-        Pen0.StartCap = Drawing2D.LineCap.Round
-        Pen0.EndCap = Drawing2D.LineCap.Round
+        StyloLigne.StartCap = Drawing2D.LineCap.Round
+        StyloLigne.EndCap = Drawing2D.LineCap.Round
 
-        Pen1 = New Pen(Color.Blue)
-        Pen1.StartCap = Drawing2D.LineCap.Round
-        Pen1.EndCap = Drawing2D.LineCap.Round
+        StyloNegatif = New Pen(Color.Blue)
+        StyloNegatif.StartCap = Drawing2D.LineCap.Round
+        StyloNegatif.EndCap = Drawing2D.LineCap.Round
 
-        Pen2 = New Pen(Color.Red)
-        Pen2.StartCap = Drawing2D.LineCap.Round
-        Pen2.EndCap = Drawing2D.LineCap.Round
+        StyloPositif = New Pen(Color.Red)
+        StyloPositif.StartCap = Drawing2D.LineCap.Round
+        StyloPositif.EndCap = Drawing2D.LineCap.Round
 
         'déterminer la présence d'une couche en négatif positif ou non
         _INITIALISATIONS.Negatif_Positif_Cercles = C15f_Negatif_Positif()
 
-        ' Panel9 holds the colour choices read into Pen0 below; Pen0 is the pen for sign mode 1.
+        ' Panel9 holds the colour choices read into StyloLigne below; StyloLigne is the pen for
+        ' sign mode 1.
         If (_INITIALISATIONS.Negatif_Positif_Cercles = 1) Then   'la variable est positionnée à zéro dans la procedure _INITIALISATION
             Fform1.Label12.Show()
             Fform1.Panel9.Show()
@@ -454,20 +455,20 @@ Partial Module TRACER_CARTES_ECRAN
         ' and BackColor. The first checked control wins.
         For Each ItemNewPen In ItemCouleur
             If (ItemNewPen.checked = True) Then
-                Pen0.color = ItemNewPen.backcolor
+                StyloLigne.color = ItemNewPen.backcolor
                 Exit For
             End If
         Next
 
-        If (Pen0.Color = Color.White) Then
-            Pen0.color = Color.Black
+        If (StyloLigne.Color = Color.White) Then
+            StyloLigne.color = Color.Black
         End If
 
         ' These strings are computed once. Coloured line maps convert each line's own colour at
         ' draw time instead.
-        CouleurLigneMetaFile = CouleurContoursGdiToAI(Pen0.Color)
-        CouleurLigneMetaFileNegatif = CouleurContoursGdiToAI(Pen1.Color)
-        CouleurLigneMetaFilePositif = CouleurContoursGdiToAI(Pen2.Color)
+        CouleurLigneMetaFile = CouleurContoursGdiToAI(StyloLigne.Color)
+        CouleurLigneMetaFileNegatif = CouleurContoursGdiToAI(StyloNegatif.Color)
+        CouleurLigneMetaFilePositif = CouleurContoursGdiToAI(StyloPositif.Color)
 
         'const
         NomFichier = ""
@@ -530,52 +531,53 @@ Partial Module TRACER_CARTES_ECRAN
                         If (.ValeurStatPositive = False) Then
 
                             ' Only negative values are dashed; zero never reaches this branch.
-                            Pen0.DashStyle = Drawing2D.DashStyle.Dash
+                            StyloLigne.DashStyle = Drawing2D.DashStyle.Dash
                         Else
-                            Pen0.DashStyle = Drawing2D.DashStyle.Solid
+                            StyloLigne.DashStyle = Drawing2D.DashStyle.Solid
                         End If
 
                         'gestion de l'épaisseur du pen
                         If (.EpaisseurLigneEcran > 0) Then
-                            Pen0.Width = CType(.EpaisseurLigneEcran, Single)
+                            StyloLigne.Width = CType(.EpaisseurLigneEcran, Single)
                         Else
                             ' A GDI+ pen of width 0 still draws one pixel wide.
-                            Pen0.Width = 0
+                            StyloLigne.Width = 0
                         End If
 
                         'on place la couleur de la ligne sur base des lignes avec gradient de couleur
 
-                        Pen0.Color = .CouleurLigne
-                        _INITIALISATIONS.AffichageCarte.DrawLines(Pen0, .CoordLigneEcran)
+                        StyloLigne.Color = .CouleurLigne
+                        _INITIALISATIONS.AffichageCarte.DrawLines(StyloLigne, .CoordLigneEcran)
                         'conversion en couleur AI
-                        .CouleurLignePost = CouleurContoursGdiToAI(Pen0.Color)
+                        .CouleurLignePost = CouleurContoursGdiToAI(StyloLigne.Color)
                     Else
                         'APPEL DE LA COULEUR normale des lignes
 
                         'on gère la même stat négative et positive
                         Select Case Negatif_Positif_Cercles
 
-                            ' Positive lines use solid red Pen2 and negative lines use blue Pen1,
-                            ' which is dashed. Pen1 keeps the Dash style once set.
+                            ' Positive lines use solid red StyloPositif and negative lines use
+                            ' blue StyloNegatif, which is dashed. StyloNegatif keeps the Dash
+                            ' style once set.
                             Case 2, 3
 
                                 If (.EpaisseurLigneEcran > 0) Then
-                                    Pen1.Width = CType(.EpaisseurLigneEcran, Single)
-                                    Pen2.Width = CType(.EpaisseurLigneEcran, Single)
-                                    Pen1.DashStyle = Drawing2D.DashStyle.Dash
+                                    StyloNegatif.Width = CType(.EpaisseurLigneEcran, Single)
+                                    StyloPositif.Width = CType(.EpaisseurLigneEcran, Single)
+                                    StyloNegatif.DashStyle = Drawing2D.DashStyle.Dash
                                 Else
-                                    Pen1.Width = 0
-                                    Pen2.Width = 0
+                                    StyloNegatif.Width = 0
+                                    StyloPositif.Width = 0
                                 End If
 
                                 If (.ValeurStatPositive = True) Then
 
-                                    _INITIALISATIONS.AffichageCarte.DrawLines(Pen2, .CoordLigneEcran)
+                                    _INITIALISATIONS.AffichageCarte.DrawLines(StyloPositif, .CoordLigneEcran)
                                     'conversion en couleur AI
                                     .CouleurLignePost = CouleurLigneMetaFilePositif
                                 Else
 
-                                    _INITIALISATIONS.AffichageCarte.DrawLines(Pen1, .CoordLigneEcran)
+                                    _INITIALISATIONS.AffichageCarte.DrawLines(StyloNegatif, .CoordLigneEcran)
                                     'conversion en couleur AI
                                     .CouleurLignePost = CouleurLigneMetaFileNegatif
                                 End If
@@ -583,12 +585,12 @@ Partial Module TRACER_CARTES_ECRAN
                             Case 1
                                 'gestion de l'épaisseur du pen
                                 If (.EpaisseurLigneEcran > 0) Then
-                                    Pen0.Width = CType(.EpaisseurLigneEcran, Single)
+                                    StyloLigne.Width = CType(.EpaisseurLigneEcran, Single)
                                 Else
-                                    Pen0.Width = 0
+                                    StyloLigne.Width = 0
                                 End If
 
-                                _INITIALISATIONS.AffichageCarte.DrawLines(Pen0, .CoordLigneEcran)
+                                _INITIALISATIONS.AffichageCarte.DrawLines(StyloLigne, .CoordLigneEcran)
                                 'conversion en couleur AI
                                 .CouleurLignePost = CouleurLigneMetaFile
 
