@@ -8,7 +8,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim i As Long
 
         Dim valsig As Double
-        Dim bool_affl, bool_afflMultiple As Boolean
+        Dim YaValeurNulleOuManquante, YaValeurNegative As Boolean
 
         If (YaEpaisseurLigneConstante) Then
             Fform1.Label6.Hide()
@@ -39,7 +39,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim fntTag As New Font("Arial", taillePoliceModa, FontStyle.Regular, GraphicsUnit.Pixel)
         Dim pinSolidPetit As New SolidBrush(Color.Black)
         Dim pinTrait As New Pen(Color.Black)
-        Dim anouvo As String
+        Dim CouleurTraitPost As String
 
         ' la couleur de la circonférence est fixée par pinTrait
 
@@ -68,7 +68,7 @@ Partial Module TRACER_CARTES_ECRAN
         End If
 
         ' on mets la couleur au format AI pour utilisations futures
-        anouvo = CouleurContoursGdiToAI(pinTrait.Color)
+        CouleurTraitPost = CouleurContoursGdiToAI(pinTrait.Color)
 
         ' "LML/Lgd/EpLn: Épaisseur par Rapport à une Valeur"
         ' "LMV/Lgd/EpLn: Épaisseur Variable"
@@ -120,7 +120,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim val_ligne_pos As Double
         Dim vstr As Object
         Dim offsetcercle As Integer
-        Dim preferences_valcarte As Long
+        Dim PositionLigne As Long
         Dim texteLegende As String
         Dim VariableAffichee2 As String
 
@@ -166,9 +166,9 @@ Partial Module TRACER_CARTES_ECRAN
 
             ' The control value becomes an index into CarteEnLignes, so it must lie within
             ' 0..UBound(CarteEnLignes).
-            preferences_valcarte = CLng(Val(ctrl.value))
+            PositionLigne = CLng(Val(ctrl.value))
 
-            With CarteEnLignes(preferences_valcarte)
+            With CarteEnLignes(PositionLigne)
 
 
                 ctrl = Fform1.Panel7.Controls.Item(offsetcercle)
@@ -179,7 +179,7 @@ Partial Module TRACER_CARTES_ECRAN
                 ctrl = Fform1.Panel7.Controls.Item(offsetcercle + 2)
 
                 VariableAffichee2 = .IdenLigne
-                If CarteEnLignes(preferences_valcarte).NomLigne <> "" Then
+                If CarteEnLignes(PositionLigne).NomLigne <> "" Then
                     VariableAffichee2 = VariableAffichee2 & ":" & .NomLigne
                 End If
 
@@ -198,7 +198,7 @@ Partial Module TRACER_CARTES_ECRAN
 
                 LegendeCarteCercle(i).RayonCercleAI = .EpaisseurLigneAI
                 LegendeCarteCercle(i).ValeurStatCercleSignee = valsig
-                LegendeCarteCercle(i).PositionCercle = preferences_valcarte
+                LegendeCarteCercle(i).PositionCercle = PositionLigne
                 LegendeCarteCercle(i).NomCercle = VariableAffichee2
 
                 ' même si on modifie épaisseurligne = calculée à partir cartes
@@ -223,7 +223,7 @@ Partial Module TRACER_CARTES_ECRAN
                     ' starts at x + 105.
                     AffichageCarte.DrawLine(pinTrait, x_lgd, y_lgd, x_lgd + 50, y_lgd)
 
-                    LegendeCarteCercle(i).CouleurCirconferencePost = anouvo
+                    LegendeCarteCercle(i).CouleurCirconferencePost = CouleurTraitPost
 
                     vstr = AffichageCarte.MeasureString(RTrim(Str(valsig)), fntTag)
 
@@ -252,8 +252,8 @@ Partial Module TRACER_CARTES_ECRAN
 
         Next
 
-        bool_affl = False
-        bool_afflMultiple = False
+        YaValeurNulleOuManquante = False
+        YaValeurNegative = False
 
         ' Index 0 is not scanned. A value of -1.0E+99 is kept out of the negative marker and shown
         ' with zero under the second marker.
@@ -261,16 +261,16 @@ Partial Module TRACER_CARTES_ECRAN
 
             ' on affiche les label 
             If CarteEnLignes(i).ValeurStatLigneSignee < 0 And Not (CarteEnLignes(i).ValeurStatLigneSignee = -1.0E+99) Then
-                bool_afflMultiple = True
+                YaValeurNegative = True
             End If
             If CarteEnLignes(i).ValeurStatLigneSignee = -1.0E+99 _
                 Or CarteEnLignes(i).ValeurStatLigneSignee = 0 Then
-                bool_affl = True
+                YaValeurNulleOuManquante = True
             End If
         Next
 
         ' affichage entités inconnues
-        If bool_afflMultiple = True Then
+        If YaValeurNegative = True Then
             ' on arrete de bidouiller les légendes 
             y_lgd = y_lgd + 10
             ' These pen changes follow the sample rows, so they cannot affect them. The pen is
@@ -293,7 +293,7 @@ Partial Module TRACER_CARTES_ECRAN
 
         End If
 
-        If bool_affl = True Then
+        If YaValeurNulleOuManquante = True Then
             ' on arrete de bidouiller les légendes 
             y_lgd = y_lgd + 10
             pinTrait.Width = 0.01
@@ -324,9 +324,9 @@ Partial Module TRACER_CARTES_ECRAN
         Dim i, k As Long
         Dim absva_max As Double
         Dim yaPositif, yaNegatif As Object
-        Dim bip As Long
+        Dim NegatifPositif As Long
 
-        bip = 0
+        NegatifPositif = 0
 
         i = UBound(CarteEnLignes)
         absva_max = 0
@@ -359,18 +359,18 @@ Partial Module TRACER_CARTES_ECRAN
         Next
 
         If yaPositif = True And yaNegatif = False Then
-            bip = 1
+            NegatifPositif = 1
         End If
 
         If yaPositif = False And yaNegatif = True Then
-            bip = 2
+            NegatifPositif = 2
         End If
 
         If yaPositif = True And yaNegatif = True Then
-            bip = 3
+            NegatifPositif = 3
         End If
 
-        Return bip
+        Return NegatifPositif
 
     End Function
 
@@ -380,9 +380,9 @@ Partial Module TRACER_CARTES_ECRAN
 
     Private Sub C16a_LignesColoreesLancer(TypeAffichage As String, kNiveau As Long)
 
-        Dim couper As Boolean
+        Dim ActionAbandonnee As Boolean
 
-        couper = False
+        ActionAbandonnee = False
 
         Fform1.GroupBox14.Text = RechercheResource("T0278")
         Fform1.Label6.Text = RechercheResource("T0279")
@@ -423,11 +423,11 @@ Partial Module TRACER_CARTES_ECRAN
                     ReDim EcartTypes(Nclas)
                     ReDim Minimas(Nclas)
                     ReDim Maximas(Nclas)
-                    Discret_Initialiser(NumVarSelectCouleur, couper)
+                    Discret_Initialiser(NumVarSelectCouleur, ActionAbandonnee)
 
                     ' When discretisation asks to stop, the mapping button state is restored and
                     ' nothing is drawn.
-                    If couper Then
+                    If ActionAbandonnee Then
                         ClicSurBoutonCarto()
                         Exit Sub
                     End If
@@ -505,79 +505,79 @@ Partial Module TRACER_CARTES_ECRAN
 
     Sub C16b_LignesColoreesAffecterCouleursRapport()
         Dim b As Long
-        Dim cps As String
-        Dim a As Long
-        Dim m As Int32
-        Dim milieu As Integer
-        Dim modebico As Boolean
+        Dim NomVar As String
+        Dim PosPrefixe As Long
+        Dim ClasseMilieu As Int32
+        Dim NumCouleur As Integer
+        Dim VariableACP As Boolean
         Dim i As Long
 
         ' lignes colorées
         ' choix gamme couleurs selon que la carte est par aplats, par symboles proportionnels ou autres
         ' premier choro sert à avoir n°couleur pour tracer classe 0
-        Dim ncouleur2(0, 0) As Integer
-        SelectionnerGammeCouleur(ncouleur2)
+        Dim GammeRapport(0, 0) As Integer
+        SelectionnerGammeCouleur(GammeRapport)
 
         ReDim PinceauxChoro(Nclas), PinceauxChoroPost(Nclas)
 
         ' première classe de valeurs
-        PinceauxChoro(0) = New SolidBrush(Color.FromArgb(CByte(ncouleur2(0, 1)), CByte(ncouleur2(0, 2)), CByte(ncouleur2(0, 3))))
+        PinceauxChoro(0) = New SolidBrush(Color.FromArgb(CByte(GammeRapport(0, 1)), CByte(GammeRapport(0, 2)), CByte(GammeRapport(0, 3))))
         PinceauxChoroPost(0) = CouleurSurfacesGdiToAI(PinceauxChoro(0).Color)
 
         ' les autres classes de valeur
-        cps = NomVarStatSansType(NumVarSelectCouleur)
-        ' modebico is True only when a tag starts the name (InStr = 1). The first tag found
+        NomVar = NomVarStatSansType(NumVarSelectCouleur)
+        ' VariableACP is True only when a tag starts the name (InStr = 1). The first tag found
         ' anywhere stops the search, so a tag found later in the name gives False.
-        a = InStr(1, cps, "CP1 [", CompareMethod.Binary)
+        PosPrefixe = InStr(1, NomVar, "CP1 [", CompareMethod.Binary)
 
-        If a = 0 Then
-            a = InStr(1, cps, "CP2 [", CompareMethod.Binary)
+        If PosPrefixe = 0 Then
+            PosPrefixe = InStr(1, NomVar, "CP2 [", CompareMethod.Binary)
         End If
 
-        If a = 0 Then
-            a = InStr(1, cps, "CP3 [", CompareMethod.Binary)
+        If PosPrefixe = 0 Then
+            PosPrefixe = InStr(1, NomVar, "CP3 [", CompareMethod.Binary)
         End If
 
-        If a = 0 Then
-            a = InStr(1, cps, "CP4 [", CompareMethod.Binary)
+        If PosPrefixe = 0 Then
+            PosPrefixe = InStr(1, NomVar, "CP4 [", CompareMethod.Binary)
         End If
 
-        If a = 0 Then
-            a = InStr(1, cps, "FAC1 [", CompareMethod.Binary)
+        If PosPrefixe = 0 Then
+            PosPrefixe = InStr(1, NomVar, "FAC1 [", CompareMethod.Binary)
         End If
 
-        If a = 0 Then
-            a = InStr(1, cps, "FAC2 [", CompareMethod.Binary)
+        If PosPrefixe = 0 Then
+            PosPrefixe = InStr(1, NomVar, "FAC2 [", CompareMethod.Binary)
         End If
 
-        If a = 0 Then
-            a = InStr(1, cps, "FAC3 [", CompareMethod.Binary)
+        If PosPrefixe = 0 Then
+            PosPrefixe = InStr(1, NomVar, "FAC3 [", CompareMethod.Binary)
         End If
 
-        If a = 0 Then
-            a = InStr(1, cps, "FAC4 [", CompareMethod.Binary)
+        If PosPrefixe = 0 Then
+            PosPrefixe = InStr(1, NomVar, "FAC4 [", CompareMethod.Binary)
         End If
 
-        If a = 1 Then
-            modebico = True
+        If PosPrefixe = 1 Then
+            VariableACP = True
         Else
-            modebico = False
+            VariableACP = False
         End If
 
-        ' Middle class: Nclas 5 gives m = 3, and Nclas 6 gives m = 4.
-        m = (Nclas \ 2) + 1
+        ' Middle class: Nclas 5 gives ClasseMilieu = 3, and Nclas 6 gives ClasseMilieu = 4.
+        ClasseMilieu = (Nclas \ 2) + 1
 
         For b = 1 To Nclas
 
-            ' milieu is the ncouleur2 row used for class b.
-            CouleurChoroReperer(b, milieu)
+            ' NumCouleur is the GammeRapport row used for class b.
+            CouleurChoroReperer(b, NumCouleur)
 
-            ' ** renvoi n° couleur milieu
-            If b = m And modebico = True And TypeDiscret = 3 Then
+            ' ** renvoi n° couleur NumCouleur
+            If b = ClasseMilieu And VariableACP = True And TypeDiscret = 3 Then
                 PinceauxChoro(b) = New SolidBrush(Color.WhiteSmoke)
 
             Else
-                PinceauxChoro(b) = New SolidBrush(Color.FromArgb(CByte(ncouleur2(milieu, 1)), CByte(ncouleur2(milieu, 2)), CByte(ncouleur2(milieu, 3))))
+                PinceauxChoro(b) = New SolidBrush(Color.FromArgb(CByte(GammeRapport(NumCouleur, 1)), CByte(GammeRapport(NumCouleur, 2)), CByte(GammeRapport(NumCouleur, 3))))
             End If
 
             PinceauxChoroPost(b) = CouleurSurfacesGdiToAI(PinceauxChoro(b).Color)
