@@ -186,7 +186,7 @@ Partial Module TRACER_CARTES_ECRAN
         Array.Sort(Valeurs_a_trier, CarteEnCerclesMultiples, 1, CInt(nUnite))
 
         ' calcul des points des classes jenks
-        Dim topPJenks As Integer
+        Dim nClasses As Integer
         Dim BornesDiscretJenks(6) As Double
         For iboucle As Long = 0 To 6
             BornesDiscretJenks(iboucle) = 0
@@ -194,32 +194,30 @@ Partial Module TRACER_CARTES_ECRAN
 
         ' Since the keys are sorted, each strict increase marks a new distinct value. For example,
         ' 2, 2, 5, 7, 7 gives Compteur = 3.
-        Dim RPHRP As Double = Valeurs_a_trier(1)
+        Dim ValeurMaxCourante As Double = Valeurs_a_trier(1)
         Dim Compteur As Long = 1
-        Dim RetraitdePoint As Long
         For iboucle As Long = 1 To nUnite
-            If RPHRP < Valeurs_a_trier(iboucle) Then
-                RPHRP = Valeurs_a_trier(iboucle)
+            If ValeurMaxCourante < Valeurs_a_trier(iboucle) Then
+                ValeurMaxCourante = Valeurs_a_trier(iboucle)
                 Compteur = Compteur + 1
             End If
         Next
-        RetraitdePoint = Compteur
         ' The number of classes equals the number of distinct values, capped at 6.
-        If RetraitdePoint = 1 Then
-            topPJenks = 1
-        ElseIf RetraitdePoint = 2 Then
-            topPJenks = 2
-        ElseIf RetraitdePoint = 3 Then
-            topPJenks = 3
-        ElseIf RetraitdePoint = 4 Then
-            topPJenks = 4
-        ElseIf RetraitdePoint = 5 Then
-            topPJenks = 5
-        ElseIf RetraitdePoint > 5 Then
-            topPJenks = 6
+        If Compteur = 1 Then
+            nClasses = 1
+        ElseIf Compteur = 2 Then
+            nClasses = 2
+        ElseIf Compteur = 3 Then
+            nClasses = 3
+        ElseIf Compteur = 4 Then
+            nClasses = 4
+        ElseIf Compteur = 5 Then
+            nClasses = 5
+        ElseIf Compteur > 5 Then
+            nClasses = 6
         End If
 
-        Call C3_DiscretJenksCercles(Valeurs_a_trier, nUnite, topPJenks, BornesDiscretJenks)
+        Call C3_DiscretJenksCercles(Valeurs_a_trier, nUnite, nClasses, BornesDiscretJenks)
 
         ' calcul du nombre de cercles qui sont <=0 ou egaux a 1 ou vide si tous les cercles multiples sont concernés par cette remarque
         Dim ValeurChoisie As Long = 0
@@ -242,15 +240,15 @@ Partial Module TRACER_CARTES_ECRAN
         ' Must be restored before leaving, or the control handlers stay inactive.
         TypeCarteEnCours = "Rien"  ' stop l'exécution des routines qui sont appelees quand on touche aux ctls
         ' initialisation des checkboxes
-        Dim ceblock As Object = Fform1.Panel7.Controls
-        For Each a As Object In ceblock
+        Dim ControlesPanel7 As Object = Fform1.Panel7.Controls
+        For Each a As Object In ControlesPanel7
             If a.GetType.Name = "CheckBox" Then a.checkstate = CheckState.Checked
         Next
         ' For Each walks the collection in order, so counting down from count - 1 gives each
         ' control a position number. The NumericUpDowns at 16, 13, 10, 7, 4 and 1 receive breaks 1
         ' to 6.
-        Dim NumeroCtl As Integer = ceblock.count - 1
-        For Each ctlp As Object In ceblock
+        Dim NumeroCtl As Integer = ControlesPanel7.count - 1
+        For Each ctlp As Object In ControlesPanel7
             If ctlp.GetType.Name = "NumericUpDown" Then
                 ctlp.minimum = 1
                 ' A NumericUpDown throws if its value is set outside minimum to maximum, so each
@@ -262,11 +260,11 @@ Partial Module TRACER_CARTES_ECRAN
                             ctlp.value = BornesDiscretJenks(1)
                         Else
                             ' remise a blanc depuis ce controle
-                            Dim numctl As Integer = ceblock.count - 1
-                            For Each cbxHximo As Object In ceblock
+                            Dim numctl As Integer = ControlesPanel7.count - 1
+                            For Each Controle As Object In ControlesPanel7
                                 If numctl = 17 Or numctl = 16 Or numctl = 15 Then
-                                    cbxHximo.visible = False
-                                    If cbxHximo.GetType.Name = "CheckBox" Then cbxHximo.checkstate = CheckState.Unchecked
+                                    Controle.visible = False
+                                    If Controle.GetType.Name = "CheckBox" Then Controle.checkstate = CheckState.Unchecked
                                 End If
                                 numctl -= 1
                             Next
@@ -275,11 +273,11 @@ Partial Module TRACER_CARTES_ECRAN
                         If BornesDiscretJenks(2) > 0 Then ' cas le plus representatif
                             ctlp.value = BornesDiscretJenks(2)
                         Else
-                            Dim numctl As Integer = ceblock.count - 1
-                            For Each cbxHximo As Object In ceblock
+                            Dim numctl As Integer = ControlesPanel7.count - 1
+                            For Each Controle As Object In ControlesPanel7
                                 If numctl = 14 Or numctl = 13 Or numctl = 12 Then
-                                    cbxHximo.visible = False
-                                    If cbxHximo.GetType.Name = "CheckBox" Then cbxHximo.checkstate = CheckState.Unchecked
+                                    Controle.visible = False
+                                    If Controle.GetType.Name = "CheckBox" Then Controle.checkstate = CheckState.Unchecked
                                 End If
                                 numctl -= 1
                             Next
@@ -288,11 +286,11 @@ Partial Module TRACER_CARTES_ECRAN
                         If BornesDiscretJenks(3) > 0 Then ' cas le plus representatif
                             ctlp.value = BornesDiscretJenks(3)
                         Else
-                            Dim numctl As Integer = ceblock.count - 1
-                            For Each cbxHximo As Object In ceblock
+                            Dim numctl As Integer = ControlesPanel7.count - 1
+                            For Each Controle As Object In ControlesPanel7
                                 If numctl = 11 Or numctl = 10 Or numctl = 9 Then
-                                    cbxHximo.visible = False
-                                    If cbxHximo.GetType.Name = "CheckBox" Then cbxHximo.checkstate = CheckState.Unchecked
+                                    Controle.visible = False
+                                    If Controle.GetType.Name = "CheckBox" Then Controle.checkstate = CheckState.Unchecked
                                 End If
                                 numctl -= 1
                             Next
@@ -301,11 +299,11 @@ Partial Module TRACER_CARTES_ECRAN
                         If BornesDiscretJenks(4) > 0 Then ' cas le plus representatif
                             ctlp.value = BornesDiscretJenks(4)
                         Else
-                            Dim numctl As Integer = ceblock.count - 1
-                            For Each cbxHximo As Object In ceblock
+                            Dim numctl As Integer = ControlesPanel7.count - 1
+                            For Each Controle As Object In ControlesPanel7
                                 If numctl = 8 Or numctl = 7 Or numctl = 6 Then
-                                    cbxHximo.visible = False
-                                    If cbxHximo.GetType.Name = "CheckBox" Then cbxHximo.checkstate = CheckState.Unchecked
+                                    Controle.visible = False
+                                    If Controle.GetType.Name = "CheckBox" Then Controle.checkstate = CheckState.Unchecked
                                 End If
                                 numctl -= 1
                             Next
@@ -314,11 +312,11 @@ Partial Module TRACER_CARTES_ECRAN
                         If BornesDiscretJenks(5) > 0 Then ' cas le plus representatif
                             ctlp.value = BornesDiscretJenks(5)
                         Else
-                            Dim numctl As Integer = ceblock.count - 1
-                            For Each cbxHximo As Object In ceblock
+                            Dim numctl As Integer = ControlesPanel7.count - 1
+                            For Each Controle As Object In ControlesPanel7
                                 If numctl = 5 Or numctl = 4 Or numctl = 3 Then
-                                    cbxHximo.visible = False
-                                    If cbxHximo.GetType.Name = "CheckBox" Then cbxHximo.checkstate = CheckState.Unchecked
+                                    Controle.visible = False
+                                    If Controle.GetType.Name = "CheckBox" Then Controle.checkstate = CheckState.Unchecked
                                 End If
                                 numctl -= 1
                             Next
@@ -327,11 +325,11 @@ Partial Module TRACER_CARTES_ECRAN
                         If BornesDiscretJenks(6) > 0 Then ' cas le plus representatif
                             ctlp.value = BornesDiscretJenks(6)
                         Else
-                            Dim numctl As Integer = ceblock.count - 1
-                            For Each cbxHximo As Object In ceblock
+                            Dim numctl As Integer = ControlesPanel7.count - 1
+                            For Each Controle As Object In ControlesPanel7
                                 If numctl = 2 Or numctl = 1 Or numctl = 0 Then
-                                    cbxHximo.visible = False
-                                    If cbxHximo.GetType.Name = "CheckBox" Then cbxHximo.checkstate = CheckState.Unchecked
+                                    Controle.visible = False
+                                    If Controle.GetType.Name = "CheckBox" Then Controle.checkstate = CheckState.Unchecked
                                 End If
                                 numctl -= 1
                             Next
@@ -357,26 +355,26 @@ Partial Module TRACER_CARTES_ECRAN
         '
         Dim NbCerclesMultiples As Long = UBound(CarteEnCerclesMultiples)
         Dim RayonMax As Double = Convert.ToDouble(Fform1.NumericUpDown3.Value)
-        Dim Hmximo As Double
+        Dim ValeurMax As Double
 
         ' By default the reference maximum is the key of the last record, which is the largest
         ' after the sort; otherwise it is typed in TextBox13. With a typed maximum, larger values
         ' give radii beyond RayonMax.
         If Fform1.CheckBox22.CheckState = CheckState.Unchecked Then
             If Fform1.CheckBox31.Checked And nVarEnCerclesMultiples = 2 Then
-                Hmximo = CarteEnCerclesMultiples(NbCerclesMultiples).ValeurStatCercle(VariableMaximorum)
+                ValeurMax = CarteEnCerclesMultiples(NbCerclesMultiples).ValeurStatCercle(VariableMaximorum)
             Else
-                Hmximo = CarteEnCerclesMultiples(NbCerclesMultiples).EffectifTotal
+                ValeurMax = CarteEnCerclesMultiples(NbCerclesMultiples).EffectifTotal
             End If
         Else
-            Hmximo = Val(Fform1.TextBox13.Text)
+            ValeurMax = Val(Fform1.TextBox13.Text)
         End If
 
         ' Radius = sqrt(value) / sqrt(max) * RayonMax. For example, with max 10000, RayonMax 40
         ' and value 2500: 50 / 100 * 40 = 20.
-        Dim racineHmax As Double = Math.Sqrt(Math.Abs(Hmximo))
+        Dim RacineMax As Double = Math.Sqrt(Math.Abs(ValeurMax))
         ' Avoids dividing by zero when the maximum is 0 or the text is not a number.
-        If racineHmax = 0 Then racineHmax = 1
+        If RacineMax = 0 Then RacineMax = 1
 
         Dim RacineStat As Double
         '
@@ -387,7 +385,7 @@ Partial Module TRACER_CARTES_ECRAN
                 If Fform1.CheckBox31.Checked And nVarEnCerclesMultiples = 2 Then
                     For j As Long = 1 To nVarEnCerclesMultiples
                         RacineStat = Math.Sqrt(Math.Abs(.ValeurStatCercle(j)))
-                        RacineStat = RacineStat / racineHmax
+                        RacineStat = RacineStat / RacineMax
                         RacineStat = RacineStat * RayonMax
                         .RayonCercleEcran(j) = RacineStat
                         ' The layer radius uses only the X scale factor.
@@ -395,11 +393,10 @@ Partial Module TRACER_CARTES_ECRAN
                     Next
                 Else
                     RacineStat = Math.Sqrt(Math.Abs(.EffectifTotal))
-                    RacineStat = RacineStat / racineHmax
+                    RacineStat = RacineStat / RacineMax
                     RacineStat = RacineStat * RayonMax
                     .RayonCercleEcran(1) = RacineStat
                     .RayonCercleAI(1) = .RayonCercleEcran(1) * Facteur_AI_EcranX
-                    .RayonCercleAI(1) = .RayonCercleAI(1)
                 End If
 
             End With
