@@ -8,10 +8,10 @@ Partial Module TRACER_CARTES_ECRAN
         Dim n As Long = 0
         ' Only every second control gives a colour: the 2nd control fills brush 1, the 4th brush
         ' 2, and so on.
-        For Each Panel As Object In Fform1.Panel63.Controls
+        For Each Controle As Object In Fform1.Panel63.Controls
             n += 1
             If n / 2 = CInt(n / 2) Then
-                PinceauxChoro(n / 2) = New SolidBrush(Panel.backcolor)
+                PinceauxChoro(n / 2) = New SolidBrush(Controle.backcolor)
                 PinceauxChoroPost(n / 2) = CouleurSurfacesGdiToAI(PinceauxChoro(n / 2).Color)
             End If
         Next
@@ -137,7 +137,6 @@ Partial Module TRACER_CARTES_ECRAN
 
         Dim TailleTexteTitre As Long = 11, TailleTexteLegende As Long = 9
 
-        Dim Pub_H As Double
         Dim ArialTitre As New Font("Arial", TailleTexteTitre, FontStyle.Bold, GraphicsUnit.Pixel)
         Dim ArialLegende As New Font("Arial", TailleTexteLegende, FontStyle.Regular, GraphicsUnit.Pixel)
         Dim StylePinceau As Pen = New Pen(System.Drawing.Color.Black)
@@ -264,24 +263,23 @@ Partial Module TRACER_CARTES_ECRAN
                     ' Each circle is centred on the previous BlocY, so each following circle is
                     ' centred on the bottom edge of the one before.
                     BlocY = BlocY - RayonCerclelocal
-                    Dim RayonCercleX As Integer = BlocY
-                    ' RayonCercleY is the left edge and RayonCercleX the top; every circle shares
-                    ' the horizontal centre BlocX + RayonCerclePlusGros.
-                    Dim RayonCercleY As Integer = CInt(BlocX + RayonCerclePlusGros - RayonCerclelocal)
-                    Dim RayonCercleDia As Integer = RayonCerclelocal * 2
-                    AffichageCarte.FillEllipse(Brushes.Black, RayonCercleY, RayonCercleX, RayonCercleDia, RayonCercleDia)
-                    AffichageCarte.DrawEllipse(StylePinceau, RayonCercleY, RayonCercleX, RayonCercleDia, RayonCercleDia)
+                    Dim HautCercle As Integer = BlocY
+                    ' Every circle shares the horizontal centre BlocX + RayonCerclePlusGros.
+                    Dim GaucheCercle As Integer = CInt(BlocX + RayonCerclePlusGros - RayonCerclelocal)
+                    Dim DiametreCercle As Integer = RayonCerclelocal * 2
+                    AffichageCarte.FillEllipse(Brushes.Black, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
+                    AffichageCarte.DrawEllipse(StylePinceau, GaucheCercle, HautCercle, DiametreCercle, DiametreCercle)
 
                     W = AffichageCarte.MeasureString(RTrim(Str(vrStatMax)), ArialLegende)
                     Dim X As Integer = LargeurMaxBloc - W.width
                     Dim T1 As String = Str(vrStatMax)
-                    AffichageCarte.DrawString(T1, ArialLegende, Brushes.Black, X, BlocY + CInt(Pub_H / 2D))
+                    AffichageCarte.DrawString(T1, ArialLegende, Brushes.Black, X, BlocY)
 
                     IdentCercle = Replace(IdentCercle, ":", " ")
                     T1 = " [" & IdentCercle & "]"
-                    AffichageCarte.DrawString(T1, ArialLegende, Brushes.Black, LargeurMaxBloc + 2, BlocY + CInt(Pub_H / 2D))
+                    AffichageCarte.DrawString(T1, ArialLegende, Brushes.Black, LargeurMaxBloc + 2, BlocY)
 
-                    BlocY = BlocY + RayonCercleDia
+                    BlocY = BlocY + DiametreCercle
 
                 End If
             End With
