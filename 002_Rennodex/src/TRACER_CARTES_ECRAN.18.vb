@@ -21,11 +21,11 @@ Partial Module TRACER_CARTES_ECRAN
             Case "Ecran" : Crayon.Width = 1
         End Select
 
-        ' Example: a form 1000 wide gives Hecran 500 and Ycarre 20.
-        Dim Hecran As Integer = CInt(Fform1.Width * 0.5)
+        ' Example: a form 1000 wide gives LargeurLegende 500 and LargeurCarre 20.
+        Dim LargeurLegende As Integer = CInt(Fform1.Width * 0.5)
         Dim HauteurLegende As Integer = Fform1.Height - 130
-        Dim Ycarre As Double = (Hecran / 100.0) * 4
-        Dim DemiYc As Double = Ycarre / 3.0 * 2
+        Dim LargeurCarre As Double = (LargeurLegende / 100.0) * 4
+        Dim HauteurCarre As Double = LargeurCarre / 3.0 * 2
 
         Dim XPosiLegende As Integer, YposiLegende As Integer
         XPosiLegende = CInt(Fform1.Width * 0.55)
@@ -39,7 +39,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim DernierCercle As Long = UBound(CarteEnCerclesMultiples)
         Dim LeRayon As Double = CarteEnCerclesMultiples(DernierCercle).RayonCercleEcran(VariableMaximorum)
         Dim LaValeur As Double = Math.Round(CarteEnCerclesMultiples(DernierCercle).ValeurStatCercle(VariableMaximorum), 0)
-        Dim yyy As Object = AffichageCarte.MeasureString(RTrim(Str(LaValeur)), PoliceTexte)
+        Dim TailleTexte As Object = AffichageCarte.MeasureString(RTrim(Str(LaValeur)), PoliceTexte)
         ' An upper half-circle (case 2) would rise above the start, so the start is pushed down by
         ' the reference radius.
         Select Case VariableMaximorum
@@ -50,7 +50,7 @@ Partial Module TRACER_CARTES_ECRAN
         ' value's text. Example: X 550, radius 15, text 30 wide gives 612. Values are
         ' right-aligned to it.
         Dim XposiValeurs As Integer = CInt(XPosiLegende + (LeRayon * 2) + 2)
-        XposiValeurs += yyy.width()
+        XposiValeurs += TailleTexte.width()
         Dim KGeneral As Integer = 0
         Dim NomNumerique As String = ""
         ' Six rows. Row i uses three Panel7 controls starting at 3*i: the control with a check
@@ -98,15 +98,15 @@ Partial Module TRACER_CARTES_ECRAN
                             ' screen. Case 2 draws 180 to 180, the upper half, rising above the
                             ' baseline.
                             YposiLegende -= DemiDiamCompa
-                            Dim TcausY1 As Integer = YposiLegende
+                            Dim HautDemiCercle As Integer = YposiLegende
                             ' Every half-circle is centred on the reference circle's centre,
                             ' XPosiLegende + LeRayon, whatever its own size.
-                            Dim TcausX As Integer = CInt(XPosiLegende - DemiDiamCompa + LeRayon)
+                            Dim GaucheDemiCercle As Integer = CInt(XPosiLegende - DemiDiamCompa + LeRayon)
                             ' Any drawing exception is swallowed so the row's text is still
                             ' written.
                             Try
-                                AffichageCarte.FillPie(Brushes.Black, TcausX, TcausY1, DiamCompa, DiamCompa, 0, 180)
-                                AffichageCarte.DrawArc(Pens.White, TcausX, TcausY1, DiamCompa, DiamCompa, 0, 180)
+                                AffichageCarte.FillPie(Brushes.Black, GaucheDemiCercle, HautDemiCercle, DiamCompa, DiamCompa, 0, 180)
+                                AffichageCarte.DrawArc(Pens.White, GaucheDemiCercle, HautDemiCercle, DiamCompa, DiamCompa, 0, 180)
                             Catch
                             End Try
                         Case 2
@@ -115,37 +115,37 @@ Partial Module TRACER_CARTES_ECRAN
                             If DCompa <> DCompa1 Then DiamCompa += 1
                             DemiDiamCompa = CInt((DiamCompa / 2))
                             YposiLegende -= DemiDiamCompa
-                            Dim TcausY1 As Integer = YposiLegende
-                            Dim TcausX As Integer = CInt(XPosiLegende - DemiDiamCompa + LeRayon)
+                            Dim HautDemiCercle As Integer = YposiLegende
+                            Dim GaucheDemiCercle As Integer = CInt(XPosiLegende - DemiDiamCompa + LeRayon)
                             Try
-                                AffichageCarte.FillPie(Brushes.Black, TcausX, TcausY1, DiamCompa, DiamCompa, 180, 180)
-                                AffichageCarte.DrawArc(Pens.White, TcausX, TcausY1, DiamCompa, DiamCompa, 180, 180)
+                                AffichageCarte.FillPie(Brushes.Black, GaucheDemiCercle, HautDemiCercle, DiamCompa, DiamCompa, 180, 180)
+                                AffichageCarte.DrawArc(Pens.White, GaucheDemiCercle, HautDemiCercle, DiamCompa, DiamCompa, 180, 180)
                             Catch
                             End Try
                     End Select
                     If enCours.checkstate = CheckState.Checked Then
-                        yyy = AffichageCarte.MeasureString(RTrim(Str(LaValeur)), PoliceTexte)
+                        TailleTexte = AffichageCarte.MeasureString(RTrim(Str(LaValeur)), PoliceTexte)
                         ' Start X chosen so the value's right edge lands on XposiValeurs.
-                        Dim LargeurTexte As Integer = CInt(XposiValeurs - yyy.width())
-                        Dim zzz As String
+                        Dim XTexte As Integer = CInt(XposiValeurs - TailleTexte.width())
+                        Dim TexteLegende As String
                         Select Case VariableMaximorum
                             Case 1
-                                zzz = Str(LaValeur)
-                                AffichageCarte.DrawString(zzz, PoliceTexte, Brushes.Black, LargeurTexte, CInt(YposiLegende + (DemiDiamCompa * 1.2)))
+                                TexteLegende = Str(LaValeur)
+                                AffichageCarte.DrawString(TexteLegende, PoliceTexte, Brushes.Black, XTexte, CInt(YposiLegende + (DemiDiamCompa * 1.2)))
                                 ' Only the drawn label swaps the colon for a space.
                                 ' LegendeCarteCercle keeps the colon form.
                                 NomNumerique = Replace(NomNumerique, ":", " ")
-                                zzz = " [" & NomNumerique & "]"
-                                AffichageCarte.DrawString(zzz, PoliceTexte, Brushes.Black, CInt(XposiValeurs + 2), CInt(YposiLegende + (DemiDiamCompa * 1.2)))
+                                TexteLegende = " [" & NomNumerique & "]"
+                                AffichageCarte.DrawString(TexteLegende, PoliceTexte, Brushes.Black, CInt(XposiValeurs + 2), CInt(YposiLegende + (DemiDiamCompa * 1.2)))
                                 ' Rows stack with a 2 px gap. Unchecked rows draw nothing and do
                                 ' not advance Y.
                                 YposiLegende += (DiamCompa + 2)
                             Case 2
-                                zzz = Str(LaValeur)
-                                AffichageCarte.DrawString(zzz, PoliceTexte, Brushes.Black, LargeurTexte, CInt(YposiLegende + (DemiDiamCompa * 0.3)))
+                                TexteLegende = Str(LaValeur)
+                                AffichageCarte.DrawString(TexteLegende, PoliceTexte, Brushes.Black, XTexte, CInt(YposiLegende + (DemiDiamCompa * 0.3)))
                                 NomNumerique = Replace(NomNumerique, ":", " ")
-                                zzz = " [" & NomNumerique & "]"
-                                AffichageCarte.DrawString(zzz, PoliceTexte, Brushes.Black, CInt(XposiValeurs + 2), CInt(YposiLegende + (DemiDiamCompa * 0.3)))
+                                TexteLegende = " [" & NomNumerique & "]"
+                                AffichageCarte.DrawString(TexteLegende, PoliceTexte, Brushes.Black, CInt(XposiValeurs + 2), CInt(YposiLegende + (DemiDiamCompa * 0.3)))
                                 ' Upper half-circles advance only 0.9 of a diameter, so they sit
                                 ' closer together.
                                 YposiLegende = CInt(YposiLegende + DiamCompa * 0.9 + 2)
@@ -156,26 +156,27 @@ Partial Module TRACER_CARTES_ECRAN
         Next i
         Fform1.Panel7.Show()
         ' --- REPRESENTE EN BAS LES COULEUR DE LA VARIABLE CHOROPLETHE
-        Ycarre = (Hecran / 100.0) * 4.0
-        ' Swatch height is 2/5 of Ycarre. Example: Ycarre 20 gives DemiYc 8, Ye 4, Mi 5.6.
+        LargeurCarre = (LargeurLegende / 100.0) * 4.0
+        ' Swatch height is 2/5 of LargeurCarre. Example: LargeurCarre 20 gives HauteurCarre 8, Ye 4
+        ' and Mi 5.6.
         ' YposiLegende is an Integer, so each Double step is rounded as it is added.
-        DemiYc = Ycarre / 5 * 2
-        Dim Ye As Double = DemiYc * 0.5
-        Dim Mi As Double = DemiYc * 0.7
-        Dim XposiLegendeChoro As Integer = CInt(XPosiLegende + (Ycarre * 1.2))
+        HauteurCarre = LargeurCarre / 5 * 2
+        Dim Ye As Double = HauteurCarre * 0.5
+        Dim Mi As Double = HauteurCarre * 0.7
+        Dim XposiLegendeChoro As Integer = CInt(XPosiLegende + (LargeurCarre * 1.2))
         ' One swatch per compared variable, named from the first two ListBox4 selections.
         For i As Long = 1 To 2
             YposiLegende += Mi
             Dim ValeurChoro As String = Fform1.ListBox4.SelectedItems(i - 1)
-            AffichageCarte.DrawString(ValeurChoro, PoliceTexte, Brushes.Black, XposiLegendeChoro, CInt(YposiLegende + (DemiYc - 5) + 1))
+            AffichageCarte.DrawString(ValeurChoro, PoliceTexte, Brushes.Black, XposiLegendeChoro, CInt(YposiLegende + (HauteurCarre - 5) + 1))
             YposiLegende += Ye
             Select Case i
                 Case 1
-                    AffichageCarte.FillRectangle(PinceauxChoro(1), New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(Ycarre), CInt(DemiYc)))
+                    AffichageCarte.FillRectangle(PinceauxChoro(1), New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(LargeurCarre), CInt(HauteurCarre)))
                 Case 2
-                    AffichageCarte.FillRectangle(PinceauxChoro(2), New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(Ycarre), CInt(DemiYc)))
+                    AffichageCarte.FillRectangle(PinceauxChoro(2), New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(LargeurCarre), CInt(HauteurCarre)))
             End Select
-            AffichageCarte.DrawRectangle(Pens.Black, New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(Ycarre), CInt(DemiYc)))
+            AffichageCarte.DrawRectangle(Pens.Black, New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(LargeurCarre), CInt(HauteurCarre)))
             YposiLegende += Mi
         Next
     End Sub
@@ -193,44 +194,44 @@ Partial Module TRACER_CARTES_ECRAN
                 If PointClic.X - Marge <= .CoordCercleEcran.X And PointClic.X + Marge >= .CoordCercleEcran.X _
                     And PointClic.Y - Marge <= .CoordCercleEcran.Y And PointClic.Y + Marge >= .CoordCercleEcran.Y Then
                     ' SCANNER AI DU CENTRE PUIS AFFICHAGE PANNEAU
-                    Dim kstr As String = .IdenCercle
-                    If .NomCercle <> "" Then kstr &= " " & .NomCercle
+                    Dim TexteTitre As String = .IdenCercle
+                    If .NomCercle <> "" Then TexteTitre &= " " & .NomCercle
 
                     ' CheckBox31 checked hides the total and the percentages.
                     If Fform1.CheckBox31.Checked = False Then
-                        kstr &= " [" & RechercheResource("T0512") & " = "
+                        TexteTitre &= " [" & RechercheResource("T0512") & " = "
                         ' j is still 0 here, so the missing-value test reads slot 0.
                         Dim val As Double = Math.Round(.ValeurStatCercle(j), 2)
                         ' -10^99 marks missing data and shows resource T0283 instead of a number.
                         If val = -10 ^ 99 Then
-                            kstr &= RechercheResource("T0283") & "]"
+                            TexteTitre &= RechercheResource("T0283") & "]"
                         Else
                             val = Math.Round(.EffectifTotal, 1)
-                            kstr &= Str(val) & "] "
+                            TexteTitre &= Str(val) & "] "
                         End If
                     End If
 
                     For j = 1 To nVarEnCerclesMultiples
                         Dim KVarChoro As String = Fform1.ListBox4.SelectedItems(j - 1)
-                        kstr &= " [" & KVarChoro & "="
+                        TexteTitre &= " [" & KVarChoro & "="
                         Dim val As Double = Math.Round(.ValeurStatCercle(j), 2)
                         If val = -10 ^ 99 Then
-                            kstr &= RechercheResource("T0283") & "]"
+                            TexteTitre &= RechercheResource("T0283") & "]"
                         Else
                             ' Share of the circle's total. Example: 25 of 200 gives 12.5. With
                             ' EffectifTotal 0 the result is Infinity or NaN, not an exception.
-                            Dim etu As Double = Math.Round((val / .EffectifTotal) * 100, 1)
+                            Dim Pourcentage As Double = Math.Round((val / .EffectifTotal) * 100, 1)
                             If Fform1.CheckBox31.Checked = False Then
                                 ' Mid drops the leading space that Str puts before non-negative
                                 ' numbers.
-                                kstr &= Str(val) & " {" & Mid(Str(etu), 2) & "%}] "
+                                TexteTitre &= Str(val) & " {" & Mid(Str(Pourcentage), 2) & "%}] "
                             Else
-                                kstr &= Str(val) & "] "
+                                TexteTitre &= Str(val) & "] "
                             End If
                         End If
                     Next j
 
-                    Fform1.Text = kstr
+                    Fform1.Text = TexteTitre
                     Exit Sub
                 End If
 
