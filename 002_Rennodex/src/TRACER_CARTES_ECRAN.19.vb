@@ -66,14 +66,14 @@ Partial Module TRACER_CARTES_ECRAN
     Private Sub AfficherProfilCAH()
         'Description: ouvre fichier explicatif sur les cahiers
 
-        Dim PremiereLettreNomCahier As String, NomFichier2Lettres, NomFichierCahier As String, PremiereLettreNomFichier As String
+        Dim NomCahier As String, NomFichier2Lettres, NomFichierCahier As String
         Dim ic As Long
 
         ' Any failure, such as no selection or a missing image file, is swallowed, and the dialog
         ' is left as it was.
         Try
-            PremiereLettreNomCahier = Fform1.ListBox1.SelectedItem
-            NomFichierCahier = PremiereLettreNomFichier + PremiereLettreNomCahier + ".emf"
+            NomCahier = Fform1.ListBox1.SelectedItem
+            NomFichierCahier = NomCahier + ".emf"
 
             Dialog1.Text = System.IO.Path.GetFileNameWithoutExtension(NomFichierCahier)
             ic = InStr(1, NomFichierCahier, "n°")
@@ -173,14 +173,13 @@ nouvelleouverture:
             End If
         End With
 
-        Dim NomFichier As String, Extension As String
-        NomFichier = System.IO.Path.GetFileName(_INITIALISATIONS.FichierCouleursDiscretes)
-        Extension = System.IO.Path.GetFileNameWithoutExtension(_INITIALISATIONS.FichierCouleursDiscretes)
+        Dim NomSansExtension As String
+        NomSansExtension = System.IO.Path.GetFileNameWithoutExtension(_INITIALISATIONS.FichierCouleursDiscretes)
 
-        ' Despite its name, Extension holds the file name without its extension. The shortcut is
-        ' written to the Rennodex documents folder under that name.
+        ' The shortcut is written to the Rennodex documents folder under the file name without
+        ' its extension.
         _INITIALISATIONS.RaccourcisFichier = CType(_INITIALISATIONS.WindowsShell.CreateShortcut(
-        _INITIALISATIONS.CheminMesDocumentsRennodex + Extension + ".lnk"), IWshRuntimeLibrary.IWshShortcut)
+        _INITIALISATIONS.CheminMesDocumentsRennodex + NomSansExtension + ".lnk"), IWshRuntimeLibrary.IWshShortcut)
         With _INITIALISATIONS.RaccourcisFichier
             .TargetPath = _INITIALISATIONS.FichierCouleursDiscretes
             ' 1 is the Windows Script Host value for a normal window.
@@ -219,35 +218,35 @@ nouvelleouverture:
         Dim restrictions(0) As [Object]
         Dim schemaTable = ClasseBaseDeDonnees.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, restrictions)
 
-        Dim aa As Long, bb As Long, cc As String
-        Dim xx As String = ""
+        Dim LongueurNom As Long, LongueurNomNettoye As Long, FinNom As String
+        Dim NomTable As String = ""
         ' Column 2 of the schema row is the table name. Worksheets end in "$", or in "$'" when
         ' Excel quotes the name, as in "'Ma feuille$'". Names without "$", such as named ranges,
         ' are not listed.
         For Each row As Object In schemaTable.rows
-            xx = row.ItemArray(2)
-            aa = Len(xx)
-            cc = Mid(xx, aa, 1)
-            If cc <> "$" Then
-                aa = Len(xx)
-                cc = Mid(xx, aa - 1, 2)
-                If cc = "$'" Then cc = "$"
+            NomTable = row.ItemArray(2)
+            LongueurNom = Len(NomTable)
+            FinNom = Mid(NomTable, LongueurNom, 1)
+            If FinNom <> "$" Then
+                LongueurNom = Len(NomTable)
+                FinNom = Mid(NomTable, LongueurNom - 1, 2)
+                If FinNom = "$'" Then FinNom = "$"
             End If
-            If cc = "$" Then
+            If FinNom = "$" Then
                 NbFeuilles += 1
                 ReDim Preserve ListeDesFeuilles(NbFeuilles)
-                ListeDesFeuilles(NbFeuilles) = xx
+                ListeDesFeuilles(NbFeuilles) = NomTable
             End If
         Next
 
         ' This strips the quotes and the trailing "$", so "'Ma feuille$'" becomes "Ma feuille".
         ' The "$" is added back when the query is built.
         For j As Long = 1 To NbFeuilles
-            xx = ListeDesFeuilles(j)
-            xx = Replace(xx, "'", "")
-            bb = Len(xx)
-            xx = Mid(xx, 1, bb - 1)
-            ListeDesFeuilles(j) = xx
+            NomTable = ListeDesFeuilles(j)
+            NomTable = Replace(NomTable, "'", "")
+            LongueurNomNettoye = Len(NomTable)
+            NomTable = Mid(NomTable, 1, LongueurNomNettoye - 1)
+            ListeDesFeuilles(j) = NomTable
         Next
 
         Dim NomFeuille As String = ""
@@ -316,51 +315,51 @@ nouvelleouverture:
             nomcolonne(NumDataColumn) = d
         Next
 
-        Dim z As String() = New String(NumDataColumn) {}
-        Dim GG As Long = 0
-        Dim Rouge As Integer, Vert As Integer, Bleu As Integer, NbRGB As Integer, ll As Long
+        Dim Cellules As String() = New String(NumDataColumn) {}
+        Dim NumLigneFeuille As Long = 0
+        Dim Rouge As Integer, Vert As Integer, Bleu As Integer, NbRGB As Integer, NumColonne As Long
         _INITIALISATIONS.nbNouvellesCouleursDiscretes = 0
-        ' GG counts every data row, including rows skipped for an empty identifier, so a colour's
-        ' index in TabloCouleursDiscretes follows its row position in the sheet, not the number of
-        ' colours read.
+        ' NumLigneFeuille counts every data row, including rows skipped for an empty identifier, so
+        ' a colour's index in TabloCouleursDiscretes follows its row position in the sheet, not the
+        ' number of colours read.
         For Each dr As DataRow In Dt.Rows
             Rouge = 0
             Vert = 0
             Bleu = 0
             NbRGB = 0
-            GG += 1
-            ll = 0
+            NumLigneFeuille += 1
+            NumColonne = 0
             For Each dc As DataColumn In Dt.Columns
-                ll = ll + 1
+                NumColonne = NumColonne + 1
                 Try
                     ' A cell that cannot be turned into a string is read as "".
-                    z(ll) = dr.Item(dc)
+                    Cellules(NumColonne) = dr.Item(dc)
                 Catch
-                    z(ll) = ""
+                    Cellules(NumColonne) = ""
                 End Try
                 ' The first column holds the category identifier. An empty identifier stops
                 ' reading that row.
-                If ll = 1 Then 'le nom de la couleur discrète
-                    If z(ll) = "" Then Exit For
-                    _INITIALISATIONS.TabloCouleursDiscretes(GG).IdenCouleurDiscrete = z(ll)
+                If NumColonne = 1 Then 'le nom de la couleur discrète
+                    If Cellules(NumColonne) = "" Then Exit For
+                    _INITIALISATIONS.TabloCouleursDiscretes(NumLigneFeuille).IdenCouleurDiscrete = Cellules(NumColonne)
                 Else
                     ' Headers are compared in upper case after the cleanup above, so "r", "Red"
                     ' and "ROUGE" all count as red. The colour is stored once three colour columns
                     ' have been seen, and any later columns in the row are ignored.
-                    Select Case UCase(nomcolonne(ll))
+                    Select Case UCase(nomcolonne(NumColonne))
                         Case "ROUGE", "RED", "R"
-                            Rouge = z(ll)
+                            Rouge = Cellules(NumColonne)
                             NbRGB = NbRGB + 1
                         Case "VERT", "GREEN", "G", "V"
-                            Vert = z(ll)
+                            Vert = Cellules(NumColonne)
                             NbRGB = NbRGB + 1
                         Case "BLEU", "BLUE", "B"
-                            Bleu = z(ll)
+                            Bleu = Cellules(NumColonne)
                             NbRGB = NbRGB + 1
                     End Select
                     If NbRGB = 3 Then
                         ' Color.FromArgb throws if a component falls outside 0 to 255.
-                        _INITIALISATIONS.TabloCouleursDiscretes(GG).RGBCouleurDiscrete = Color.FromArgb(Rouge, Vert, Bleu)
+                        _INITIALISATIONS.TabloCouleursDiscretes(NumLigneFeuille).RGBCouleurDiscrete = Color.FromArgb(Rouge, Vert, Bleu)
                         _INITIALISATIONS.YaNouvelleGammeCouleursDiscretes = True
                         _INITIALISATIONS.nbNouvellesCouleursDiscretes = _INITIALISATIONS.nbNouvellesCouleursDiscretes + 1
                         Exit For
