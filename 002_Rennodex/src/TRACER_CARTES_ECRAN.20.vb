@@ -53,8 +53,8 @@ Partial Module TRACER_CARTES_ECRAN
     End Sub
     Private Sub CMRadioBoutonCouleur_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         'Pour une couleur de la liste
-        Dim Monobjet As Object, CouleurTemp As Color, Chaine As String
-        Dim FondDispo As Long, DestinationCouleur As Long
+        Dim Controle As Object, CouleurTemp As Color, Chaine As String
+        Dim PositionControle As Long, PositionCible As Long
 
         Fform1.GroupBox37.Top = Fform1.GroupBox36.Top
         Fform1.GroupBox37.Show()
@@ -69,20 +69,20 @@ Partial Module TRACER_CARTES_ECRAN
         CouleurTemp = Color.FromName(Chaine)
 
         'Rechercher si cette couleur est déjà utilisée pour un autre bouton
-        FondDispo = 0
-        For Each Monobjet In Fform1.Panel63.Controls
-            FondDispo = FondDispo + 1
+        PositionControle = 0
+        For Each Controle In Fform1.Panel63.Controls
+            PositionControle = PositionControle + 1
             ' "/" divides as floating point and "\" as integer, so they agree only for even
             ' positions: 4/2 = 4\2 = 2, but 3/2 = 1.5 and 3\2 = 1.
-            If FondDispo / 2 = FondDispo \ 2 Then
+            If PositionControle / 2 = PositionControle \ 2 Then
                 ' Only even positions in Panel63 are checked, and the one equal to the clicked
                 ' button's TabIndex is skipped.
-                If CMBoutonCouleurClic = FondDispo Then
+                If CMBoutonCouleurClic = PositionControle Then
                 Else
                     ' Channels are compared rather than Color values because Color equality also
                     ' compares the name, so a named colour and its ARGB equivalent would not
                     ' match.
-                    If CouleurTemp.A = Monobjet.backcolor.A And CouleurTemp.R = Monobjet.backcolor.R And CouleurTemp.G = Monobjet.backcolor.G And CouleurTemp.B = Monobjet.backcolor.B Then
+                    If CouleurTemp.A = Controle.backcolor.A And CouleurTemp.R = Controle.backcolor.R And CouleurTemp.G = Controle.backcolor.G And CouleurTemp.B = Controle.backcolor.B Then
                         MsgBox(RechercheResource("T1098") & vbNewLine & vbNewLine & RechercheResource("T1099"), MsgBoxStyle.Information, "Rennodex")
                         Exit Sub
                     End If
@@ -91,13 +91,13 @@ Partial Module TRACER_CARTES_ECRAN
         Next
 
         'Attribuer cette couleur au bouton dans le sous-menu
-        DestinationCouleur = 0
-        For Each Monobjet In Fform1.Panel63.Controls
-            DestinationCouleur = DestinationCouleur + 1
+        PositionCible = 0
+        For Each Controle In Fform1.Panel63.Controls
+            PositionCible = PositionCible + 1
             ' The target is the control at 1-based position TabIndex + 1 in Panel63's collection,
             ' so TabIndex values must follow the order in which the controls were added.
-            If DestinationCouleur = CMBoutonCouleurClic + 1 Then
-                Monobjet.backcolor = CouleurTemp
+            If PositionCible = CMBoutonCouleurClic + 1 Then
+                Controle.backcolor = CouleurTemp
                 Fform1.GroupBox30.Hide()
                 Exit For
             End If
@@ -316,14 +316,12 @@ Partial Module TRACER_CARTES_ECRAN
 	Public Sub C1f_ChoroDiscontinuitesRecherche()
 
 		Dim NumCoord As Long, NumPoly As Long, PolyPrec As Long, PointPrec As Long, NbTotalPolys As Long
-		Dim CVectoriel As Pen, IdentPoly As String, IdentPolySuiv As String, NumObjet As Object, NumObjetSuiv As Object
+		Dim StyloFrontiere As Pen, IdentPoly As String, IdentPolySuiv As String, CadrePoly As Object, CadrePolySuiv As Object
 
 		'Extraire les discontinuités pour classe 1 en vectoriel
 
-		CVectoriel = New Pen(Color.SlateGray)
-		CVectoriel.Width = 2
-
-		CouleurContoursGdiToAI(CVectoriel.Color)
+		StyloFrontiere = New Pen(Color.SlateGray)
+		StyloFrontiere.Width = 2
 
 		' The layer is built only when it holds no units yet. Otherwise the existing
 		' "Frontieres.L" layer is kept and nothing is recomputed.
@@ -339,7 +337,7 @@ Partial Module TRACER_CARTES_ECRAN
 				Dim PointSuivEcran(1) As PointF, PointSuivAI(1) As PointF
 				Dim DernierPoint As Long
 				Dim Region_temp As Region
-				Dim PosSuiteBreche As Long, Permier As Boolean
+				Dim PosSuiteBreche As Long, YaFrontiere As Boolean
 
 				' PictureBox3 stays hidden for the whole scan and is shown again only at the end.
 				Fform1.PictureBox3.Hide()
@@ -361,12 +359,12 @@ Partial Module TRACER_CARTES_ECRAN
 
 						Dim monpath As GraphicsPath = New GraphicsPath()
 						monpath.AddPolygon(.CoordChoroEcran)
-						NumObjet = monpath.GetBounds
+						CadrePoly = monpath.GetBounds
 
 						' Every ordered pair is visited, so a border shared by A and B is stored
 						' twice, as "A_B" and "B_A".
 						For PolyPrec = 1 To NbTotalPolys
-							Permier = False 'en GRAPHIQUES : c'est par début de polygône que l'on cherche à faire un chemin s'il est connexe
+							YaFrontiere = False 'en GRAPHIQUES : c'est par début de polygône que l'on cherche à faire un chemin s'il est connexe
 							PosSuiteBreche = 0
 							ReDim PointSuivEcran(NumCoord), PointSuivAI(NumCoord)
 
@@ -381,12 +379,12 @@ Partial Module TRACER_CARTES_ECRAN
 								If IdentPoly = IdentPolySuiv Then GoTo PolySuivant 'on ne compare pas un objet avec lui même
 									Dim monpathsuiv As GraphicsPath = New GraphicsPath()
 									monpathsuiv.AddPolygon(.CoordChoroEcran)
-									NumObjetSuiv = monpathsuiv.GetBounds
+									CadrePolySuiv = monpathsuiv.GetBounds
 									' Growing the neighbour's bounds by 10 pixels on each side
 									' lets touching polygons pass this cheap rejection before the
 									' per-point tests.
-									NumObjetSuiv.Inflate(10, 10)
-									If RectangleF.Intersect(NumObjet, NumObjetSuiv).IsEmpty = True Then GoTo PolySuivant
+									CadrePolySuiv.Inflate(10, 10)
+									If RectangleF.Intersect(CadrePoly, CadrePolySuiv).IsEmpty = True Then GoTo PolySuivant
 									For NumPoint As Long = 0 To DernierPoint
 										P2 = .CoordChoroEcran(NumPoint)
 										P2AI = .CoordChoroAI(NumPoint)
@@ -394,7 +392,7 @@ Partial Module TRACER_CARTES_ECRAN
 										' within the 2-pixel pen stroke of the current polygon's
 										' outline, so the saved line uses the neighbour's
 										' coordinates.
-										If monpath.IsOutlineVisible(P2, CVectoriel) = True Then
+										If monpath.IsOutlineVisible(P2, StyloFrontiere) = True Then
 											If PosSuiteBreche = 0 Then
 												PosSuiteBreche = PosSuiteBreche + 1
 												PointSuivEcran(PosSuiteBreche) = P2
@@ -442,7 +440,7 @@ Partial Module TRACER_CARTES_ECRAN
 															Next
 														End With
 													End With
-													Permier = True
+													YaFrontiere = True
 												End If
 												ReDim PointSuivEcran(NumCoord), PointSuivAI(NumCoord)
 												PosSuiteBreche = 1
@@ -468,13 +466,13 @@ Partial Module TRACER_CARTES_ECRAN
 												Next
 											End With
 										End With
-										Permier = True
+										YaFrontiere = True
 									End If
 									' Fallback when no run was found: if every path point of the
 									' neighbour lies inside the current polygon, the neighbour's
 									' whole ring is stored and closed by repeating its first
 									' point, so the arrays hold NumCoordAI + 1 points.
-									If Permier = False Then
+									If YaFrontiere = False Then
 										Region_temp = New Region(monpath)
 										Dim Region_deux As Region = New Region(monpathsuiv)
 										Region_temp.Intersect(Region_deux)
@@ -513,13 +511,13 @@ Partial Module TRACER_CARTES_ECRAN
 								ReDim PointSuivEcran(NumCoord), PointSuivAI(NumCoord)
 								PosSuiteBreche = 0
 								PointPrec = 0
-								NumObjetSuiv = Nothing
+								CadrePolySuiv = Nothing
 								monpathsuiv = Nothing
 PolySuivant:
 							End With
 						Next
 Suivant:
-						NumObjet = Nothing
+						CadrePoly = Nothing
 						monpath = Nothing
 					End With
 				Next
