@@ -20,31 +20,31 @@ Partial Friend Module TRACER_CARTES_ECRAN
         DiscontinuitesMinMax(ValMinFrontiere,
                              ValMaxFrontiere)
 
-        Dim couleurDisc As New Pen(Color.SlateGray)
+        Dim StyloDisc As New Pen(Color.SlateGray)
         ' If several controls are checked, the last one in Panel69 sets the colour. If none is
         ' checked, SlateGray stays.
         For Each PourCouleur In Fform1.Panel69.Controls
             If PourCouleur.checked = True Then
-                couleurDisc.Color = PourCouleur.backcolor
+                StyloDisc.Color = PourCouleur.backcolor
             End If
         Next PourCouleur
-        couleurDisc.Width = 0
-        couleurDisc.SetLineCap(LineCap.Round,
+        StyloDisc.Width = 0
+        StyloDisc.SetLineCap(LineCap.Round,
                                LineCap.Round,
                                DashCap.Round)
 
         Dim EcartMinMax As Double = ValMaxFrontiere - ValMinFrontiere
         Dim FacteurMultiplication As Double = Fform1.NumericUpDown25.Value / EcartMinMax
 
-        Dim longTexte As Integer
+        Dim EpaisseurTrait As Integer
         With FondDisc(0)
             Dim NumDiscA As Long
             For NumDiscA = 1 To .NumUnitesCalqueAI
 
                 With .DataCalque(NumDiscA)
 
-                    Dim NumDiscB As Long
-                    NumDiscB = .NumCoordAI
+                    Dim NumCoord As Long
+                    NumCoord = .NumCoordAI
 
                     If .Stat.ValeurStat(1) <> "X" And .Stat.ValeurStat(1) <> "1E+99" Then
 
@@ -53,41 +53,41 @@ Partial Friend Module TRACER_CARTES_ECRAN
                         ' the smallest difference (0) to the largest (NumericUpDown25). For
                         ' example, with min 2, max 12 and a maximum of 10, a value of 7 gives (7 -
                         ' 2) * 1 = 5.
-                        longTexte = (Val(Replace(.Stat.ValeurStat(1), ",", ".")) - ValMinFrontiere) * FacteurMultiplication
+                        EpaisseurTrait = (Val(Replace(.Stat.ValeurStat(1), ",", ".")) - ValMinFrontiere) * FacteurMultiplication
                         ' The smallest difference rounds to 0. It is raised to 1 here, but the
                         ' threshold check below can still hide it.
-                        If longTexte = 0 Then
-                            longTexte = 1
+                        If EpaisseurTrait = 0 Then
+                            EpaisseurTrait = 1
                         End If
-                        couleurDisc.Width = longTexte
+                        StyloDisc.Width = EpaisseurTrait
 
                         ' Widths below the TrackBar2 threshold are hidden. Widths are also clamped
                         ' so none exceeds the NumericUpDown25 maximum.
-                        If longTexte < Fform1.TrackBar2.Value Then
-                            couleurDisc.Width = 0
-                        ElseIf longTexte > Fform1.NumericUpDown25.Value Then
-                            longTexte = Fform1.NumericUpDown25.Value
-                            couleurDisc.Width = longTexte
+                        If EpaisseurTrait < Fform1.TrackBar2.Value Then
+                            StyloDisc.Width = 0
+                        ElseIf EpaisseurTrait > Fform1.NumericUpDown25.Value Then
+                            EpaisseurTrait = Fform1.NumericUpDown25.Value
+                            StyloDisc.Width = EpaisseurTrait
                         End If
 
                     Else
-                        couleurDisc.Width = 0
+                        StyloDisc.Width = 0
                     End If
 
                     ' Stores the width actually used, which is 0 when the segment was hidden or
                     ' had no value.
-                    .Stat.ValeurStat(2) = couleurDisc.Width
+                    .Stat.ValeurStat(2) = StyloDisc.Width
 
-                    ' The last segment joins index NumDiscB - 2 to NumDiscB - 1. A point at (0, 0)
+                    ' The last segment joins index NumCoord - 2 to NumCoord - 1. A point at (0, 0)
                     ' breaks the line, so no segment is drawn to or from it.
-                    For II = 0 To NumDiscB - 2
+                    For II = 0 To NumCoord - 2
                         If (.CoordEcran(II).X = 0 And .CoordEcran(II).Y = 0) Then
 
                         ElseIf (.CoordEcran(II + 1).X = 0 And .CoordEcran(II + 1).Y = 0) Then
 
                         Else
-                            If couleurDisc.Width > 0 Then
-                                AffichageCarte.DrawLine(couleurDisc,
+                            If StyloDisc.Width > 0 Then
+                                AffichageCarte.DrawLine(StyloDisc,
                                                         .CoordEcran(II),
                                                         .CoordEcran(II + 1))
                             End If
@@ -193,19 +193,19 @@ Partial Friend Module TRACER_CARTES_ECRAN
         Dim ReponseTrouver As Boolean = False
 
         If InStr(1, Fform1.PictureBox19.Tag, "_sphere") <> 0 Then
-            If ReponseTrouver = False Then ReponseTrouver = True
+            ReponseTrouver = True
         End If
 
         If InStr(1, Fform1.PictureBox20.Tag, "_sphere") <> 0 Then
-            If ReponseTrouver = False Then ReponseTrouver = True
+            ReponseTrouver = True
         End If
 
         If InStr(1, Fform1.PictureBox21.Tag, "_sphere") <> 0 Then
-            If ReponseTrouver = False Then ReponseTrouver = True
+            ReponseTrouver = True
         End If
 
         If InStr(1, Fform1.PictureBox22.Tag, "_sphere") <> 0 Then
-            If ReponseTrouver = False Then ReponseTrouver = True
+            ReponseTrouver = True
         End If
 
         ' The two menu items are disabled here but never re-enabled.
