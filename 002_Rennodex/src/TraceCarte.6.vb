@@ -34,7 +34,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim sRougeContour As String
         Dim sFond As String
         Dim sFondContour As String
-        Dim strValeurStat As String
+        Dim NomFichierMetaFile As String
 
         'valeurs du fichier
         Dim I As Long      'sert de compteur
@@ -44,17 +44,17 @@ Partial Module TRACER_CARTES_ECRAN
 
         Dim lCerclesNb As Long
         Dim lCerclesNbReelNonNuls As Long
-        Dim lcerclehoriz As Integer
-        Dim lcercleverti As Integer
+        Dim lCercleHaut As Integer
+        Dim lCercleGauche As Integer
         Dim ldiam As Integer
         Dim dblValeur As Double
 
         Dim lCerclesMinX As Integer
-        Dim lCerclesUnAfficher As Long
+        Dim TaillePoliceNoms As Long
 
         Dim lCerclesMinY As Integer
         Dim lCerclesSignesNb As Long
-        Dim lCerclesSignesTour As Long
+        Dim NumeroEtiquette As Long
 
         Dim txt As String
 
@@ -128,7 +128,7 @@ Partial Module TRACER_CARTES_ECRAN
         penlimites.Width = 1
         penFond.Width = 2
 
-        strValeurStat = ""
+        NomFichierMetaFile = ""
 
         ' For "Choro+Cercles" the graphics space is not redefined here, so the circles are drawn
         ' on the existing AffichageCarte.
@@ -143,18 +143,18 @@ Partial Module TRACER_CARTES_ECRAN
                     ' non-empty macro file name, then the default name.
                     Case "MetaFile"
                         If YaAffichageMultiple = True Then
-                            strValeurStat = FichierMetaFileAffichageMultiple()
+                            NomFichierMetaFile = FichierMetaFileAffichageMultiple()
                         ElseIf Len(FichierCarteMacro) > 0 Then
-                            strValeurStat = FichierCarteMacro
+                            NomFichierMetaFile = FichierCarteMacro
                         Else
-                            strValeurStat = FichierMetaFile()
+                            NomFichierMetaFile = FichierMetaFile()
                         End If
 
                     Case "Ecran"
-                        strValeurStat = ""
+                        NomFichierMetaFile = ""
 
                 End Select
-                DefinirEspaceGraphique(CarteBitmap, AffichageCarte, MetaFichier, strValeurStat)
+                DefinirEspaceGraphique(CarteBitmap, AffichageCarte, MetaFichier, NomFichierMetaFile)
         End Select
 
         'les deux tracés suivants ne sont pas postscriptés
@@ -190,11 +190,11 @@ Partial Module TRACER_CARTES_ECRAN
                     ' colours in this pass.
                     If .ValeurStatCercleAbs <> 0 Then
 
-                        ' lcerclehoriz holds the top edge (Y) and lcercleverti the left edge (X)
+                        ' lCercleHaut holds the top edge (Y) and lCercleGauche the left edge (X)
                         ' of the bounding square. For centre (100, 50) and radius 7.6, left is 92,
                         ' top is 42 and the diameter is 15.
-                        lcerclehoriz = CInt(.CoordCercleEcran.Y - .RayonCercleEcran)
-                        lcercleverti = CInt(.CoordCercleEcran.X - .RayonCercleEcran)
+                        lCercleHaut = CInt(.CoordCercleEcran.Y - .RayonCercleEcran)
+                        lCercleGauche = CInt(.CoordCercleEcran.X - .RayonCercleEcran)
                         ldiam = CInt(.RayonCercleEcran * 2)
 
                         ' On a point grid a diameter of 1 is raised to 2, so the circle does not
@@ -229,14 +229,14 @@ Partial Module TRACER_CARTES_ECRAN
                                         ' circle, so each gradient fits its own ellipse. The brush
                                         ' is disposed right after use.
                                         pGraphicsPath.Reset()
-                                        pGraphicsPath.AddEllipse(lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        pGraphicsPath.AddEllipse(lCercleGauche, lCercleHaut, ldiam, ldiam)
 
                                         pthGrBrush1 = New _
                                          System.Drawing.Drawing2D.PathGradientBrush( _
                                          pGraphicsPath)
 
-                                        CenterPoint.X = lcercleverti
-                                        CenterPoint.Y = lcerclehoriz
+                                        CenterPoint.X = lCercleGauche
+                                        CenterPoint.Y = lCercleHaut
 
                                         'centre blanc, pourtour de la couleur du cercle
                                         pthGrBrush1.CenterPoint = CenterPoint
@@ -246,26 +246,26 @@ Partial Module TRACER_CARTES_ECRAN
                                         ' ellipse takes that colour.
                                         colors(0) = brRed.Color
                                         pthGrBrush1.SurroundColors = colors
-                                        AffichageCarte.FillEllipse(pthGrBrush1, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        AffichageCarte.FillEllipse(pthGrBrush1, lCercleGauche, lCercleHaut, ldiam, ldiam)
 
                                         pthGrBrush1.Dispose()
 
                                     Else
-                                        AffichageCarte.FillEllipse(brRed, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        AffichageCarte.FillEllipse(brRed, lCercleGauche, lCercleHaut, ldiam, ldiam)
                                         .CouleurDisquePost = sRouge
                                     End If
                                 Else
                                     If Fform1.RadioButton52.Checked = True Then
 
                                         pGraphicsPath.Reset()
-                                        pGraphicsPath.AddEllipse(lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        pGraphicsPath.AddEllipse(lCercleGauche, lCercleHaut, ldiam, ldiam)
 
                                         pthGrBrush1 = New _
                                          System.Drawing.Drawing2D.PathGradientBrush( _
                                          pGraphicsPath)
 
-                                        CenterPoint.X = lcercleverti
-                                        CenterPoint.Y = lcerclehoriz
+                                        CenterPoint.X = lCercleGauche
+                                        CenterPoint.Y = lCercleHaut
 
                                         'centre blanc, pourtour de la couleur du cercle
                                         pthGrBrush1.CenterPoint = CenterPoint
@@ -273,12 +273,12 @@ Partial Module TRACER_CARTES_ECRAN
 
                                         colors(0) = brBlue.Color
                                         pthGrBrush1.SurroundColors = colors
-                                        AffichageCarte.FillEllipse(pthGrBrush1, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        AffichageCarte.FillEllipse(pthGrBrush1, lCercleGauche, lCercleHaut, ldiam, ldiam)
 
                                         pthGrBrush1.Dispose()
 
                                     Else
-                                        AffichageCarte.FillEllipse(brBlue, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                        AffichageCarte.FillEllipse(brBlue, lCercleGauche, lCercleHaut, ldiam, ldiam)
                                         .CouleurDisquePost = sBleu
                                     End If
                                 End If
@@ -288,14 +288,14 @@ Partial Module TRACER_CARTES_ECRAN
                                 If Fform1.RadioButton52.Checked = True Then
 
                                     pGraphicsPath.Reset()
-                                    pGraphicsPath.AddEllipse(lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    pGraphicsPath.AddEllipse(lCercleGauche, lCercleHaut, ldiam, ldiam)
 
                                     pthGrBrush1 = New _
                                        System.Drawing.Drawing2D.PathGradientBrush( _
                                        pGraphicsPath)
 
-                                    CenterPoint.X = lcercleverti
-                                    CenterPoint.Y = lcerclehoriz
+                                    CenterPoint.X = lCercleGauche
+                                    CenterPoint.Y = lCercleHaut
 
                                     'centre blanc, pourtour de la couleur du cercle
                                     pthGrBrush1.CenterPoint = CenterPoint
@@ -303,20 +303,20 @@ Partial Module TRACER_CARTES_ECRAN
 
                                     colors(0) = brushFond.Color
                                     pthGrBrush1.SurroundColors = colors
-                                    AffichageCarte.FillEllipse(pthGrBrush1, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    AffichageCarte.FillEllipse(pthGrBrush1, lCercleGauche, lCercleHaut, ldiam, ldiam)
 
                                     pthGrBrush1.Dispose()
 
                                 Else
                                     'les cercles ont la couleur de fond choisie
-                                    AffichageCarte.FillEllipse(brushFond, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    AffichageCarte.FillEllipse(brushFond, lCercleGauche, lCercleHaut, ldiam, ldiam)
                                     .CouleurDisquePost = sFond
 
                                 End If
 
                             End If
                             'pour tous, les cercles ont la même couleur de contour
-                            AffichageCarte.DrawEllipse(penlimites, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                            AffichageCarte.DrawEllipse(penlimites, lCercleGauche, lCercleHaut, ldiam, ldiam)
                             .CouleurCirconferencePost = sCercleCirconference
 
                         Else
@@ -340,16 +340,16 @@ Partial Module TRACER_CARTES_ECRAN
                             If Negatif_Positif = True Then
 
                                 If .ValeurStatPositive Then
-                                    AffichageCarte.DrawEllipse(pRed, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    AffichageCarte.DrawEllipse(pRed, lCercleGauche, lCercleHaut, ldiam, ldiam)
                                     .CouleurCirconferencePost = sRougeContour
                                 Else
-                                    AffichageCarte.DrawEllipse(pBlue, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                    AffichageCarte.DrawEllipse(pBlue, lCercleGauche, lCercleHaut, ldiam, ldiam)
                                     .CouleurCirconferencePost = sBleuContour
                                 End If
 
                             Else
 
-                                AffichageCarte.DrawEllipse(penFond, lcercleverti, lcerclehoriz, ldiam, ldiam)
+                                AffichageCarte.DrawEllipse(penFond, lCercleGauche, lCercleHaut, ldiam, ldiam)
                                 .CouleurCirconferencePost = sFondContour
 
                             End If
@@ -389,12 +389,12 @@ Partial Module TRACER_CARTES_ECRAN
             ' The size of the names is the one chosen in NumericUpDown17 (6, 8, 10 or 12, as the
             ' macro sets it); the AI and SVG exports read it again from SizeNom.
             SizeNom = Fform1.NumericUpDown17.Value
-            lCerclesUnAfficher = (SizeNom)
-            If lCerclesUnAfficher = 6 Then
-                lCerclesUnAfficher = 7
+            TaillePoliceNoms = (SizeNom)
+            If TaillePoliceNoms = 6 Then
+                TaillePoliceNoms = 7
             End If
 
-            Dim policenom As New Font("Arial Narrow", lCerclesUnAfficher, FontStyle.Regular, _
+            Dim policenom As New Font("Arial Narrow", TaillePoliceNoms, FontStyle.Regular, _
                     GraphicsUnit.Pixel)
 
             Dim rectnoms As Rectangle()
@@ -431,7 +431,7 @@ Partial Module TRACER_CARTES_ECRAN
             'faute de mieux, prend la première position
             lnompositionreel = 1
 
-            lCerclesSignesTour = 0
+            NumeroEtiquette = 0
 
             'COULEUR DES CERCLES
             sFond = CouleurSurfacesGdiToAI(Color.Red)      'rouge
@@ -440,10 +440,10 @@ Partial Module TRACER_CARTES_ECRAN
             'Déterminer les positions possibles d'affichage
 
             lPositionEssai = 1
-            lCerclesSignesTour = lCerclesNb + 1  'pour position des noms dans l'index'
+            NumeroEtiquette = lCerclesNb + 1  'pour position des noms dans l'index'
             For I = 1 To lCerclesNb
 
-                lCerclesSignesTour -= 1
+                NumeroEtiquette -= 1
 
                 With CarteEnCercles(I)
 
@@ -459,11 +459,11 @@ Partial Module TRACER_CARTES_ECRAN
                     'on accumule d'abord le numéro puis l'ID puis le nom puis la stat
                     If txt = "" Then
                         If Fform1.CheckBox34.Checked = True Then
-                            txt = txt & Trim(lCerclesSignesTour.ToString)
+                            txt = txt & Trim(NumeroEtiquette.ToString)
                         End If
                     Else
                         If Fform1.CheckBox34.Checked = True Then
-                            txt = txt & Trim(lCerclesSignesTour.ToString)
+                            txt = txt & Trim(NumeroEtiquette.ToString)
                         End If
                     End If
 
@@ -805,7 +805,7 @@ lachevauchementresolu:
             'écriture des noms
             AffichageCarte.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
 
-            lCerclesSignesTour = lCerclesNb + 1  'pour position des noms dans l'index'
+            NumeroEtiquette = lCerclesNb + 1  'pour position des noms dans l'index'
             For I = 1 To lCerclesNb
 
                 With CarteEnCercles(I)
@@ -988,14 +988,14 @@ lachevauchementresolu:
         Dim unBrush As Object = New SolidBrush(Color.Black)
         Dim unCrayon As Object = New Pen(Color.Black)
 
-        Dim TopDepartLegende As Integer = CInt(Fform1.Width * 0.5)    'x de départ du carre de la première modalite
-        Dim LeftDepartLegende As Integer = CInt(Fform1.Height - 130)  'y de départ du carre de la première modalite
-        Dim TopLegende, LeftLegende As Integer 'x et y du carre de legende en cours
+        Dim XDepartLegende As Integer = CInt(Fform1.Width * 0.5)    'x de départ du carre de la première modalite
+        Dim YDepartLegende As Integer = CInt(Fform1.Height - 130)   'y de départ du carre de la première modalite
+        Dim XLegende, YLegende As Integer 'x et y du carre de legende en cours
         Dim LargeurCarre, HauteurCarre As Double
         ' The swatch width is 4% of half the form width; its height depends on the category count.
         ' A 1000 px wide form gives 500, a 20 px width, and a height of 8 for up to 25 categories
         ' or about 5.7 above.
-        LargeurCarre = TopDepartLegende / 100 * 4
+        LargeurCarre = XDepartLegende / 100 * 4
         If nModalites > 25 Then
             HauteurCarre = LargeurCarre / 7 * 2
         Else
@@ -1007,8 +1007,8 @@ lachevauchementresolu:
         ' In the four-map layout every quadrant is half size, so positions and swatch sizes are
         ' halved and the text margin shrinks.
         If YaAffichageMultiple = True Then
-            TopDepartLegende = CInt(TopDepartLegende / 2)
-            LeftDepartLegende = CInt(LeftDepartLegende / 2)
+            XDepartLegende = CInt(XDepartLegende / 2)
+            YDepartLegende = CInt(YDepartLegende / 2)
             LargeurCarre /= 2
             HauteurCarre /= 2
             DecalageTopTexteCarte /= 2
@@ -1018,22 +1018,22 @@ lachevauchementresolu:
 
         '-----------------------
         'Titre 
-        TopLegende = CInt(DecalageTopTexteCarte)
-        LeftLegende = CInt(DecalageLeftTexteLegende)
-        ' DrawString takes x then y, so the Top* variables carry horizontal positions and the
-        ' Left* variables vertical ones throughout this routine.
-        AffichageCarte.DrawString(Fform1.ListBox1.SelectedItem, fTitre, unBrush, TopLegende, LeftLegende) 'Titre 
+        XLegende = CInt(DecalageTopTexteCarte)
+        YLegende = CInt(DecalageLeftTexteLegende)
+        ' DrawString takes x then y: DecalageTopTexteCarte carries a horizontal position and
+        ' DecalageLeftTexteLegende a vertical one.
+        AffichageCarte.DrawString(Fform1.ListBox1.SelectedItem, fTitre, unBrush, XLegende, YLegende) 'Titre 
         '------------------------
         'Modalites 
 
-        Dim topLegendeCarre As Integer = CInt(LeftLegende + HauteurCarre * 1.2 + 2)
-        Dim leftLegendeCarre As Integer = CInt(DecalageTopTexteCarte + LargeurCarre * 1.2)
-        Dim TopLegendeDecalage As Double = HauteurCarre * 0.5
-        Dim LeftLegendeDecalage As Double
+        Dim YLegendeCarre As Integer = CInt(YLegende + HauteurCarre * 1.2 + 2)
+        Dim XLegendeCarre As Integer = CInt(DecalageTopTexteCarte + LargeurCarre * 1.2)
+        Dim DecalageCarreY As Double = HauteurCarre * 0.5
+        Dim DecalageLigneY As Double
         If nModalites <= 50 Then
-            LeftLegendeDecalage = HauteurCarre * 0.8
+            DecalageLigneY = HauteurCarre * 0.8
         Else
-            LeftLegendeDecalage = HauteurCarre * 0.7
+            DecalageLigneY = HauteurCarre * 0.7
         End If
         unBrush = New SolidBrush(Color.Black) ' Couleur de la valeur du paramétre
 
@@ -1042,39 +1042,39 @@ lachevauchementresolu:
         ' height of 8 gives about 10 px per row.
         For i As Long = 1 To nModalites
             If IsFiltrer(Modalites(i)) = False Then Continue For
-            TopLegende = leftLegendeCarre
-            LeftLegende = CInt(topLegendeCarre + LeftLegendeDecalage)
+            XLegende = XLegendeCarre
+            YLegende = CInt(YLegendeCarre + DecalageLigneY)
             texte = Modalites(i) + " N=" + Str(Effectifs(i))
-            AffichageCarte.DrawString(texte, fTexte, unBrush, TopLegende, LeftLegende - 2)
+            AffichageCarte.DrawString(texte, fTexte, unBrush, XLegende, YLegende - 2)
             'Couleurs 
-            TopLegende = CInt(DecalageTopTexteCarte)
-            LeftLegende = CInt(topLegendeCarre + TopLegendeDecalage)
-            AffichageCarte.FillRectangle(PinceauxChoro(i), TopLegende, LeftLegende, CInt(LargeurCarre), CInt(HauteurCarre))
+            XLegende = CInt(DecalageTopTexteCarte)
+            YLegende = CInt(YLegendeCarre + DecalageCarreY)
+            AffichageCarte.FillRectangle(PinceauxChoro(i), XLegende, YLegende, CInt(LargeurCarre), CInt(HauteurCarre))
             'bordure 
-            Dim MyRectangle As New Rectangle(TopLegende, LeftLegende, CInt(LargeurCarre), CInt(HauteurCarre))
+            Dim MyRectangle As New Rectangle(XLegende, YLegende, CInt(LargeurCarre), CInt(HauteurCarre))
             AffichageCarte.DrawRectangle(unCrayon, MyRectangle)
             '
-            topLegendeCarre = CInt(LeftLegende + LeftLegendeDecalage)
+            YLegendeCarre = CInt(YLegende + DecalageLigneY)
         Next i
 
         '5. Vide 
         If EffectifModalite(0) = 1 Then
             ' The empty category entry is written only when EffectifModalite(0) is exactly 1. Its
             ' swatch is outlined but not filled.
-            TopLegende = leftLegendeCarre
-            LeftLegende = CInt(topLegendeCarre + LeftLegendeDecalage)
+            XLegende = XLegendeCarre
+            YLegende = CInt(YLegendeCarre + DecalageLigneY)
             unBrush = New SolidBrush(Color.Black) ' Couleur de la valeur du paramétre 
             texte = ""
             texte = RechercheResource("R221") 'Vide*
-            AffichageCarte.DrawString(texte, fTexte, unBrush, TopLegende, LeftLegende - 2)
+            AffichageCarte.DrawString(texte, fTexte, unBrush, XLegende, YLegende - 2)
             'Couleurs 
-            TopLegende = CInt(DecalageTopTexteCarte)
-            LeftLegende = CInt(topLegendeCarre + TopLegendeDecalage)
+            XLegende = CInt(DecalageTopTexteCarte)
+            YLegende = CInt(YLegendeCarre + DecalageCarreY)
             'bordure 
-            Dim MyRectangle As New Rectangle(TopLegende, LeftLegende, CInt(LargeurCarre), CInt(HauteurCarre))
+            Dim MyRectangle As New Rectangle(XLegende, YLegende, CInt(LargeurCarre), CInt(HauteurCarre))
             AffichageCarte.DrawRectangle(unCrayon, MyRectangle)
             '
-            topLegendeCarre = CInt(LeftLegende + LeftLegendeDecalage)
+            YLegendeCarre = CInt(YLegende + DecalageLigneY)
         End If ' If EffectifModalite(0) = 1
         '-----------------------
         'memoriser x et y fin de legende pour ajout discrétisation et lien
@@ -1082,7 +1082,7 @@ lachevauchementresolu:
         LegendeLastXEcran = CInt(DecalageTopTexteCarte)
         ' The histogram and bar chart routines read this end point to continue below the legend.
         ' When no category is drawn it is the title's position.
-        LegendeLastYEcran = LeftLegende - 10
+        LegendeLastYEcran = YLegende - 10
     End Sub
 
 
@@ -1150,18 +1150,18 @@ lachevauchementresolu:
                 densites(i) = 0
             End If
         Next i
-        Dim LongrightMini As Double = Abs(Born(Nclas) - Born(0))
+        Dim EtendueTotale As Double = Abs(Born(Nclas) - Born(0))
         ' When the total span is zero or no class has a positive density, the text above stays
         ' drawn and LegendeLastYEcran stays advanced, but neither bars, the cumulative curve nor
         ' the final 175 px step are drawn.
-        If LongrightMini = 0 Or maxDensite = 0 Then Exit Sub
+        If EtendueTotale = 0 Or maxDensite = 0 Then Exit Sub
         Dim hauteur As Double = 60
         For i As Long = 1 To Nclas
             ' Class bounds map onto a 130 px wide axis starting at Born(0); topBarre briefly holds
             ' the right edge. With Born 0..100 and a class 20..40: left 26 + 2 = 28, right 52,
             ' width 52 - 28 + 2 = 26. Each bar ends where the next one starts.
-            leftBarre = CInt(130.0# / LongrightMini * (Born(i - 1) - Born(0)))
-            topBarre = CInt(130 / LongrightMini * (Born(i) - Born(0)))
+            leftBarre = CInt(130.0# / EtendueTotale * (Born(i - 1) - Born(0)))
+            topBarre = CInt(130 / EtendueTotale * (Born(i) - Born(0)))
             leftBarre = leftBarre + 2
             LargeurBarre = topBarre - leftBarre + 2
             leftBarre = CInt(leftBarre + LegendeLastXEcran)
@@ -1290,9 +1290,9 @@ lachevauchementresolu:
 
     Private Function C3f_Negatif_Positif() As Boolean
         'teste si il y a des pos et des neg
-        Dim nNeg, nPos As Boolean
-        nNeg = False
-        nPos = False
+        Dim YaNegatif, YaPositif As Boolean
+        YaNegatif = False
+        YaPositif = False
         Dim nnc As Long = UBound(CarteEnCercles)
         Dim totalValeurStat As Double = 0.0#
         For i As Long = 1 To nnc
@@ -1300,14 +1300,12 @@ lachevauchementresolu:
         Next
         ' An all-zero total returns False, the default, without testing signs.
         If totalValeurStat = 0 Then Exit Function
-        nNeg = Nothing
-        nPos = Nothing
         For i As Long = 1 To nnc
-            If CarteEnCercles(i).ValeurStatPositive = True Then nPos = True
-            If CarteEnCercles(i).ValeurStatPositive = False Then nNeg = True
+            If CarteEnCercles(i).ValeurStatPositive = True Then YaPositif = True
+            If CarteEnCercles(i).ValeurStatPositive = False Then YaNegatif = True
         Next i
         ' True only when the circles carry both signs.
-        If nNeg = True And nPos = True Then
+        If YaNegatif = True And YaPositif = True Then
             C3f_Negatif_Positif = True
         Else
             C3f_Negatif_Positif = False
