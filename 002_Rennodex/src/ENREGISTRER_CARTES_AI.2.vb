@@ -18,7 +18,7 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim j As Long
         Dim MinY As Double, MaxY As Double
         Dim ComptesCumules As Double
-        Dim PCULX As Double, PCULY As Double, YBA As Double
+        Dim PCULX As Double, PCULY As Double, XDroiteBarre As Double
         Dim LL As Integer
         Dim dX As Double, Dyk As Double
         Dim DYEff As Double
@@ -100,14 +100,13 @@ Partial Module ENREGISTRER_CARTES_AI
                         FileStreamAI.WriteLine(PinceauxChoroPost(i))
                     End If
                 End If
-                ' Maps bounds onto 130 points of width starting at x = 20. YBA holds the right
-                ' edge's x, not a height. Example: Born(0)=0, Born(Nclas)=65, class 10..20 gives
-                ' PCULX 40 and YBA 60.
+                ' Maps bounds onto 130 points of width starting at x = 20. Example: Born(0)=0,
+                ' Born(Nclas)=65, class 10..20 gives PCULX 40 and XDroiteBarre 60.
                 PCULX = (130 / ecart) * (Born(i - 1) - Born(0)) + 20 'PCULX et PCULY sont le Point Courant sur L'Histogramme
-                YBA = (130 / ecart) * (Born(i) - Born(0)) + 20
+                XDroiteBarre = (130 / ecart) * (Born(i) - Born(0)) + 20
                 'Limite gauche par rapport au translate général de AI
                 PCULX = PCULX + XL0L1
-                YBA = YBA + XL0L1
+                XDroiteBarre = XDroiteBarre + XL0L1
                 'hauteur maxi chosie 60 suffisants, sans frontières
                 If Effectifs(i) > 0 Then
                     ' The densest class is 60 high, and a non-empty class is at least 1 high. Bars
@@ -127,9 +126,9 @@ Partial Module ENREGISTRER_CARTES_AI
                     If Effectifs(i) > 0 Then
                         TEXTE = Str(Math.Round(PCULX, 1)) & " " & Str(Math.Round(Dyk, 1)) & " m"
                         FileStreamAI.WriteLine(TEXTE)
-                        TEXTE = Str(Math.Round(YBA, 1)) & " " & Str(Math.Round(Dyk, 1)) & " l"
+                        TEXTE = Str(Math.Round(XDroiteBarre, 1)) & " " & Str(Math.Round(Dyk, 1)) & " l"
                         FileStreamAI.WriteLine(TEXTE)
-                        TEXTE = Str(Math.Round(YBA, 1)) & " " & Str(Math.Round(DYEff, 1)) & " l"
+                        TEXTE = Str(Math.Round(XDroiteBarre, 1)) & " " & Str(Math.Round(DYEff, 1)) & " l"
                         FileStreamAI.WriteLine(TEXTE)
                         TEXTE = Str(Math.Round(PCULX, 1)) & " " & Str(Math.Round(DYEff, 1)) & " l"
                         FileStreamAI.WriteLine(TEXTE)
@@ -141,7 +140,7 @@ Partial Module ENREGISTRER_CARTES_AI
                         ' An empty class gets a single stroke at the baseline instead of a filled
                         ' box, because DYEff equals Dyk here.
                         FileStreamAI.WriteLine("0 0 0 Xa")
-                        TEXTE = Str(Math.Round(YBA, 1)) & " " & Str(Math.Round(DYEff, 1)) & " m"
+                        TEXTE = Str(Math.Round(XDroiteBarre, 1)) & " " & Str(Math.Round(DYEff, 1)) & " m"
                         FileStreamAI.WriteLine(TEXTE)
                         TEXTE = Str(Math.Round(PCULX, 1)) & " " & Str(Math.Round(DYEff, 1)) & " l"
                         FileStreamAI.WriteLine(TEXTE)
