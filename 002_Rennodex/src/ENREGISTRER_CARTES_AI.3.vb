@@ -9,8 +9,8 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim YY As Double
         Dim ChaineLegende As String
         Dim Variable As String
-        Dim ChaineFiltrage As String
-        Dim ChaineLegendeCerclesTypes As String
+        Dim ChaineOrdre As String
+        Dim EspacesMoran As String
         Dim ChaineEspaces As String
         Dim ChaineLegendeTypes As String
         Dim Valeur As Double
@@ -181,7 +181,7 @@ Partial Module ENREGISTRER_CARTES_AI
         End If
 
         ' Rectangle stores Integer fields, so the Double positions are rounded to whole points.
-        Dim DarwinerCarton As Rectangle
+        Dim CadreAutocorrelation As Rectangle
         If (TypeCarteEnCours = "Choro+Cercles" And TypeStat(NumVarSelectCouleur) = "TypeRapport") Or
             (TypeCarteEnCours = "Choro_VariableRapport") Then
 
@@ -194,24 +194,24 @@ Partial Module ENREGISTRER_CARTES_AI
                     YYdiam = YYdiam - 20
                 End If
 
-                DarwinerCarton.Y = YYdiam - 10
-                DarwinerCarton.X = XX + 20
-                DarwinerCarton.Width = 105
+                CadreAutocorrelation.Y = YYdiam - 10
+                CadreAutocorrelation.X = XX + 20
+                CadreAutocorrelation.Width = 105
                 ' The frame height stays 135 whatever the number of orders. The headings end 29
                 ' points below a first line set 10 under the top, and rows follow every 10 points,
                 ' so rows up to order 10 keep their baseline inside.
-                DarwinerCarton.Height = 135
+                CadreAutocorrelation.Height = 135
                 FileStreamAI.WriteLine("0 0 0 XA")
                 FileStreamAI.WriteLine("0.25 w")
-                ChaineLegende = Str(DarwinerCarton.X) & " " & Str(DarwinerCarton.Y) & " m"
+                ChaineLegende = Str(CadreAutocorrelation.X) & " " & Str(CadreAutocorrelation.Y) & " m"
                 FileStreamAI.WriteLine(ChaineLegende)
-                ChaineLegende = Str(DarwinerCarton.X + DarwinerCarton.Width) & " " & Str(DarwinerCarton.Y) & " L"
+                ChaineLegende = Str(CadreAutocorrelation.X + CadreAutocorrelation.Width) & " " & Str(CadreAutocorrelation.Y) & " L"
                 FileStreamAI.WriteLine(ChaineLegende)
-                ChaineLegende = Str(DarwinerCarton.X + DarwinerCarton.Width) & " " & Str(DarwinerCarton.Y - DarwinerCarton.Height) & " L"
+                ChaineLegende = Str(CadreAutocorrelation.X + CadreAutocorrelation.Width) & " " & Str(CadreAutocorrelation.Y - CadreAutocorrelation.Height) & " L"
                 FileStreamAI.WriteLine(ChaineLegende)
-                ChaineLegende = Str(DarwinerCarton.X) & " " & Str(DarwinerCarton.Y - DarwinerCarton.Height) & " L"
+                ChaineLegende = Str(CadreAutocorrelation.X) & " " & Str(CadreAutocorrelation.Y - CadreAutocorrelation.Height) & " L"
                 FileStreamAI.WriteLine(ChaineLegende)
-                ChaineLegende = Str(DarwinerCarton.X) & " " & Str(DarwinerCarton.Y) & " L"
+                ChaineLegende = Str(CadreAutocorrelation.X) & " " & Str(CadreAutocorrelation.Y) & " L"
                 FileStreamAI.WriteLine(ChaineLegende)
                 FileStreamAI.WriteLine("s")
 
@@ -228,11 +228,11 @@ Partial Module ENREGISTRER_CARTES_AI
                     YYdiam = YYdiam - 10
                     ' The spaces pad each row so the order, Moran and Geary columns line up under
                     ' the headings. A two-digit order takes two spaces fewer.
-                    ChaineFiltrage = Format(I, "##")
+                    ChaineOrdre = Format(I, "##")
                     If I < 10 Then
-                        ChaineFiltrage = "   " & ChaineFiltrage
+                        ChaineOrdre = "   " & ChaineOrdre
                     Else
-                        ChaineFiltrage = " " & ChaineFiltrage
+                        ChaineOrdre = " " & ChaineOrdre
                     End If
 #Disable Warning BC42016 ' Conversion de "Double" à "String".
                     Dim ValeurM As Double = AutoCorrMoran(I)
@@ -252,9 +252,9 @@ Partial Module ENREGISTRER_CARTES_AI
                     ' A negative value loses one space to make room for its minus sign. The marker
                     ' -1.0E+99 is padded as if positive since it prints as "xxxx".
                     If ValeurM >= 0 Or ValeurM = -1.0E+99 Then
-                        ChaineLegendeCerclesTypes = "       "
+                        EspacesMoran = "       "
                     Else
-                        ChaineLegendeCerclesTypes = "      "
+                        EspacesMoran = "      "
                     End If
 #Disable Warning BC42016 ' Conversion de "Double" à "String".
                     Dim ValeurC As Double = AutoCorrGeary(I)
@@ -270,7 +270,7 @@ Partial Module ENREGISTRER_CARTES_AI
                     Else
                         ChaineEspaces = "         "
                     End If
-                    Variable = ChaineFiltrage & ChaineLegendeCerclesTypes & ChaineLegende & ChaineEspaces & ChaineLegendeTypes
+                    Variable = ChaineOrdre & EspacesMoran & ChaineLegende & ChaineEspaces & ChaineLegendeTypes
                     EcrireTexteAI(XX + 23, YYdiam, Variable, FileStreamAI, 8)
 
                 Next I
@@ -313,11 +313,9 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim ChaineLegende = Str(Math.Round(XXfin, 1)) & " " & Str(Math.Round(YYfin, 1)) & " m"
         FileStreamAI.WriteLine(ChaineLegende)
         XXfin = XXfin + 30
-        YYfin = YYfin
 
         ChaineLegende = Str(Math.Round(XXfin, 1)) & " " & Str(Math.Round(YYfin, 1)) & " l"
         FileStreamAI.WriteLine(ChaineLegende)
-        XXfin = XXfin
         YYfin = YYfin - 15
         ChaineLegende = Str(Math.Round(XXfin, 1)) & " " & Str(Math.Round(YYfin, 1)) & " l"
         FileStreamAI.WriteLine(ChaineLegende)
@@ -467,8 +465,7 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim CodeTrame As Integer
         ' Class 0 is filled white rather than with a pattern.
         If ClasseEnCours = 0 Then
-            Dim Cappa As String = "1 1 1 Xa"
-            FileStreamAI.WriteLine(Cappa)
+            FileStreamAI.WriteLine("1 1 1 Xa")
             Exit Sub
         End If
 
