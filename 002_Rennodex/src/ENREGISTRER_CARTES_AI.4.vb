@@ -21,8 +21,6 @@ Partial Module ENREGISTRER_CARTES_AI
 
         'appelée par DECOUPAGE_CARTE_AI.DessinerPano1AI
 
-        Dim br As New SolidBrush(Color.White)
-
         ' There are slots 0 to 138, which holds white plus at most 138 colours (276 controls).
         Dim CouleursGeres(138) As String
         Dim AvPostscriptPano As String
@@ -38,13 +36,11 @@ Partial Module ENREGISTRER_CARTES_AI
             If compte / 2 <> Int(compte / 2) Then
                 '                  ' le premier lit on ne le prend pas => pas nécessaire
                 j += 1
-                br.Color = ltr.backcolor
-                CouleursGeres(j) = CouleurSurfacesGdiToAI(br.Color)
+                CouleursGeres(j) = CouleurSurfacesGdiToAI(ltr.backcolor)
             End If
         Next
         'la 1ere couleur (0) est toujours le blanc
-        br.Color = Color.White
-        CouleursGeres(0) = CouleurSurfacesGdiToAI(br.Color)
+        CouleursGeres(0) = CouleurSurfacesGdiToAI(Color.White)
 
 
         ' During a macro run the saved name is reused without a dialog. An empty name from the
@@ -323,7 +319,7 @@ Partial Module ENREGISTRER_CARTES_AI
         largeurBatonPost = Int(largeurBatonPost)
         Dim Xdebut As Double = Math.Round(XmaxTousCalques, 4) + 20
         Dim Xsuivant As Double
-        Dim Ydebut As Double
+        Dim XfinBaton As Double
         Dim Ysuivant As Double
 
 
@@ -333,9 +329,7 @@ Partial Module ENREGISTRER_CARTES_AI
 
             Xsuivant = (largeurBatonPost * (k - 1)) + Xdebut
 
-            ' Despite its name, Ydebut is the bar's right-hand X edge, one bar width past
-            ' Xsuivant.
-            Ydebut = (largeurBatonPost * k) + Xdebut
+            XfinBaton = (largeurBatonPost * k) + Xdebut
             ' The highest count gets a 60-point bar. Example: EffecMax 20, count 5, YdebutDiag 400
             ' gives height 15, a bar top at 315 and a baseline at 300.
             Dim hauteurBaton As Double = (60 / EffecMax * EffectifModalite(k))
@@ -350,10 +344,10 @@ Partial Module ENREGISTRER_CARTES_AI
             Dim AvPostscript As String = Str(Math.Round(Xsuivant, 1)) & " " & Str(Math.Round(Ysuivant, 1)) & " m"
             FileStreamAI.WriteLine(AvPostscript)
 
-            AvPostscript = Str(Math.Round(Ydebut, 1)) & " " & Str(Math.Round(Ysuivant, 1)) & " l"
+            AvPostscript = Str(Math.Round(XfinBaton, 1)) & " " & Str(Math.Round(Ysuivant, 1)) & " l"
             FileStreamAI.WriteLine(AvPostscript)
 
-            AvPostscript = Str(Math.Round(Ydebut, 1)) & " " & Str(Math.Round(hauteurBaton, 1)) & " l"
+            AvPostscript = Str(Math.Round(XfinBaton, 1)) & " " & Str(Math.Round(hauteurBaton, 1)) & " l"
             FileStreamAI.WriteLine(AvPostscript)
 
             AvPostscript = Str(Math.Round(Xsuivant, 1)) & " " & Str(Math.Round(hauteurBaton, 1)) & " l"
