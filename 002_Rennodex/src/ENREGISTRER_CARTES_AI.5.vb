@@ -28,7 +28,7 @@ Partial Module ENREGISTRER_CARTES_AI
         '
         Dim NomVariable, LigneEcrire, ValeurLigne As String
         Dim NombreCerclesCarte As Long
-        Dim NumVariable As Long
+        Dim NumCercle As Long
         ' If none of these four boxes is checked, the ordinary circle map is written and the sub
         ' returns. If any one is checked, the identity map below is written instead.
         If Not (Fform1.CheckBox27.Checked Or Fform1.CheckBox28.Checked Or Fform1.CheckBox29.Checked Or Fform1.CheckBox34.Checked) Then
@@ -45,8 +45,8 @@ Partial Module ENREGISTRER_CARTES_AI
             ' Entries are written from last to first, so earlier entries are painted later and sit
             ' on top. Index 0 is never drawn, and when UBound is 0 no circle is written but the
             ' layer is still opened and closed.
-            For NumVariable = NombreCerclesCarte To 1 Step -1
-                With CarteEnCercles(NumVariable)
+            For NumCercle = NombreCerclesCarte To 1 Step -1
+                With CarteEnCercles(NumCercle)
                     If .Disque Then
                         ValeurLigne = "0.6 w"
                     Else
@@ -89,7 +89,7 @@ Partial Module ENREGISTRER_CARTES_AI
                     FileStreamAI.WriteLine(LigneEcrire)
 FinIdentiteCercle:
                 End With
-            Next NumVariable
+            Next NumCercle
             LigneEcrire = "%AI5_EndLayer--"
             ' "LB" ends the layer's content and must come before the end-of-layer marker.
             LigneEcrire = "LB" & vbCrLf & LigneEcrire
@@ -131,8 +131,8 @@ FinIdentiteCercle:
         NombreCerclesCarte = UBound(CarteEnCercles)
         ' Names are written in this first pass and markers in the second, so each marker is
         ' painted over its name.
-        For NumVariable = 1 To NombreCerclesCarte
-            With CarteEnCercles(NumVariable)
+        For NumCercle = 1 To NombreCerclesCarte
+            With CarteEnCercles(NumCercle)
                 ValeurStatCercleAbs = .ValeurStatCercleAbs
                 ' Only places whose absolute value reaches exp(TrackBar1 / 1000) get a name and a
                 ' marker. Example: 0 gives 1 and 2303 gives about 10. The second pass repeats this
@@ -144,7 +144,7 @@ FinIdentiteCercle:
                     Dim LargeurTexte As Double
                     Identifiant = .IdenCercle
                     ' TousLesNoms is indexed by the same position as CarteEnCercles.
-                    Nom = TousLesNoms(NumVariable)
+                    Nom = TousLesNoms(NumCercle)
                     IdenPos = ""
                     ' Récupérer la position du lieu qui doit figurer derrière ce cercle dans sa structure
                     Dim J3 As Long
@@ -247,9 +247,9 @@ FinIdentiteCercle:
                     End Select
                 End If
             End With
-        Next NumVariable
-        For NumVariable = 1 To NombreCerclesCarte
-            With CarteEnCercles(NumVariable)
+        Next NumCercle
+        For NumCercle = 1 To NombreCerclesCarte
+            With CarteEnCercles(NumCercle)
                 ValeurStatCercleAbs = .ValeurStatCercleAbs
                 If ValeurStatCercleAbs >= System.Math.Exp(Fform1.TrackBar1.Value / 1000) Then
                     ValeurLigne = "0.2 w"
@@ -261,20 +261,17 @@ FinIdentiteCercle:
                     ValeurLigne = "b"
                     FileStreamAI.WriteLine(ValeurLigne)
                     '
-                    Dim Identifiant As String
                     Dim Nom As String
-                    Identifiant = .IdenCercle
                     Nom = ""
                     If VieuxPostscript Then GoTo FinIdentiteCercle2
                     Nom = .IdenCercle & " " & .NomCercle
-                    Identifiant = .IdenCercle
                     LigneEcrire = "/AdobeNoteAttribute (" & Nom & ") XT"
                     LigneEcrire = RecoderTexteAI(LigneEcrire)
                     FileStreamAI.WriteLine(LigneEcrire)
 FinIdentiteCercle2:
                 End If
             End With
-        Next NumVariable
+        Next NumCercle
         ' Fin
         LigneEcrire = "%AI5_EndLayer--"
         LigneEcrire = "LB" & vbCrLf & LigneEcrire
@@ -346,8 +343,8 @@ FinIdentiteCercle2:
     Private Sub C3b_CerclesLegendeAI()
         '
         ' Legende de la carte
-        Dim NomVariableMais As String = ENREGISTRER_CARTES_AI.NomVarCerclePourLeg()
-        Dim TitreLegende As String = RechercheResource("T0303") & " " & NomVariableMais
+        Dim NomVariableCercle As String = ENREGISTRER_CARTES_AI.NomVarCerclePourLeg()
+        Dim TitreLegende As String = RechercheResource("T0303") & " " & NomVariableCercle
         Dim LigneEcrire As String
         LigneEcrire = "%AI5_BeginLayer" & vbCrLf
         LigneEcrire = LigneEcrire & "1 1 1 1 0 0 5 255 79 255 Lb" & vbCrLf
@@ -355,10 +352,7 @@ FinIdentiteCercle2:
         LigneEcrire = RecoderTexteAI(LigneEcrire)
         FileStreamAI.WriteLine(LigneEcrire)
         ' Coordonnées de la carte
-        Dim TailleTitreLegende As Integer = 18 : If Fform1.RadioButton11.Checked Then TailleTitreLegende = 12
-        Dim CarteFont1 As New Font("Arial Narrow", TailleTitreLegende)
         Dim Y3, X3 As Double
-        Dim Taille3 As Single = SizeNom
         ' Décomposition de la légende 
         Select Case TypeCarteEnCours
             Case "CerclesColores", "Choro+Cercles"
@@ -383,7 +377,7 @@ FinIdentiteCercle2:
         Dim X4 As Double = X2 + RayonEnCours * 1.3
         ' Un coup d'enfer pour parcourir les radioboutons qui indiquent si différenciation positif et négatif
         Dim LesParams As Control.ControlCollection = Fform1.Panel7.Controls
-        Dim NumeroCercle As Long, TexteCheque As String
+        Dim NumeroCercle As Long, NoteCercle As String
         Dim NumRadio As Long
         For NumeroCercle = 0 To 5
             NumRadio = -1
@@ -428,11 +422,11 @@ FinIdentiteCercle2:
                 Dim NomValeur As String = .NomCercle
                 ' Colons in the name are replaced by spaces before it is written.
                 NomValeur = Replace(NomValeur, ":", " ")
-                TexteCheque = ""
+                NoteCercle = ""
                 If VieuxPostscript Then GoTo S25
-                TexteCheque = "/AdobeNoteAttribute (" & NomValeur & " [" & NomVariableMais & "=" & Str(LegendeCarteCercle(NumeroCercle).ValeurStatCercleSignee) & "]) XT"
-S25:            TexteCheque = RecoderTexteAI(TexteCheque)
-                FileStreamAI.WriteLine(TexteCheque)
+                NoteCercle = "/AdobeNoteAttribute (" & NomValeur & " [" & NomVariableCercle & "=" & Str(LegendeCarteCercle(NumeroCercle).ValeurStatCercleSignee) & "]) XT"
+S25:            NoteCercle = RecoderTexteAI(NoteCercle)
+                FileStreamAI.WriteLine(NoteCercle)
                 ' Calcul du texte à afficher
                 Dim ValeurString As String = Str(LegendeCarteCercle(NumeroCercle).ValeurStatCercleSignee)
                 '
