@@ -22,7 +22,6 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim StatCentreeCercles As Double
         Dim ValeurString As String
         Dim Valeur As String
-        Dim i1 As String = ""
 
         ' In a macro the file name chosen earlier is reused. Otherwise an empty name from the
         ' dialog means the user cancelled, and nothing is written.
@@ -47,12 +46,12 @@ Partial Module ENREGISTRER_CARTES_AI
         NomVar_Choro = NomVarStatSansType(SelectNumVar_Choro)
 
         'Commentaires dans le fichier Postscript
-        Dim return1 As String = "%AI5_BeginLayer" & Chr(13) & Chr(10) & "1 1 1 1 0 0" _
+        Dim EnTeteCalque As String = "%AI5_BeginLayer" & Chr(13) & Chr(10) & "1 1 1 1 0 0" _
        & " 2" & " 79 255 79" & " Lb"
         ValeurString = "(" + NomVar_Cerc & " & " & NomVar_Choro & ") Ln"
-        return1 = return1 & Chr(13) & Chr(10) & ValeurString
-        return1 = RecoderTexteAI(return1)
-        FileStreamAI.WriteLine(return1)
+        EnTeteCalque = EnTeteCalque & Chr(13) & Chr(10) & ValeurString
+        EnTeteCalque = RecoderTexteAI(EnTeteCalque)
+        FileStreamAI.WriteLine(EnTeteCalque)
 
         'On force l'ecriture ordre inverse pour respecter la superposition sur l'ecran
 
@@ -115,11 +114,10 @@ Partial Module ENREGISTRER_CARTES_AI
                             ' 12.3457".
                             ValeurString = .IdenCercle & " " & .NomCercle & " [" & NomVar_Cerc & "= " & Str(Math.Round(StatCentreeCercles, 4)) & "]"
                         End If
-                        i1 = .ValeurStatCouleur
-                        If i1 = StringManquant Then
+                        If .ValeurStatCouleur = StringManquant Then
                             ValeurString = ValeurString & "  [" & NomVar_Choro & "= " & ValeurManquant & "]"
                         Else
-                            ValeurString = ValeurString & " [" & NomVar_Choro & "= " & i1 & "]"
+                            ValeurString = ValeurString & " [" & NomVar_Choro & "= " & .ValeurStatCouleur & "]"
                         End If
                         ' The note follows the painting operator of the path, so it attaches to
                         ' the circle just drawn.
@@ -223,7 +221,6 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim NumVar_Cerc As Long, NumVar_Choro As Long, NomVar_Cerc As String, NomVar_Choro As String
         Dim ValeurString As String, Valeur As String
         Dim ValeurChoro As String
-        Dim i1 As String = ""
         Dim StatCentreeChoro As Double
         Dim ValeurDecimale As Double
 
@@ -247,12 +244,12 @@ Partial Module ENREGISTRER_CARTES_AI
         NomVar_Choro = NomVarStatSansType(NumVar_Choro)
 
         'Commentaires dans le fichier Postscript
-        Dim return1 As String = "%AI5_BeginLayer" & Chr(13) & Chr(10) & "1 1 1 1 0 0" _
+        Dim EnTeteCalque As String = "%AI5_BeginLayer" & Chr(13) & Chr(10) & "1 1 1 1 0 0" _
        & " 2" & " 79 255 79" & " Lb"
         ValeurString = "(" + NomVar_Cerc & " & " & NomVar_Choro & ") Ln"
-        return1 = return1 & Chr(13) & Chr(10) & ValeurString
-        return1 = RecoderTexteAI(return1)
-        FileStreamAI.WriteLine(return1)
+        EnTeteCalque = EnTeteCalque & Chr(13) & Chr(10) & ValeurString
+        EnTeteCalque = RecoderTexteAI(EnTeteCalque)
+        FileStreamAI.WriteLine(EnTeteCalque)
 
         'Retaille du nuage selon la taille passée à Grapher par Rennodex (par analogie avec Postcript)
         ValeurDecimale = Convert.ToDouble(Fform1.NumericUpDown4.Value)
@@ -337,11 +334,10 @@ Partial Module ENREGISTRER_CARTES_AI
                                 'en modal chez Rennodex c'est la statchoro
                                 ValeurChoro = (.ValeurModalChoro).ToString
                         End Select
-                        i1 = ValeurChoro
                         If ValeurChoro = StringManquant Then
                             ValeurString = ValeurString & "  [" & NomVar_Choro & "= " & ValeurManquant & "]"
                         Else
-                            ValeurString = ValeurString & " [" & NomVar_Choro & "= " & i1 & "]"
+                            ValeurString = ValeurString & " [" & NomVar_Choro & "= " & ValeurChoro & "]"
                         End If
                         Valeur = "/AdobeNoteAttribute (" & ValeurString & ") XT"
                         Valeur = RecoderTexteAI(Valeur)
@@ -531,22 +527,22 @@ Partial Module ENREGISTRER_CARTES_AI
                 FileStreamAI.WriteLine(CouleurCartouche)
                 CouleurCartouche = "0.4 w"
 
-                Dim texte2 As String = "", texte3 As String = ""
+                Dim BorneTexte As String = "", NoteTexte As String = ""
                 If VieuxPostscript = False Then
                     If ii = 1 Then
-                        texte3 = "/AdobeNoteAttribute (" & RechercheResource("T0290") & ") XT"
-                        texte2 = RechercheResource("T0290")
+                        NoteTexte = "/AdobeNoteAttribute (" & RechercheResource("T0290") & ") XT"
+                        BorneTexte = RechercheResource("T0290")
                     Else
-                        texte3 = "/AdobeNoteAttribute (" & RechercheResource("T0291") & ") XT"
-                        texte2 = RechercheResource("T0291")
+                        NoteTexte = "/AdobeNoteAttribute (" & RechercheResource("T0291") & ") XT"
+                        BorneTexte = RechercheResource("T0291")
                     End If
                     ' The "0.4 w" width line is written only when notes are enabled.
                     FileStreamAI.WriteLine(CouleurCartouche)
-                    texte3 = RecoderTexteAI(texte3)
+                    NoteTexte = RecoderTexteAI(NoteTexte)
                 End If
                 ' Each box is placed 20 left of the column, and the next one comes 13 lower: an
                 ' 8-unit box and a 5-unit gap. In old PostScript mode both texts stay empty.
-                C2c_ChoroNominaleLegendeCaissonAI(CoordXCentreeCarre - 8 - 12, CoordYCentreeCarre, texte2, texte3)
+                C2c_ChoroNominaleLegendeCaissonAI(CoordXCentreeCarre - 8 - 12, CoordYCentreeCarre, BorneTexte, NoteTexte)
                 CoordYCentreeCarre = CoordYCentreeCarre - 8 - 5
             Next 'ii
         End If
@@ -590,12 +586,12 @@ Partial Module ENREGISTRER_CARTES_AI
         NomVar_Cerc = NomVarStatSansType(NumVar_Cerc)
 
         'Commentaires dans le fichier Postscript
-        Dim return1 As String = "%AI5_BeginLayer" & Chr(13) & Chr(10) & "1 1 1 1 0 0" _
+        Dim EnTeteCalque As String = "%AI5_BeginLayer" & Chr(13) & Chr(10) & "1 1 1 1 0 0" _
        & " 2" & " 79 255 79" & " Lb"
         ValeurString = "(" + NomVar_Cerc + ") Ln"
-        return1 = return1 & Chr(13) & Chr(10) & ValeurString
-        return1 = RecoderTexteAI(return1)
-        FileStreamAI.WriteLine(return1)
+        EnTeteCalque = EnTeteCalque & Chr(13) & Chr(10) & ValeurString
+        EnTeteCalque = RecoderTexteAI(EnTeteCalque)
+        FileStreamAI.WriteLine(EnTeteCalque)
 
         'Retaille du nuage selon la taille passée à Grapher par Rennodex (par analogie avec Postcript)
         Dim ValeurDecimale = Convert.ToDouble(Fform1.NumericUpDown4.Value)
