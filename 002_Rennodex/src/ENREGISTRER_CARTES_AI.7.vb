@@ -4,10 +4,6 @@ Partial Module ENREGISTRER_CARTES_AI
 
 	'Lissages---------------------------------------------------------------------------------
 	Private Sub C8a_LissagesTracerAI(ByRef FichierCarteEnregistree As String)
-		Dim Attribuer, BueCas As Boolean
-		Attribuer = True
-		BueCas = True
-
 		'Choisir le fichier
 		FichierCarteEnregistree = NommerFichierAI()
 		' An empty name means the dialog was cancelled. The exit comes before the stream is
@@ -25,7 +21,7 @@ Partial Module ENREGISTRER_CARTES_AI
 
 		'Définir la variable active
 		Dim NomVarActive, NomVarCouleur, TexteLegende As String
-		Dim i, j, IndexVarSelect, NumClasse As Int32
+		Dim i, IndexVarSelect, NumClasse As Int32
 		Dim iCellule, iClasse As Int64
 		Dim xxPost, yy As Double
 		Dim hh, ww, wwPost, hhPost As Double
@@ -52,7 +48,6 @@ Partial Module ENREGISTRER_CARTES_AI
 			FileStreamAI.WriteLine(TexteLegende)
 
 			'Sens du dessin des classes : croissant ou décroissant
-			j = CLng(Fform1.NumericUpDown6.Value - 1)
 			' This is the same class-count rule as in C8b_LissageLegendeAI, so the map and its
 			' legend show the same number of classes.
 			If Fform1.GroupBox38.Enabled = True Then
@@ -275,7 +270,7 @@ Partial Module ENREGISTRER_CARTES_AI
 						Case "Huff" : NomVarActive = NomVarStatSansType(CInt(NumVarSelectCercle)) : IdCercle = IdCercle & " [" & NomVarActive & "="
 					End Select
 					ValeurVarActiveNum = Val(CarteEnCercles(CInt(iCercle)).ValeurStatCercleSignee)
-					ValeurVarActiveNum = Math.Round(CDbl(ValeurVarActiveNum), 2)
+					ValeurVarActiveNum = Math.Round(ValeurVarActiveNum, 2)
 					' -1.0E+99 is the missing-value marker. Math.Round leaves values this large
 					' unchanged, so the test still matches, and resource T0283 replaces the
 					' number.
@@ -396,11 +391,11 @@ Partial Module ENREGISTRER_CARTES_AI
 		End If
 
 		'Tracer la valeur minimale
-		EcrireTexteAI(CDbl(xLegendePost2 + 55), CDbl(yLegendePost2 - 25 + 2), MarqueBorne, FileStreamAI, 8)
+		EcrireTexteAI(xLegendePost2 + 55, yLegendePost2 - 25 + 2, MarqueBorne, FileStreamAI, 8)
 
 		'Ecrire le  TexteMethode
-		xLegendePost1 = CDbl(xLegendePost2)
-		yLegendePost1 = CDbl(yLegendePost2 - 60)
+		xLegendePost1 = xLegendePost2
+		yLegendePost1 = yLegendePost2 - 60
 
 		'Extraire les caractères de la chaine
 		NumLegende = Len(TexteMethode)
@@ -414,7 +409,7 @@ Partial Module ENREGISTRER_CARTES_AI
 				If Caracter <> vbLf Then
 					TexteExportLegende = TexteExportLegende & Caracter
 				Else
-					EcrireTexteAI(CDbl(xLegendePost1 + 20), CDbl(yLegendePost1), TexteExportLegende, FileStreamAI, 5)
+					EcrireTexteAI(xLegendePost1 + 20, yLegendePost1, TexteExportLegende, FileStreamAI, 5)
 					yLegendePost1 = yLegendePost1 - 12
 					TexteExportLegende = ""
 				End If
@@ -422,7 +417,7 @@ Partial Module ENREGISTRER_CARTES_AI
 		Next
 
 		'Iserer le texte
-		EcrireTexteAI(CDbl(xLegendePost1 + 20), CDbl(yLegendePost1), TexteExportLegende, FileStreamAI, 5)
+		EcrireTexteAI(xLegendePost1 + 20, yLegendePost1, TexteExportLegende, FileStreamAI, 5)
 
 		'Fermer la couche
 		TexteLegende = "%AI5_EndLayer--"
