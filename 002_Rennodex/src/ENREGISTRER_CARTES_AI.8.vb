@@ -338,17 +338,17 @@ SuivantTracer:
                 SauvNumCercleLegende += 1
             Next
 
-            Dim NoneNonSigneeExiste As Boolean = False
-            Dim NoneExiste As Boolean = False
+            Dim YaValeurNegative As Boolean = False
+            Dim YaValeurManquante As Boolean = False
             ' Decides which extra entries are needed: known negative values need the unfavourable
             ' entry, and missing or zero values need the missing entry.
             For k = 1 To UBound(CarteEnLignes)
-                If CarteEnLignes(k).ValeurStatLigneSignee < 0 And CarteEnLignes(k).ValeurStatLigneSignee <> -1.0E+99 Then NoneNonSigneeExiste = True
-                If CarteEnLignes(k).ValeurStatLigneSignee = -1.0E+99 Or CarteEnLignes(k).ValeurStatLigneSignee = 0 Then NoneExiste = True
+                If CarteEnLignes(k).ValeurStatLigneSignee < 0 And CarteEnLignes(k).ValeurStatLigneSignee <> -1.0E+99 Then YaValeurNegative = True
+                If CarteEnLignes(k).ValeurStatLigneSignee = -1.0E+99 Or CarteEnLignes(k).ValeurStatLigneSignee = 0 Then YaValeurManquante = True
             Next
 
             'Titre: Relevement Defaveur - Pas traité si signees
-            If NoneNonSigneeExiste Then
+            If YaValeurNegative Then
                 ' The legend sample has a fixed width of 2, whereas map lines with negative values
                 ' use their own thickness.
                 EcritureStatLigneWidth = "2 w [4 4 4 4 4 4 ]0 d"
@@ -383,7 +383,7 @@ SuivantTracer:
             End If
 
             'Titre: Oubli
-            If NoneExiste Then
+            If YaValeurManquante Then
                 EcritureStatLigneWidth = "0.1 w [6 3 6 3 6 3 ]0 d"
                 FileStreamAI.WriteLine(EcritureStatLigneWidth)
                 Select Case TypeCarteEnCours
@@ -464,11 +464,11 @@ SuivantTracer:
         Dim FinChaineIdentitesCoadjacentes As Long
         Dim ChaineIdenCoad1 As String
         Dim ChaineIdenCoad2 As String
-        Dim Risto As Long
+        Dim PosSeparateur As Long
         Dim ChaineTexte As String
         Dim NumCoord1 As Long
         Dim NumCoord2 As Long
-        Dim NumFigure As Double
+        Dim CoordFigure As Double
         Dim ChaineCercle As String
         Dim ChaineStyle As String
         Dim ChaineStatGraphe As String
@@ -488,19 +488,17 @@ SuivantTracer:
         For NumCoadjacence As Long = 1 To FinChaineIdentitesCoadjacentes
             ChainePeriodeSuivante = InStr(1, ChaineVecteur, "#")
             ChaineTexte = Mid(ChaineVecteur, 1, ChainePeriodeSuivante - 1)
-            Risto = InStr(1, ChaineTexte, "§")
-            ChaineIdenCoad1 = Mid(ChaineTexte, 1, Risto - 1)
-            ChaineTexte = Mid(ChaineTexte, Risto + 1)
-            Risto = InStr(1, ChaineTexte, "§")
-            ChaineIdenCoad2 = Mid(ChaineTexte, 1, Risto - 1)
-            ChaineStatGraphe = LTrim(Mid(ChaineTexte, Risto + 1))
+            PosSeparateur = InStr(1, ChaineTexte, "§")
+            ChaineIdenCoad1 = Mid(ChaineTexte, 1, PosSeparateur - 1)
+            ChaineTexte = Mid(ChaineTexte, PosSeparateur + 1)
+            PosSeparateur = InStr(1, ChaineTexte, "§")
+            ChaineIdenCoad2 = Mid(ChaineTexte, 1, PosSeparateur - 1)
+            ChaineStatGraphe = LTrim(Mid(ChaineTexte, PosSeparateur + 1))
             ChaineVecteur = Mid(ChaineVecteur, ChainePeriodeSuivante + 1)
 
-            NumCoord1 = -1
             ' IndexOf returns the first match, so with duplicate idents the first unit wins. An
             ' unknown ident gives -1 and the pair is skipped.
             NumCoord1 = Array.IndexOf(ChercheCoord, ChaineIdenCoad1)
-            NumCoord2 = -1
             NumCoord2 = Array.IndexOf(ChercheCoord, ChaineIdenCoad2)
             If NumCoord1 > -1 And NumCoord2 > -1 Then
                 ' Value "0" gives a thick 1.5 stroke and "1" a thin 0.6. Any other value reuses
@@ -513,16 +511,16 @@ SuivantTracer:
                         SauvLigneWidth = "0.6 w"
                 End Select
                 FileStreamAI.WriteLine(SauvLigneWidth)
-                NumFigure = Figure(NumCoord1).X
-                ChaineTexte = Str(Round(NumFigure, 4))
-                NumFigure = Figure(NumCoord1).Y
-                ChaineCercle = ChaineTexte & " " & Str(Round(NumFigure, 4)) & " m"
+                CoordFigure = Figure(NumCoord1).X
+                ChaineTexte = Str(Round(CoordFigure, 4))
+                CoordFigure = Figure(NumCoord1).Y
+                ChaineCercle = ChaineTexte & " " & Str(Round(CoordFigure, 4)) & " m"
                 FileStreamAI.WriteLine(ChaineCercle)
 
-                NumFigure = Figure(NumCoord2).X
-                ChaineTexte = Str(Round(NumFigure, 4))
-                NumFigure = Figure(NumCoord2).Y
-                ChaineCercle = ChaineTexte & " " & Str(Round(NumFigure, 4)) & " l"
+                CoordFigure = Figure(NumCoord2).X
+                ChaineTexte = Str(Round(CoordFigure, 4))
+                CoordFigure = Figure(NumCoord2).Y
+                ChaineCercle = ChaineTexte & " " & Str(Round(CoordFigure, 4)) & " l"
                 FileStreamAI.WriteLine(ChaineCercle)
 
                 ChaineStyle = " S"
