@@ -7,22 +7,22 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim ReculBezier1 As Double
         Dim ReculBezier2 As Double
         Dim x1, y1, x2, y2, x3, y3 As String
-        Dim PetitCercle As Boolean
-        Dim BezierCercle As String
-        Dim BezierCirconference As String
+        Dim DemiCerclePlusGrand As Boolean
+        Dim QuartSudEst As String
+        Dim QuartNordOuest As String
 
-        Dim texte6, texte7 As String
+        Dim QuartNordEst, QuartSudOuest As String
 
-        PetitCercle = False
+        DemiCerclePlusGrand = False
         Select Case Couleur 'Choisir si couleur = fond: 1 ou contour: 2
             Case 1
                 RayonEnCours = RayonEnCours1
                 ' True when this half is the larger one; its path then also draws the stretches of
                 ' the diameter lying outside the other half.
-                If RayonEnCours1 > RayonEnCours2 Then PetitCercle = True
+                If RayonEnCours1 > RayonEnCours2 Then DemiCerclePlusGrand = True
             Case 2
                 RayonEnCours = RayonEnCours2
-                If RayonEnCours2 > RayonEnCours1 Then PetitCercle = True
+                If RayonEnCours2 > RayonEnCours1 Then DemiCerclePlusGrand = True
         End Select
         ' 0.5523 × r is the usual handle length for a quarter circle drawn as one cubic Bezier;
         ' 0.4477 × r is r minus it. For r = 10 the handles reach 5.523 from each end.
@@ -40,7 +40,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY + ReculBezier2, 1))
         x3 = Str(Math.Round(XX + RayonEnCours, 1))
         y3 = Str(Math.Round(YY + RayonEnCours, 1))
-        BezierCercle = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        QuartSudEst = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         x1 = Str(Math.Round(XX + RayonEnCours, 1))
         y1 = Str(Math.Round(YY + RayonEnCours + ReculBezier1, 1))
@@ -48,7 +48,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY + 2 * RayonEnCours, 1))
         x3 = Str(Math.Round(XX, 1))
         y3 = Str(Math.Round(YY + 2 * RayonEnCours, 1))
-        texte6 = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        QuartNordEst = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         x1 = Str(Math.Round(XX - ReculBezier1, 1))
         y1 = Str(Math.Round(YY + 2 * RayonEnCours, 1))
@@ -56,7 +56,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY + RayonEnCours + ReculBezier1, 1))
         x3 = Str(Math.Round(XX - RayonEnCours, 1))
         y3 = Str(Math.Round(YY + RayonEnCours, 1))
-        BezierCirconference = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        QuartNordOuest = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         x1 = Str(Math.Round(XX - RayonEnCours, 1))
         y1 = Str(Math.Round(YY + ReculBezier2, 1))
@@ -64,7 +64,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY, 1))
         x3 = Str(Math.Round(XX, 1))
         y3 = Str(Math.Round(YY, 1))
-        texte7 = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        QuartSudOuest = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         ' Fill (1) appends the half from the left edge through YY to the right edge; outline (2)
         ' the half from the right edge through YY + 2r to the left edge. Any other value appends
@@ -72,7 +72,7 @@ Partial Module ENREGISTRER_CARTES_AI
         Select Case Couleur 'Choisir si couleur = fond: 1 ou contour: 2
             Case 1
 
-                If PetitCercle = True Then
+                If DemiCerclePlusGrand = True Then
                     ' Starts at the other half's edge, XX - r2. With r1 = 12 and r2 = 8 the line
                     ' runs from XX - 8 to XX - 12.
                     x1 = Str(Math.Round(XX - RayonEnCours - (RayonEnCours2 - RayonEnCours1), 1))
@@ -88,9 +88,9 @@ Partial Module ENREGISTRER_CARTES_AI
                 End If
 
                 'DEMI CERCLE 1
-                Texte &= texte7 & vbCrLf & BezierCercle
+                Texte &= QuartSudOuest & vbCrLf & QuartSudEst
                 'DEMI CERCLE 2
-                If PetitCercle = True Then
+                If DemiCerclePlusGrand = True Then
                     Texte &= vbCrLf
                     ' Ends at XX + r2, mirroring the outer stretch on the right.
                     x1 = Str(Math.Round(XX + RayonEnCours + (RayonEnCours2 - RayonEnCours1), 1))
@@ -99,7 +99,7 @@ Partial Module ENREGISTRER_CARTES_AI
 
                 End If
             Case 2
-                If PetitCercle = True Then
+                If DemiCerclePlusGrand = True Then
                     ' Same scheme on the other half: starts at the other half's edge, XX + r1.
                     x1 = Str(Math.Round(XX + RayonEnCours - (RayonEnCours2 - RayonEnCours1), 1))
                     y1 = Str(Math.Round(YY + RayonEnCours, 1))
@@ -113,9 +113,9 @@ Partial Module ENREGISTRER_CARTES_AI
                     Texte &= x1 & " " & y1 & "  m" & vbCrLf
                 End If
                 'DEMI CERCLE 1
-                Texte &= texte6 & vbCrLf & BezierCirconference
+                Texte &= QuartNordEst & vbCrLf & QuartNordOuest
 
-                If PetitCercle = True Then
+                If DemiCerclePlusGrand = True Then
                     Texte &= vbCrLf
                     x1 = Str(Math.Round(XX - RayonEnCours + (RayonEnCours2 - RayonEnCours1), 1))
                     y1 = Str(Math.Round(YY + RayonEnCours, 1))
@@ -130,7 +130,7 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim ReculBezier1 As Double
         Dim ReculBezier2 As Double
         Dim x1, y1, x2, y2, x3, y3 As String
-        Dim BezierCercle, BezierCirconference As String
+        Dim QuartSudEst, QuartNordOuest As String
 
         ReculBezier1 = 0.5523 * RayonEnCours
         ReculBezier2 = 0.4477 * RayonEnCours
@@ -143,7 +143,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY + ReculBezier2, 1))
         x3 = Str(Math.Round(XX + RayonEnCours, 1))
         y3 = Str(Math.Round(YY + RayonEnCours, 1))
-        BezierCercle = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        QuartSudEst = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         x1 = Str(Math.Round(XX + RayonEnCours, 1))
         y1 = Str(Math.Round(YY + RayonEnCours + ReculBezier1, 1))
@@ -151,7 +151,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY + 2 * RayonEnCours, 1))
         x3 = Str(Math.Round(XX, 1))
         y3 = Str(Math.Round(YY + 2 * RayonEnCours, 1))
-        Dim texte6 As String = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        Dim QuartNordEst As String = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         x1 = Str(Math.Round(XX - ReculBezier1, 1))
         y1 = Str(Math.Round(YY + 2 * RayonEnCours, 1))
@@ -159,7 +159,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY + RayonEnCours + ReculBezier1, 1))
         x3 = Str(Math.Round(XX - RayonEnCours, 1))
         y3 = Str(Math.Round(YY + RayonEnCours, 1))
-        BezierCirconference = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        QuartNordOuest = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         x1 = Str(Math.Round(XX - RayonEnCours, 1))
         y1 = Str(Math.Round(YY + ReculBezier2, 1))
@@ -167,7 +167,7 @@ Partial Module ENREGISTRER_CARTES_AI
         y2 = Str(Math.Round(YY, 1))
         x3 = Str(Math.Round(XX, 1))
         y3 = Str(Math.Round(YY, 1))
-        Dim texte7 As String = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
+        Dim QuartSudOuest As String = x1 & " " & y1 & " " & x2 & " " & y2 & " " & x3 & " " & y3 & " c"
 
         ' Here Texte is overwritten, not appended to.
         Select Case Couleur 'Choisir si couleur = fond: 1 ou contour: 2
@@ -176,7 +176,7 @@ Partial Module ENREGISTRER_CARTES_AI
                 y1 = Str(Math.Round(YY + RayonEnCours, 1))
                 Texte = x1 & " " & y1 & "  m" & vbCrLf
                 'DEMI CERCLE 1
-                Texte &= texte7 & vbCrLf & BezierCercle & vbCrLf
+                Texte &= QuartSudOuest & vbCrLf & QuartSudEst & vbCrLf
                 ' x1 and y1 still hold the start point, so this closes the half-disc along its
                 ' diameter.
                 Texte &= x1 & " " & y1 & "  l"
@@ -185,7 +185,7 @@ Partial Module ENREGISTRER_CARTES_AI
                 y1 = Str(Math.Round(YY + RayonEnCours, 1))
                 Texte = x1 & " " & y1 & "  m" & vbCrLf
                 'DEMI CERCLE 1
-                Texte &= texte6 & vbCrLf & BezierCirconference & vbCrLf
+                Texte &= QuartNordEst & vbCrLf & QuartNordOuest & vbCrLf
                 Texte &= x1 & " " & y1 & "  l"
         End Select
 
@@ -193,18 +193,18 @@ Partial Module ENREGISTRER_CARTES_AI
 
     'DOIVENT ÊTRE PLACÉES AU-DESSUS
     Private Sub C20b_CerclesMultiplesLegendeAI()
-        Dim S100, S109, Ligne As String
+        Dim EnTeteCalque, FinCalque, Ligne As String
         'CERCLES BI PROPORTIONNELS
 
         Dim Varstring As String = CStr(Fform1.ListBox4.SelectedItems(VariableMaximorum - 1))
         ' Varstring is item VariableMaximorum - 1 of the selection, so at least that many items
         ' must be selected.
-        Dim RaisonCalqueEnCours = RechercheResource("T0303") & " " & Varstring
+        Dim TitreCalque = RechercheResource("T0303") & " " & Varstring
 
-        S100 = "%AI5_BeginLayer" & vbCrLf & "1 1 1 1 0 0 5 255 79 255 Lb"
-        S100 &= vbCrLf & "(" & RaisonCalqueEnCours & ") Ln"
-        S100 = RecoderTexteAI(S100)
-        FileStreamAI.WriteLine(S100)
+        EnTeteCalque = "%AI5_BeginLayer" & vbCrLf & "1 1 1 1 0 0 5 255 79 255 Lb"
+        EnTeteCalque &= vbCrLf & "(" & TitreCalque & ") Ln"
+        EnTeteCalque = RecoderTexteAI(EnTeteCalque)
+        FileStreamAI.WriteLine(EnTeteCalque)
         Dim YY As Double
         ' For these two map types the legend continues below the previous legend. Otherwise it
         ' starts at the top of all layers, after the identity text.
@@ -230,13 +230,13 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim XXCercle = XX + RayonMax
         Dim XXTexte = XXCercle + RayonMax * 1.3
         With Fform1.Panel7.Controls
-            For Compteur8 As Long = 0 To 5 'Il y a autant de cercles que de combinaisons demi/plein* 3 classes de valeurs
+            For NumCercle As Long = 0 To 5 'Il y a autant de cercles que de combinaisons demi/plein* 3 classes de valeurs
                 Dim Compteur As Long = -1
                 For Each controleur As Object In Fform1.Panel7.Controls
                     Compteur += 1
-                    ' "/" is floating division, so only the control at index 3 * Compteur8
+                    ' "/" is floating division, so only the control at index 3 * NumCercle
                     ' decides; the other two controls of each group of three are never tested.
-                    If Compteur8 = Compteur / 3 Then
+                    If NumCercle = Compteur / 3 Then
                         ' Late-bound: that control must expose Checked. An unchecked one skips the
                         ' whole circle, YY included, so later circles move up. With too few
                         ' controls the circle is still drawn.
@@ -250,7 +250,7 @@ Partial Module ENREGISTRER_CARTES_AI
                     End If
 
                 Next
-                With LegendeCarteCercle(Compteur8)
+                With LegendeCarteCercle(NumCercle)
                     FileStreamAI.WriteLine(.CouleurDisquePost)
                     FileStreamAI.WriteLine(.CouleurCirconferencePost)
                     If .Disque = True Then
@@ -281,32 +281,32 @@ Partial Module ENREGISTRER_CARTES_AI
                     Ligne = "b"
                     FileStreamAI.WriteLine(Ligne)
 
-                    Dim S146 As String
-                    S146 = .NomCercle
+                    Dim NomCercleLegende As String
+                    NomCercleLegende = .NomCercle
                     ' Colons in the name become spaces in both the note and the label.
-                    S146 = Replace(S146, ":", " ")
+                    NomCercleLegende = Replace(NomCercleLegende, ":", " ")
 
-                    Dim S136 As String = ""
+                    Dim NoteCercle As String = ""
                     If VieuxPostscript = False Then
                         ' Because of Str, a value of 12.5 appears as "= 12.5".
-                        S136 = "/AdobeNoteAttribute (" & S146 & " [" & Varstring & "=" & Str(LegendeCarteCercle(Compteur8).ValeurStatCercleSignee) & "]) XT"
-                        S136 = RecoderTexteAI(S136)
-                        FileStreamAI.WriteLine(S136)
+                        NoteCercle = "/AdobeNoteAttribute (" & NomCercleLegende & " [" & Varstring & "=" & Str(LegendeCarteCercle(NumCercle).ValeurStatCercleSignee) & "]) XT"
+                        NoteCercle = RecoderTexteAI(NoteCercle)
+                        FileStreamAI.WriteLine(NoteCercle)
                     End If
 
-                    Dim S13A As String
-                    S13A = Str(LegendeCarteCercle(Compteur8).ValeurStatCercleSignee)
+                    Dim ValeurTexte As String
+                    ValeurTexte = Str(LegendeCarteCercle(NumCercle).ValeurStatCercleSignee)
 
                     Select Case VariableMaximorum
                         Case 1
                             ' The value is right-aligned to XXTexte + 40 and the label starts at
                             ' XXTexte + 50, leaving a 10-unit gap.
-                            EcrireTexteJustifDroiteAI(XXTexte + 40, YY - (RayonMax * 0.3) + RayonMax, S13A, FileStreamAI, 8)
-                            EcrireTexteAI(XXTexte + 50, YY - (RayonMax * 0.3) + RayonMax, S146, FileStreamAI, 8)
+                            EcrireTexteJustifDroiteAI(XXTexte + 40, YY - (RayonMax * 0.3) + RayonMax, ValeurTexte, FileStreamAI, 8)
+                            EcrireTexteAI(XXTexte + 50, YY - (RayonMax * 0.3) + RayonMax, NomCercleLegende, FileStreamAI, 8)
 
                         Case 2
-                            EcrireTexteJustifDroiteAI(XXTexte + 40, YY + (RayonMax * 0.15), S13A, FileStreamAI, 8)
-                            EcrireTexteAI(XXTexte + 50, YY + (RayonMax * 0.15), S146, FileStreamAI, 8)
+                            EcrireTexteJustifDroiteAI(XXTexte + 40, YY + (RayonMax * 0.15), ValeurTexte, FileStreamAI, 8)
+                            EcrireTexteAI(XXTexte + 50, YY + (RayonMax * 0.15), NomCercleLegende, FileStreamAI, 8)
                     End Select
 
                     ' Only drawn circles move YY down, by their radius plus 5.
@@ -328,13 +328,13 @@ Suivant:
                 FileStreamAI.WriteLine(Ligne)
                 Ligne = "0.4 w"
                 FileStreamAI.WriteLine(Ligne)
-                Dim S136 As String = ""
-                Dim S146 As String = ""
+                Dim NoteTexte As String = ""
+                Dim BorneTexte As String = ""
                 If VieuxPostscript = False Then
-                    S136 = "/AdobeNoteAttribute (" + Fform1.ListBox4.SelectedItems(boucle - 1) + ") XT"
-                    S146 = CStr(Fform1.ListBox4.SelectedItems(boucle - 1))
-                    S136 = RecoderTexteAI(S136)
-                    C2c_ChoroNominaleLegendeCaissonAI(XX - 20, YY, S146, S136)
+                    NoteTexte = "/AdobeNoteAttribute (" + Fform1.ListBox4.SelectedItems(boucle - 1) + ") XT"
+                    BorneTexte = CStr(Fform1.ListBox4.SelectedItems(boucle - 1))
+                    NoteTexte = RecoderTexteAI(NoteTexte)
+                    C2c_ChoroNominaleLegendeCaissonAI(XX - 20, YY, BorneTexte, NoteTexte)
                     ' In old PostScript mode no box is drawn and YY stays put; only the brush and
                     ' stroke lines are written.
                     YY -= 13
@@ -342,9 +342,9 @@ Suivant:
 
             Next
         End With
-        S109 = "%AI5_EndLayer--"
+        FinCalque = "%AI5_EndLayer--"
         ' LB must be written before the end-of-layer marker.
-        S109 = "LB" & vbCrLf & S109
-        FileStreamAI.WriteLine(S109)
+        FinCalque = "LB" & vbCrLf & FinCalque
+        FileStreamAI.WriteLine(FinCalque)
     End Sub
 End Module
