@@ -17,7 +17,7 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim ParScale As Double
         Dim EntreeMC As String
         Dim PosMC As Int64
-        Dim FichierMacro2 As String
+        Dim FichierSVGSource As String
         Dim readerAction As Object = Nothing
         ' These are late-bound Object variables, so calls such as fi.name and
         ' readerAction.EndOfStream resolve at run time.
@@ -25,8 +25,8 @@ Partial Module ENREGISTRER_CARTES_AI
         Dim ScaleSVG As Double = 0
         Dim CompteurLabels As Int64 = 0
         Dim NumeroObjetsOuvert As Boolean = False
-        Dim TogglePasOK As Boolean = False
-        Dim CouchePresente19 As Boolean = True
+        Dim CorpsAtteint As Boolean = False
+        Dim CopierEnTete As Boolean = True
 
 
         ' The panel with a Fixed3D border (TransfererGraphicsVersPictureBox marks the one drawn
@@ -249,26 +249,26 @@ Partial Module ENREGISTRER_CARTES_AI
 
         Select Case TypeMultiple
             Case "ENREGISTRER_CARTES_SVG"
-                Dim OuestNordsvg As Double = Math.Abs(XmaxTousCalques - XminTousCalques)
-                Dim HauteurNordSVG As Double = Math.Abs(YmaxTousCalques - YminTousCalques)
-                If OuestNordsvg > 0 Then
-                    ' If HauteurNordSVG is 0 while the width is positive, the Double division
+                Dim LargeurSVG As Double = Math.Abs(XmaxTousCalques - XminTousCalques)
+                Dim HauteurSVG As Double = Math.Abs(YmaxTousCalques - YminTousCalques)
+                If LargeurSVG > 0 Then
+                    ' If HauteurSVG is 0 while the width is positive, the Double division
                     ' gives +Infinity instead of throwing, so the 0.5 factor applies.
-                    If OuestNordsvg / HauteurNordSVG < 0.5 Then
-                        ScaleSVG = 450 / OuestNordsvg * 0.45
+                    If LargeurSVG / HauteurSVG < 0.5 Then
+                        ScaleSVG = 450 / LargeurSVG * 0.45
                     Else
-                        ScaleSVG = 450 / OuestNordsvg * 0.5
+                        ScaleSVG = 450 / LargeurSVG * 0.5
                     End If
                     Dim ParScaleSVG As Double = Math.Round(ScaleSVG, 3)
                     ' ToString follows the current culture, and a French culture would give
                     ' "0,25", which SVG does not accept. The translate values need no replacement
                     ' because they are rounded to whole numbers.
                     ScaleSVGTexte = Strings.Replace(ParScaleSVG.ToString, ",", ".")
-                    ' OuestNordsvg * ParScale is always 450, so the placement offsets below are
+                    ' LargeurSVG * ParScale is always 450, so the placement offsets below are
                     ' constants. For a 900 x 600 extent, the ratio is 1.5, ScaleSVG is 450 / 900 *
                     ' 0.5 = 0.25 and ParScale is 0.5. Panel 2 then moves to x = 450 + 170 = 620
                     ' and panel 3 to y = 450 - 140 = 310.
-                    ParScale = 450 / OuestNordsvg
+                    ParScale = 450 / LargeurSVG
                 Else
                     ' A zero-width extent across all layers stops the whole application through
                     ' End. Nothing is merged.
@@ -287,59 +287,59 @@ Partial Module ENREGISTRER_CARTES_AI
                 ' written by this run. The order is whatever GetFiles returns.
                 For Each fi In aryFi
                     If UCase$(Path.GetExtension(fi.name)) = ".SVG" And fi.name <> Path.GetFileName(NomFichier) Then
-                        TogglePasOK = False
-                        FichierMacro2 = DossierMultiple + "\" + fi.name.ToString
+                        CorpsAtteint = False
+                        FichierSVGSource = DossierMultiple + "\" + fi.name.ToString
                         ' The last matching marker wins. A name with none of n°1 to n°4 keeps the
                         ' placement of the previous file.
-                        If InStr(1, FichierMacro2, "n°1") > 0 Then
+                        If InStr(1, FichierSVGSource, "n°1") > 0 Then
                             NumFichierSVGSource = "n°1"
                         End If
-                        If InStr(1, FichierMacro2, "n°2") > 0 Then
+                        If InStr(1, FichierSVGSource, "n°2") > 0 Then
                             NumFichierSVGSource = "n°2"
                         End If
-                        If InStr(1, FichierMacro2, "n°3") > 0 Then
+                        If InStr(1, FichierSVGSource, "n°3") > 0 Then
                             NumFichierSVGSource = "n°3"
                         End If
-                        If InStr(1, FichierMacro2, "n°4") > 0 Then
+                        If InStr(1, FichierSVGSource, "n°4") > 0 Then
                             NumFichierSVGSource = "n°4"
                         End If
-                        readerAction = New System.IO.StreamReader(FichierMacro2, System.Text.Encoding.UTF8)
+                        readerAction = New System.IO.StreamReader(FichierSVGSource, System.Text.Encoding.UTF8)
                         ' There are three layouts: wider than tall, tall with a width/height ratio
                         ' above 0.5, and narrower tall maps. Equal width and height falls into the
                         ' second layout.
-                        If OuestNordsvg > HauteurNordSVG Then
+                        If LargeurSVG > HauteurSVG Then
                             Select Case NumFichierSVGSource
                                 Case "n°1"
                                     TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-20 -120)" + Chr(34) + vbNewLine
                                 Case "n°2"
-                                    TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(OuestNordsvg * ParScale + 170, 0).ToString + " -120)" + Chr(34) + vbNewLine
+                                    TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(LargeurSVG * ParScale + 170, 0).ToString + " -120)" + Chr(34) + vbNewLine
                                 Case "n°3"
-                                    TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-20 " + Math.Round(OuestNordsvg * ParScale - 140, 0).ToString + ")" + Chr(34) + vbNewLine
+                                    TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-20 " + Math.Round(LargeurSVG * ParScale - 140, 0).ToString + ")" + Chr(34) + vbNewLine
                                 Case "n°4"
-                                    TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(OuestNordsvg * ParScale + 170, 0).ToString + " " + Math.Round(OuestNordsvg * ParScale - 140, 0).ToString + ")" + Chr(34) + vbNewLine
+                                    TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(LargeurSVG * ParScale + 170, 0).ToString + " " + Math.Round(LargeurSVG * ParScale - 140, 0).ToString + ")" + Chr(34) + vbNewLine
                             End Select
                         Else
-                            If OuestNordsvg / HauteurNordSVG > 0.5 Then
+                            If LargeurSVG / HauteurSVG > 0.5 Then
                                 Select Case NumFichierSVGSource
                                     Case "n°1"
                                         TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-20 -120)" + Chr(34) + vbNewLine
                                     Case "n°2"
-                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(OuestNordsvg * ParScale + 130, 0).ToString + " -120)" + Chr(34) + vbNewLine
+                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(LargeurSVG * ParScale + 130, 0).ToString + " -120)" + Chr(34) + vbNewLine
                                     Case "n°3"
-                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-20 " + Math.Round(OuestNordsvg * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
+                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-20 " + Math.Round(LargeurSVG * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
                                     Case "n°4"
-                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(OuestNordsvg * ParScale + 130, 0).ToString + " " + Math.Round(OuestNordsvg * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
+                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(LargeurSVG * ParScale + 130, 0).ToString + " " + Math.Round(LargeurSVG * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
                                 End Select
                             Else
                                 Select Case NumFichierSVGSource
                                     Case "n°1"
                                         TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-120 -120)" + Chr(34) + vbNewLine
                                     Case "n°2"
-                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(OuestNordsvg * ParScale - 80, 0).ToString + " -120)" + Chr(34) + vbNewLine
+                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(LargeurSVG * ParScale - 80, 0).ToString + " -120)" + Chr(34) + vbNewLine
                                     Case "n°3"
-                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-120 " + Math.Round(OuestNordsvg * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
+                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(-120 " + Math.Round(LargeurSVG * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
                                     Case "n°4"
-                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(OuestNordsvg * ParScale - 80, 0).ToString + " " + Math.Round(OuestNordsvg * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
+                                        TransformationSVG = "transform= " + Chr(34) + "scale(" + ScaleSVGTexte + ") translate(" + Math.Round(LargeurSVG * ParScale - 80, 0).ToString + " " + Math.Round(LargeurSVG * ParScale - 20, 0).ToString + ")" + Chr(34) + vbNewLine
                                 End Select
                             End If
                         End If
@@ -349,18 +349,18 @@ Partial Module ENREGISTRER_CARTES_AI
                         ' line adds nothing but the closing </g>.
                         Do While readerAction.EndOfStream = False
                             Dim ligneFicSVG As String = readerAction.ReadLine
-                            If TogglePasOK = False Then
-                                If CouchePresente19 = True Then
+                            If CorpsAtteint = False Then
+                                If CopierEnTete = True Then
                                     writer.writeline(ligneFicSVG)
                                 End If
                                 ' The </metadata> test ignores case and surrounding spaces.
                                 If UCase(Trim(ligneFicSVG)) = "</METADATA>" Then
-                                    TogglePasOK = True
-                                    CouchePresente19 = False
+                                    CorpsAtteint = True
+                                    CopierEnTete = False
                                     writer.writeline("<g id=""" + Path.GetFileNameWithoutExtension(fi.name).ToString + """>")
                                 End If
                             Else
-                                If TogglePasOK = True Then
+                                If CorpsAtteint = True Then
                                     ' The counter runs across all files, so every label gets a
                                     ' distinct [n] prefix in the merged drawing. The panel's
                                     ' transform text is placed in front of the labelled line.
