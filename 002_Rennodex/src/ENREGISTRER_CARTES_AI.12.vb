@@ -55,15 +55,15 @@ Partial Module ENREGISTRER_CARTES_AI
                    Fform1.CheckBox39.Checked = False Then
                         'remplissage du fond
                         'on collecte la couleur cochée
-                        Dim pp As New SolidBrush(Color.White)
+                        Dim CouleurCochee As Color = Color.White
                         For Each item In Fform1.Panel11.Controls
                             If item.checked = True Then
                                 ' The first checked colour wins; white if none is checked.
-                                pp.Color = item.backcolor
+                                CouleurCochee = item.backcolor
                                 Exit For
                             End If
                         Next
-                        CouleurHabillageFond = CouleurSurfacesGdiToAI(pp.Color)
+                        CouleurHabillageFond = CouleurSurfacesGdiToAI(CouleurCochee)
                         FileStreamAI.WriteLine(CouleurHabillageFond)
                         TypeCoupure = "b"
                     End If
@@ -71,8 +71,8 @@ Partial Module ENREGISTRER_CARTES_AI
                     'on inscrit la couleur de la coche
                     FileStreamAI.WriteLine(CouleurHabillageFond)
                 End If
-                For operation As Long = 1 To FondAI(numcalquehabillage).NumUnitesCalqueAI
-                    With FondAI(numcalquehabillage).DataCalque(operation)
+                For NumUnite As Long = 1 To FondAI(numcalquehabillage).NumUnitesCalqueAI
+                    With FondAI(numcalquehabillage).DataCalque(NumUnite)
                         Dim lim As Long = .NumCoordAI
                         Dim X_POST As Double = C8m_LissagesCalculMaillePost_X(.CoordEcran(1).X)
                         Dim Y_POST As Double = C8n_LissagesCalculMaillePost_Y(.CoordEcran(1).Y)
@@ -94,7 +94,7 @@ Partial Module ENREGISTRER_CARTES_AI
                         End If
 
                     End With
-                Next operation
+                Next NumUnite
                 Dim Fermeture As String = "%AI5_EndLayer--"
                 ' "LB" closes the layer opened by "Lb".
                 Fermeture = "LB" & vbNewLine & Fermeture
