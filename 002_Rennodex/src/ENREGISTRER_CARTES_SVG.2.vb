@@ -41,22 +41,22 @@ Partial Module ENREGISTRER_CARTES_SVG
         FileStreamAI.WriteLine("id=""" & Titre & """>")
         Dim Np As Integer = 130
         Dim ValMax As Long
-        Dim Ic1, Nc1 As Long
+        Dim Ic1 As Long
         Dim ClasseMax As Integer
-        Dim Xcommun As String
-        Dim XPourcent As String
-        Dim AbscisseMax As String
+        Dim TitreLigne1 As String
+        Dim TitreLigne2 As String
+        Dim TitreLigne3 As String
         Dim LigneTit5 As String
         Dim Ligne6 As String
         Dim XX, XA, YY As Double
         Dim Indic As Long
-        Dim OrdreColor, ColorPalier As String
+        Dim ColorPalier As String
         Dim X1, Y1b, Y1, X2 As Double
         Dim Styles As String
-        Dim xxxx, DensiteMin, DensiteMax, DensiteMaxFc, YYmin, DY As Double
+        Dim XLegende, DensiteMin, DensiteMax, DensiteMaxFc, YYmin, DY As Double
         Dim AmplitudeBornes, amplitudeMax As Double
         Dim Texte As String
-        Dim Ymin, X1r, Y1r, X2r, y2r, X3r, Y3r, X4r, Y4r As Double
+        Dim Ymin As Double
         Dim X As Long
         Dim SommePourcentCumules, YYB, SommeFDR As Double
         Dim CouleurSVG As String
@@ -82,30 +82,30 @@ Partial Module ENREGISTRER_CARTES_SVG
         Next
 
         NomVar = NomVarStatSansType(NumVarSelectCouleur)
-        Xcommun = RechercheResource("T0292")
-        XPourcent = RechercheResource("T0293")
-        AbscisseMax = RechercheResource("T0294")
+        TitreLigne1 = RechercheResource("T0292")
+        TitreLigne2 = RechercheResource("T0293")
+        TitreLigne3 = RechercheResource("T0294")
         LigneTit5 = "'" & NomVar & "'"
         Ligne6 = RechercheResource("T0219") & Str(ValMax) & " " & RechercheResource("T0295") & Str(ClasseMax)
-        xxxx = LegendeLastXPost + 20
+        XLegende = LegendeLastXPost + 20
         YYmin = LegendeLastYPost - 60
 
         Ymin = RetournerCoordYSVG(YYmin)
         ' Each caption line sits 8 units below the previous one, matching the 8px font size.
-        EcrireTexteSVG(xxxx, Ymin, Xcommun, FileStreamAI, 8)
+        EcrireTexteSVG(XLegende, Ymin, TitreLigne1, FileStreamAI, 8)
         Ymin = RetournerCoordYSVG(YYmin - 8)
-        EcrireTexteSVG(xxxx, Ymin, XPourcent, FileStreamAI, 8)
+        EcrireTexteSVG(XLegende, Ymin, TitreLigne2, FileStreamAI, 8)
         Ymin = RetournerCoordYSVG(YYmin - 16)
-        EcrireTexteSVG(xxxx, Ymin, AbscisseMax, FileStreamAI, 8)
+        EcrireTexteSVG(XLegende, Ymin, TitreLigne3, FileStreamAI, 8)
         Ymin = RetournerCoordYSVG(YYmin - 24)
-        EcrireTexteSVG(xxxx, Ymin, LigneTit5, FileStreamAI, 8)
+        EcrireTexteSVG(XLegende, Ymin, LigneTit5, FileStreamAI, 8)
         Ymin = RetournerCoordYSVG(YYmin - 32)
-        EcrireTexteSVG(xxxx, Ymin, Ligne6, FileStreamAI, 8)
+        EcrireTexteSVG(XLegende, Ymin, Ligne6, FileStreamAI, 8)
 
 
         ' The rectangle and curve abscissas add their own 20, so taking it off here starts the
         ' chart at the same x as the caption text.
-        xxxx -= 20
+        XLegende -= 20
         YYmin -= 16
 
         '............................................
@@ -136,8 +136,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         '   Construction des rectangles
         '............................................
 
-        Nc1 = Nclas
-        For Ic1 = 1 To Nc1
+        For Ic1 = 1 To Nclas
             XX = 0
             XA = 0
             Indic = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
@@ -163,8 +162,7 @@ Partial Module ENREGISTRER_CARTES_SVG
             Ligne6 = Ligne6 & "[min :" & Str(Math.Round(XX, 4)) & "]"
             Ligne6 = Ligne6 & "[max :" & Str(Math.Round(XA, 4)) & "] "
             Ligne6 = Ligne6 & "[" & RechercheResource("T0309") & " :" & Str(Effectifs(Ic1)) & "] "
-            OrdreColor = PinceauxChoroPost(Ic1)
-            ColorPalier = CouleurHexaSVG(OrdreColor)
+            ColorPalier = CouleurHexaSVG(PinceauxChoroPost(Ic1))
             Styles = "<path" & vbCrLf & "style=""fill:#" & ColorPalier & ";"
             Styles = Styles & "fill-rule:evenodd;"
             Styles = Styles & "stroke:#000000;"
@@ -178,8 +176,8 @@ Partial Module ENREGISTRER_CARTES_SVG
             X1 = (130 / amplitudeMax) * (Born(Ic1 - 1) - Born(0)) + 20
             X2 = (130 / amplitudeMax) * (Born(Ic1) - Born(0)) + 20
 
-            X1 = X1 + xxxx
-            X2 = X2 + xxxx
+            X1 = X1 + XLegende
+            X2 = X2 + XLegende
             'restreindre le rectangle 1 entre YYmin et YYmin+60
             If Effectifs(Ic1) > 0 Then
                 ' The densest class is 60 units high; e.g. DensiteMax=5 and density 2.5 give 30. A
@@ -197,34 +195,21 @@ Partial Module ENREGISTRER_CARTES_SVG
             ' A class with no width draws nothing, neither a rectangle nor a baseline line.
             If Born(Ic1) <> Born(Ic1 - 1) Then
                 If Effectifs(Ic1) > 0 Then
-                    X1r = X1
-                    Y1r = Y1b
-                    X2r = X2
-                    y2r = Y1b
-                    X3r = X2
-                    Y3r = Y1
-                    X4r = X1
-                    Y4r = Y1
-
                     Styles = Styles & " d="""
-                    Styles = Styles & "M " & Str(Math.Round(X1r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1r, 1))) & " " 'l on retrace les contours
-                    Styles = Styles & Str(Math.Round(X2r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y2r, 1))) & " " 'de chaque classe avec le bord noir
-                    Styles = Styles & Str(Math.Round(X3r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y3r, 1))) & " "
-                    Styles = Styles & Str(Math.Round(X4r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y4r, 1))) & " "
-                    Styles = Styles & "L " & Str(Math.Round(X1r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1r, 1))) & " "
+                    Styles = Styles & "M " & Str(Math.Round(X1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1b, 1))) & " " 'l on retrace les contours
+                    Styles = Styles & Str(Math.Round(X2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1b, 1))) & " " 'de chaque classe avec le bord noir
+                    Styles = Styles & Str(Math.Round(X2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1, 1))) & " "
+                    Styles = Styles & Str(Math.Round(X1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1, 1))) & " "
+                    Styles = Styles & "L " & Str(Math.Round(X1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1b, 1))) & " "
                     Styles = Styles & "z """
                     FileStreamAI.WriteLine(Styles)
                     FileStreamAI.WriteLine("id=""" & Ligne6 & """ />")
                 Else
                     ' An empty class has Y1 equal to the baseline, so only a flat two-point
                     ' segment is written along the baseline.
-                    X3r = X2
-                    Y3r = Y1
-                    X4r = X1
-                    Y4r = Y1
                     Styles = Styles & " d="""
-                    Styles = Styles & "M " & Str(Math.Round(X3r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y3r, 1))) & " "
-                    Styles = Styles & Str(Math.Round(X4r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y4r, 1))) & " "
+                    Styles = Styles & "M " & Str(Math.Round(X2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1, 1))) & " "
+                    Styles = Styles & Str(Math.Round(X1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1, 1))) & " "
                     Styles = Styles & """"
                     FileStreamAI.WriteLine(Styles)
                     FileStreamAI.WriteLine("id=""" & Ligne6 & """ />")
@@ -275,11 +260,11 @@ Partial Module ENREGISTRER_CARTES_SVG
             Select Case Indic
                 Case 0
                     Styles = Styles & " d="""
-                    Styles = Styles & "M " & Str(Math.Round(XX + xxxx, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY + YYmin, 1))) & " " 'l on retrace les contours
-                    Styles = Styles & Str(Math.Round(XA + xxxx, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YYB + YYmin, 1))) & " " 'de chaque classe avec le bord noir
+                    Styles = Styles & "M " & Str(Math.Round(XX + XLegende, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY + YYmin, 1))) & " " 'l on retrace les contours
+                    Styles = Styles & Str(Math.Round(XA + XLegende, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YYB + YYmin, 1))) & " " 'de chaque classe avec le bord noir
                     Indic = 1
                 Case 1
-                    Styles = Styles & Str(Math.Round(XA + xxxx, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YYB + YYmin, 1))) & " "
+                    Styles = Styles & Str(Math.Round(XA + XLegende, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YYB + YYmin, 1))) & " "
             End Select
             YY = YYB
             XX = XA
@@ -322,8 +307,8 @@ Partial Module ENREGISTRER_CARTES_SVG
                 If Fc(X, 1) > 0 And DY < 1 Then DY = 1
                 YYB = YY - DY
                 Styles = Styles & " d="""
-                Styles = Styles & "M " & Str(Math.Round(XX + xxxx, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY + YYmin, 1))) & " " 'l on retrace les contours
-                Styles = Styles & Str(Math.Round(XX + xxxx, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YYB + YYmin, 1))) & " " 'de chaque classe avec le bord noir
+                Styles = Styles & "M " & Str(Math.Round(XX + XLegende, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY + YYmin, 1))) & " " 'l on retrace les contours
+                Styles = Styles & Str(Math.Round(XX + XLegende, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YYB + YYmin, 1))) & " " 'de chaque classe avec le bord noir
                 Styles = Styles & """"
                 FileStreamAI.WriteLine(Styles)
 
@@ -377,25 +362,25 @@ Partial Module ENREGISTRER_CARTES_SVG
         Next
 
         NomVar = NomVarStatSansType(NumVarSelectCouleur)
-        Dim Xcommun As String = RechercheResource("T0296")
-        Dim XPourcent As String = RechercheResource("T0298")
-        Dim AbscisseMax As String = RechercheResource("T0299")
+        Dim TitreLigne1 As String = RechercheResource("T0296")
+        Dim TitreLigne2 As String = RechercheResource("T0298")
+        Dim TitreLigne3 As String = RechercheResource("T0299")
         Dim LigneTit5 As String = " '" & NomVar & "'"
         Dim Ligne6 As String = RechercheResource("T0219") & Str(ValMax) & " " & RechercheResource("T0297") & " '" & Modalites(ClasseMax) & "'"
-        Dim xxxx As Double = LegendeLastXPost + 20
+        Dim XLegende As Double = LegendeLastXPost + 20
         Dim YYmin As Double = LegendeLastYPost - 60
 
         Dim Ymin As Double = RetournerCoordYSVG(YYmin)
         ' The five caption lines are 10 units apart, matching the 10px font size.
-        EcrireTexteSVG(xxxx, Ymin, Xcommun, FileStreamAI, 10)
+        EcrireTexteSVG(XLegende, Ymin, TitreLigne1, FileStreamAI, 10)
         Ymin = RetournerCoordYSVG(YYmin - 10)
-        EcrireTexteSVG(xxxx, Ymin, XPourcent, FileStreamAI, 10)
+        EcrireTexteSVG(XLegende, Ymin, TitreLigne2, FileStreamAI, 10)
         Ymin = RetournerCoordYSVG(YYmin - 20)
-        EcrireTexteSVG(xxxx, Ymin, AbscisseMax, FileStreamAI, 10)
+        EcrireTexteSVG(XLegende, Ymin, TitreLigne3, FileStreamAI, 10)
         Ymin = RetournerCoordYSVG(YYmin - 30)
-        EcrireTexteSVG(xxxx, Ymin, LigneTit5, FileStreamAI, 10)
+        EcrireTexteSVG(XLegende, Ymin, LigneTit5, FileStreamAI, 10)
         Ymin = RetournerCoordYSVG(YYmin - 40)
-        EcrireTexteSVG(xxxx, Ymin, Ligne6, FileStreamAI, 10)
+        EcrireTexteSVG(XLegende, Ymin, Ligne6, FileStreamAI, 10)
 
         YYmin -= 20
 
@@ -404,7 +389,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' becomes 0.
         Dim LargeurRect = 150 / nModalites
         LargeurRect = Int(LargeurRect)
-        ' The bars start to the right of every layer, not at the caption abscissa xxxx.
+        ' The bars start to the right of every layer, not at the caption abscissa XLegende.
         Dim AbscOrigine As Double = Math.Round(XmaxTousCalques, 4) + 20 'pour eviter que les diagrammes ne se chevauchent
         For Nc = 1 To nModalites
             Dim XX1 As Double = LargeurRect * (Nc - 1) + AbscOrigine
@@ -420,8 +405,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
 
             'couleur remplir le diagramme
-            Dim OC As String = PinceauxChoroPost(Nc)
-            Dim ColorClasse As String = CouleurHexaSVG(OC)
+            Dim ColorClasse As String = CouleurHexaSVG(PinceauxChoroPost(Nc))
             Dim Styles As String = "<path" & vbCrLf & "style=""fill:#" & ColorClasse & ";"
             Styles = Styles & "fill-rule:evenodd;"
             Styles = Styles & "stroke:#000000;"
@@ -429,20 +413,12 @@ Partial Module ENREGISTRER_CARTES_SVG
             Styles = Styles & "stroke-linecap:butt;"
             Styles = Styles & "stroke-linejoin:miter;"
             Styles = Styles & "stroke-opacity:1"""
-            Dim X1r As Double = XX1
-            Dim Y1r As Double = YY1b
-            Dim X2r As Double = XX2
-            Dim Y2r As Double = YY1b
-            Dim X3r As Double = XX2
-            Dim Y3r As Double = YY1
-            Dim X4r As Double = XX1
-            Dim Y4r As Double = YY1
             Styles = Styles & vbCrLf & "d="""
-            Styles = Styles & "M " & Str(Math.Round(X1r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1r, 1))) & " "
-            Styles = Styles & Str(Math.Round(X2r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y2r, 1))) & " "
-            Styles = Styles & Str(Math.Round(X3r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y3r, 1))) & " "
-            Styles = Styles & Str(Math.Round(X4r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y4r, 1))) & " "
-            Styles = Styles & "L " & Str(Math.Round(X1r, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(Y1r, 1))) & " "
+            Styles = Styles & "M " & Str(Math.Round(XX1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY1b, 1))) & " "
+            Styles = Styles & Str(Math.Round(XX2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY1b, 1))) & " "
+            Styles = Styles & Str(Math.Round(XX2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY1, 1))) & " "
+            Styles = Styles & Str(Math.Round(XX1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY1, 1))) & " "
+            Styles = Styles & "L " & Str(Math.Round(XX1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(YY1b, 1))) & " "
             Styles = Styles & "z """
             FileStreamAI.WriteLine(Styles)
             FileStreamAI.WriteLine(" />")
