@@ -34,14 +34,14 @@ Partial Module ENREGISTRER_CARTES_SVG
         XXdebut = Math.Round(XmaxTousCalques, 4)
         YYdebut = Math.Round(YmaxTousCalques, 4)
 
-        Dim PinceauxtxtRichL As String
+        Dim CouleurClasse As String
         Dim TexteBorneL As String
-        Dim compteurL As Long
+        Dim PosDensite As Long
 
         ' Classes run from highest to lowest, so the top box is the highest class. With Nclas = 0
         ' no box is drawn and only the Born(0) label is written.
         For i As Long = Nclas To 1 Step -1
-            PinceauxtxtRichL = PinceauxChoroPost(i)
+            CouleurClasse = PinceauxChoroPost(i)
 
             Dim MinL As Double
             Dim MaxL As Double
@@ -57,18 +57,18 @@ Partial Module ENREGISTRER_CARTES_SVG
 
             ' A selected item containing DENSI or DICHT, in any case, marks a log-transformed
             ' variable. The bounds, mean and standard deviation are then shown through Exp.
-            compteurL = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
-            If compteurL = 0 Then
-                compteurL = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
+            PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
+            If PosDensite = 0 Then
+                PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
             End If
             '-------------------------------------------------------------
 
-            If compteurL > 0 Then
+            If PosDensite > 0 Then
                 Try
                     ' Class i spans Born(i-1) to Born(i), so Born must hold Nclas+1 entries
                     ' starting at index 0.
-                    MinL = CDbl(Math.Round(Math.Exp(Born(i - 1)), 4))
-                    MaxL = CDbl(Math.Round(Math.Exp(Born(i)), 4))
+                    MinL = Math.Round(Math.Exp(Born(i - 1)), 4)
+                    MaxL = Math.Round(Math.Exp(Born(i)), 4)
                     MoyennesL = Math.Round(Math.Exp(Moyennes(i)), 2)
                     EcarttypesL = Math.Round(Math.Exp(EcartTypes(i)), 2)
                     'les trucs eponymes doivent etre mis sous etat expo s'il y a une
@@ -76,10 +76,10 @@ Partial Module ENREGISTRER_CARTES_SVG
                 Catch
                 End Try
             Else
-                MinL = CDbl(Math.Round(Born(i - 1), 4))
-                MaxL = CDbl(Math.Round(Born(i), 4))
-                MoyennesL = CDbl(Math.Round(Moyennes(i), 2))
-                EcarttypesL = CDbl(Math.Round(EcartTypes(i), 2))
+                MinL = Math.Round(Born(i - 1), 4)
+                MaxL = Math.Round(Born(i), 4)
+                MoyennesL = Math.Round(Moyennes(i), 2)
+                EcarttypesL = Math.Round(EcartTypes(i), 2)
             End If
 
             ' Str puts a leading space before non-negative numbers and always uses "." as the
@@ -94,11 +94,11 @@ Partial Module ENREGISTRER_CARTES_SVG
             Dim FormatbarreValeurCritereL As String
             Dim ValeurCritereL As Double
 
-            compteurL = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
-            If compteurL = 0 Then
-                compteurL = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
+            PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
+            If PosDensite = 0 Then
+                PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
             End If
-            If compteurL > 0 Then
+            If PosDensite > 0 Then
                 Try
                     ValeurCritereL = Math.Exp(Born(i))
                 Catch
@@ -109,7 +109,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
             FormatbarreValeurCritereL = Str(Math.Round(ValeurCritereL, 2))
 
-            C1c_ChoroRapportLegendeCaissonSVG(XXdebut, YYdebut, FormatbarreValeurCritereL, TexteBorneL, PinceauxtxtRichL)
+            C1c_ChoroRapportLegendeCaissonSVG(XXdebut, YYdebut, FormatbarreValeurCritereL, TexteBorneL, CouleurClasse)
 
             ' Boxes are 15 high, so a step of 20 leaves a 5 gap between them.
             YYdebut = YYdebut - 20
@@ -121,11 +121,11 @@ Partial Module ENREGISTRER_CARTES_SVG
 
         ' After the loop YYdebut sits 20*Nclas below its start. The lowest bound Born(0) is
         ' written once, at the spot where the next box's bound label would go.
-        compteurL = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
-        If compteurL = 0 Then
-            compteurL = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
+        PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
+        If PosDensite = 0 Then
+            PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
         End If
-        If compteurL > 0 Then
+        If PosDensite > 0 Then
             Try
                 ValeurCritereLO = Math.Exp(Born(0))
             Catch
@@ -136,7 +136,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         FormatbarreValeurCritereLO = Str(Math.Round(ValeurCritereLO, 2))
 
         Dim xminiL As Double
-        xminiL = CDbl(XXdebut + 55)
+        xminiL = XXdebut + 55
         ' This matches the caisson label: x = XXdebut+20+30+5 = XXdebut+55 and y = (YYdebut-25)+2.
         YdebutL = YYdebut - 25 + 2
         YdebutL = RetournerCoordYSVG(YdebutL)
@@ -149,14 +149,13 @@ Partial Module ENREGISTRER_CARTES_SVG
         If Effectifs(0) > 0 Then
             'l'effectif comprend les manquant
             'preparer un caisson additionnel
-            PinceauxtxtRichL = PinceauxChoroPost(0)        'blanc pas important
-            FormatbarreValeurCritereLO = ""
+            CouleurClasse = PinceauxChoroPost(0)        'blanc pas important
             ' The label is exactly the T0289 text. The caisson routine compares against it to drop
             ' the label 12 below the box top instead of 2 above it.
             FormatbarreValeurCritereLO = RechercheResource("T0289")
             TexteBorneL = "[" & FormatbarreValeurCritereLO & "]"
             ' YYdebut is not moved after this box.
-            C1c_ChoroRapportLegendeCaissonSVG(XXdebut, YYdebut, FormatbarreValeurCritereLO, TexteBorneL, PinceauxtxtRichL)
+            C1c_ChoroRapportLegendeCaissonSVG(XXdebut, YYdebut, FormatbarreValeurCritereLO, TexteBorneL, CouleurClasse)
 
         End If
 
@@ -166,7 +165,7 @@ Partial Module ENREGISTRER_CARTES_SVG
             If OrdreVoisinageEnCours > 0 And Fform1.CheckBox19.Checked = True Then
                 Dim PosCaisson As Rectangle
                 Dim TexteInitial As String
-                Dim TextePosPerso As String
+                Dim LigneSVG As String
 
                 Dim TexteTitreMoranLocal As String
                 Dim TexteLigneMoranLocal As String
@@ -178,7 +177,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 Dim ValAbsGearyLocal As String
 
                 ' From here YdebutL is a map Y again, not the SVG value from above.
-                YdebutL = CDbl(YYdebut) - 25 + 2
+                YdebutL = YYdebut - 25 + 2
                 If Effectifs(0) > 0 Then
                     YdebutL = YdebutL - 20
                 End If
@@ -200,22 +199,22 @@ Partial Module ENREGISTRER_CARTES_SVG
                 "stroke-linejoin:miter;" + _
                 "stroke-opacity:1" + Chr(34)
                 FileStreamAI.WriteLine(TexteInitial)
-                TextePosPerso = "d=" + Chr(34)
+                LigneSVG = "d=" + Chr(34)
 
                 ' In SVG path data, pairs that follow M are implicit line-tos, so the four corners
                 ' draw the outline before L returns to the start.
-                TextePosPerso = TextePosPerso + "M " + _
+                LigneSVG = LigneSVG + "M " + _
                 Str(Math.Round(CDec(PosCaisson.X), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y), 1)))) + " "
-                TextePosPerso = TextePosPerso + Str(Math.Round(CDec(PosCaisson.X + PosCaisson.Width), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y), 1)))) + " "
-                TextePosPerso = TextePosPerso + Str(Math.Round(CDec(PosCaisson.X + PosCaisson.Width), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y - PosCaisson.Height), 1)))) + " "
-                TextePosPerso = TextePosPerso + Str(Math.Round(CDec(PosCaisson.X), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y - PosCaisson.Height), 1)))) + " "
-                TextePosPerso = TextePosPerso + "L " + Str(Math.Round(CDec(PosCaisson.X), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y), 1)))) + " "
-                TextePosPerso = TextePosPerso + "z "
-                TextePosPerso = TextePosPerso + Chr(34)
+                LigneSVG = LigneSVG + Str(Math.Round(CDec(PosCaisson.X + PosCaisson.Width), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y), 1)))) + " "
+                LigneSVG = LigneSVG + Str(Math.Round(CDec(PosCaisson.X + PosCaisson.Width), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y - PosCaisson.Height), 1)))) + " "
+                LigneSVG = LigneSVG + Str(Math.Round(CDec(PosCaisson.X), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y - PosCaisson.Height), 1)))) + " "
+                LigneSVG = LigneSVG + "L " + Str(Math.Round(CDec(PosCaisson.X), 1)) + "," + Str(RetournerCoordYSVG(CDbl(Math.Round(CDec(PosCaisson.Y), 1)))) + " "
+                LigneSVG = LigneSVG + "z "
+                LigneSVG = LigneSVG + Chr(34)
 
-                TextePosPerso = TextePosPerso + " />"
+                LigneSVG = LigneSVG + " />"
 
-                FileStreamAI.WriteLine(TextePosPerso)
+                FileStreamAI.WriteLine(LigneSVG)
                 '-----------------
                 YdebutL = YdebutL - 20
                 TexteTitreMoranLocal = RechercheResource("T0286")
@@ -334,12 +333,12 @@ Partial Module ENREGISTRER_CARTES_SVG
         For i As Long = 1 To nModalites
             If IsFiltrer(Modalites(i)) = True Then
 
-                Dim PinceauxtxtRich As String = PinceauxChoroPost(i)
+                Dim CouleurClasse As String = PinceauxChoroPost(i)
                 ' C2c writes the colour as given, so it must already be converted here. C1c
                 ' converts for itself instead.
-                PinceauxtxtRich = CouleurHexaSVG(PinceauxtxtRich)
+                CouleurClasse = CouleurHexaSVG(CouleurClasse)
                 Dim FormatBarre As String = Modalites(i) & " N=" & Str(Effectifs(i))
-                C2c_ChoroNominaleLegendeCaissonSVG(XXdebut, YYdebut, FormatBarre, PinceauxtxtRich)
+                C2c_ChoroNominaleLegendeCaissonSVG(XXdebut, YYdebut, FormatBarre, CouleurClasse)
                 YYdebut = YYdebut - 13
             End If
         Next
@@ -350,9 +349,9 @@ Partial Module ENREGISTRER_CARTES_SVG
         If EffectifModalite(0) = 1 Then
             'l'effectif comprend les manquant
             'preparer un caisson additionnel
-            Dim PinceauxtxtRich As String = PinceauxChoroPost(0)        'blanc pas important
+            Dim CouleurClasse As String = PinceauxChoroPost(0)        'blanc pas important
             Dim FormatBarre As String = RechercheResource("T0289")
-            C2c_ChoroNominaleLegendeCaissonSVG(XXdebut, YYdebut, FormatBarre, PinceauxtxtRich)
+            C2c_ChoroNominaleLegendeCaissonSVG(XXdebut, YYdebut, FormatBarre, CouleurClasse)
         End If
 
         FileStreamAI.WriteLine("</g>")
@@ -374,14 +373,14 @@ Partial Module ENREGISTRER_CARTES_SVG
         'SVG
         FileStreamAI.WriteLine("<path")
         CouleurCaisson = CouleurHexaSVG(CouleurCaisson)
-        Dim TextePosPerso As String = "style=" & Chr(34) & "fill:#" & CouleurCaisson & ";"
-        TextePosPerso = TextePosPerso & "fill-rule:evenodd;"
-        TextePosPerso = TextePosPerso & "stroke:#000000;"
-        TextePosPerso = TextePosPerso & "stroke-width:0.2px;"
-        TextePosPerso = TextePosPerso & "stroke-linecap:butt;"
-        TextePosPerso = TextePosPerso & "stroke-linejoin:miter;"
-        TextePosPerso = TextePosPerso & "stroke-opacity:1" & Chr(34)
-        FileStreamAI.WriteLine(TextePosPerso)
+        Dim LigneSVG As String = "style=" & Chr(34) & "fill:#" & CouleurCaisson & ";"
+        LigneSVG = LigneSVG & "fill-rule:evenodd;"
+        LigneSVG = LigneSVG & "stroke:#000000;"
+        LigneSVG = LigneSVG & "stroke-width:0.2px;"
+        LigneSVG = LigneSVG & "stroke-linecap:butt;"
+        LigneSVG = LigneSVG & "stroke-linejoin:miter;"
+        LigneSVG = LigneSVG & "stroke-opacity:1" & Chr(34)
+        FileStreamAI.WriteLine(LigneSVG)
 
         '_____________________________________________________
 
@@ -397,17 +396,17 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim x4 As Double = x1
         Dim y4 As Double = y3
 
-        TextePosPerso = "d=" & Chr(34)
-        TextePosPerso = TextePosPerso & "M " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
-        TextePosPerso = TextePosPerso & Str(Math.Round(x2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y2, 1))) & " "
-        TextePosPerso = TextePosPerso & Str(Math.Round(x3, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y3, 1))) & " "
-        TextePosPerso = TextePosPerso & Str(Math.Round(x4, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y4, 1))) & " "
+        LigneSVG = "d=" & Chr(34)
+        LigneSVG = LigneSVG & "M " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
+        LigneSVG = LigneSVG & Str(Math.Round(x2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y2, 1))) & " "
+        LigneSVG = LigneSVG & Str(Math.Round(x3, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y3, 1))) & " "
+        LigneSVG = LigneSVG & Str(Math.Round(x4, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y4, 1))) & " "
 
 
-        TextePosPerso = TextePosPerso & "L " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
-        TextePosPerso = TextePosPerso & "z " & Chr(34)
+        LigneSVG = LigneSVG & "L " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
+        LigneSVG = LigneSVG & "z " & Chr(34)
 
-        FileStreamAI.WriteLine(TextePosPerso)
+        FileStreamAI.WriteLine(LigneSVG)
         ' The class description Note becomes the path's id and closes the element opened above.
         FileStreamAI.WriteLine("id=" + Chr(34) & Note & Chr(34) & " />")
 
@@ -437,14 +436,14 @@ Partial Module ENREGISTRER_CARTES_SVG
 
         'SVG
         FileStreamAI.WriteLine("<path")
-        Dim TextePosPerso As String = "style=" & Chr(34) & "fill:#" & CouleurCaisson & ";"
-        TextePosPerso = TextePosPerso & "fill-rule:evenodd;"
-        TextePosPerso = TextePosPerso & "stroke:#000000;"
-        TextePosPerso = TextePosPerso & "stroke-width:0.2px;"
-        TextePosPerso = TextePosPerso & "stroke-linecap:butt;"
-        TextePosPerso = TextePosPerso & "stroke-linejoin:miter;"
-        TextePosPerso = TextePosPerso & "stroke-opacity:1" & Chr(34)
-        FileStreamAI.WriteLine(TextePosPerso)
+        Dim LigneSVG As String = "style=" & Chr(34) & "fill:#" & CouleurCaisson & ";"
+        LigneSVG = LigneSVG & "fill-rule:evenodd;"
+        LigneSVG = LigneSVG & "stroke:#000000;"
+        LigneSVG = LigneSVG & "stroke-width:0.2px;"
+        LigneSVG = LigneSVG & "stroke-linecap:butt;"
+        LigneSVG = LigneSVG & "stroke-linejoin:miter;"
+        LigneSVG = LigneSVG & "stroke-opacity:1" & Chr(34)
+        FileStreamAI.WriteLine(LigneSVG)
 
         '_____________________________________________________
 
@@ -462,16 +461,16 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim x4 As Double = x1
         Dim y4 As Double = y3
 
-        TextePosPerso = "d=" & Chr(34)
-        TextePosPerso = TextePosPerso & "M " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
-        TextePosPerso = TextePosPerso & Str(Math.Round(x2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y2, 1))) & " "
-        TextePosPerso = TextePosPerso & Str(Math.Round(x3, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y3, 1))) & " "
-        TextePosPerso = TextePosPerso & Str(Math.Round(x4, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y4, 1))) & " "
+        LigneSVG = "d=" & Chr(34)
+        LigneSVG = LigneSVG & "M " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
+        LigneSVG = LigneSVG & Str(Math.Round(x2, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y2, 1))) & " "
+        LigneSVG = LigneSVG & Str(Math.Round(x3, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y3, 1))) & " "
+        LigneSVG = LigneSVG & Str(Math.Round(x4, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y4, 1))) & " "
 
-        TextePosPerso = TextePosPerso & "L " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
-        TextePosPerso = TextePosPerso & "z " & Chr(34)
+        LigneSVG = LigneSVG & "L " & Str(Math.Round(x1, 1)) & "," & Str(RetournerCoordYSVG(Math.Round(y1, 1))) & " "
+        LigneSVG = LigneSVG & "z " & Chr(34)
 
-        FileStreamAI.WriteLine(TextePosPerso)
+        FileStreamAI.WriteLine(LigneSVG)
         FileStreamAI.WriteLine(" />")
 
         'ajout des bornes et des effectifs
