@@ -6,13 +6,13 @@ Partial Module ENREGISTRER_CARTES_SVG
     ''' </summary>
     Public Sub CarteHabillageSVG()
 
-        Dim Nom As String = "", NumCalqueCarreaux As Long = 0, CalquePoly As Integer
+        Dim NumCalqueCarreaux As Long = 0, CalquePoly As Integer
         Dim Codage As String, Ligne As String, NomCalquePoly As String, NomCalqueLit As String, FichierPoly As String
         Dim MinX1 As String, MinY1 As String, MaxX1 As String, MaxY1 As String
         Dim Epaisseur As String
         Dim CouleurL As String, CouleurF As String
         Dim NumObjet As Long, NumCalque As Integer
-        Dim I As Long, NumVar As Integer
+        Dim I As Long
         Dim X As Object
         Dim EpaisseurTraitCarreaux As String
 
@@ -105,9 +105,6 @@ pt2:
             ' fill.
             If Codage = "" Then Codage = "s"
 
-            NumVar = NumVarSelectCouleur
-            Nom = NomVarStatSansType(NumVar)
-
             FileStreamAI.WriteLine("<g")
             ' The layer name is written as-is for both label and id, so it must not contain a
             ' double quote, & or <.
@@ -126,14 +123,6 @@ pt2:
                 If Fform1.RadioButton6.Checked Then
                     If Fform1.CheckBox39.Checked Then
                     Else
-                        Dim LeBrush As SolidBrush = New SolidBrush(Color.White)
-                        For Each XX As Object In Fform1.Panel11.Controls
-                            If XX.checked = True Then
-                                LeBrush.Color = XX.backcolor
-                                Exit For
-                            End If
-                        Next
-                        CouleurF = CouleurSurfacesGdiToAI(LeBrush.Color)
                         CouleurF = CouleurHexaSVG(CouleurHabillageFond)
                         Codage = "b"
                     End If
