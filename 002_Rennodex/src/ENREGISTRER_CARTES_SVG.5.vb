@@ -61,14 +61,14 @@ PasDeNom:
 
         '################## Parcourir les variables Choro triées par ordre alphabétique ############################
         'Chaque entité choro = une couche graphique PS
-        Dim Ncouleurs As Long
+        Dim NbSommets As Long
         Dim CoulChoroSurface, CoulChoroContour, CoulPointNuages As String
         ' Areas are read from index 1, so entry 0 of CarteChoro is never drawn.
         For i = 1 To UBound(CarteChoro)
             With CarteChoro(i)
 
                 'Logique dans selectionvariables
-                Ncouleurs = .NumCoordAI
+                NbSommets = .NumCoordAI
                 'Attention, les surfaces choropletes doivent être sous forme unibande RVB
                 'car elles peuvent être colorisées avec Photoshop
                 '3 couleurs : C'est alors un type image RVB
@@ -76,9 +76,6 @@ PasDeNom:
                 CoulChoroSurface = CouleurHexaSVG(CoulChoroSurface)
 
                 'Couleur des contours
-                CoulChoroContour = .CouleurChoroContourPost
-                CoulChoroContour = CouleurHexaSVG(CoulChoroContour)
-
                 ' When the box is unchecked only the surface is meant to show, with no outline
                 ' colour.
                 If Fform1.CheckBox3.Checked = True Then
@@ -108,10 +105,10 @@ PasDeNom:
                 ligne = "d="""
                 ''Attention : Y inversé conformément au SVG
                 ligne = ligne & "M " & Str(Math.Round(.CoordChoroAI(0).X, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(.CoordChoroAI(0).Y, 4))) & " "
-                ' Ncouleurs is the vertex count and CoordChoroAI starts at index 0. With 4
+                ' NbSommets is the vertex count and CoordChoroAI starts at index 0. With 4
                 ' vertices the data reads M p0 L p1 L p2 L p3 L p0 z, so the ring is closed both
                 ' by the repeated first point and by z.
-                For j = 1 To Ncouleurs - 1
+                For j = 1 To NbSommets - 1
                     ligne = ligne & "L " & Str(Math.Round(.CoordChoroAI(j).X, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(.CoordChoroAI(j).Y, 4))) & " "
                 Next
                 ligne = ligne & "L " & Str(Math.Round(.CoordChoroAI(0).X, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(.CoordChoroAI(0).Y, 4))) & " "
@@ -200,16 +197,14 @@ Fin:
         Dim Ligne As String
         Dim Titre As String
 
-        ' This local String hides the NumVarSelectCercle used by the tracing subs. Here it holds
-        ' the list box text, which is used as the legend title.
-        Dim NumVarSelectCercle As String = Fform1.ListBox4.SelectedItem  'variable cercle sélectionnée 
-        Dim Barytitre = RechercheResource("T0303") & " " & NumVarSelectCercle
+        Dim NomVarCercle As String = Fform1.ListBox4.SelectedItem  'variable cercle sélectionnée 
+        Dim TitreCalque = RechercheResource("T0303") & " " & NomVarCercle
 
         'Creation Layer Illustrator pour la Legende/source
         FileStreamAI.WriteLine("<g")
-        FileStreamAI.WriteLine("inkscape:Label=""" & Barytitre & """")
+        FileStreamAI.WriteLine("inkscape:Label=""" & TitreCalque & """")
         FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
-        FileStreamAI.WriteLine("id=""" & Barytitre & """>")
+        FileStreamAI.WriteLine("id=""" & TitreCalque & """>")
 
         ' For coloured clouds the legend continues from LegendeLastYPost, below the area-variable
         ' legend. Otherwise it starts at the top of all layers and writes the identity text first.
@@ -223,7 +218,7 @@ Fin:
 
         ' The legend sits 20 units to the right of the rightmost layer.
         CoordLegX = Math.Round(XmaxTousCalques + 20, 4)
-        EcrireTexteSVG(CoordLegX, RetournerCoordYSVG(CoordLegY), NumVarSelectCercle, FileStreamAI, 10)
+        EcrireTexteSVG(CoordLegX, RetournerCoordYSVG(CoordLegY), NomVarCercle, FileStreamAI, 10)
         ' Map Y decreases downward before RetournerCoordYSVG flips it, so subtracting 10 moves the
         ' next item below the title.
         CoordLegY = CoordLegY - 10
@@ -367,7 +362,7 @@ PasDeNom:
         'Texte des valeurs manquantes
         Dim TexteManquant = RechercheResource("T0283")
 
-        Dim Ncouleurs As Long
+        Dim NbSommets As Long
         Dim CoulChoroSurface, CoulChoroContour, CoulPointNuages As String
         Dim ValStatCercle As String
         Dim NomModal As String
@@ -379,7 +374,7 @@ PasDeNom:
         Dim CoordNuageX, CoordNuageY As Double
         Dim ValStat As Double
         Dim Nbarre As Long
-        Dim YaDensiChloro As Long
+        Dim PosDensite As Long
         Dim TailleCercleProportionnel As Double
 
         'graphique Photoshop
@@ -394,7 +389,7 @@ PasDeNom:
                 End If
 
                 'Logique dans selectionvariables
-                Ncouleurs = .NumCoordAI
+                NbSommets = .NumCoordAI
                 'Attention, les surfaces choropletes doivent être sous forme unibande RVB
                 'car elles peuvent être colorisées avec Photoshop
                 '3 couleurs : C'est alors un type image RVB
@@ -402,9 +397,6 @@ PasDeNom:
                 CoulChoroSurface = CouleurHexaSVG(CoulChoroSurface)
 
                 'Couleur des contours
-                CoulChoroContour = .CouleurChoroContourPost
-                CoulChoroContour = CouleurHexaSVG(CoulChoroContour)
-
                 If Fform1.CheckBox3.Checked = True Then
                     CoulChoroContour = .CouleurChoroContourPost 'Contour normal
                     CoulChoroContour = CouleurHexaSVG(CoulChoroContour)
@@ -443,7 +435,7 @@ PasDeNom:
 
                 ''Attention : Y inversé conformément au SVG
                 ligne = ligne & "M " & Str(Math.Round(.CoordChoroAI(0).X, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(.CoordChoroAI(0).Y, 4))) & " "
-                For j = 1 To Ncouleurs - 1
+                For j = 1 To NbSommets - 1
                     ligne = ligne & "L " & Str(Math.Round(.CoordChoroAI(j).X, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(.CoordChoroAI(j).Y, 4))) & " "
 
                 Next
@@ -454,7 +446,7 @@ PasDeNom:
 
                 'Pour identifier l'objet en tant que shape : id
                 Dim IdenChoro = ""
-                Dim NouvNomChoro As String
+                Dim ValeurChoroTexte As String
                 Dim Titre1 = ""
                 Dim Titre2 = ""
                 ligne = ""
@@ -473,33 +465,33 @@ PasDeNom:
                         ' A ratio variable counts as a density when its list name contains DENSI
                         ' or DICHT. The name is upper-cased first, so the binary comparison
                         ' ignores case.
-                        YaDensiChloro = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI", CompareMethod.Binary)
-                        If YaDensiChloro = 0 Then
-                            YaDensiChloro = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT", CompareMethod.Binary)
+                        PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI", CompareMethod.Binary)
+                        If PosDensite = 0 Then
+                            PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT", CompareMethod.Binary)
                         End If
 
-                        If YaDensiChloro > 0 Then 'on est en DENSITE
+                        If PosDensite > 0 Then 'on est en DENSITE
                             Try
                                 ' Density variables are stored as logarithms, so the label shows
                                 ' the exponential rounded to 2 decimals. For example, a stored
                                 ' 2.302585 is shown as 10.
-                                NouvNomChoro = Math.Round(Math.Exp(.ValeurStatChoro), 2).ToString
+                                ValeurChoroTexte = Math.Round(Math.Exp(.ValeurStatChoro), 2).ToString
                             Catch ex As Exception
                             End Try
                         Else 'sinon ce n'est pas une densite
-                            NouvNomChoro = .ValeurStatChoro.ToString
+                            ValeurChoroTexte = .ValeurStatChoro.ToString
                         End If
 
                     Case Else 'case variable qualitative nominal, ordinal
-                        NouvNomChoro = .ValeurModalChoro.ToString
+                        ValeurChoroTexte = .ValeurModalChoro.ToString
 
                 End Select
 
                 'Inclure la variable qualitative  nominal, ordinal dans le nom entité 
-                If NouvNomChoro = StringManquant Then
+                If ValeurChoroTexte = StringManquant Then
                     IdenChoro = IdenChoro & "  [" & NomVarStatCouleur & "= " & TexteManquant & "]"
                 Else
-                    IdenChoro = IdenChoro & " [" & NomVarStatCouleur & "= " & NouvNomChoro & "]"
+                    IdenChoro = IdenChoro & " [" & NomVarStatCouleur & "= " & ValeurChoroTexte & "]"
                 End If
 
                 Titre1 = "    " & IdenChoro 'pour tous inputs
