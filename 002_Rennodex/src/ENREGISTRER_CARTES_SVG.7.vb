@@ -7,11 +7,12 @@ Partial Module ENREGISTRER_CARTES_SVG
 
     Private Sub C8b_LissageLegendeSVG()
         Dim Legende As String = ""
-        Dim StatCercle1Pre As String
-        Dim StatCercle2Pre As String
+        Dim CouleurClasse As String
+        Dim LigneMethode As String
+        Dim Caractere As String
         Dim XXLF As Double, YYLF As Double, XXLFold As Double, YYLFold As Double
         Dim XXL As Double, YYL As Double
-        Dim Vleg1 As String
+        Dim TexteBorne As String
         Dim L1 As Long
 
 
@@ -61,8 +62,8 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' Boxes run from the top class down, 20 units apart. Born(L1) labels box L1, and Born(0),
         ' the lowest bound, is written after the loop.
         Do While L1 >= 1
-            Vleg1 = Str(Math.Round(Born(L1), 2))
-            StatCercle1Pre = PinceauxChoroPost(L1)
+            TexteBorne = Str(Math.Round(Born(L1), 2))
+            CouleurClasse = PinceauxChoroPost(L1)
             ' When the colour variable name contains DENSI or DICHT, labels show e raised to the
             ' bound rather than the bound, so a bound of 2 shows as 7.39. If that throws, the
             ' plain rounded bound stays.
@@ -72,22 +73,22 @@ Partial Module ENREGISTRER_CARTES_SVG
             End If
             If LL > 0 Then
                 Try
-                    Vleg1 = Str(Math.Round(Math.Exp(Born(L1)), 2))
+                    TexteBorne = Str(Math.Round(Math.Exp(Born(L1)), 2))
                 Catch
                 End Try
             End If
-            Call C1c_ChoroRapportLegendeCaissonSVG(XXLF, YYLF, Vleg1, "", StatCercle1Pre)
+            Call C1c_ChoroRapportLegendeCaissonSVG(XXLF, YYLF, TexteBorne, "", CouleurClasse)
             YYLF = YYLF - 20
             L1 -= 1
         Loop
-        Vleg1 = Str(Math.Round(Born(0), 2))
+        TexteBorne = Str(Math.Round(Born(0), 2))
         Dim L As Long = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DENSI")
         If L = 0 Then
             L = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DICHT")
         End If
         If L > 0 Then
             Try
-                Vleg1 = Str(Math.Round(Math.Exp(Born(0)), 2))
+                TexteBorne = Str(Math.Round(Math.Exp(Born(0)), 2))
             Catch
             End Try
         End If
@@ -96,10 +97,10 @@ Partial Module ENREGISTRER_CARTES_SVG
         XXLFold = XXLF + 55
         YYL = YYLF - 25 + 2
 
-        EcrireTexteSVG(XXLFold, RetournerCoordYSVG(YYL), Vleg1, FileStreamAI, 8)
+        EcrireTexteSVG(XXLFold, RetournerCoordYSVG(YYL), TexteBorne, FileStreamAI, 8)
 
 
-        StatCercle1Pre = ""
+        LigneMethode = ""
 
         XXLFold = XXLF
         ' The method text begins 40 units below that slot.
@@ -108,19 +109,19 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' Lines of TexteMethode end at LF and CR is dropped, so CRLF and LF text both give one
         ' label per line, each 12 units below the previous one.
         For I1 As Long = 1 To Len(TexteMethode)
-            StatCercle2Pre = Mid(TexteMethode, I1, 1)
-            If StatCercle2Pre = Chr(13) Then
-            ElseIf StatCercle2Pre = Chr(10) Then
-                EcrireTexteSVG(XXLFold + 20, RetournerCoordYSVG(YYLFold), StatCercle1Pre, FileStreamAI, 8)
+            Caractere = Mid(TexteMethode, I1, 1)
+            If Caractere = Chr(13) Then
+            ElseIf Caractere = Chr(10) Then
+                EcrireTexteSVG(XXLFold + 20, RetournerCoordYSVG(YYLFold), LigneMethode, FileStreamAI, 8)
                 YYLFold = YYLFold - 12
-                StatCercle1Pre = ""
+                LigneMethode = ""
             Else
-                StatCercle1Pre = StatCercle1Pre & StatCercle2Pre
+                LigneMethode = LigneMethode & Caractere
             End If
         Next
 
         ' Writes the text after the last LF; if the text ends with LF, this writes an empty label.
-        EcrireTexteSVG(XXLFold + 20, RetournerCoordYSVG(YYLFold), StatCercle1Pre, FileStreamAI, 8)
+        EcrireTexteSVG(XXLFold + 20, RetournerCoordYSVG(YYLFold), LigneMethode, FileStreamAI, 8)
 
         FileStreamAI.WriteLine("</g>")
 
@@ -133,9 +134,9 @@ Partial Module ENREGISTRER_CARTES_SVG
         FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
         FileStreamAI.WriteLine("id=" & Chr(34) & "(Points de mesure)" & Chr(34) & ">")
 
-        Dim StatCercle1Pre As String = PointMesurePinceauPost
-        StatCercle1Pre = CouleurHexaSVG(StatCercle1Pre)
-        Dim EpaisseurTraitDL As Double = 1.5
+        Dim CouleurPoint As String = PointMesurePinceauPost
+        CouleurPoint = CouleurHexaSVG(CouleurPoint)
+        Dim RayonPoint As Double = 1.5
         Dim StdaAttribute As String = ""
         Dim StatCercle2 As String, StatCercle3 As String
         Dim XXL0 As Double, YYL0 As Double, XXL As Double, YYL As Double
@@ -166,8 +167,8 @@ Partial Module ENREGISTRER_CARTES_SVG
                 YYL0 = .CoordCercleEcran.Y
                 ' The centre is moved by the radius on both axes before conversion to mesh
                 ' coordinates.
-                XXL = XXL0 - EpaisseurTraitDL
-                YYL = YYL0 - EpaisseurTraitDL
+                XXL = XXL0 - RayonPoint
+                YYL = YYL0 - RayonPoint
                 XXL = C8m_LissagesCalculMaillePost_X(XXL)
                 YYL = C8n_LissagesCalculMaillePost_Y(YYL)
                 ' Str always writes "." as the decimal separator whatever the culture, and puts a
@@ -177,11 +178,11 @@ Partial Module ENREGISTRER_CARTES_SVG
                 StatCercle2 = "<circle" _
                     & " " & "cx=" & Chr(34) & Str(XXL) & Chr(34) _
                     & " " & "cy=" & Chr(34) & Str(RetournerCoordYSVG(YYL)) & Chr(34) _
-                    & " " & "r=" & Chr(34) & Str(EpaisseurTraitDL) & Chr(34) _
-                    & " " & "fill=" & Chr(34) & StatCercle1Pre & Chr(34) _
-                    & " " & "stroke=" & Chr(34) & StatCercle1Pre & Chr(34) _
+                    & " " & "r=" & Chr(34) & Str(RayonPoint) & Chr(34) _
+                    & " " & "fill=" & Chr(34) & CouleurPoint & Chr(34) _
+                    & " " & "stroke=" & Chr(34) & CouleurPoint & Chr(34) _
                     & " " & "stroke-width=" & Chr(34) & Str(0) & "px" & Chr(34) _
-                    & " " & "style=" & Chr(34) & "stroke:" & "#" & StatCercle1Pre & ";stroke-opacity:1;fill:" & "#" & StatCercle1Pre & ";fill-opacity:1" & Chr(34) _
+                    & " " & "style=" & Chr(34) & "stroke:" & "#" & CouleurPoint & ";stroke-opacity:1;fill:" & "#" & CouleurPoint & ";fill-opacity:1" & Chr(34) _
                     & "  " & "id=" & Chr(34) & StdaAttribute & Chr(34)
                 ' The id is the only place the point's label goes into the file.
                 FileStreamAI.WriteLine(StatCercle2 & " />")
@@ -199,8 +200,8 @@ Partial Module ENREGISTRER_CARTES_SVG
         FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
         FileStreamAI.WriteLine("id=" & Chr(34) & TexteLegendes & Chr(34) & ">")
         Dim EpaisseurTraitL As String = "0.9"
-        Dim StatCercle1Pre2 As String = HuffPlumeLimitesPost
-        StatCercle1Pre2 = CouleurHexaSVG(StatCercle1Pre2)
+        Dim CouleurLimites As String = HuffPlumeLimitesPost
+        CouleurLimites = CouleurHexaSVG(CouleurLimites)
         Dim XpointDL0 As Double, YpointDL0 As Double, XpointDL1 As Double, YpointDL1 As Double
         Dim XpointFin As Double
         Dim L1 As Long
@@ -228,23 +229,23 @@ Partial Module ENREGISTRER_CARTES_SVG
                     L1 = L1 + 2
                     ' Coordinates are rounded to whole units before writing, with halves going to
                     ' the even number, so the later four-decimal rounding changes nothing.
-                    Dim X1 As Integer = Round(XpointDL1)
-                    Dim X2 As Integer = Round(YpointDL1)
-                    Dim X3 As Integer = Round(XpointDL0)
-                    Dim X4 As Integer = Round(YpointDL0)
+                    Dim XDebut As Integer = Round(XpointDL1)
+                    Dim YDebut As Integer = Round(YpointDL1)
+                    Dim XFin As Integer = Round(XpointDL0)
+                    Dim YFin As Integer = Round(YpointDL0)
                     ' Each segment is written as its own two-point path.
                     FileStreamAI.WriteLine("<path")
                     StatCercle2 = "style=" & Chr(34) & "fill:" & "none" & ";"
                     StatCercle2 = StatCercle2 & "fill-rule:evenodd" & ";"
-                    StatCercle2 = StatCercle2 & "stroke:#" & StatCercle1Pre2 & ";"
+                    StatCercle2 = StatCercle2 & "stroke:#" & CouleurLimites & ";"
                     StatCercle2 = StatCercle2 & "stroke-width:" & EpaisseurTraitL & "px" & ";"
                     StatCercle2 = StatCercle2 & "stroke-linecap:" & "butt" & ";"
                     StatCercle2 = StatCercle2 & "stroke-linejoin:" & "miter" & ";"
                     StatCercle2 = StatCercle2 & "stroke-opacity:1" & Chr(34)
                     FileStreamAI.WriteLine(StatCercle2)
                     StatCercle2 = "d=" & Chr(34)
-                    StatCercle2 = StatCercle2 & "M" & " " & Str(Math.Round(X1, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(X2, 4))) & " "
-                    StatCercle2 = StatCercle2 & "L" & " " & Str(Math.Round(X3, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(X4, 4)))
+                    StatCercle2 = StatCercle2 & "M" & " " & Str(Math.Round(XDebut, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(YDebut, 4))) & " "
+                    StatCercle2 = StatCercle2 & "L" & " " & Str(Math.Round(XFin, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(YFin, 4)))
                     StatCercle2 = StatCercle2 & Chr(34) & " />"
                     FileStreamAI.WriteLine(StatCercle2)
                     XpointDL1 = XpointDL0
@@ -268,8 +269,8 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' In editor mode the map always goes to the same Temp.svg under My Documents, replacing
         ' the previous one.
         If YaInkscape Then
-            Dim AppData As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-            FichierCarteEnregistree = AppData & "\Rennodex alias\Temp.svg"
+            Dim DossierDocuments As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+            FichierCarteEnregistree = DossierDocuments & "\Rennodex alias\Temp.svg"
         Else
             ' During a macro the file name chosen when the macro started is reused without asking.
             ' An empty name from the dialog cancels before any file is opened.
@@ -290,22 +291,22 @@ Partial Module ENREGISTRER_CARTES_SVG
         EcrirePrologueSVG()
         CarteHabillageSVG()
 
-        Dim StatCercle1 As String = ""
-        Dim StatCercle1b As String = ""
+        Dim NomVarLigne As String = ""
+        Dim NomVarCouleur As String = ""
         Select Case TypeCarteEnCours
             Case "Lignes"
-                StatCercle1 = NomVarStatSansType(NumVarSelectCercle)
+                NomVarLigne = NomVarStatSansType(NumVarSelectCercle)
                 FileStreamAI.WriteLine("<g")
-                FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & StatCercle1 & Chr(34))
+                FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & NomVarLigne & Chr(34))
                 FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
-                FileStreamAI.WriteLine("id=" & Chr(34) & StatCercle1 & Chr(34) & ">")
+                FileStreamAI.WriteLine("id=" & Chr(34) & NomVarLigne & Chr(34) & ">")
             Case "LignesColorees"
-                StatCercle1 = NomVarStatSansType(NumVarSelectCercle)
-                StatCercle1b = NomVarStatSansType(NumVarSelectCouleur)
+                NomVarLigne = NomVarStatSansType(NumVarSelectCercle)
+                NomVarCouleur = NomVarStatSansType(NumVarSelectCouleur)
                 FileStreamAI.WriteLine("<g")
-                FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & StatCercle1 & " + " & StatCercle1b & Chr(34))
+                FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & NomVarLigne & " + " & NomVarCouleur & Chr(34))
                 FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
-                FileStreamAI.WriteLine("id=" & Chr(34) & StatCercle1 & " + " & StatCercle1b & Chr(34) & ">")
+                FileStreamAI.WriteLine("id=" & Chr(34) & NomVarLigne & " + " & NomVarCouleur & Chr(34) & ">")
         End Select
         ' Lines are written from the last index down to 1, so index 1 comes last in the file and
         ' is painted above the others. Index 0 is never drawn.
@@ -384,28 +385,26 @@ Partial Module ENREGISTRER_CARTES_SVG
                     StatLigne1 = ""
 
 
-                    Dim StatCercle2V1 As String
                     Select Case TypeCarteEnCours
                         Case "Lignes"
                             Dim VLS As Double = .ValeurStatLigneSignee
                             StatLigne1 = ""
                             If VLS = (-1.0E+99) Then
-                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & StatCercle1 & "= " & RechercheResource("T0283") & "]"
+                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & NomVarLigne & "= " & RechercheResource("T0283") & "]"
                             Else
-                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & StatCercle1 & "= " & Str(Math.Round(VLS, 4)) & "]"
+                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & NomVarLigne & "= " & Str(Math.Round(VLS, 4)) & "]"
                             End If
                         Case "LignesColorees"
                             Dim VLS As Double = .ValeurStatLigneSignee
                             If VLS = (-1.0E+99) Then
-                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & StatCercle1 & "= " & RechercheResource("T0283") & "]"
+                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & NomVarLigne & "= " & RechercheResource("T0283") & "]"
                             Else
-                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & StatCercle1 & "= " & Str(Math.Round(VLS, 4)) & "]"
+                                StatLigne1 = .IdenLigne & " " & .NomLigne & " [" & NomVarLigne & "= " & Str(Math.Round(VLS, 4)) & "]"
                             End If
-                            StatCercle2V1 = .ValeurStatCouleur
-                            If StatCercle2V1 = StringManquant Then
-                                StatLigne1 = StatLigne1 & "  " & "[" & StatCercle1b & "= " & RechercheResource("T0283") & "]"
+                            If .ValeurStatCouleur = StringManquant Then
+                                StatLigne1 = StatLigne1 & "  " & "[" & NomVarCouleur & "= " & RechercheResource("T0283") & "]"
                             Else
-                                StatLigne1 = StatLigne1 & " " & "[" & StatCercle1b & "= " & StatCercle2V1 & "]"
+                                StatLigne1 = StatLigne1 & " " & "[" & NomVarCouleur & "= " & .ValeurStatCouleur & "]"
                             End If
                     End Select
                     Dim StdaAttribute As String = StatLigne1
