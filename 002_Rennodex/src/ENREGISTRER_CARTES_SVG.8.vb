@@ -20,10 +20,10 @@ Partial Module ENREGISTRER_CARTES_SVG
             Exit Sub
         End If
 
-        Dim AAA As String
-        AAA = Fform1.ListBox4.SelectedItem
+        Dim NomVarLigne As String
+        NomVarLigne = Fform1.ListBox4.SelectedItem
         Dim Nom As String
-        Nom = RechercheResource("T0303") + " " + AAA
+        Nom = RechercheResource("T0303") + " " + NomVarLigne
         ' The layer group opened here is closed at the end of the sub. Its label and id are both
         ' Nom.
         FileStreamAI.WriteLine("<g")
@@ -31,18 +31,18 @@ Partial Module ENREGISTRER_CARTES_SVG
         FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
         FileStreamAI.WriteLine("id=""" + Nom + """>")
 
-        Dim XYMinimum As Double
+        Dim YLegende As Double
         Select Case TypeCarteEnCours
             Case "LignesColorees"
                 ' Coloured-line maps continue 10 below the previous legend. Other map types start
                 ' at the top of all layers and write the identity text first.
-                XYMinimum = LegendeLastYPost - 10
+                YLegende = LegendeLastYPost - 10
 
             Case "Flux"
-                XYMinimum = Math.Round(YmaxTousCalques, 4)
+                YLegende = Math.Round(YmaxTousCalques, 4)
                 IdentiteEcrireTexteSVG(FileStreamAI)
             Case Else
-                XYMinimum = Math.Round(YmaxTousCalques, 4)
+                YLegende = Math.Round(YmaxTousCalques, 4)
                 IdentiteEcrireTexteSVG(FileStreamAI)
 
         End Select
@@ -51,17 +51,17 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' and their labels start 5 beyond them.
         Dim XMinimum As Double = Math.Round(XmaxTousCalques + 20, 4)
 
-        EcrireTexteSVG(XMinimum, RetournerCoordYSVG(XYMinimum), AAA, FileStreamAI, 10)
+        EcrireTexteSVG(XMinimum, RetournerCoordYSVG(YLegende), NomVarLigne, FileStreamAI, 10)
 
-        XYMinimum = XYMinimum - 15
+        YLegende = YLegende - 15
 
         Dim XminiStat As Double = XMinimum + 45
-        Dim Ouverture12 As String
+        Dim LigneSVG As String
         Dim ListeOrdre As Object
         Dim CouleurContour As String
         Dim AlphaIden2 As String
-        Dim ZZZ10 As String
-        Ouverture12 = ""
+        Dim TexteValeur As String
+        LigneSVG = ""
 
         ListeOrdre = Fform1.Panel7.Controls
         For IBC As Long = 0 To 5
@@ -96,63 +96,63 @@ Partial Module ENREGISTRER_CARTES_SVG
             RayonCercleStr = Str(Math.Round(newlegende.RayonCercleAI, 4))
 
             FileStreamAI.WriteLine("<path")
-            Ouverture12 = "style=""fill:none;"
-            Ouverture12 = Ouverture12 + "fill-rule:evenodd;"
-            Ouverture12 = Ouverture12 + "stroke:" + "#" + CouleurContour + ";"
+            LigneSVG = "style=""fill:none;"
+            LigneSVG = LigneSVG + "fill-rule:evenodd;"
+            LigneSVG = LigneSVG + "stroke:" + "#" + CouleurContour + ";"
             ' The sample's stroke width equals the entry's RayonCercleAI, so the line shows the
             ' mapped thickness.
-            Ouverture12 = Ouverture12 + "stroke-width:" + RayonCercleStr + "px;"
-            Ouverture12 = Ouverture12 + "stroke-linecap:butt;"
-            Ouverture12 = Ouverture12 + "stroke-linejoin:miter;"
-            Ouverture12 = Ouverture12 + "stroke-opacity:1"""
+            LigneSVG = LigneSVG + "stroke-width:" + RayonCercleStr + "px;"
+            LigneSVG = LigneSVG + "stroke-linecap:butt;"
+            LigneSVG = LigneSVG + "stroke-linejoin:miter;"
+            LigneSVG = LigneSVG + "stroke-opacity:1"""
 
-            FileStreamAI.WriteLine(Ouverture12)
+            FileStreamAI.WriteLine(LigneSVG)
 
-            Ouverture12 = "d="""
+            LigneSVG = "d="""
 
-            Ouverture12 = Ouverture12 + "M " + Str(Math.Round(XMinimum, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(XYMinimum, 4))) + " "
-            Ouverture12 = Ouverture12 + "L " + Str(Math.Round(XMinimum + 40, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(XYMinimum, 4))) + " "
+            LigneSVG = LigneSVG + "M " + Str(Math.Round(XMinimum, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(YLegende, 4))) + " "
+            LigneSVG = LigneSVG + "L " + Str(Math.Round(XMinimum + 40, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(YLegende, 4))) + " "
 
-            Ouverture12 = Ouverture12 + """"
+            LigneSVG = LigneSVG + """"
 
-            FileStreamAI.WriteLine(Ouverture12)
+            FileStreamAI.WriteLine(LigneSVG)
 
 
             Dim AlphaIden As String = newlegende.NomCercle
             ' Colons are replaced by spaces before the name goes into the id and the label.
             AlphaIden = Replace(AlphaIden, ":", " ")
             AlphaIden2 = ""
-            AlphaIden2 = "" + AlphaIden + " [" + AAA + "=" + Str(LegendeCarteCercle(IBC).ValeurStatCercleSignee)
+            AlphaIden2 = "" + AlphaIden + " [" + NomVarLigne + "=" + Str(LegendeCarteCercle(IBC).ValeurStatCercleSignee)
 
             FileStreamAI.WriteLine("id=""" + AlphaIden2 + """ />")
 
-            ZZZ10 = Str(LegendeCarteCercle(IBC).ValeurStatCercleSignee)
-            Ouverture12 = ZZZ10 + " [" + AlphaIden + "]"
-            EcrireTexteSVG(XminiStat, RetournerCoordYSVG(XYMinimum), Ouverture12, FileStreamAI, 8)
+            TexteValeur = Str(LegendeCarteCercle(IBC).ValeurStatCercleSignee)
+            LigneSVG = TexteValeur + " [" + AlphaIden + "]"
+            EcrireTexteSVG(XminiStat, RetournerCoordYSVG(YLegende), LigneSVG, FileStreamAI, 8)
 
 
             ' The spacing grows with the line width; for example, a width of 8 moves the next
             ' entry down by 20.
-            XYMinimum = XYMinimum - newlegende.RayonCercleAI - 12
+            YLegende = YLegende - newlegende.RayonCercleAI - 12
 
         Next IBC
 
         'Cas légende carte lignes
-        Dim Ynégatif As Boolean = False
-        Dim Ypositif As Boolean = False
+        Dim YaValeurManquante As Boolean = False
+        Dim YaValeurNegative As Boolean = False
 
-        ' Index 0 is skipped. Ypositif is set by any negative value other than -1E+99, and
-        ' Ynégatif by -1E+99 or zero. Each flag adds one dashed sample.
+        ' Index 0 is skipped. YaValeurNegative is set by any negative value other than -1E+99, and
+        ' YaValeurManquante by -1E+99 or zero. Each flag adds one dashed sample.
         For I As Long = 1 To UBound(CarteEnLignes)
             If CarteEnLignes(I).ValeurStatLigneSignee < 0 And CarteEnLignes(I).ValeurStatLigneSignee <> -1.0E+99 Then
-                Ypositif = True
+                YaValeurNegative = True
             End If
             If CarteEnLignes(I).ValeurStatLigneSignee = -1.0E+99 Or CarteEnLignes(I).ValeurStatLigneSignee = 0 Then
-                Ynégatif = True
+                YaValeurManquante = True
             End If
         Next I
-        'affichage du positif
-        If Ypositif = True Then
+        'affichage des valeurs négatives
+        If YaValeurNegative = True Then
 
             Select Case TypeCarteEnCours
                 Case "LignesColorees"
@@ -167,76 +167,76 @@ Partial Module ENREGISTRER_CARTES_SVG
             ' A path element is written as "<path", then the style line, then the d line, then the
             ' id line ending in "/>". These writes must stay in this order.
             FileStreamAI.WriteLine("<path")
-            Ouverture12 = "style=""fill:none;"
-            Ouverture12 = Ouverture12 + "fill-rule:evenodd;"
-            Ouverture12 = Ouverture12 + "stroke:" + "#" + CouleurContour + ";"
-            Ouverture12 = Ouverture12 + "stroke-width:2px;"
-            Ouverture12 = Ouverture12 + "stroke-linecap:butt;"
-            Ouverture12 = Ouverture12 + "stroke-linejoin:miter;"
-            Ouverture12 = Ouverture12 + "stroke-opacity:1"
+            LigneSVG = "style=""fill:none;"
+            LigneSVG = LigneSVG + "fill-rule:evenodd;"
+            LigneSVG = LigneSVG + "stroke:" + "#" + CouleurContour + ";"
+            LigneSVG = LigneSVG + "stroke-width:2px;"
+            LigneSVG = LigneSVG + "stroke-linecap:butt;"
+            LigneSVG = LigneSVG + "stroke-linejoin:miter;"
+            LigneSVG = LigneSVG + "stroke-opacity:1"
 
-            Ouverture12 = Ouverture12 + ";stroke-miterlimit:4;stroke-dasharray:3,2" + ";stroke-dashoffset:0"""
-            FileStreamAI.WriteLine(Ouverture12)
+            LigneSVG = LigneSVG + ";stroke-miterlimit:4;stroke-dasharray:3,2" + ";stroke-dashoffset:0"""
+            FileStreamAI.WriteLine(LigneSVG)
 
             ' Each special sample sits 10 below the previous entry.
-            XYMinimum = XYMinimum - 10
+            YLegende = YLegende - 10
 
-            Ouverture12 = "d="""
+            LigneSVG = "d="""
 
-            Ouverture12 = Ouverture12 + "M " + Str(Math.Round(XMinimum, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(XYMinimum, 4))) + " "
-            Ouverture12 = Ouverture12 + "L " + Str(Math.Round(XMinimum + 40, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(XYMinimum, 4))) + " "
+            LigneSVG = LigneSVG + "M " + Str(Math.Round(XMinimum, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(YLegende, 4))) + " "
+            LigneSVG = LigneSVG + "L " + Str(Math.Round(XMinimum + 40, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(YLegende, 4))) + " "
 
-            Ouverture12 = Ouverture12 + """"
+            LigneSVG = LigneSVG + """"
 
-            FileStreamAI.WriteLine(Ouverture12)
+            FileStreamAI.WriteLine(LigneSVG)
 
             AlphaIden2 = RechercheResource("T0282")
 
             FileStreamAI.WriteLine("id=""" + AlphaIden2 + """ />")
 
-            ZZZ10 = RechercheResource("T0282")
+            TexteValeur = RechercheResource("T0282")
             ' These labels start 10 further right than the circle entries' labels.
-            EcrireTexteSVG(XminiStat + 10, RetournerCoordYSVG(XYMinimum), ZZZ10, FileStreamAI, 8)
+            EcrireTexteSVG(XminiStat + 10, RetournerCoordYSVG(YLegende), TexteValeur, FileStreamAI, 8)
 
         End If
 
-        'affichage du négatif
+        'affichage des valeurs manquantes
 
-        If Ynégatif = True Then
+        If YaValeurManquante = True Then
 
             CouleurContour = CouleurContoursGdiToAI(Color.Black)
             CouleurContour = CouleurHexaSVG(CouleurContour)
 
 
             FileStreamAI.WriteLine("<path")
-            Ouverture12 = "style=""fill:none;"
-            Ouverture12 = Ouverture12 + "fill-rule:evenodd;"
-            Ouverture12 = Ouverture12 + "stroke:" + "#" + CouleurContour + ";"
-            Ouverture12 = Ouverture12 + "stroke-width:0.2px;"
-            Ouverture12 = Ouverture12 + "stroke-linecap:butt;"
-            Ouverture12 = Ouverture12 + "stroke-linejoin:miter;"
-            Ouverture12 = Ouverture12 + "stroke-opacity:1"
+            LigneSVG = "style=""fill:none;"
+            LigneSVG = LigneSVG + "fill-rule:evenodd;"
+            LigneSVG = LigneSVG + "stroke:" + "#" + CouleurContour + ";"
+            LigneSVG = LigneSVG + "stroke-width:0.2px;"
+            LigneSVG = LigneSVG + "stroke-linecap:butt;"
+            LigneSVG = LigneSVG + "stroke-linejoin:miter;"
+            LigneSVG = LigneSVG + "stroke-opacity:1"
 
-            Ouverture12 = Ouverture12 + ";stroke-miterlimit:4;stroke-dasharray:8,4" + ";stroke-dashoffset:0"""
-            FileStreamAI.WriteLine(Ouverture12)
+            LigneSVG = LigneSVG + ";stroke-miterlimit:4;stroke-dasharray:8,4" + ";stroke-dashoffset:0"""
+            FileStreamAI.WriteLine(LigneSVG)
 
-            XYMinimum = XYMinimum - 10
+            YLegende = YLegende - 10
 
-            Ouverture12 = "d="""
+            LigneSVG = "d="""
 
-            Ouverture12 = Ouverture12 + "M " + Str(Math.Round(XMinimum, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(XYMinimum, 4))) + " "
-            Ouverture12 = Ouverture12 + "L " + Str(Math.Round(XMinimum + 40, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(XYMinimum, 4))) + " "
+            LigneSVG = LigneSVG + "M " + Str(Math.Round(XMinimum, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(YLegende, 4))) + " "
+            LigneSVG = LigneSVG + "L " + Str(Math.Round(XMinimum + 40, 4)) + "," + Str(RetournerCoordYSVG(Math.Round(YLegende, 4))) + " "
 
-            Ouverture12 = Ouverture12 + """"
+            LigneSVG = LigneSVG + """"
 
-            FileStreamAI.WriteLine(Ouverture12)
+            FileStreamAI.WriteLine(LigneSVG)
 
 
             AlphaIden2 = RechercheResource("T0283")
             FileStreamAI.WriteLine("id=""" + AlphaIden2 + """ />")
 
-            ZZZ10 = RechercheResource("T0283")
-            EcrireTexteSVG(XminiStat + 10, RetournerCoordYSVG(XYMinimum), ZZZ10, FileStreamAI, 8)
+            TexteValeur = RechercheResource("T0283")
+            EcrireTexteSVG(XminiStat + 10, RetournerCoordYSVG(YLegende), TexteValeur, FileStreamAI, 8)
 
         End If
 
@@ -259,20 +259,20 @@ Partial Module ENREGISTRER_CARTES_SVG
         FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
         FileStreamAI.WriteLine("id=""" + Nom + """>")
 
-        Dim NbreLiaisons As Long
-        Dim iden, AAA, BBB, CCC, NiveauContiguite As String
-        Dim DDD, EEE As Long
+        Dim NbUnites As Long
+        Dim iden, ChaineCoad, Iden1, Iden2, NiveauContiguite As String
+        Dim PosDiese, PosSeparateur As Long
 
         'posionnement des index-ID de chaque maille
         Dim TableauDeLaCarte As CalquesAI
-        NbreLiaisons = FondAI(CalqueCarteCercle).NumUnitesCalqueAI
+        NbUnites = FondAI(CalqueCarteCercle).NumUnitesCalqueAI
         TableauDeLaCarte = FondAI(CalqueCarteCercle)
-        ' The arrays hold NbreLiaisons + 1 slots with slot 0 unused, so Array.IndexOf returns the
+        ' The arrays hold NbUnites + 1 slots with slot 0 unused, so Array.IndexOf returns the
         ' same 1-based index that TabPointRef uses.
-        Dim TabIden(NbreLiaisons) As String
-        Dim TabPointRef(NbreLiaisons) As PointF
+        Dim TabIden(NbUnites) As String
+        Dim TabPointRef(NbUnites) As PointF
 
-        For i As Long = 1 To NbreLiaisons
+        For i As Long = 1 To NbUnites
 
             TabIden(i) = TableauDeLaCarte.DataCalque(i).Iden
             ' Each unit is represented by its first coordinate.
@@ -283,37 +283,37 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' The string is read as follows: everything up to the first "&" is dropped, then the count
         ' runs up to "#", then there is one "first§second§level#" record per link. For
         ' "x&2#A§B§0#B§C§1#", NCoad is 2.
-        AAA = CoadjacencesChoro(nCartesCoadjacencesChoro)
-        DDD = InStr(1, AAA, "&") + 1
-        AAA = Mid(AAA, DDD)
-        DDD = InStr(1, AAA, "#")
-        Dim NCoad As Long = Val(Mid(AAA, 1, DDD - 1))
-        AAA = Mid(AAA, DDD + 1)
+        ChaineCoad = CoadjacencesChoro(nCartesCoadjacencesChoro)
+        PosDiese = InStr(1, ChaineCoad, "&") + 1
+        ChaineCoad = Mid(ChaineCoad, PosDiese)
+        PosDiese = InStr(1, ChaineCoad, "#")
+        Dim NCoad As Long = Val(Mid(ChaineCoad, 1, PosDiese - 1))
+        ChaineCoad = Mid(ChaineCoad, PosDiese + 1)
 
         For i As Long = 1 To NCoad
 
             'lecture des chaines
-            DDD = InStr(1, AAA, "#")
+            PosDiese = InStr(1, ChaineCoad, "#")
             ' A record missing its "#" or either "§" gives Mid a negative length, which raises an
             ' error.
-            iden = Mid(AAA, 1, DDD - 1)
-            EEE = InStr(1, iden, "§")
-            BBB = Mid(iden, 1, EEE - 1)
-            iden = Mid(iden, EEE + 1)
-            EEE = InStr(1, iden, "§")
-            CCC = Mid(iden, 1, EEE - 1)
-            NiveauContiguite = LTrim(Mid(iden, EEE + 1))
+            iden = Mid(ChaineCoad, 1, PosDiese - 1)
+            PosSeparateur = InStr(1, iden, "§")
+            Iden1 = Mid(iden, 1, PosSeparateur - 1)
+            iden = Mid(iden, PosSeparateur + 1)
+            PosSeparateur = InStr(1, iden, "§")
+            Iden2 = Mid(iden, 1, PosSeparateur - 1)
+            NiveauContiguite = LTrim(Mid(iden, PosSeparateur + 1))
 
-            AAA = Mid(AAA, DDD + 1)
-            Dim DebutTriangle As Long = -1
-            Dim FinTriangle As Long = -1
+            ChaineCoad = Mid(ChaineCoad, PosDiese + 1)
+            Dim NumUnite1 As Long = -1
+            Dim NumUnite2 As Long = -1
 
-            DebutTriangle = Array.IndexOf(TabIden, BBB)
-            FinTriangle = Array.IndexOf(TabIden, CCC)
+            NumUnite1 = Array.IndexOf(TabIden, Iden1)
+            NumUnite2 = Array.IndexOf(TabIden, Iden2)
 
             ' A link naming an identifier absent from the layer writes nothing. i still advances,
             ' so ids keep the record's position.
-            If DebutTriangle > -1 And FinTriangle > -1 Then
+            If NumUnite1 > -1 And NumUnite2 > -1 Then
 
                 'tracé
 
@@ -346,10 +346,10 @@ Partial Module ENREGISTRER_CARTES_SVG
                 Dim Y1 As Double
                 Dim X2 As Double
                 Dim Y2 As Double
-                X1 = TabPointRef(DebutTriangle).X
-                Y1 = TabPointRef(DebutTriangle).Y
-                X2 = TabPointRef(FinTriangle).X
-                Y2 = TabPointRef(FinTriangle).Y
+                X1 = TabPointRef(NumUnite1).X
+                Y1 = TabPointRef(NumUnite1).Y
+                X2 = TabPointRef(NumUnite2).X
+                Y2 = TabPointRef(NumUnite2).Y
 
                 OuvertureLigne = "d="""
 
@@ -360,7 +360,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                 FileStreamAI.WriteLine(OuvertureLigne)
 
-                Dim NonValue As String = BBB + " - " + CCC
+                Dim NonValue As String = Iden1 + " - " + Iden2
                 FileStreamAI.WriteLine("id=""" + "n°" + i.ToString + " " + NonValue + """ />")
 
             End If
@@ -373,25 +373,25 @@ Partial Module ENREGISTRER_CARTES_SVG
 
     Private Sub C8_CourbesDeNiveauxTracerSVG()
 
-        Dim NbreLiaisons As Long
+        Dim NbPoints As Long
         Dim iden As Long
 
         ' Selects the row of CouleurLissage_R/G/B that is used for every level.
         Dim CompteCouleur As Integer = CInt(Fform1.NumericUpDown5.Value)
 
 
-        Dim NomTroncature As String = NomVarStatSansType(NumVarSelectCouleur)
+        Dim NomVarLissage As String = NomVarStatSansType(NumVarSelectCouleur)
 
 
         FileStreamAI.WriteLine("<g")
-        FileStreamAI.WriteLine("inkscape:Label=""" + "(" + RechercheResource("T0976") + " " + NomTroncature + ")" + """")
+        FileStreamAI.WriteLine("inkscape:Label=""" + "(" + RechercheResource("T0976") + " " + NomVarLissage + ")" + """")
         FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
-        FileStreamAI.WriteLine("id=""" + "(" + RechercheResource("T0976") + NomTroncature + ")" + """>")
+        FileStreamAI.WriteLine("id=""" + "(" + RechercheResource("T0976") + NomVarLissage + ")" + """>")
 
 
         'Color la couleiur classe
         Dim CouleurPen As New Pen(Drawing.Color.Goldenrod)
-        Dim AlphapenLeger As New Pen(Drawing.Color.Black)
+        Dim PlumeClasse As New Pen(Drawing.Color.Black)
 
         ' Only the first checked control counts. If none is checked, the pen stays Goldenrod and
         ' IsolignePlumePost is left unchanged.
@@ -414,51 +414,51 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim CouleurFinaleAI As String
         Dim IndexLissageAvant As Long
         Dim Orientation As String
-        Dim Ouverture12 As String
-        Dim Ouverture15 As String
+        Dim LigneSVG As String
+        Dim EpaisseurTrait As String
         Dim jj As Long
         Dim coordlissagex(), coordlissagey(), CarnetX(), CarnetY() As Single
 
         'Positionnement des coordonnées dans le fichier illustrator
 
-        Ouverture12 = ""
+        LigneSVG = ""
 
         ' Each level's lists carry a header in element 0. ListArrayX holds the point count and
         ' ListArrayY holds the level value; the points follow from index 1.
         For J_Niveau As Long = 0 To ListArrayX.Count - 1
-            NbreLiaisons = ListArrayX(J_Niveau).Get(0) 'on va chercher le nombre de liaisons du périmètre
-            Dim CheminTroncature As Double = ListArrayY(J_Niveau).Get(0)
+            NbPoints = ListArrayX(J_Niveau).Get(0) 'on va chercher le nombre de liaisons du périmètre
+            Dim ValeurNiveau As Double = ListArrayY(J_Niveau).Get(0)
 
             ' Picks the first class bound the level value does not exceed. For example, Born =
             ' {10, 20, 30} and a value of 15 give index 1. A value above every bound tested keeps
             ' the index from the previous level, or 0 for the first level.
             For i As Long = 1 To UBound(Born)
 
-                If CheminTroncature <= Born(i - 1) Then
+                If ValeurNiveau <= Born(i - 1) Then
                     IndexLissageAvant = i - 1
                     Exit For
                 End If
             Next i
 
-            AlphapenLeger = New Pen(Drawing.Color.FromArgb(CInt(CouleurLissage_R(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_G(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_B(CompteCouleur, IndexLissageAvant))))
+            PlumeClasse = New Pen(Drawing.Color.FromArgb(CInt(CouleurLissage_R(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_G(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_B(CompteCouleur, IndexLissageAvant))))
 
-            ' The arrays run from 0 to NbreLiaisons. Element 0 receives the header value, and list
-            ' entries past NbreLiaisons are ignored.
-            ReDim coordlissagex(NbreLiaisons) ' en point de départ dim est à 0
-            ReDim coordlissagey(NbreLiaisons)
-            ReDim CarnetX(NbreLiaisons)
-            ReDim CarnetY(NbreLiaisons)
+            ' The arrays run from 0 to NbPoints. Element 0 receives the header value, and list
+            ' entries past NbPoints are ignored.
+            ReDim coordlissagex(NbPoints) ' en point de départ dim est à 0
+            ReDim coordlissagey(NbPoints)
+            ReDim CarnetX(NbPoints)
+            ReDim CarnetY(NbPoints)
             iden = -1
             For Each X_Coordonnees_Lissage In ListArrayX(J_Niveau)
 
                 iden = iden + 1
-                If iden > NbreLiaisons Then
+                If iden > NbPoints Then
                     Exit For
                 End If
                 ' The raw coordinates are kept for the clipping test against RegionHabillage. The
                 ' converted ones in CarnetX/CarnetY are what gets written.
-                XPourCalculCarnet = C8m_LissagesCalculMaillePost_X(CDbl(X_Coordonnees_Lissage))
-                coordlissagex(iden) = CDbl(X_Coordonnees_Lissage)
+                XPourCalculCarnet = C8m_LissagesCalculMaillePost_X(X_Coordonnees_Lissage)
+                coordlissagex(iden) = X_Coordonnees_Lissage
                 CarnetX(iden) = CSng(XPourCalculCarnet)
             Next X_Coordonnees_Lissage
 
@@ -470,11 +470,11 @@ Partial Module ENREGISTRER_CARTES_SVG
             For Each Y_Coordonnees_Lissage In ListArrayY(J_Niveau)
 
                 iden = iden + 1
-                If iden > NbreLiaisons Then
+                If iden > NbPoints Then
                     Exit For
                 End If
-                Yprovis = C8n_LissagesCalculMaillePost_Y(CDbl(Y_Coordonnees_Lissage))
-                coordlissagey(iden) = CDbl(Y_Coordonnees_Lissage)
+                Yprovis = C8n_LissagesCalculMaillePost_Y(Y_Coordonnees_Lissage)
+                coordlissagey(iden) = Y_Coordonnees_Lissage
                 CarnetY(iden) = CSng(Yprovis)
             Next Y_Coordonnees_Lissage
 
@@ -483,13 +483,13 @@ Partial Module ENREGISTRER_CARTES_SVG
             iden = iden - 1
 
             ' The stroke width is 0.4 times the spin box value; for example, 5 gives 2.
-            Ouverture15 = CStr(0.4 * CDbl(Fform1.NumericUpDown24.Value))
+            EpaisseurTrait = CStr(0.4 * CDbl(Fform1.NumericUpDown24.Value))
 
             ' ---------------------------------------------------------------------------------------------
             'boucle de tracé
             'si yaregionalhabilage et que l'option lisser est cochée
             If Fform1.CheckBox39.Checked = False Then
-                CouleurFinaleAI = CouleurContoursGdiToAI(AlphapenLeger.Color)
+                CouleurFinaleAI = CouleurContoursGdiToAI(PlumeClasse.Color)
                 CouleurFinaleAI = CouleurHexaSVG(CouleurFinaleAI)
             Else
                 CouleurFinaleAI = CouleurContoursGdiToAI(CouleurPen.Color)
@@ -500,10 +500,10 @@ Partial Module ENREGISTRER_CARTES_SVG
             If YaRegionHabillage = True And Fform1.CheckBox8.Checked = True Then
 
                 Dim Point1, Point2 As New PointF
-                Dim rengo As Boolean
-                ' Assigning Nothing to a Boolean gives False. rengo being True means a path
-                ' element is open and still needs its closing quote and id.
-                rengo = Nothing
+                Dim CheminOuvert As Boolean
+                ' CheminOuvert being True means a path element is open and still needs its closing
+                ' quote and id.
+                CheminOuvert = False
 
                 For jj = 2 To iden
                     Point1.X = coordlissagex(jj - 1)
@@ -516,38 +516,38 @@ Partial Module ENREGISTRER_CARTES_SVG
                     If RegionHabillage.IsVisible(Point1) = True And RegionHabillage.IsVisible(Point2) = True Then
                         ' A segment is kept only when both of its ends lie inside the region. A
                         ' new path starts at the segment's end point, not its start point.
-                        If rengo = Nothing Then
+                        If CheminOuvert = False Then
 
                             'nouvelle ligne, on revient au départ
                             FileStreamAI.WriteLine("<path")
-                            Ouverture12 = "style=""fill:none;"
-                            Ouverture12 = Ouverture12 + "fill-rule:evenodd;"
-                            Ouverture12 = Ouverture12 + "stroke:" + "#" + CouleurFinaleAI + ";"
-                            Ouverture12 = Ouverture12 + "stroke-width:" + Ouverture15 + "px;"
-                            Ouverture12 = Ouverture12 + "stroke-linecap:butt;"
-                            Ouverture12 = Ouverture12 + "stroke-linejoin:miter;"
-                            Ouverture12 = Ouverture12 + "stroke-opacity:1"""
+                            LigneSVG = "style=""fill:none;"
+                            LigneSVG = LigneSVG + "fill-rule:evenodd;"
+                            LigneSVG = LigneSVG + "stroke:" + "#" + CouleurFinaleAI + ";"
+                            LigneSVG = LigneSVG + "stroke-width:" + EpaisseurTrait + "px;"
+                            LigneSVG = LigneSVG + "stroke-linecap:butt;"
+                            LigneSVG = LigneSVG + "stroke-linejoin:miter;"
+                            LigneSVG = LigneSVG + "stroke-opacity:1"""
 
-                            FileStreamAI.WriteLine(Ouverture12)
+                            FileStreamAI.WriteLine(LigneSVG)
 
-                            Ouverture12 = "d="""
+                            LigneSVG = "d="""
 
-                            Ouverture12 = Ouverture12 + "M " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
+                            LigneSVG = LigneSVG + "M " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
 
-                            rengo = True
+                            CheminOuvert = True
                         Else
-                            rengo = True
-                            Ouverture12 = Ouverture12 + "L " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
+                            CheminOuvert = True
+                            LigneSVG = LigneSVG + "L " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
                         End If
                     Else
                         ' Leaving the region closes the open path, so one level can produce
                         ' several separate paths.
-                        If rengo = True Then
+                        If CheminOuvert = True Then
 
 
-                            Ouverture12 = Ouverture12 + """"
+                            LigneSVG = LigneSVG + """"
 
-                            FileStreamAI.WriteLine(Ouverture12)
+                            FileStreamAI.WriteLine(LigneSVG)
 
                             XPourCalculCarnet = ListArrayY(J_Niveau).Get(0)
 
@@ -560,7 +560,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                             Orientation = "    " + Orientation
                             FileStreamAI.WriteLine("id=""" + RechercheResource("T0977") + (J_Niveau * jj).ToString + " " + Orientation + """ />")
 
-                            rengo = False
+                            CheminOuvert = False
 
                         End If
                     End If
@@ -568,11 +568,11 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                 Next jj
                 ' After the loop, jj equals iden + 1, so this id uses that value.
-                If rengo = True Then 'cas particulier d'un point de sortie de zone en fin de banderole
+                If CheminOuvert = True Then 'cas particulier d'un point de sortie de zone en fin de banderole
 
-                    Ouverture12 = Ouverture12 + """"
+                    LigneSVG = LigneSVG + """"
 
-                    FileStreamAI.WriteLine(Ouverture12)
+                    FileStreamAI.WriteLine(LigneSVG)
 
                     XPourCalculCarnet = ListArrayY(J_Niveau).Get(0)
 
@@ -585,7 +585,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                     Orientation = "    " + Orientation
                     FileStreamAI.WriteLine("id=""" + RechercheResource("T0977") + (J_Niveau * jj).ToString + " " + Orientation + """ />")
 
-                    rengo = False
+                    CheminOuvert = False
 
                 End If
 
@@ -598,26 +598,26 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                     If jj = 1 Then
                         FileStreamAI.WriteLine("<path")
-                        Ouverture12 = "style=""fill:none;"
-                        Ouverture12 = Ouverture12 + "fill-rule:evenodd;"
-                        Ouverture12 = Ouverture12 + "stroke:" + "#" + CouleurFinaleAI + ";"
-                        Ouverture12 = Ouverture12 + "stroke-width:" + Ouverture15 + "px;"
-                        Ouverture12 = Ouverture12 + "stroke-linecap:butt;"
-                        Ouverture12 = Ouverture12 + "stroke-linejoin:miter;"
-                        Ouverture12 = Ouverture12 + "stroke-opacity:1"""
+                        LigneSVG = "style=""fill:none;"
+                        LigneSVG = LigneSVG + "fill-rule:evenodd;"
+                        LigneSVG = LigneSVG + "stroke:" + "#" + CouleurFinaleAI + ";"
+                        LigneSVG = LigneSVG + "stroke-width:" + EpaisseurTrait + "px;"
+                        LigneSVG = LigneSVG + "stroke-linecap:butt;"
+                        LigneSVG = LigneSVG + "stroke-linejoin:miter;"
+                        LigneSVG = LigneSVG + "stroke-opacity:1"""
 
-                        FileStreamAI.WriteLine(Ouverture12)
+                        FileStreamAI.WriteLine(LigneSVG)
 
-                        Ouverture12 = "d="""
+                        LigneSVG = "d="""
 
-                        Ouverture12 = Ouverture12 + "M " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
+                        LigneSVG = LigneSVG + "M " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
                     Else
-                        Ouverture12 = Ouverture12 + "L " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
+                        LigneSVG = LigneSVG + "L " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
                     End If
                 Next jj
-                Ouverture12 = Ouverture12 + """"
+                LigneSVG = LigneSVG + """"
 
-                FileStreamAI.WriteLine(Ouverture12)
+                FileStreamAI.WriteLine(LigneSVG)
 
                 XPourCalculCarnet = ListArrayY(J_Niveau).Get(0)
 
