@@ -44,14 +44,14 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' top. Each line is 20 px below the previous one, so Nbre = 5 gives 4 lines at 20, 40, 60
         ' and 80 px below the map top.
         For nn As Long = (Nbre - 1) To 1 Step -1
-            Dim IndexVariable As Long = 0
+            Dim PosDensite As Long = 0
             Dim borneCourbesDeNiveaux As Double = Born(nn).ToString
             ' si niveaux de densité =  remettre valeur vraie (pas log)
-            IndexVariable = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DENSI")
-            If IndexVariable = 0 Then
-                IndexVariable = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DICHT")
+            PosDensite = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DENSI")
+            If PosDensite = 0 Then
+                PosDensite = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DICHT")
             End If
-            If IndexVariable > 0 Then
+            If PosDensite > 0 Then
                 Try
                     borneCourbesDeNiveaux = Math.Exp(Born(nn))
                 Catch
@@ -72,11 +72,10 @@ Partial Module ENREGISTRER_CARTES_SVG
             widthString = ep.ToString
             ' on prend la couleur de la courbe de niveaux
             Dim penLegende As Object
-            Dim IndiceC As Integer = nn
             Dim R, G, B As Byte
-            R = CouleurLissage_R(Nbre, IndiceC)
-            G = CouleurLissage_G(Nbre, IndiceC)
-            B = CouleurLissage_B(Nbre, IndiceC)
+            R = CouleurLissage_R(Nbre, nn)
+            G = CouleurLissage_G(Nbre, nn)
+            B = CouleurLissage_B(Nbre, nn)
             penLegende = New Pen(Color.FromArgb(R, G, B))
             Dim CouleurDeContourAI As String = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(penLegende.Color)
             ' ici on doit convertir la couleur en hexadécimal
@@ -85,22 +84,22 @@ Partial Module ENREGISTRER_CARTES_SVG
             ' on écrit le symbole
             ' on écrit le path de la courbe de niveaux
             FileStreamAI.WriteLine("<path")
-            CouleurDeContourAI = "style=" + Chr(34) + "fill:none;"
-            CouleurDeContourAI = CouleurDeContourAI + "fill-rule:evenodd;"
-            CouleurDeContourAI = CouleurDeContourAI + "stroke:#" & hexaCouleurSVG & ";"
-            CouleurDeContourAI = CouleurDeContourAI + "stroke-width:" + widthString + "px;"
-            CouleurDeContourAI = CouleurDeContourAI + "stroke-linecap:butt;"
-            CouleurDeContourAI = CouleurDeContourAI + "stroke-linejoin:miter;"
-            CouleurDeContourAI = CouleurDeContourAI + "stroke-opacity:1" + Chr(34)
-            FileStreamAI.WriteLine(CouleurDeContourAI)
+            Dim LigneSVG As String = "style=" + Chr(34) + "fill:none;"
+            LigneSVG = LigneSVG + "fill-rule:evenodd;"
+            LigneSVG = LigneSVG + "stroke:#" & hexaCouleurSVG & ";"
+            LigneSVG = LigneSVG + "stroke-width:" + widthString + "px;"
+            LigneSVG = LigneSVG + "stroke-linecap:butt;"
+            LigneSVG = LigneSVG + "stroke-linejoin:miter;"
+            LigneSVG = LigneSVG + "stroke-opacity:1" + Chr(34)
+            FileStreamAI.WriteLine(LigneSVG)
             ' on écrit le d
-            CouleurDeContourAI = "d=" + Chr(34)
+            LigneSVG = "d=" + Chr(34)
             ' Str always writes "." as the decimal separator, whatever the culture, which SVG path
             ' data needs. It also puts a leading space before non-negative numbers.
-            CouleurDeContourAI = CouleurDeContourAI + "M " & Str(Math.Round(positionX, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(PositionY, 4))) & " "
-            CouleurDeContourAI = CouleurDeContourAI + "L " & Str(Math.Round(positionX + 40, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(PositionY, 4))) & " "
-            CouleurDeContourAI = CouleurDeContourAI + Chr(34)
-            FileStreamAI.WriteLine(CouleurDeContourAI)
+            LigneSVG = LigneSVG + "M " & Str(Math.Round(positionX, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(PositionY, 4))) & " "
+            LigneSVG = LigneSVG + "L " & Str(Math.Round(positionX + 40, 4)) & "," & Str(RetournerCoordYSVG(Math.Round(PositionY, 4))) & " "
+            LigneSVG = LigneSVG + Chr(34)
+            FileStreamAI.WriteLine(LigneSVG)
             ' écrire le texte
             EcrireTexteSVG(positionX + 45, RetournerCoordYSVG(PositionY - 3), valstring, FileStreamAI, 10)
             ' décaler PositionY de 20
@@ -210,11 +209,10 @@ Suivante:
         Dim IndexFond As Integer
         Dim StyleObjet As String = "s"
         Dim LargeurHabillage As String = ""
-        Dim CouleurSurfaceDeTerreAI As String
+        Dim CouleurContourAI As String
 
         ' version vectorielle, on boucle sur les couches telles que définies dans Fond.MGI
         Dim controls As Object = Fform1.Panel4.Controls
-        Dim Nom_SVG As String
         For Each c As Object In controls
             ' Unchecked layers jump past the group, so no empty group is written for them.
             If c.checkstate = CheckState.Unchecked Then GoTo Def
@@ -224,7 +222,7 @@ Suivante:
                 LargeurHabillage = "0.2"
             End If
             ' On obtient la couleur d'habillage
-            CouleurSurfaceDeTerreAI = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(c.backcolor)
+            CouleurContourAI = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(c.backcolor)
             ' On cherche le nom du calque
             Dim NomCalque As String = c.text
             For IndexCalque As Long = 1 To NumCalquesAI
@@ -238,27 +236,17 @@ Suivante:
                     If type = ".L" Then StyleObjet = "S"
                 End If
             Next
-            Dim NomVariable As String = NomVarStatSansType(NumVarSelectCouleur)
             ' on définit un groupe
             FileStreamAI.WriteLine("<g")
             FileStreamAI.WriteLine("inkscape:Label=" + Chr(34) + NomCalque + Chr(34))
             FileStreamAI.WriteLine("inkscape:groupmode=" + Chr(34) + "layer" + Chr(34))
             FileStreamAI.WriteLine("id=" + Chr(34) + NomCalque + Chr(34) + ">")
             Dim couleurL As String
-            couleurL = CouleurHexaSVG(CouleurSurfaceDeTerreAI)
+            couleurL = CouleurHexaSVG(CouleurContourAI)
             Dim couleurSurface As String
             couleurSurface = CouleurHexaSVG(CouleurHabillageFond)
-            ' modification du 20/05/2025
             If TypeCarteEnCours = "Lissages" AndAlso Fform1.RadioButton6.Checked = True AndAlso Fform1.CheckBox39.Checked = False Then
                 ' version blanc ou couleur de contour
-                Dim bS As New SolidBrush(Color.White)
-                For Each b As Object In Fform1.Panel11.Controls
-                    If b.checked = True Then
-                        bS.Color = b.backcolor
-                        Exit For
-                    End If
-                Next
-                couleurSurface = CouleurSurfacesGdiToAI(bS.Color)
                 couleurSurface = CouleurHexaSVG(CouleurHabillageFond)
                 StyleObjet = "b"
             End If
@@ -330,29 +318,29 @@ Def:
         Dim YY As Double = Math.Round((YmaxTousCalques) * (1.02), 2)
 
         ' Espace inter ligne
-        Dim ff = Fform1.TextBox7.Text
-        If Len(ff) > 0 Then
+        Dim TexteIdentite = Fform1.TextBox7.Text
+        If Len(TexteIdentite) > 0 Then
             YY = YY + 10
-            EcrireTexteSVG(XX, YY, ff, FileStreamAI, 8)
+            EcrireTexteSVG(XX, YY, TexteIdentite, FileStreamAI, 8)
         End If
 
-        ff = Fform1.TextBox8.Text
-        If Len(ff) > 0 Then
+        TexteIdentite = Fform1.TextBox8.Text
+        If Len(TexteIdentite) > 0 Then
             YY = YY + 10
-            EcrireTexteSVG(XX, YY, ff, FileStreamAI, 8)
+            EcrireTexteSVG(XX, YY, TexteIdentite, FileStreamAI, 8)
         End If
 
-        ff = Fform1.TextBox9.Text
-        If Len(ff) > 0 Then
+        TexteIdentite = Fform1.TextBox9.Text
+        If Len(TexteIdentite) > 0 Then
             YY = YY + 10
-            EcrireTexteSVG(XX, YY, ff, FileStreamAI, 8)
+            EcrireTexteSVG(XX, YY, TexteIdentite, FileStreamAI, 8)
         End If
 
         ' The credit line is always written, even when all three text boxes are empty, and carries
         ' the current date and time.
-        ff = RechercheResource("T0316") & " * " & Date.Now & " * " & "https://atlas.example"
+        TexteIdentite = RechercheResource("T0316") & " * " & Date.Now & " * " & "https://atlas.example"
         YY = YY + 10
-        EcrireTexteSVG(XX, YY, ff, FileStreamAI, 8)
+        EcrireTexteSVG(XX, YY, TexteIdentite, FileStreamAI, 8)
 
     End Sub
 
