@@ -27,15 +27,15 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim StrokeValueCercle$ ' épaisseur du trait des cercles
         Dim NumVar&, IndexCerclePost&, DernierVariable&, ValeurVariable#
         Dim CoulFondHexaSVG$
-        Dim Titre$, TitreFichierSortie$, NomVariable$
+        Dim Titre$, IdDemiCercle$, NomVariable$
         Dim FichierCarte20$
         Dim Guillemets$, ValeurStrokeSVG$
 
         Dim ValStringDCx$, ValStringDCy$ ' rayon sous la forme d'une chaîne de caractères pour le tracé du rayon
-        Dim ValFinStringDCx1#, ValFinStringDCy1# ' rayon sous la forme d'une chaîne de caractères pour le tracé du rayon
-        Dim ValFinStringDCx2#, ValFinStringDCy2#
+        Dim XDebutArc#, YDebutArc# ' extrémités du demi-cercle
+        Dim XFinArc#, YFinArc#
 
-        Dim NumRayon As Long, CarteEnCerclesMultiplesTrouvee As Boolean
+        Dim NumCercle As Long, CarteEnCerclesMultiplesTrouvee As Boolean
         Dim ValOriginaleCercle#
         Dim ValString$ = ""
 
@@ -44,11 +44,11 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim R1 As Double
         Dim R2 As Double
         Dim RayonPlusPetit As Double
-        Dim Plusdecales As Boolean
+        Dim DemiCerclePlusGrand As Boolean
         Dim CarteIllisible As Boolean
 
-        Dim CouleurCerclePlusGrandHexa As String = _INITIALISATIONS.PinceauxChoroPost(2)
-        Dim CouleurCerclePlusPetitHexa As String = _INITIALISATIONS.PinceauxChoroPost(1)
+        Dim CouleurDemiCercle2AI As String = _INITIALISATIONS.PinceauxChoroPost(2)
+        Dim CouleurDemiCercle1AI As String = _INITIALISATIONS.PinceauxChoroPost(1)
         Dim CouleurBordCerclesGdi As Color = Color.Black
         Dim CouleurBordCerclesHexa As String = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(CouleurBordCerclesGdi)
 
@@ -102,9 +102,9 @@ Partial Module ENREGISTRER_CARTES_SVG
 
         ' Runs from the last entry down to 1, so index 0 is never drawn. SVG paints later elements
         ' on top, so entry 1 ends up above all others.
-        For NumRayon = UBound(_INITIALISATIONS.CarteEnCerclesMultiples) To 1 Step -1
+        For NumCercle = UBound(_INITIALISATIONS.CarteEnCerclesMultiples) To 1 Step -1
             ' grande boucle sur les cercles
-            With _INITIALISATIONS.CarteEnCerclesMultiples(NumRayon)
+            With _INITIALISATIONS.CarteEnCerclesMultiples(NumCercle)
 
                 StrokeValueCercle = "0.3"
                 ' One group per place, closed after both halves; each half gets its own inner
@@ -133,20 +133,20 @@ Partial Module ENREGISTRER_CARTES_SVG
                     ' The colours go by index: half 1 takes PinceauxChoroPost(1) and half 2 takes
                     ' PinceauxChoroPost(2). The legend boxes in C20b use the same order.
                     If (k = 1) Then
-                        C = CouleurCerclePlusPetitHexa
+                        C = CouleurDemiCercle1AI
                         ' pour contrer le bogue de Illustrator: ---------------------------
                         C = CouleurHexaSVG(C)
-                        ValFinStringDCx1 = Cx# + R#
-                        ValFinStringDCy1 = Cy#
-                        ValFinStringDCx2 = Cx# - R#
-                        ValFinStringDCy2 = Cy#
+                        XDebutArc = Cx# + R#
+                        YDebutArc = Cy#
+                        XFinArc = Cx# - R#
+                        YFinArc = Cy#
 
                     ElseIf (k = 2) Then
-                        ValFinStringDCx1 = Cx# - R#
-                        ValFinStringDCy1 = Cy#
-                        ValFinStringDCx2 = Cx# + R#
-                        ValFinStringDCy2 = Cy#
-                        C = CouleurCerclePlusGrandHexa
+                        XDebutArc = Cx# - R#
+                        YDebutArc = Cy#
+                        XFinArc = Cx# + R#
+                        YFinArc = Cy#
+                        C = CouleurDemiCercle2AI
                         ' pour contrer le bogue de Illustrator: ---------------------------
                         C = CouleurHexaSVG(C)
 
@@ -156,13 +156,13 @@ Partial Module ENREGISTRER_CARTES_SVG
                     ' and puts a space before non-negative numbers. That space is what separates "
                     ' 0 0 1" from the next coordinate. A negative value still parses, as in "1-5".
                     ValString = "<path d=" & Guillemets & "M " & Str(System.Math.Round(Cx#, 1)) & "," & Str(System.Math.Round(Cy#, 1))
-                    ValString &= " L " & Str(System.Math.Round(ValFinStringDCx1#, 1)) & "," & Str(System.Math.Round(ValFinStringDCy1#, 1)) ' Cx+DCx
+                    ValString &= " L " & Str(System.Math.Round(XDebutArc#, 1)) & "," & Str(System.Math.Round(YDebutArc#, 1)) ' Cx+DCx
                     ' The radius is written unrounded while the endpoints are rounded to 0.1. If
                     ' rounding makes the chord longer than 2R, SVG renderers enlarge the radius to
                     ' fit.
                     ValString &= " A " & Str(R#) & "," & Str(R#)
                     ValString &= " 0 0 1"
-                    ValString &= Str(System.Math.Round(ValFinStringDCx2#, 1)) & "," & Str(System.Math.Round(ValFinStringDCy2#, 1))
+                    ValString &= Str(System.Math.Round(XFinArc#, 1)) & "," & Str(System.Math.Round(YFinArc#, 1))
 
                     ' The style attribute overrides the fill and stroke presentation attributes.
                     ' Only the style value, with its "#", decides the rendered colour.
@@ -170,25 +170,23 @@ Partial Module ENREGISTRER_CARTES_SVG
                         & " stroke=" & Guillemets & "none" & Guillemets & " stroke-width=" & Guillemets & StrokeValueCercle & Guillemets
                     ValString &= " style=" & Guillemets & "stroke:#none;stroke-opacity:1;fill:#" & C & ";fill-opacity:1" & Guillemets & " "
 
-                    ValeurVariable = .ValeurStatCercle(k)
-
                     ' on va rechercher le nom de la variable variant en couleur
                     NomVariable = FICHIER_UTILITAIRES.Fform1.ListBox4.SelectedItems(k - 1)
                     NomVariable = ENREGISTRER_CARTES_AI.RecoderTexteAI(NomVariable)
 
-                    TitreFichierSortie = ""
+                    IdDemiCercle = ""
                     ' -1.0E+99 marks a missing value. The id then carries the text of resource
                     ' T0302 instead of a number.
                     If ValeurVariable = -1.0E+99 Then
-                        TitreFichierSortie = .IdenCercle & " " & .NomCercle & " " & _INITIALISATIONS.RechercheResource("T0302")
+                        IdDemiCercle = .IdenCercle & " " & .NomCercle & " " & _INITIALISATIONS.RechercheResource("T0302")
                     Else
-                        TitreFichierSortie = .IdenCercle & " " & .NomCercle & " " _
+                        IdDemiCercle = .IdenCercle & " " & .NomCercle & " " _
                         & "[" & NomVariable & "= " & Str(Math.Round(ValeurVariable, 4)) & "]"
                     End If
 
                     ' The id is free text built from the place and variable names, including
                     ' spaces and brackets.
-                    _INITIALISATIONS.FileStreamAI.WriteLine(ValString & "id=" & Chr(34) & TitreFichierSortie & Chr(34) & " />")
+                    _INITIALISATIONS.FileStreamAI.WriteLine(ValString & "id=" & Chr(34) & IdDemiCercle & Chr(34) & " />")
 
                     ' 9) --------------------------tracé des bords des cercles
 
@@ -200,40 +198,40 @@ Partial Module ENREGISTRER_CARTES_SVG
                     ' radii of both halves.
                     R1# = .RayonCercleAI(1)
                     R2# = .RayonCercleAI(2)
-                    Plusdecales = False
+                    DemiCerclePlusGrand = False
 
                     If (k = 1) Then
                         R# = R1#
 
-                        ' Plusdecales is set only when this half is strictly larger than the
+                        ' DemiCerclePlusGrand is set only when this half is strictly larger than the
                         ' other. With equal radii, both halves get the plain arc.
                         If R1# > R2# Then
-                            Plusdecales = True
+                            DemiCerclePlusGrand = True
                         End If
 
-                        ValFinStringDCx1# = Cx# + R1#
-                        ValFinStringDCy1# = Cy#
-                        ValFinStringDCx2# = Cx# - R1#
-                        ValFinStringDCy2# = Cy#
+                        XDebutArc# = Cx# + R1#
+                        YDebutArc# = Cy#
+                        XFinArc# = Cx# - R1#
+                        YFinArc# = Cy#
                         RayonPlusPetit = R2#
                     ElseIf (k = 2) Then
                         R# = R2#
 
                         If R2# > R1# Then
-                            Plusdecales = True
+                            DemiCerclePlusGrand = True
                         End If
 
                         '---
-                        ValFinStringDCx1# = Cx# - R2#
-                        ValFinStringDCy1# = Cy#
-                        ValFinStringDCx2# = Cx# + R2#
-                        ValFinStringDCy2# = Cy#
+                        XDebutArc# = Cx# - R2#
+                        YDebutArc# = Cy#
+                        XFinArc# = Cx# + R2#
+                        YFinArc# = Cy#
                         RayonPlusPetit = R1#
 
                     End If
 
                     ' on trace un demi-cercle quand le plus grand cercle dépasse le plus petit, avec le rayon (R1 -R2)
-                    If Plusdecales Then
+                    If DemiCerclePlusGrand Then
 
                         ' A larger half is outlined along its arc plus the two diameter pieces
                         ' that stick out past the smaller half. With Cx=100, R1=10 and R2=6 the k
@@ -289,9 +287,9 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                     ' Takes the endpoint set in the outline block above, not the one used for the
                     ' fill.
-                    ValString &= Str(System.Math.Round(ValFinStringDCx2#, 1)) & "," & Str(System.Math.Round(ValFinStringDCy2#, 1))
+                    ValString &= Str(System.Math.Round(XFinArc#, 1)) & "," & Str(System.Math.Round(YFinArc#, 1))
 
-                    If Plusdecales Then
+                    If DemiCerclePlusGrand Then
 
                         If k = 1 Then
 
@@ -319,7 +317,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                     ValString &= " style=" & Guillemets & "stroke:#" & C1 & ";stroke-opacity:1;fill:#none;fill-opacity:1" & Guillemets & " "
 
                     ' The outline reuses the id text of its fill path.
-                    _INITIALISATIONS.FileStreamAI.WriteLine(ValString & "id=" & Chr(34) & TitreFichierSortie & Chr(34) & " />")
+                    _INITIALISATIONS.FileStreamAI.WriteLine(ValString & "id=" & Chr(34) & IdDemiCercle & Chr(34) & " />")
 
 
                     _INITIALISATIONS.FileStreamAI.WriteLine("</g>")
@@ -330,7 +328,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
             End With
 
-        Next NumRayon
+        Next NumCercle
 
 
         _INITIALISATIONS.FileStreamAI.WriteLine("</g>") ' fin du groupe
@@ -406,17 +404,17 @@ Partial Module ENREGISTRER_CARTES_SVG
         Guillemets = Chr(34)
 
         '
-        Dim DernierVariableNom As String
+        Dim TitreCalque As String
         Dim CarteEnSymbolesProportionnels As Boolean
 
         ' VariableMaximorum must be 1 or 2; it picks which selected variable names the legend.
         NomVariable = FICHIER_UTILITAIRES.Fform1.ListBox4.SelectedItems(_INITIALISATIONS.VariableMaximorum - 1)
-        DernierVariableNom = _INITIALISATIONS.RechercheResource("T0303") & " " & NomVariable
+        TitreCalque = _INITIALISATIONS.RechercheResource("T0303") & " " & NomVariable
 
         _INITIALISATIONS.FileStreamAI.WriteLine("<g")
-        _INITIALISATIONS.FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & DernierVariableNom & Chr(34))
+        _INITIALISATIONS.FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & TitreCalque & Chr(34))
         _INITIALISATIONS.FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
-        _INITIALISATIONS.FileStreamAI.WriteLine("id=" & Chr(34) & DernierVariableNom & Chr(34) & ">")
+        _INITIALISATIONS.FileStreamAI.WriteLine("id=" & Chr(34) & TitreCalque & Chr(34) & ">")
 
 
 
@@ -569,12 +567,12 @@ SuiteLegendePostscript:
         ' COULEURS DES cases de la legende de la variable choroplèthe post
 
 
-        Dim c1Hexa_SVG As String, c2HexaSVG As String
+        Dim CouleurDemiCercle2Hexa As String, CouleurDemiCercle1Hexa As String
         Dim CouleurChoix As String
 
 
-        c1Hexa_SVG = CouleurHexaSVG(_INITIALISATIONS.PinceauxChoroPost(2))
-        c2HexaSVG = CouleurHexaSVG(_INITIALISATIONS.PinceauxChoroPost(1))
+        CouleurDemiCercle2Hexa = CouleurHexaSVG(_INITIALISATIONS.PinceauxChoroPost(2))
+        CouleurDemiCercle1Hexa = CouleurHexaSVG(_INITIALISATIONS.PinceauxChoroPost(1))
 
         Dim NumVarSelect As Long
         Dim NomModalitesVariables As String
@@ -595,9 +593,9 @@ SuiteLegendePostscript:
             ' Box 1 takes PinceauxChoroPost(1), the colour of half 1 on the map, and box 2 takes
             ' PinceauxChoroPost(2).
             If NumVarSelect = 1 Then
-                CouleurChoix = c2HexaSVG
+                CouleurChoix = CouleurDemiCercle1Hexa
             Else
-                CouleurChoix = c1Hexa_SVG
+                CouleurChoix = CouleurDemiCercle2Hexa
             End If
 
 
@@ -653,8 +651,6 @@ SuiteLegendePostscript:
         Dim NomCarte As String
         Dim CoordMailleAI As PointF
 
-        Dim DernierChiffre As Long
-
 
         Dim ValString As String
 
@@ -665,7 +661,7 @@ SuiteLegendePostscript:
         '---------------------------------------------------------------
         Dim couleurHexadecimal As String
 
-        Dim ncarres As Integer
+        Dim NbClasses As Integer
         Dim NumClasseLissageLong As Long
         Dim CodeCouleurPostscript As String
         Dim extXRectDr As Double, extYRectDr As Double
@@ -713,13 +709,6 @@ SuiteLegendePostscript:
 
         EcrirePrologueSVG()
 
-        Select Case _INITIALISATIONS.TypeCarteEnCours
-            Case "Lissages"
-                NomCarte = _INITIALISATIONS.NomVarStatSansType(_INITIALISATIONS.NumVarSelectCouleur)
-            Case "Huff"
-                NomCarte = _INITIALISATIONS.NomVarStatSansType(_INITIALISATIONS.NumVarSelectCercle)
-        End Select
-
         ' When the type is "Lissages", the Huff test is always true. So the grid is written for
         ' every type except "Lissages" with CheckBox39 unchecked. "And" evaluates all three
         ' operands.
@@ -739,41 +728,39 @@ SuiteLegendePostscript:
             _INITIALISATIONS.FileStreamAI.WriteLine("id=" & Chr(34) _
                     & "(" & _INITIALISATIONS.RechercheResource("T0970") & " " & NomCarte & ")" & Chr(34) & ">")
 
-            DernierChiffre = FICHIER_UTILITAIRES.Fform1.NumericUpDown6.Value - 1
-
             Dim NumClasseCarreau As Long ' numéro de la classe choropleth
 
-            Dim RoundLong As Long
+            Dim NumCellule As Long
 
             Dim CercleDispo As Double
 
             ' The class count must not exceed the highest index of PinceauxChoroPost.
             If FICHIER_UTILITAIRES.Fform1.GroupBox38.Enabled Then
 
-                ncarres = FICHIER_UTILITAIRES.Fform1.NumericUpDown22.Value
+                NbClasses = FICHIER_UTILITAIRES.Fform1.NumericUpDown22.Value
 
             Else
-                ncarres = FICHIER_UTILITAIRES.Fform1.NumericUpDown5.Value
+                NbClasses = FICHIER_UTILITAIRES.Fform1.NumericUpDown5.Value
             End If
 
             ' One group per class, so Inkscape can select a whole class at once. All cells are
-            ' scanned once per class, which costs ncarres × nCellules tests.
-            For NumClasseLissageLong = 1 To ncarres
+            ' scanned once per class, which costs NbClasses × nCellules tests.
+            For NumClasseLissageLong = 1 To NbClasses
 
                 _INITIALISATIONS.FileStreamAI.WriteLine("<g id=" & Chr(34) & Str(NumClasseLissageLong) & Chr(34) & ">")
                 couleurpostscript = _INITIALISATIONS.PinceauxChoroPost(NumClasseLissageLong)
                 ' pour contrer le bogue de Illustrator: ---------------------------
                 couleurpostscript = CouleurHexaSVG(couleurpostscript)
 
-                RoundLong = 0
+                NumCellule = 0
 
                 ' Cells are numbered from 1 to nCellules.
-                While RoundLong < _INITIALISATIONS.nCellules
-                    RoundLong = RoundLong + 1
+                While NumCellule < _INITIALISATIONS.nCellules
+                    NumCellule = NumCellule + 1
 
-                    NumClasse = _INITIALISATIONS.MaillageElementClasse(RoundLong)
+                    NumClasse = _INITIALISATIONS.MaillageElementClasse(NumCellule)
                     ' Cells not flagged for drawing are skipped for every class.
-                    If _INITIALISATIONS.MaillageElementDoitTracer(RoundLong) Then
+                    If _INITIALISATIONS.MaillageElementDoitTracer(NumCellule) Then
 
                         If NumClasse = NumClasseLissageLong Then
                             ' tracé de la cellule du lissage
@@ -788,32 +775,32 @@ SuiteLegendePostscript:
                                     ' X and Y are one corner. Width holds the x of the opposite
                                     ' corner and Height its y, since the path uses them as
                                     ' coordinates and not as sizes.
-                                    extXRectDr = _INITIALISATIONS.MaillageElementPost(RoundLong).X
-                                    extRectDr = _INITIALISATIONS.MaillageElementPost(RoundLong).Width
+                                    extXRectDr = _INITIALISATIONS.MaillageElementPost(NumCellule).X
+                                    extRectDr = _INITIALISATIONS.MaillageElementPost(NumCellule).Width
 
 
-                                    extYRectDr = _INITIALISATIONS.MaillageElementPost(RoundLong).Y
+                                    extYRectDr = _INITIALISATIONS.MaillageElementPost(NumCellule).Y
 
 
-                                    extRectH = _INITIALISATIONS.MaillageElementPost(RoundLong).Height
+                                    extRectH = _INITIALISATIONS.MaillageElementPost(NumCellule).Height
 
 
                                 Case Else
 
-                                    extXRectDr = _INITIALISATIONS.MaillageElementPost(RoundLong).X
-                                    extRectDr = _INITIALISATIONS.MaillageElementPost(RoundLong).Width
+                                    extXRectDr = _INITIALISATIONS.MaillageElementPost(NumCellule).X
+                                    extRectDr = _INITIALISATIONS.MaillageElementPost(NumCellule).Width
 
                                     ' Unless RadioButton8 is checked, both y edges move by half a
                                     ' cell height. With HauteurMaille 10, Y 100 and Height 110,
                                     ' the edges become 95 and 105.
                                     If FICHIER_UTILITAIRES.Fform1.RadioButton8.Checked = False Then
-                                        extYRectDr = _INITIALISATIONS.MaillageElementPost(RoundLong).Y - 0.5 * _INITIALISATIONS.HauteurMaille
+                                        extYRectDr = _INITIALISATIONS.MaillageElementPost(NumCellule).Y - 0.5 * _INITIALISATIONS.HauteurMaille
 
 
-                                        extRectH = _INITIALISATIONS.MaillageElementPost(RoundLong).Height - 0.5 * _INITIALISATIONS.HauteurMaille
+                                        extRectH = _INITIALISATIONS.MaillageElementPost(NumCellule).Height - 0.5 * _INITIALISATIONS.HauteurMaille
                                     Else
-                                        extYRectDr = _INITIALISATIONS.MaillageElementPost(RoundLong).Y
-                                        extRectH = _INITIALISATIONS.MaillageElementPost(RoundLong).Height
+                                        extYRectDr = _INITIALISATIONS.MaillageElementPost(NumCellule).Y
+                                        extRectH = _INITIALISATIONS.MaillageElementPost(NumCellule).Height
 
                                     End If
                             End Select
