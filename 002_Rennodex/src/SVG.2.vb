@@ -49,13 +49,12 @@ Partial Module SVG
 		YYdebut = Math.Round(YmaxTousCalques, 4)	'y a un decalage de 10 pixels entre chaque légende
 
 		Dim i As Integer
-		Dim L As Long
+		Dim PosDensite As Long
 		' Classes go from highest to lowest, each 20 units below the last. Box k is labelled with
 		' its upper bound Born(k), so Born(0) is written separately after the loop.
 		For k = Nclas To 1 Step -1
 			CouleurCaisson = PinceauxChoroPost(k)
 
-			Note = ""
 			Note = "[" & RechercheResource("R245") & " n°" & Str(k) & "] "
 			Note = Note & "[min :" & Str(Math.Round(Born(k - 1), 4)) & "]"
 			Note = Note & "[max :" & Str(Math.Round(Born(k), 4)) & "] "
@@ -65,11 +64,11 @@ Partial Module SVG
 
 			' UCase makes the "DENSI"/"DICHT" test case-insensitive. When it matches, the label
 			' shows Exp of the bound (Born(k)=2 shows 7.39), while the Note keeps the raw bound.
-			L = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
-			If L = 0 Then
-				L = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
+			PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
+			If PosDensite = 0 Then
+				PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
 			End If
-			If L > 0 Then	'--------if modif V4.3
+			If PosDensite > 0 Then
 				Try
 					BorneValeur = Math.Exp(Born(k))
 				Catch ex As Exception
@@ -87,11 +86,11 @@ Partial Module SVG
 		Next
 
 		'dessiner le point blanc néga
-		L = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
-		If L = 0 Then
-			L = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
+		PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
+		If PosDensite = 0 Then
+			PosDensite = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DICHT")
 		End If
-		If L > 0 Then '--------if modif V4.3
+		If PosDensite > 0 Then
 			Try
 				BorneValeur = Math.Exp(Born(0))
 			Catch ex As Exception
@@ -112,7 +111,6 @@ Partial Module SVG
 
 		If Effectifs(0) > 0 Then
 			CouleurCaisson = PinceauxChoroPost(0)
-			Note = ""
 			Note = RechercheResource("R221")
 			Borne = "[" & Note & "]"
 			' Note and Borne are passed in swapped order on purpose. The label must equal the R221
@@ -155,58 +153,55 @@ Partial Module SVG
 			Note = Note & " />"
 			FileStreamAI.WriteLine(Note)
 			YY = YY - 20
-			Note = ""
 			Note = RechercheResource("R218")
 			'RechercheResource("R218") :"AUTOCORRELATION SPATIALE"
 			TexteSVGEcrire(XXdebut + 23, RetournerCoordYSVG(YY), Note, FileStreamAI, 8)
 			YY = YY - 9
-			Note = ""
 			Note = RechercheResource("R220")
 			'RechercheResource("R220") :"avec Moran"
 			TexteSVGEcrire(XXdebut + 23, RetournerCoordYSVG(YY), Note, FileStreamAI, 8)
 			YY = YY - 10
-			Note = ""
 			Note = RechercheResource("R219")
 			'RechercheResource("R219") :"avec Geary"
 			TexteSVGEcrire(XXdebut + 23, RetournerCoordYSVG(YY), Note, FileStreamAI, 8)
 			For i = 1 To OrdreVoisinageEnCours
 				YY = YY - 10
-				Dim S1 As String = Format(CDbl(i), "##")
+				Dim TexteOrdre As String = Format(CDbl(i), "##")
 				' Pads the neighbourhood order to a fixed width ("   1", " 10") so the text rows
 				' line up.
-				If i < 10 Then S1 = "   " & S1 Else S1 = " " & S1
+				If i < 10 Then TexteOrdre = "   " & TexteOrdre Else TexteOrdre = " " & TexteOrdre
 				Dim AutoMoran As Double = AutoCorrMoran(i)
-				Dim S2, S3 As String
+				Dim TexteMoran, EspacesMoran As String
 				' -1.0E+99 and NaN mean no value and print as "xxxx".
 				If (AutoMoran <> -1.0E+99) And AutoMoran.ToString <> "NaN" Then
-					S2 = Format(CDbl(AutoMoran), "##0.00")
+					TexteMoran = Format(AutoMoran, "##0.00")
 					' Format follows the current culture, so zero can show either decimal
 					' separator. Both get the same extra space.
-					If S2 = "0.00" Or S2 = "0,00" Then S2 = " " & S2
+					If TexteMoran = "0.00" Or TexteMoran = "0,00" Then TexteMoran = " " & TexteMoran
 				Else
-					S2 = "xxxx  "
+					TexteMoran = "xxxx  "
 				End If
 				' Negative values get one space less so the minus sign takes that space. For
 				' example, 7 spaces + "0.25" and 6 spaces + "-0.25" end at the same column.
 				If (AutoMoran >= 0.0 Or AutoMoran = -1.0E+99) Then
-					S3 = "       "
+					EspacesMoran = "       "
 				Else
-					S3 = "      "
+					EspacesMoran = "      "
 				End If
 				Dim AutoGeary As Double = AutoCorrGeary(i)
-				Dim S4, S5 As String
+				Dim TexteGeary, EspacesGeary As String
 				If (AutoGeary <> -1.0E+99) And AutoGeary.ToString <> "NaN" Then
-					S4 = Format(CDbl(AutoGeary), "##0.00")
-					S4 = S4 & " "
+					TexteGeary = Format(AutoGeary, "##0.00")
+					TexteGeary = TexteGeary & " "
 				Else
-					S4 = "xxxx"
+					TexteGeary = "xxxx"
 				End If
 				If (AutoGeary >= 0.0 Or AutoGeary = -1.0E+99) Then
-					S5 = "          "
+					EspacesGeary = "          "
 				Else
-					S5 = "         "
+					EspacesGeary = "         "
 				End If
-				Note = S1 & S3 & S2 & S5 & S4
+				Note = TexteOrdre & EspacesMoran & TexteMoran & EspacesGeary & TexteGeary
 				TexteSVGEcrire(XXdebut + 23, RetournerCoordYSVG(YY), Note, FileStreamAI, 8)
 			Next
 		End If
@@ -262,12 +257,9 @@ Partial Module SVG
 		'Création des couleurs des cases de la légende et legne de légende
 		XXdebut = Math.Round(XmaxTousCalques, 4)	'les XX sont situés à droite
 		YYdebut = Math.Round(YmaxTousCalques, 4)	'y a un decalage de 10 pixels entre chaque légende
-		Dim K2 As String
 		Dim BorneLegende As String
 		For k = 1 To nModalites
-			K2 = Modalites(k)
-
-			If IsFiltrer(K2) = True Then
+			If IsFiltrer(Modalites(k)) = True Then
 				CouleurCaisson = PinceauxChoroPost(k)
 
 				Borne = ""
@@ -285,7 +277,6 @@ Partial Module SVG
 		'dessiner le point blanc néga
 		If EffectifModalite(0) = 1 Then
 			CouleurCaisson = PinceauxChoroPost(0)
-			Borne = ""
 			Borne = RechercheResource("R221")
 			C2c_ChoroNominaleSVGLegendeCaisson(XXdebut, YYdebut, Borne, CouleurCaisson)
 		End If
