@@ -16,15 +16,14 @@ Partial Module SVG
         Dim Borne As Double
         Dim StrBorne As String
         Dim StyleString As String
-        Dim R1 As Double
+        Dim Epaisseur As Double
         Dim StyleStr As String
         Dim NomStat As String
-        Dim Ep As Long
+        Dim PosDensite As Long
         Dim CouleurContours As String
         Dim PenFond As Pen
 
-        Dim t As String
-        Dim SaveY As Double
+        Dim CouleurHexa As String
 
         NomStat = NomVarStatSansType(NumVarSelectCouleur)
         FileStreamAI.WriteLine("<g")
@@ -36,12 +35,9 @@ Partial Module SVG
         ' line, and the entries start one step (20) below it.
         X = System.Math.Round(XmaxTousCalques, 4) + 50
         Y = System.Math.Round(YmaxTousCalques, 4)
-        SaveY = Y
-        TexteSVGEcrire(System.Math.Round(XmaxTousCalques + 20, 4), RetournerCoordYSVG(SaveY), NomStat, FileStreamAI, 10)
+        TexteSVGEcrire(System.Math.Round(XmaxTousCalques + 20, 4), RetournerCoordYSVG(Y), NomStat, FileStreamAI, 10)
 
 
-        X = System.Math.Round(XmaxTousCalques, 4) + 50
-        Y = System.Math.Round(YmaxTousCalques, 4)
         Y = Y - 20
         NombreTranches = CInt(Fform1.NumericUpDown5.Value)
 
@@ -53,9 +49,9 @@ Partial Module SVG
 
             ' UCase makes the match case-insensitive. If the statistic name contains "DENSI" or
             ' "DICHT", the label shows Exp of the stored bound instead of the bound itself.
-            Ep = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DENSI")
-            If Ep = 0 Then Ep = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DICHT")
-            If Ep > 0 Then
+            PosDensite = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DENSI")
+            If PosDensite = 0 Then PosDensite = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DICHT")
+            If PosDensite > 0 Then
                 Try
                     Borne = Math.Exp(Born(IndiceTranche))
                 Catch ex As Exception
@@ -76,15 +72,15 @@ Partial Module SVG
 
 
             ' The stroke width scales with the form setting, e.g. 5 gives 2px.
-            R1 = 0.4 * CDbl(Fform1.NumericUpDown24.Value)
-            StyleString = R1.ToString
-            CouleurContours = CouleurContoursGdiToAI(New Pen(Color.FromArgb(CouleurLissage_R(NombreTranches, IndiceTranche), CouleurLissage_G(NombreTranches, IndiceTranche), CouleurLissage_B(NombreTranches, IndiceTranche))).Color)
-            t = CouleurHexaSVG(CouleurContours)
+            Epaisseur = 0.4 * CDbl(Fform1.NumericUpDown24.Value)
+            StyleString = Epaisseur.ToString
+            CouleurContours = CouleurContoursGdiToAI(PenFond.Color)
+            CouleurHexa = CouleurHexaSVG(CouleurContours)
 
             FileStreamAI.WriteLine("<path")
             StyleStr = "style=""fill:none;"
             StyleStr = StyleStr & "fill-rule:evenodd;"
-            StyleStr = StyleStr & "stroke:#" & t & ";"
+            StyleStr = StyleStr & "stroke:#" & CouleurHexa & ";"
             StyleStr = StyleStr & "stroke-width:" & StyleString & "px;"
             StyleStr = StyleStr & "stroke-linecap:butt;"
             StyleStr = StyleStr & "stroke-linejoin:miter;"
@@ -114,7 +110,7 @@ Partial Module SVG
         ' Writes the matrix chart to its own file in three layers: background cells, proportional
         ' bars, then row and column labels. All three share the same grid, starting at Y 810 and X
         ' MaxLongueurIdenNomsMGO.
-        Dim NomFichierPs As String
+        Dim NomFichierSVG As String
         Dim StyleStr As String
         Dim Ident As String = ""
         Dim CoorX As Double
@@ -136,24 +132,23 @@ Partial Module SVG
         Dim largC As Integer
         Dim hautC As Integer
 
-        Dim NomLigne As String
+        Dim NomCalque As String
 
-        Dim MarkeurOrigine As String
-        Dim MarkeurAI As String
+        Dim CouleurCellule As String
 
         ' The 180-unit left margin holds the right-justified row labels.
         MaxLongueurIdenNomsMGO = 180
         MaxLongueurNomVarMGO = 100
 
 
-        NomLigne = RecoderTexteAI(RechercheResource("R1000"))
+        NomCalque = RecoderTexteAI(RechercheResource("R1000"))
 
-        NomFichierPs = DossierElementsMGO & "\" & NomLigne & ".svg"
+        NomFichierSVG = DossierElementsMGO & "\" & NomCalque & ".svg"
 
 
         'pour éviter conflit sur variaable sotckées sur disque et nom temporaires fichiers
         Try
-            Dim myFile As New System.IO.FileInfo(NomFichierPs)
+            Dim myFile As New System.IO.FileInfo(NomFichierSVG)
             If myFile.Exists Then
                 myFile.Delete()
             End If
@@ -161,22 +156,21 @@ Partial Module SVG
 
         End Try
 
-        FileStreamAI = New StreamWriter(NomFichierPs)
+        FileStreamAI = New StreamWriter(NomFichierSVG)
 
         EcrirePrologueSVG()
 
 
         '*************************************************1ere couche pour le fond
-        NomLigne = RecoderTexteAI(RechercheResource("R1001"))
+        NomCalque = RecoderTexteAI(RechercheResource("R1001"))
         FileStreamAI.WriteLine("<g")
-        FileStreamAI.WriteLine("inkscape:Label=""(" & NomLigne & ")""")
+        FileStreamAI.WriteLine("inkscape:Label=""(" & NomCalque & ")""")
         FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
-        FileStreamAI.WriteLine("id=""(" & NomLigne & ")"">")
+        FileStreamAI.WriteLine("id=""(" & NomCalque & ")"">")
 
-        Dim br As New SolidBrush(Color.FromName("WhiteSmoke"))
-        MarkeurOrigine = CouleurSurfacesGdiToAI(br.Color)
+        CouleurCellule = CouleurSurfacesGdiToAI(Color.FromName("WhiteSmoke"))
 
-        MarkeurOrigine = CouleurHexaSVG(MarkeurOrigine)
+        CouleurCellule = CouleurHexaSVG(CouleurCellule)
 
 
             CoorY = 810
@@ -203,11 +197,11 @@ Partial Module SVG
 
                     FileStreamAI.WriteLine("<path")
 
-                    StyleStr = "style=""fill:#" & MarkeurOrigine & ";"
+                    StyleStr = "style=""fill:#" & CouleurCellule & ";"
 
 
                     StyleStr = StyleStr & "fill-rule:evenodd;"
-                    StyleStr = StyleStr & "stroke:#" & MarkeurOrigine & ";"
+                    StyleStr = StyleStr & "stroke:#" & CouleurCellule & ";"
                     StyleStr = StyleStr & "stroke-width:0.2px;"
                     StyleStr = StyleStr & "stroke-linecap:butt;"
                     StyleStr = StyleStr & "stroke-linejoin:miter;"
@@ -241,27 +235,26 @@ Partial Module SVG
 
 
             '*************************************************2eme couche pour les carres proportionnels
-            NomLigne = RecoderTexteAI(RechercheResource("R1002"))
+            NomCalque = RecoderTexteAI(RechercheResource("R1002"))
             FileStreamAI.WriteLine("<g")
-            FileStreamAI.WriteLine("inkscape:Label=""(" & NomLigne & ")""")
+            FileStreamAI.WriteLine("inkscape:Label=""(" & NomCalque & ")""")
             FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
-            FileStreamAI.WriteLine("id=""(" & NomLigne & ")"">")
+            FileStreamAI.WriteLine("id=""(" & NomCalque & ")"">")
 
 
             CoorY = 810
 
             For iMGO = 1 To NumLignesMGO
-                MarkeurOrigine = JointureCouleurClasseMGO(IdenMGO(iMGO))
+                CouleurCellule = JointureCouleurClasseMGO(IdenMGO(iMGO))
 
                 ' A row with no class colour falls back to black. The value is a colour name
                 ' handed to Color.FromName.
-                If MarkeurOrigine = Nothing Then
-                    MarkeurOrigine = "Black"
+                If CouleurCellule = Nothing Then
+                    CouleurCellule = "Black"
                 End If
-                MarkeurAI = MarkeurOrigine.ToString
-                Dim br2 As New SolidBrush(Color.FromName(MarkeurAI))
-                MarkeurOrigine = CouleurSurfacesGdiToAI(br2.Color)
-                MarkeurOrigine = CouleurHexaSVG(MarkeurOrigine)
+                Dim br2 As New SolidBrush(Color.FromName(CouleurCellule))
+                CouleurCellule = CouleurSurfacesGdiToAI(br2.Color)
+                CouleurCellule = CouleurHexaSVG(CouleurCellule)
                 CoorX = MaxLongueurIdenNomsMGO
 
                 For jMGO = 1 To NumVarMGO
@@ -284,11 +277,11 @@ Partial Module SVG
 
                     FileStreamAI.WriteLine("<path")
 
-                    StyleStr = "style=""fill:#" & MarkeurOrigine & ";"
+                    StyleStr = "style=""fill:#" & CouleurCellule & ";"
 
 
                     StyleStr = StyleStr & "fill-rule:evenodd;"
-                    StyleStr = StyleStr & "stroke:#" & MarkeurOrigine & ";"
+                    StyleStr = StyleStr & "stroke:#" & CouleurCellule & ";"
                     StyleStr = StyleStr & "stroke-width:0.2px;"
                     StyleStr = StyleStr & "stroke-linecap:butt;"
                     StyleStr = StyleStr & "stroke-linejoin:miter;"
@@ -330,11 +323,11 @@ Partial Module SVG
 
 
             '*************************************************3eme couche pour IDENTIFIANTS + noms
-            NomLigne = RecoderTexteAI(RechercheResource("R1003"))
+            NomCalque = RecoderTexteAI(RechercheResource("R1003"))
             FileStreamAI.WriteLine("<g")
-            FileStreamAI.WriteLine("inkscape:Label=""(" & NomLigne & ")""")
+            FileStreamAI.WriteLine("inkscape:Label=""(" & NomCalque & ")""")
             FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
-            FileStreamAI.WriteLine("id=""(" & NomLigne & ")"">")
+            FileStreamAI.WriteLine("id=""(" & NomCalque & ")"">")
 
 
             CoorY = 810
@@ -380,7 +373,6 @@ Partial Module SVG
     Public Sub C1h_ChoroDiscontinuitesSVGTracer()
         Dim ValMin As Double = 1.0E+99
         Dim ValMax As Double = -1.0E+99
-        Dim NomStat As String
         Dim ct As Object
         Dim CouleurContours As String
         Dim NumData As Long
@@ -394,7 +386,6 @@ Partial Module SVG
 
         TRACER_CARTES_ECRAN.DiscontinuitesMinMax(ValMin, ValMax)
 
-        NomStat = NomVarStatSansType(NumVarSelectCercle)
         FileStreamAI.WriteLine("<g")
         FileStreamAI.WriteLine("inkscape:Label=""" & RechercheResource("R1025") & """")
         FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
@@ -475,21 +466,19 @@ Partial Module SVG
     ''' editor layer per control, named after the control text.
     ''' </summary>
     Private Sub CarteHabillageSVGLissages()
-        '*************************************************4eme couche pour la carte en habillage
         Dim CouleurBas As String
-        Dim espesseurBas As String
-        Dim t As String
+        Dim EpaisseurTrait As String
+        Dim NomCalque As String
 
-        Dim fli As Integer
-        Dim vers As String
-        Dim Projection As String
+        Dim NumCalqueHabillage As Integer
+        Dim CouleurRemplissage As String
+        Dim StyleObjet As String
 
-        Projection = "s"
+        StyleObjet = "s"
 
-        espesseurBas = ""
+        EpaisseurTrait = ""
 
         Dim ct As Object
-        Dim Ctb As Object
         Dim NumCalq As Long
 
         For Each ct In Fform1.Panel4.Controls
@@ -500,84 +489,71 @@ Partial Module SVG
 
             If Fform1.CheckBox3.Checked Then
 
-                espesseurBas = "0.6"
+                EpaisseurTrait = "0.6"
             Else
-                espesseurBas = "0.2"
+                EpaisseurTrait = "0.2"
             End If
             Dim CouleurContours As String
             CouleurContours = CouleurContoursGdiToAI(ct.BackColor)
 
-            t = ct.text
+            NomCalque = ct.text
 
-            ' The last layer whose name matches the control text is used. If none matches, fli
-            ' keeps the value from the previous control, or 0 for the first.
+            ' The last layer whose name matches the control text is used. If none matches,
+            ' NumCalqueHabillage keeps the value from the previous control, or 0 for the first.
             For NumCalq = 1 To NumCalquesAI
 
 
-                If FondAI(NumCalq).NomCalqueAI = t Then
-                    fli = NumCalq
+                If FondAI(NumCalq).NomCalqueAI = NomCalque Then
+                    NumCalqueHabillage = NumCalq
 
                 End If
 
             Next
 
-            Dim NomStat As String
-
-            NomStat = NomVarStatSansType(NumVarSelectCouleur)
             FileStreamAI.WriteLine("<g")
-            FileStreamAI.WriteLine("inkscape:Label=""" & t & """")
+            FileStreamAI.WriteLine("inkscape:Label=""" & NomCalque & """")
             FileStreamAI.WriteLine("inkscape:groupmode=""layer""")
-            FileStreamAI.WriteLine("id=""" & t & """>")
+            FileStreamAI.WriteLine("id=""" & NomCalque & """>")
 
             Dim StyleStr As String
-            Dim NoyenKwY As Double
-            Dim NoyenKwX As Double
+            Dim YPost As Double
+            Dim XPost As Double
             Dim NumData As Long
             Dim NumCoord As Long
             Dim NumCoord2 As Long
 
             CouleurBas = CouleurHexaSVG(CouleurContours)
 
-            vers = CouleurHexaSVG(CouleurHabillageFond)
+            CouleurRemplissage = CouleurHexaSVG(CouleurHabillageFond)
 
             ' Outlines are filled only on a smoothing map with RadioButton6 checked and CheckBox39
-            ' cleared. In every other case Projection stays "s" and the fill is none.
+            ' cleared. In every other case StyleObjet stays "s" and the fill is none.
             If TypeCarteEnCours = "Lissages" Then
                 If Fform1.RadioButton6.Checked Then
                     If Fform1.CheckBox39.Checked = False Then
 
-                        Dim br2 As New SolidBrush(Color.White)
-                        For Each Ctb In Fform1.Panel11.Controls
-                            If Ctb.checked = True Then
-                                br2.Color = Ctb.BackColor
-                                Exit For
-
-                            End If
-                        Next
-                        vers = CouleurSurfacesGdiToAI(br2.Color)
-
-                        vers = CouleurHexaSVG(CouleurHabillageFond)
-                        Projection = "b"
+                        CouleurRemplissage = CouleurHexaSVG(CouleurHabillageFond)
+                        StyleObjet = "b"
                     End If
                 End If
             End If
-            For NumData = 1 To FondAI(fli).NumUnitesCalqueAI
+            For NumData = 1 To FondAI(NumCalqueHabillage).NumUnitesCalqueAI
 
-                With FondAI(fli).DataCalque(NumData)
+                With FondAI(NumCalqueHabillage).DataCalque(NumData)
 
                     NumCoord = .NumCoordAI
 
                     FileStreamAI.WriteLine("<path")
-                    If Projection = "s" Or Projection = "S" Then
+                    If StyleObjet = "s" Or StyleObjet = "S" Then
                         StyleStr = "style=""fill:none;"
                     Else
-                        StyleStr = "style=""fill:#" & vers & ";"
+                        StyleStr = "style=""fill:#" & CouleurRemplissage & ";"
 
                     End If
 
                     StyleStr = StyleStr & "fill-rule:evenodd;"
                     StyleStr = StyleStr & "stroke:#" & CouleurBas & ";"
-                    StyleStr = StyleStr & "stroke-width:" & espesseurBas & "px;"
+                    StyleStr = StyleStr & "stroke-width:" & EpaisseurTrait & "px;"
                     StyleStr = StyleStr & "stroke-linecap:butt;"
                     StyleStr = StyleStr & "stroke-linejoin:miter;"
                     StyleStr = StyleStr & "stroke-opacity:1"""
@@ -586,23 +562,23 @@ Partial Module SVG
                     ' Screen coordinates are mapped through C8m_LissagesCalculMaillePost_X and
                     ' C8n_LissagesCalculMaillePost_Y so the outline lands on the smoothing grid.
                     ' Points are read from index 1 to NumCoordAI.
-                    NoyenKwX = C8m_LissagesCalculMaillePost_X(.CoordEcran(1).X)
-                    NoyenKwY = C8n_LissagesCalculMaillePost_Y(.CoordEcran(1).Y)
+                    XPost = C8m_LissagesCalculMaillePost_X(.CoordEcran(1).X)
+                    YPost = C8n_LissagesCalculMaillePost_Y(.CoordEcran(1).Y)
 
-                    StyleStr = StyleStr & "M " & Str(System.Math.Round(NoyenKwX, 4)) & "," & Str(RetournerCoordYSVG(System.Math.Round(NoyenKwY, 4))) & " "
+                    StyleStr = StyleStr & "M " & Str(System.Math.Round(XPost, 4)) & "," & Str(RetournerCoordYSVG(System.Math.Round(YPost, 4))) & " "
 
                     For NumCoord2 = 2 To NumCoord
-                        NoyenKwX = C8m_LissagesCalculMaillePost_X(.CoordEcran(NumCoord2).X)
-                        NoyenKwY = C8n_LissagesCalculMaillePost_Y(.CoordEcran(NumCoord2).Y)
+                        XPost = C8m_LissagesCalculMaillePost_X(.CoordEcran(NumCoord2).X)
+                        YPost = C8n_LissagesCalculMaillePost_Y(.CoordEcran(NumCoord2).Y)
 
-                        StyleStr = StyleStr & "L " & Str(System.Math.Round(NoyenKwX, 4)) & "," & Str(RetournerCoordYSVG(System.Math.Round(NoyenKwY, 4))) & " "
+                        StyleStr = StyleStr & "L " & Str(System.Math.Round(XPost, 4)) & "," & Str(RetournerCoordYSVG(System.Math.Round(YPost, 4))) & " "
 
                     Next
                     ' The first point is repeated and "z" is added so each outline is a closed
                     ' shape that can take a fill.
-                    NoyenKwX = C8m_LissagesCalculMaillePost_X(.CoordEcran(1).X)
-                    NoyenKwY = C8n_LissagesCalculMaillePost_Y(.CoordEcran(1).Y)
-                    StyleStr = StyleStr & "L " & Str(System.Math.Round(NoyenKwX, 4)) & "," & Str(RetournerCoordYSVG(System.Math.Round(NoyenKwY, 4))) & " "
+                    XPost = C8m_LissagesCalculMaillePost_X(.CoordEcran(1).X)
+                    YPost = C8n_LissagesCalculMaillePost_Y(.CoordEcran(1).Y)
+                    StyleStr = StyleStr & "L " & Str(System.Math.Round(XPost, 4)) & "," & Str(RetournerCoordYSVG(System.Math.Round(YPost, 4))) & " "
                     StyleStr = StyleStr & "z "
 
                     StyleStr = StyleStr & """"
