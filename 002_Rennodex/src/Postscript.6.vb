@@ -205,7 +205,7 @@ ExitLissage1:
     Public Sub C8_CourbesNiveauxLegendePost()
         Dim NomVar As String
 
-        Dim XXdebut, YYdebut, AA0, ordo As Double
+        Dim XXdebut, YYdebut, XTitre, YTitre As Double
         Dim numligne As Integer
         Dim ligne As String
         Dim y As Long
@@ -231,11 +231,9 @@ ExitLissage1:
         YYdebut = Math.Round(Ymaxtouscalques, 4)
 
         ' Directive Texte
-        AA0 = Math.Round(Xmaxtouscalques + 60, 4)
-        ordo = Math.Round(Ymaxtouscalques, 4)
-        EcrireTexteAI(AA0, ordo, RecoderTexteAI(NomVar), FileStreamAI, 10)
-        XXdebut = Math.Round(Xmaxtouscalques, 4) + 50
-        YYdebut = Math.Round(Ymaxtouscalques, 4)
+        XTitre = Math.Round(Xmaxtouscalques + 60, 4)
+        YTitre = Math.Round(Ymaxtouscalques, 4)
+        EcrireTexteAI(XTitre, YTitre, RecoderTexteAI(NomVar), FileStreamAI, 10)
         YYdebut = YYdebut - 20
 
         If Fform1.GroupBox38.Enabled = True Then
@@ -288,27 +286,24 @@ ExitLissage1:
     End Sub
 
     Private Sub C8_TracerLigneLegendePost(ByVal XXdebut As Double, ByVal YYdebut As Double, ByVal Borne As String, ByVal Note As String)
-        Dim u As Double
-        Dim XXf, YYf As Double
-        Dim ord As Double
+        Dim XXf As Double
+        Dim XFinTrait As Double
         Dim ligne As String
 
 
         XXf = XXdebut + 20
-        YYf = YYdebut
         'dessin trait legende
-        ord = XXf + 30
-        u = YYf
+        XFinTrait = XXf + 30
         Dim M1, M2 As Double
         'tracé du trait
-        M1 = ord
-        M2 = u + 5
+        M1 = XFinTrait
+        M2 = YYdebut + 5
         ' Str always writes a dot as decimal separator and puts a space before non-negative
         ' numbers.
         ligne = Str(Math.Round(M1, 1)) & " " & Str(Math.Round(M2, 1)) & " m"
         FileStreamAI.WriteLine(ligne)
         M1 = XXf
-        M2 = u + 5
+        M2 = YYdebut + 5
         ligne = Str(Math.Round(M1, 1)) & " " & Str(Math.Round(M2, 1)) & " l"
         FileStreamAI.WriteLine(ligne)
         ligne = "S"
@@ -317,39 +312,30 @@ ExitLissage1:
 
         ' Note may be empty, in which case an empty line is written.
         If VieuxPostscript = False Then FileStreamAI.WriteLine(Note)
-        Dim XX0 As Double
+        Dim YTexte As Double
         ' The label equal to resource R221 goes 12 below the entry's base instead of 2 above it.
         ' The stroke lies at base + 5.
         If Borne = RechercheResource("R221") Then
-            XX0 = u - 12
+            YTexte = YYdebut - 12
         Else
-            XX0 = u + 2
+            YTexte = YYdebut + 2
         End If
-        EcrireTexteAI(ord + 5, XX0, Borne, FileStreamAI, 8)
+        EcrireTexteAI(XFinTrait + 5, YTexte, Borne, FileStreamAI, 8)
 
     End Sub
     Public Sub TracerPostMGO(ByVal HauteurCarre(,) As Integer)
         Dim NomVar As String
         Dim Fichier As String
         Dim InfoMGO As System.IO.FileInfo
-        Dim e As Exception
         Dim PosX, PosY As Double
         Dim Largeur, Hauteur As Integer
         Dim I, J As Long
         Dim ligne As String
         Dim x1, y1 As Double
         Dim rect As System.Drawing.Rectangle
-        Dim SelectLargeurCellule As Integer
         ' The grid starts 150 units from the left, leaving room for the row labels.
         MaxLongueurIdenNomsMGO = 150
         MaxLongueurNomVarMGO = 100
-        'zoom des nombres
-        SelectLargeurCellule = HauteurCelluleMGO
-        Select Case SelectLargeurCellule
-            Case 10
-                'constantes
-        End Select
-
         'supprimer ancien sortie texte
         NomVar = RecoderTexteAI(RechercheResource("R1000"))
         Fichier = DossierElementsMGO & "\" & NomVar & ".ai"
@@ -359,7 +345,6 @@ ExitLissage1:
             InfoMGO = New IO.FileInfo(Fichier)
             If InfoMGO.Exists = True Then InfoMGO.Delete()
         Catch ex As Exception
-            e = ex
         End Try
         ' The module-wide FileStreamAI is replaced here and closed at the end of this routine.
         FileStreamAI = New IO.StreamWriter(Fichier)
@@ -374,12 +359,10 @@ ExitLissage1:
         ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
 
-        Dim CplumeCS As System.Drawing.SolidBrush
         Dim CouleurPlume As String
         'grille en background
         Dim BackGround As String
-        CplumeCS = New SolidBrush(Color.FromName("WhiteSmoke"))
-        BackGround = CouleurSurfacesGdiToAI(CplumeCS.Color)
+        BackGround = CouleurSurfacesGdiToAI(Color.FromName("WhiteSmoke"))
 
         ' Rows start at y 730 and go downward, since PostScript y grows upward.
         PosY = 730
@@ -438,7 +421,6 @@ ExitLissage1:
         FileStreamAI.WriteLine(ligne)
 
         Dim Couleur As String
-        Dim CouleurNom As String
         PosY = 730
         For I = 1 To NumLignesMGO
             'CouleurNom
@@ -447,9 +429,7 @@ ExitLissage1:
             If Couleur = Nothing Then
                 Couleur = "Black"
             End If
-            CouleurNom = Couleur.ToString
-            CplumeCS = New SolidBrush(Color.FromName(CouleurNom))
-            CouleurPlume = CouleurSurfacesGdiToAI(CplumeCS.Color)
+            CouleurPlume = CouleurSurfacesGdiToAI(Color.FromName(Couleur))
             FileStreamAI.WriteLine(CouleurPlume)
 
             PosX = MaxLongueurIdenNomsMGO
@@ -542,20 +522,20 @@ ExitLissage1:
 
     End Sub
     Public Sub C1h_ChoroDiscontinuitesPostTracer()
-        Dim Eminusc As Double = 10 ^ 99
-        Dim Emajusc As Double = -(10 ^ 99)
-        DiscontinuitesMinMax(Eminusc, Emajusc)
+        Dim Minimum As Double = 10 ^ 99
+        Dim Maximum As Double = -(10 ^ 99)
+        DiscontinuitesMinMax(Minimum, Maximum)
         ' "S" strokes the open path without closing it.
-        Dim CouleurPlume As String = "S"
+        Dim OperateurTrace As String = "S"
         Dim ctl As Object
         Dim ctr As Object
-        Dim CouleurFond As String = ""
+        Dim CouleurContour As String = ""
         ctl = Fform1.Panel69.Controls
         ' There is no Exit For, so the last checked swatch in Panel69 gives the border colour. If
         ' none is checked, an empty line is written.
         For Each ctr In ctl
             If ctr.checked = True Then
-                CouleurFond = CouleurContoursGdiToAI(ctr.backcolor)
+                CouleurContour = CouleurContoursGdiToAI(ctr.backcolor)
             End If
         Next
         Dim ligne As String
@@ -565,38 +545,38 @@ ExitLissage1:
         ligne = RecoderTexteAI(ligne)
         FileStreamAI.WriteLine(ligne)
         With FondDisc(0)
-            Dim i, XX1, ij As Long
-            Dim ss As String
+            Dim i, NbCoord, ij As Long
+            Dim LigneEpaisseur As String
             Dim NG As Integer
             'premiere etape tracé
             For i = 1 To .NumUnitesCalqueAI
                 With .DataCalque(i)
-                    XX1 = .NumCoordAI
-                    FileStreamAI.WriteLine(CouleurFond)
+                    NbCoord = .NumCoordAI
+                    FileStreamAI.WriteLine(CouleurContour)
                     'ajouter surcharge de tracé avec NG
                     NG = CInt(.Stat.ValeurStat(2))
                     ' Units with NG 0 get no border. Widths are 1 → 0.2, 2 → 0.6, 3 → 1.0, and
                     ' from 4 upward NG − 2, e.g. 5 → 3.
                     If NG <> 0 Then
                         Select Case NG
-                            Case 0 : ss = "0.0 w"
-                            Case 1 : ss = "0.2 w"
-                            Case 2 : ss = "0.6 w"
-                            Case 3 : ss = "1.0 w"
-                            Case Else : ss = NG - 2 & " w"
+                            Case 0 : LigneEpaisseur = "0.0 w"
+                            Case 1 : LigneEpaisseur = "0.2 w"
+                            Case 2 : LigneEpaisseur = "0.6 w"
+                            Case 3 : LigneEpaisseur = "1.0 w"
+                            Case Else : LigneEpaisseur = NG - 2 & " w"
                         End Select
                         ' Round line caps and joins for the border strokes.
                         FileStreamAI.WriteLine("1 J 1 j")
-                        FileStreamAI.WriteLine(ss)
+                        FileStreamAI.WriteLine(LigneEpaisseur)
                         FileStreamAI.WriteLine(Str(Math.Round(.CoordAI(0).X, 4)) & " " & Str(Math.Round(.CoordAI(0).Y, 4)) & " m")
-                        For ij = 1 To XX1 - 1
+                        For ij = 1 To NbCoord - 1
                             ' Nothing for a Double is 0, so only points lying exactly at (0, 0)
                             ' are skipped.
                             If .CoordAI(ij).X <> Nothing Or .CoordAI(ij).Y <> Nothing Then
                                 FileStreamAI.WriteLine(Str(Math.Round(.CoordAI(ij).X, 4)) & " " & Str(Math.Round(.CoordAI(ij).Y, 4)) & " l")
                             End If
                         Next
-                        FileStreamAI.WriteLine(CouleurPlume)
+                        FileStreamAI.WriteLine(OperateurTrace)
                         If VieuxPostscript = False Then
                             Dim Val1 As Double
                             ' Val reads only a dot as decimal separator and stops at the first
