@@ -271,17 +271,16 @@ TrouveEltdeLAcp:
     ''' </summary>
     Public Sub PreOrdonnerColonnesMGO()
         Dim n2 As Long
-        Dim Ligneplusproche As Long
+        Dim Colonneplusproche As Long
         Dim DDC1, DDC2 As Double
         Dim DDDDI As Long
         Dim QuelleDistance As Double
-        Dim TemponNnomsMGO() As String, TemponMatInitialeMGO(,) As Double
-        Dim TempoNumLigneDansAcp() As Long, TempoIdenVariablesMGO() As String
-        Dim TempoIdenMGO() As String
-        Dim iij, jij, LigneEncoursACP1 As Long
+        Dim TemponMatInitialeMGO(,) As Double
+        Dim TempoNumColonneDansAcp() As Long, TempoIdenVariablesMGO() As String
+        Dim iij, jij, ColonneEncoursACP1 As Long
         Dim DDI() As Double, DDDI() As Long
 
-        ReDim TempoNumLigneDansAcp(NumVarMGO)
+        ReDim TempoNumColonneDansAcp(NumVarMGO)
         n2 = 0
         DDC2 = 1.0E+99
         For i = 1 To NumVarMGO
@@ -289,12 +288,12 @@ TrouveEltdeLAcp:
                 If i <> j Then
                     DDC1 = CalculerDistancesColonnesMGO(i, j)
                     DDC2 = Math.Min(DDC2, DDC1)
-                    If DDC2 = DDC1 Then Ligneplusproche = i
+                    If DDC2 = DDC1 Then Colonneplusproche = i
                 End If
             Next
         Next
         n2 += 1
-        TempoNumLigneDansAcp(n2) = Ligneplusproche
+        TempoNumColonneDansAcp(n2) = Colonneplusproche
 
         Do
             QuelleDistance = 1.0E+99
@@ -302,44 +301,42 @@ TrouveEltdeLAcp:
             ReDim DDI(NumVarMGO), DDDI(NumVarMGO)
 
             For j = 1 To NumVarMGO
-                LigneEncoursACP1 = TempoNumLigneDansAcp(n2)
+                ColonneEncoursACP1 = TempoNumColonneDansAcp(n2)
                 For j1 = 1 To n2
-                    If j = TempoNumLigneDansAcp(j1) Then GoTo DejaNumerote
+                    If j = TempoNumColonneDansAcp(j1) Then GoTo DejaNumerote
                 Next
-                DDC1 = CalculerDistancesColonnesMGO(LigneEncoursACP1, j)
+                DDC1 = CalculerDistancesColonnesMGO(ColonneEncoursACP1, j)
                 DDDDI += 1
                 DDI(DDDDI) = DDC1
                 DDDI(DDDDI) = j
                 QuelleDistance = Math.Min(QuelleDistance, DDC1)
-                If QuelleDistance = DDC1 Then Ligneplusproche = j
+                If QuelleDistance = DDC1 Then Colonneplusproche = j
 DejaNumerote:
             Next
 
             n2 += 1
-            TempoNumLigneDansAcp(n2) = Ligneplusproche
+            TempoNumColonneDansAcp(n2) = Colonneplusproche
 
             Array.Sort(DDI, DDDI)
             ReDim Preserve DDI(DDDDI), DDDI(DDDDI)
             For j = 1 To DDDDI
                 If DDI(j) < 500.0 And DDI(j) <> 0 Then
                     For j1 = 1 To n2
-                        If DDDI(j) = TempoNumLigneDansAcp(j1) Then GoTo TrouveEltdeLAcp
+                        If DDDI(j) = TempoNumColonneDansAcp(j1) Then GoTo TrouveEltdeLAcp
                     Next
                     n2 += 1
-                    TempoNumLigneDansAcp(n2) = DDDI(j)
+                    TempoNumColonneDansAcp(n2) = DDDI(j)
                 End If
 TrouveEltdeLAcp:
             Next
         Loop Until n2 >= NumVarMGO
 
         ReDim TemponMatInitialeMGO(NumLignesMGO, NumVarMGO)
-        ReDim TempoIdenMGO(NumLignesMGO)
-        ReDim TemponNnomsMGO(NumLignesMGO)
         ReDim TempoIdenVariablesMGO(NumVarMGO)
         For jij = 1 To NumVarMGO
-            TempoIdenVariablesMGO(jij) = IdenVariablesMGO(TempoNumLigneDansAcp(jij))
+            TempoIdenVariablesMGO(jij) = IdenVariablesMGO(TempoNumColonneDansAcp(jij))
             For iij = 1 To NumLignesMGO
-                TemponMatInitialeMGO(iij, jij) = MatInitialeMGO(iij, TempoNumLigneDansAcp(jij))
+                TemponMatInitialeMGO(iij, jij) = MatInitialeMGO(iij, TempoNumColonneDansAcp(jij))
             Next iij
         Next jij
 
