@@ -18,14 +18,14 @@ Partial Module MULTIV_MGO
         Dim Var1 As String
         Dim VariableSelectionnee As String = ""
         Dim VariableNominale As String = ""
-        Dim VariableNominaleSansAccents As String
+        Dim ModaliteEnCours As String
         Dim ChaineVariableNominale As String
         Dim NumCar As Long
-        Dim LongeurChaineMini As Long
+        Dim nCaracteresNonNumeriques As Long
         Dim Carac As String
         Dim n As Long
         Dim NumeroModaliteAvecZero As String
-        Dim NumeroModaliteSansZero As Long
+        Dim LongueurCode As Long
         Dim Ubd As Long
 
         '-----------------------------------------------------------------------------------------------------------------------
@@ -155,7 +155,6 @@ CONT:
                 'Tri alphabétique (int ou double) du tableau Modalites
                 'On sauvegarderait si + de 138 modalités; on envoie un msgbox
                 If nModalites > 138 Then
-                    ChaineVariableNominale = ""
                     ChaineVariableNominale = RechercheResource("R320") + vbCrLf + " « " +
                     FormMGO.ListBox1.SelectedItem + " » " + RechercheResource("R321") + Str(nModalites) + " " +
                     RechercheResource("R322") + vbCrLf + RechercheResource("R323") + vbCrLf + vbCrLf +
@@ -167,46 +166,46 @@ CONT:
                 'On tente de classer par ordre croissant
 
                 'pour réaliser la transformation du champ en numérique :
-                LongeurChaineMini = 0
+                nCaracteresNonNumeriques = 0
                 For IndexVariable = 1 To nModalites 'pour chaque modalité
-                    VariableNominaleSansAccents = Modalites(IndexVariable)
+                    ModaliteEnCours = Modalites(IndexVariable)
                     'Dans le cas de double dans le cas de la typologie par exemple
                     '******************************************************************************************************
                     'On réalise la transformation du champ en numérique
                     '******************************************************************************************************
-                    NumCar = Len(VariableNominaleSansAccents)
+                    NumCar = Len(ModaliteEnCours)
                     ' A single character other than digits, "E", "+", "-", "." and "," in any
                     ' modality switches the whole list to a text sort, because the count is only
                     ' tested against zero. A lowercase "e" counts as text.
                     For j = 1 To NumCar
-                        Carac = Mid(VariableNominaleSansAccents, j, 1)
+                        Carac = Mid(ModaliteEnCours, j, 1)
 
                         Select Case Carac
                             Case "0", "1", "2", "3", "4", "5", "6", "7", "8", "9", "E", "+", "-", ".", ","
                             Case Else
-                                LongeurChaineMini += 1
+                                nCaracteresNonNumeriques += 1
                         End Select
                     Next j
                 Next IndexVariable
                 Dim tableauDouble(nModalites) As Double
                 Dim tableauString(nModalites) As String
                 For IndexVariable = 1 To nModalites
-                    VariableNominaleSansAccents = Modalites(IndexVariable)
+                    ModaliteEnCours = Modalites(IndexVariable)
                     'https://learn.microsoft.com/fr-fr/dotnet/visual-basic/language-reference/statements/select-case-statement
                     ' Case number_test[, number_range]
                     'où number_range est de la form [start To] end
-                    Select Case LongeurChaineMini
+                    Select Case nCaracteresNonNumeriques
                         Case 0
                             ' Val only accepts "." as the decimal separator and stops at the first
                             ' other character, so "1,5" is keyed as 1.
-                            tableauDouble(IndexVariable) = Val(VariableNominaleSansAccents)
+                            tableauDouble(IndexVariable) = Val(ModaliteEnCours)
                         Case > 0
-                            tableauString(IndexVariable) = VariableNominaleSansAccents
+                            tableauString(IndexVariable) = ModaliteEnCours
                     End Select
                 Next IndexVariable
 
                 'Trier la table Modalites par ordre alphabétique
-                Select Case LongeurChaineMini
+                Select Case nCaracteresNonNumeriques
                     Case 0
                         ' Keys and Modalites are sorted together from index 1 for nModalites
                         ' items, which leaves index 0 in place. Both arrays have upper bound
@@ -221,7 +220,7 @@ CONT:
                 'Tableau définitif des Modalités dans l'ordre
                 ReDim ModalitesTrieesMGO(nModalites)
                 For IndexVariable = 1 To nModalites
-                    Select Case LongeurChaineMini
+                    Select Case nCaracteresNonNumeriques
                         Case 0
                             ' Numeric modalities are stored in their Double form with the current
                             ' culture's separator, e.g. "007" becomes "7". ModalitesTrieesMGO can
@@ -278,9 +277,9 @@ CONT:
 
                     ' Pads to three characters: "3" becomes "003" and "12" becomes "012". Three or
                     ' more characters are left unchanged.
-                    NumeroModaliteSansZero = Len(VariableNominale)
+                    LongueurCode = Len(VariableNominale)
 
-                    Select Case NumeroModaliteSansZero
+                    Select Case LongueurCode
                         Case 1
                             VariableNominale = "00" & VariableNominale
                         Case 2
@@ -319,16 +318,16 @@ CONT:
 
     Sub OrdonnerAvecVariableNominaleMGO()  'Tri de l'ordre de traitement TraiterDonnees
         'Remise des données dans l'ordre initial
-        Dim NNomsTrie(,) As Double
+        Dim MatInitialeTrieeMGO(,) As Double
         ' Regroups the rows of MatInitialeMGO, IdenMGO and NnomsMGO by category, following the
         ' order of ModalitesTrieesMGO. Rows of the same category keep their relative order. It
         ' then records an undo snapshot and redraws.
         Dim Nnoms(), Iden() As String
 
         Dim j, k, n As Long
-        Dim CouleurModalite As String
+        Dim Modalite As String
 
-        ReDim NNomsTrie(NumLignesMGO, NumVarMGO)
+        ReDim MatInitialeTrieeMGO(NumLignesMGO, NumVarMGO)
         ReDim Iden(NumLignesMGO)
         ReDim Nnoms(NumLignesMGO)
 
@@ -337,11 +336,11 @@ CONT:
 
         k = 0
         For j = 1 To n
-            CouleurModalite = ModalitesTrieesMGO(j)
+            Modalite = ModalitesTrieesMGO(j)
 
             For i = 1 To NumLignesMGO
                 'si l'identifiant courant = Modalite alors conserver les COULEURS !!!!!!!!
-                If JointureModalitesMGO(i) = CouleurModalite Then
+                If JointureModalitesMGO(i) = Modalite Then
                     '-----------------------------------------------------------------------
                     k = k + 1
                     ' Every row must match exactly one entry. A row matching none leaves empty
@@ -350,7 +349,7 @@ CONT:
                     Iden(k) = IdenMGO(i)
                     Nnoms(k) = NnomsMGO(i)
                     For m = 1 To NumVarMGO
-                        NNomsTrie(k, m) = MatInitialeMGO(i, m)
+                        MatInitialeTrieeMGO(k, m) = MatInitialeMGO(i, m)
                     Next m
                     '--------------------------------------------------------------------
                 End If
@@ -365,7 +364,7 @@ CONT:
             NnomsMGO(L) = Nnoms(L)
 
             For c = 1 To NumVarMGO
-                MatInitialeMGO(L, c) = NNomsTrie(L, c)
+                MatInitialeMGO(L, c) = MatInitialeTrieeMGO(L, c)
             Next c
         Next L
 
