@@ -33,17 +33,17 @@ Partial Module MULTIV_MGO
         Dim ErreurACP As Boolean = False
 
         ' The Integer heights are copied into a Double working matrix for ACPPROG_MGO.
-        Dim MatInitialeMGOR(NumLignesMGO, NumVarMGO) As Double 'sauvegarde MatInitialeMGO
+        Dim MatHauteursACP(NumLignesMGO, NumVarMGO) As Double
         Dim ScoresLignesGChoroprod(NumLignesMGO) As Double
         Dim ScoresColsGChoroprod(NumVarMGO) As Double
 
         For JC As Long = 1 To NumLignesMGO
             For IV As Long = 1 To NumVarMGO
-                MatInitialeMGOR(JC, IV) = HauteurCarreMGO(JC, IV)
+                MatHauteursACP(JC, IV) = HauteurCarreMGO(JC, IV)
             Next
         Next
 
-        ACPPROG_MGO(IdenVariablesMGO, IdenMGO, MatInitialeMGOR, ScoresLignesGChoroprod, ScoresColsGChoroprod, NumLignesMGO, NumVarMGO, NnomsMGO, ErreurACP)
+        ACPPROG_MGO(IdenVariablesMGO, IdenMGO, MatHauteursACP, ScoresLignesGChoroprod, ScoresColsGChoroprod, NumLignesMGO, NumVarMGO, NnomsMGO, ErreurACP)
         ' On an ACP error the sub stops before any reordering, so IdenMGO, NnomsMGO and
         ' MatInitialeMGO keep their order.
         If ErreurACP Then
@@ -55,15 +55,14 @@ Partial Module MULTIV_MGO
         'on récupère toutes les couleurs différentes dans un tableau
 
         Dim OrdreOrigine(NumLignesMGO) As Long
-        Dim HauteurCarreMGOInter(NumLignesMGO, NumVarMGO) As Integer
 
         'Déclarations de tableaux d'ordre 1
-        Dim CentreGraviteHauteurStr(NumLignesMGO), CentreGraviteHauteurMod(NumLignesMGO) As String
+        Dim IdenClasse(NumLignesMGO), NnomsClasse(NumLignesMGO) As String
 
         'Déclarations de tableaux d'ordre 2
-        Dim HauteurCarreMatMGOInter(NumLignesMGO, NumVarMGO), HauteurCarreMatMGOInterTriee(NumLignesMGO, NumVarMGO) As Double
+        Dim MatClasse(NumLignesMGO, NumVarMGO), MatTriee(NumLignesMGO, NumVarMGO) As Double
 
-        Dim CentreGraviteHauteurStrTriee(NumLignesMGO), CentreGraviteHauteurModTriee(NumLignesMGO) As String
+        Dim IdenTries(NumLignesMGO), NnomsTries(NumLignesMGO) As String
 
         ordretotstr = 0
 
@@ -75,9 +74,8 @@ Partial Module MULTIV_MGO
             'première Boucle
             For M As Long = 1 To NumLignesMGO
                 For N As Long = 1 To NumVarMGO
-                    HauteurCarreMGOInter(M, N) = Nothing
-                    CentreGraviteHauteurStr(M) = ""
-                    CentreGraviteHauteurMod(M) = ""
+                    IdenClasse(M) = ""
+                    NnomsClasse(M) = ""
                 Next
             Next
 
@@ -90,10 +88,9 @@ Partial Module MULTIV_MGO
                 If JointureModalitesMGO(J) = ModaliteEnCours Then
                     ordrejtmod += 1
                     For I As Long = 1 To NumVarMGO
-                        HauteurCarreMatMGOInter(ordrejtmod, I) = MatInitialeMGO(J, I)
-                        HauteurCarreMGOInter(ordrejtmod, I) = HauteurCarreMGO(J, I)
-                        CentreGraviteHauteurStr(ordrejtmod) = IdenMGO(J)
-                        CentreGraviteHauteurMod(ordrejtmod) = NnomsMGO(J)
+                        MatClasse(ordrejtmod, I) = MatInitialeMGO(J, I)
+                        IdenClasse(ordrejtmod) = IdenMGO(J)
+                        NnomsClasse(ordrejtmod) = NnomsMGO(J)
                     Next
                 End If
             Next
@@ -112,7 +109,7 @@ Partial Module MULTIV_MGO
             For J As Long = 1 To ordrejtmod
                 For K1 As Long = 1 To ordrejtmod
                     If J <> K1 Then
-                        distancedepart = CalculerDistancesLignesModalMGO(J, K1, CentreGraviteHauteurStr)
+                        distancedepart = CalculerDistancesLignesModalMGO(J, K1, IdenClasse)
                         distancedeplacement = Math.Min(distancedeplacement, distancedepart)
                         If distancedeplacement = distancedepart Then
                             hdepartstr = J
@@ -138,7 +135,7 @@ Partial Module MULTIV_MGO
                     For K1 As Long = 1 To ordrejtstr
                         If J = OrdreOrigine(K1) Then GoTo suiteboucle3
                     Next
-                    distancedepart = CalculerDistancesLignesModalMGO(hdepartmod, J, CentreGraviteHauteurStr)
+                    distancedepart = CalculerDistancesLignesModalMGO(hdepartmod, J, IdenClasse)
 
                     distancedeplacement = Math.Min(distancedeplacement, distancedepart)
                     If distancedeplacement = distancedepart Then
@@ -158,18 +155,18 @@ AddColor:
                 ' A single row skips the ordering, so OrdreOrigine is not filled and row 1 is read
                 ' directly. Here ordrejtmod + ordretotstr equals J + ordretotstr.
                 If ordrejtmod = 1 Then
-                    CentreGraviteHauteurStrTriee(ordrejtmod + ordretotstr) = CentreGraviteHauteurStr(1)
-                    CentreGraviteHauteurModTriee(ordrejtmod + ordretotstr) = CentreGraviteHauteurMod(1)
+                    IdenTries(ordrejtmod + ordretotstr) = IdenClasse(1)
+                    NnomsTries(ordrejtmod + ordretotstr) = NnomsClasse(1)
                 Else
-                    CentreGraviteHauteurStrTriee(J + ordretotstr) = CentreGraviteHauteurStr(OrdreOrigine(J))
-                    CentreGraviteHauteurModTriee(J + ordretotstr) = CentreGraviteHauteurMod(OrdreOrigine(J))
+                    IdenTries(J + ordretotstr) = IdenClasse(OrdreOrigine(J))
+                    NnomsTries(J + ordretotstr) = NnomsClasse(OrdreOrigine(J))
                 End If
 
                 For I As Long = 1 To NumVarMGO
                     If ordrejtmod = 1 Then
-                        HauteurCarreMatMGOInterTriee(ordrejtmod + ordretotstr, I) = HauteurCarreMatMGOInter(1, I)
+                        MatTriee(ordrejtmod + ordretotstr, I) = MatClasse(1, I)
                     Else
-                        HauteurCarreMatMGOInterTriee(J + ordretotstr, I) = HauteurCarreMatMGOInter(OrdreOrigine(J), I)
+                        MatTriee(J + ordretotstr, I) = MatClasse(OrdreOrigine(J), I)
                     End If
 
                 Next
@@ -187,10 +184,10 @@ AddColor:
             ' This copy reads positions 1 to NumLignesMGO, so the classes in
             ' ModalitesTrieesMGO(1..) are expected to cover every row exactly once.
             ' HauteurCarreMGO is not reordered here.
-            IdenMGO(J) = CentreGraviteHauteurStrTriee(J)
-            NnomsMGO(J) = CentreGraviteHauteurModTriee(J)
+            IdenMGO(J) = IdenTries(J)
+            NnomsMGO(J) = NnomsTries(J)
             For I As Long = 1 To NumVarMGO
-                MatInitialeMGO(J, I) = HauteurCarreMatMGOInterTriee(J, I)
+                MatInitialeMGO(J, I) = MatTriee(J, I)
             Next
         Next
         ReCalculerReAfficherMGO()
@@ -252,35 +249,35 @@ AddColor:
     ''' </summary>
     Public Sub CreerJournalMGO(ByVal DossierElementsMGO As String, ByVal DateHeure As String)
         If DateHeure = "" Then DateHeure = CStr(Now)
-        Dim NomFichier As String
+        Dim ListeNoms As String
         Dim EnTeteJournal As String
         EnTeteJournal = "Journal des actions sur la matrice graphique ordonnable en date du " + DateHeure + vbCrLf + vbCrLf
         EnTeteJournal = EnTeteJournal + "Data" + vbCrLf
         EnTeteJournal = EnTeteJournal + FichierStat + vbCrLf + vbCrLf
-        NomFichier = ""
+        ListeNoms = ""
         For Each Nomchamp As Object In FICHIER_UTILITAIRES.Fform1.CheckedListBox1.CheckedItems
             ' Each name is followed by "*", the last one included.
-            NomFichier = NomFichier + Nomchamp + "*"
+            ListeNoms = ListeNoms + Nomchamp + "*"
         Next
         EnTeteJournal = EnTeteJournal + "ColsMgo" + vbCrLf
-        EnTeteJournal = EnTeteJournal + NomFichier + vbCrLf + vbCrLf
+        EnTeteJournal = EnTeteJournal + ListeNoms + vbCrLf + vbCrLf
 
         'on trie par ordre alphabétique des identifiants pour la suite..
-        Dim ModTriees(NumLignesMGO) As String
+        Dim IdenTries(NumLignesMGO) As String
         For I As Long = 1 To NumLignesMGO
-            ModTriees(I) = IdenMGO(I)
+            IdenTries(I) = IdenMGO(I)
         Next
         ' Index 0 stays Nothing, and the default comparer sorts Nothing before any string, so it
         ' stays at 0 and the sorted identifiers fill 1 to NumLignesMGO. The string order is
         ' culture-sensitive.
-        Array.Sort(ModTriees)
-        NomFichier = ""
+        Array.Sort(IdenTries)
+        ListeNoms = ""
         For I As Long = 1 To NumLignesMGO
-            NomFichier = NomFichier + ModTriees(I) + "*"
+            ListeNoms = ListeNoms + IdenTries(I) + "*"
         Next
 
         EnTeteJournal = EnTeteJournal + "LigsMgo" + vbCrLf
-        EnTeteJournal = EnTeteJournal + NomFichier + vbCrLf + vbCrLf
+        EnTeteJournal = EnTeteJournal + ListeNoms + vbCrLf + vbCrLf
 
         Dim TexteJournal1 As String
         ' The body is the text accumulated in TexteJournal, placed between the header and the
