@@ -18,7 +18,7 @@ Partial Module MULTIV_MGO
     '"  4.1.1      02/04/24   Création                                         "
     '"''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Public Sub RejouerJournal()
-        Dim NumDetail As String, TEXTESTAT As String
+        Dim LigneDetail As String, TEXTESTAT As String
 
         Dim T1 As String = RechercheResource("R551") 'Sélectionner un fichier journal
         Dim T2 As String = RechercheResource("R970") 'Votre fichier ne semble pas un fichier journal
@@ -79,10 +79,10 @@ SelectFichier:
         End If
 
         'Sauvegarde etat sonore
-        Dim NoSon As Boolean = FormMGO.CheckBox1.Checked
+        Dim SonActive As Boolean = FormMGO.CheckBox1.Checked
 
         ' Sound is forced on only for the opening sound, then turned off so the replayed button
-        ' clicks stay silent. NoSon restores the user's setting at the exit label.
+        ' clicks stay silent. SonActive restores the user's setting at the exit label.
         FormMGO.CheckBox1.Checked = True
 
         JouerSonMGO("Journal_MGO-Ouvrir")
@@ -141,9 +141,9 @@ SelectFichier:
                         NumInstruction += 1
                         TEXTESTAT = st.readline
                         TexteJournal += TEXTESTAT
-                        Dim CouleurSelect As String = TEXTESTAT
+                        Dim PermuterParCouleurs As String = TEXTESTAT
 
-                        If CouleurSelect = "OUI" Then
+                        If PermuterParCouleurs = "OUI" Then
                             FormMGO.CheckBox3.Checked = True
                         Else
                             FormMGO.CheckBox3.Checked = False
@@ -161,20 +161,20 @@ SelectFichier:
                         NumInstruction += 1
                         TEXTESTAT = st.readline
                         TexteJournal += TEXTESTAT
-                        NumDetail = TEXTESTAT
+                        LigneDetail = TEXTESTAT
                         ' "-1" clears the legend selection. Any other value must be a valid
                         ' integer index of ListBox1, otherwise the exception goes to the Catch
                         ' below.
-                        If NumDetail = "-1" Then 'cliquer sur ne pas colorier est masquer la barre histobarres
+                        If LigneDetail = "-1" Then 'cliquer sur ne pas colorier est masquer la barre histobarres
                             FormMGO.ListBox1.ClearSelected()
                             FormMGO.Button21.Hide()
                         Else
-                            FormMGO.ListBox1.SetSelected(CInt(NumDetail), True)
+                            FormMGO.ListBox1.SetSelected(CInt(LigneDetail), True)
                         End If
 
                     Case "LIGSMGO" '--- LIGSMGO
-                        NumDetail = st.readline
-                        TexteJournal += NumDetail
+                        LigneDetail = st.readline
+                        TexteJournal += LigneDetail
                         Dim Ids() As String
                         ' Slot 0 stays Nothing and Array.Sort puts nulls first, so after sorting
                         ' the identifiers sit in 1 to NumLignesMGO. With identifiers B and A the
@@ -190,7 +190,7 @@ SelectFichier:
                             TEXTESTAT += Ids(i) + "*"
                         Next
 
-                        If NumDetail <> TEXTESTAT Then
+                        If LigneDetail <> TEXTESTAT Then
                             TEXTESTAT = RechercheResource("R976") + vbCrLf & vbCrLf 'Les variables du fichier ont changé
                             TEXTESTAT += RechercheResource("R977")   ' "Arrêt du macro"
                             MsgBox(TEXTESTAT, MsgBoxStyle.Exclamation, "Rennodex")
@@ -200,8 +200,8 @@ SelectFichier:
                         End If
 
                     Case "COLSMGO" '--- COLSMGO
-                        NumDetail = st.readline
-                        TexteJournal += NumDetail
+                        LigneDetail = st.readline
+                        TexteJournal += LigneDetail
                         Dim ListeColonnes As String = ""
                         ' Checked columns are joined with "*" in CheckedItems order, so the same
                         ' columns in another order also stop the replay.
@@ -209,7 +209,7 @@ SelectFichier:
                             ListeColonnes = ListeColonnes + itemChecked + "*"
                         Next
 
-                        If NumDetail <> ListeColonnes Then
+                        If LigneDetail <> ListeColonnes Then
                             TEXTESTAT = RechercheResource("R978") + vbCrLf & vbCrLf 'Les colonnes du fichier ont changé
                             TEXTESTAT += RechercheResource("R977")   ' "Arrêt du macro"
                             MsgBox(TEXTESTAT, MsgBoxStyle.Exclamation, "Rennodex")
@@ -220,10 +220,10 @@ SelectFichier:
                         NumInstruction += 1
                         TEXTESTAT = st.readline
                         TexteJournal += TEXTESTAT
-                        NumDetail = TEXTESTAT
+                        LigneDetail = TEXTESTAT
 
                         ' Exact, case-sensitive comparison with the current data file name.
-                        If NumDetail <> FichierStat Then
+                        If LigneDetail <> FichierStat Then
                             TEXTESTAT = RechercheResource("R979") + vbCrLf & TEXTESTAT + vbCrLf & vbCrLf 'Le système a été conçu pour ce fichier
                             TEXTESTAT += RechercheResource("R980") + vbCrLf & FichierStat + vbCrLf & vbCrLf 'Vous avez sélectionnez ce fichier
                             TEXTESTAT += RechercheResource("R977")   ' "Arrêt du macro"
@@ -322,7 +322,7 @@ SortieJournal:
 
             MasquerPatienterMGO() 'Rejeu du fichier journal
 
-            FormMGO.CheckBox1.Checked = NoSon
+            FormMGO.CheckBox1.Checked = SonActive
 
         Catch ex As Exception
             ' Parsing errors such as CInt on text, or an out-of-range list index, end up here.
@@ -448,16 +448,8 @@ SortieJournal:
     ' OU REMPLACEES (QUAND IL Y A REMPLACEMENT, C'EST COMME SI ON RAJOUTAIT UNE 
     ' LIGNE. C'EST POUR CELA QUE L'ON TESTE TYPETRAITEMENT="")
     Public Sub JointureIdenCouleursIdenCouleursClassesMGO()
-        Dim Reponse As String
-
         ' Both arrays must hold rows 1 to NumLignesMGO with columns 1 to 3.
         For Ligne As Long = 1 To NumLignesMGO
-            Reponse = IdenCouleursMGO(Ligne, 1)
-            For I As Long = 1 To NumLignesMGO
-                If Reponse = IdenCouleurClasse(Ligne, 1) Then
-                    Exit For
-                End If
-            Next
             ' Je mets dans ce nouveau tableau bidimensionnel ce qu'il y avait
             ' dans IDENCOULEURSMGO, idem pour couleur et classe
             IdenCouleurClasse(Ligne, 1) = IdenCouleursMGO(Ligne, 1)
