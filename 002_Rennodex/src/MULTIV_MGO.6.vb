@@ -21,16 +21,16 @@ Partial Module MULTIV_MGO
     ''' does nothing.
     ''' </summary>
     Private Sub CliquerSurBoutonRadioMGO(ByVal Parm3 As String)
-        Dim NumResource As Long
+        Dim NumBoutonRadio As Long
 
         ' Val reads the leading number and ignores the rest, and text with no number gives 0. CLng
         ' then rounds: "12abc" gives 12, and "2.6" gives 3.
-        NumResource = CLng(Val(Parm3))
-        If NumResource <= 0 Then
+        NumBoutonRadio = CLng(Val(Parm3))
+        If NumBoutonRadio <= 0 Then
             Exit Sub
         End If
         ' A number with no matching Case falls through and leaves every button as it was.
-        Select Case NumResource
+        Select Case NumBoutonRadio
             Case 1
                 FormMGO.RadioButton1.Checked = True
 
