@@ -18,7 +18,6 @@ Partial Module MULTIV_MGO
         IndexColonneTransfertSelect = 0
         ReCalculerReAfficherMGO()
         FormMGO.Button1.Hide()
-        FormMGO.Button1.Hide()
         FormMGO.Button2.Hide()
         FormMGO.Button11.Hide()
         FormMGO.Label1.Text = ""

@@ -8,7 +8,7 @@ Imports System.Runtime.CompilerServices
 Partial Module MULTIV_MGO
 
     Public Sub DimensionnerFenetrePetiteMGO()
-        Dim xx, yy As Integer
+        Dim yy As Integer
 
         ' Si la carte n'existe pas encore, la tracer pour l'écran
         If IsNothing(BitmapMGO) Then
