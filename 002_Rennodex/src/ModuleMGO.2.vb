@@ -12,7 +12,7 @@ Partial Module MULTIV_MGO
 
         Dim Ligne, Colonne As Long
         Dim CurrentRectangle As Rectangle
-        Dim x As Integer
+        Dim DecalageY As Integer
 
         Dim Libelle, FichierBitmap As String
         Dim CurrentSize
@@ -80,9 +80,9 @@ Partial Module MULTIV_MGO
         ' leaves it at 0.
         Select Case HauteurCelluleMGO
             Case 10
-                x = 60
+                DecalageY = 60
             Case 20
-                x = 40
+                DecalageY = 40
         End Select
 
         For ligne = 1 To NumLignesMGO
@@ -91,7 +91,7 @@ Partial Module MULTIV_MGO
             ' Comparing a string with Nothing also matches an empty string, so a blank colour name
             ' falls back to black.
             If Libelle = Nothing Then Libelle = "Black"
-            NomCouleur = Libelle.ToString
+            NomCouleur = Libelle
 
             If FormMGO.CheckBox4.Checked Then
                 ' Each label is drawn twice at the same spot, underlined in white, then plainly in
@@ -123,7 +123,7 @@ Partial Module MULTIV_MGO
                 CurrentRectangle.X = (colonne * LargeurCelluleMGO) + MaxLongueurIdenNomsMGO
                 CurrentRectangle.Width = LargeurCelluleMGO - 1
                 ' Example for height 10, row 1: 1*12+60-5 = 67, so the cell spans 67 to 77.
-                CurrentRectangle.Y = ligne * (HauteurCelluleMGO + 2) + x - 5
+                CurrentRectangle.Y = ligne * (HauteurCelluleMGO + 2) + DecalageY - 5
                 CurrentRectangle.Height = HauteurCelluleMGO
                 ' Fills are layered: plain background, then Gainsboro for selected rows and
                 ' columns, then DarkGray for the transfer target, each covering the one before.
@@ -170,7 +170,7 @@ Partial Module MULTIV_MGO
 
                 CurrentRectangle.X = (colonne * LargeurCelluleMGO) + MaxLongueurIdenNomsMGO
                 CurrentRectangle.Width = LargeurCelluleMGO - 1
-                CurrentRectangle.Y = ligne * (HauteurCelluleMGO + 2) + x - 5
+                CurrentRectangle.Y = ligne * (HauteurCelluleMGO + 2) + DecalageY - 5
                 CurrentRectangle.Height = HauteurCelluleMGO
                 ' The stored rectangle is the whole cell, not the bar.
                 PileCarresMGO(ligne, colonne) = CurrentRectangle
@@ -368,11 +368,7 @@ Termine:
         FormMGO.Label1.Text = ""
         FormMGO.Button1.Hide()
         FormMGO.Button2.Hide()
-        Ok = False
-        If UndoAnnulerAction() = True Then
-
-
-        End If
+        UndoAnnulerAction()
 
     End Sub
 
@@ -413,7 +409,7 @@ Termine:
         Dim IndexLignesSelection As Long()
         Dim Ok As Boolean
         Dim MatriceRecup As Double(,)
-        Dim LigneCoursante, LigneRecup, Colonne, ColonnePointeur As Long
+        Dim LigneCoursante, LigneRecup, Colonne, LignePointeur As Long
         Dim IdenligneRecup, NnomsligneRecup As String()
 
         nLignes = NumLignesMGO
@@ -479,9 +475,9 @@ Termine:
 
             LigneRecup = LignesPas(LigneCourante)
             Ok = False
-            For ColonnePointeur = 1 To IndexDernierElement
-                If LigneRecup = IndexLignesSelection(ColonnePointeur) Then Ok = True
-            Next ColonnePointeur
+            For LignePointeur = 1 To IndexDernierElement
+                If LigneRecup = IndexLignesSelection(LignePointeur) Then Ok = True
+            Next LignePointeur
             If Ok = False Then NouvellesLignes(IndexNouvelleCarte) = LigneRecup
         Next LigneCourante
 
@@ -529,11 +525,7 @@ Termine:
         FormMGO.Label1.Text = ""
         FormMGO.Button1.Hide()
         FormMGO.Button2.Hide()
-        Ok = False
-        If UndoAnnulerAction() = True Then
-
-
-        End If
+        UndoAnnulerAction()
 
     End Sub
 
