@@ -106,7 +106,7 @@ Partial Public Class FormMGO
     ' Permutation of the rows (matrix, PictureBox1) or columns (their names, PictureBox2) picked:
     ' a first click selects, a shift-click extends the block, another click picks the place
     ' (PermuterLignes / PermuterColonnes); Button1 permutes, Button2 cancels the selection.
-    Private Sub PictureBox1_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseClick, PictureBox2.MouseClick
+    Private Sub LignesOuColonnes_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseClick, PictureBox2.MouseClick
         Dim Ligne, Colonne As Long
         If sender Is PictureBox2 Then
             RechercheIndexMGO(New PointF(e.X, PileCarresMGO(1, 1).Y + 1), Ligne, Colonne)
