@@ -464,8 +464,8 @@ Suiv:
         Dim ValeurX As Double
         Dim ValeurY As Double
         Dim UnitePoint As PointF
-        Dim UIden0 As String
-        Dim VarV1 As String
+        Dim IdenUnite As String
+        Dim CouleurLasso As String
         Dim Trouv As Boolean
         Dim UniteCopie As String
 
@@ -497,8 +497,8 @@ Suiv:
             If RegionSelection.IsVisible(UnitePoint) = True Then
 
                 Trouv = True
-                UIden0 = IdenExplo(i)
-                VarV1 = RenvoyerRangCouleursExploSelectionLasso()
+                IdenUnite = IdenExplo(i)
+                CouleurLasso = RenvoyerRangCouleursExploSelectionLasso()
                 UniteCopie = CopieTabloStat(i)
 
                 ' A unit inside the lasso is dropped only if a Panel44 control named like its
@@ -515,7 +515,7 @@ Suiv:
 
                 If Trouv = True Then
                     'Modification de la variable
-                    MettreAJourVariableExplo(UIden0, VarV1)
+                    MettreAJourVariableExplo(IdenUnite, CouleurLasso)
                 End If
             End If
 Suiv4:
