@@ -273,7 +273,7 @@ Partial Module EXPLO
     Public Sub DiagTriExploListerVariable()
 
         Dim i As Int64
-        Dim NomReduit As String
+        Dim NomMajuscules As String
         Dim NomEntier As String
         Dim NumVar As Int64
 
@@ -283,11 +283,11 @@ Partial Module EXPLO
         NumVar = 0
         For i = 1 To NumVarStat
             NomEntier = NomVarStat(CInt(i))
-            NomReduit = UCase(NomEntier)
+            NomMajuscules = UCase(NomEntier)
             ' InStr is 1-based, so a position of Len-2 means the first "_N_" forms the last three
             ' characters, and such variables are left out. Example: "POP_N_" has length 6 and
             ' "_N_" at 4.
-            If InStr(1, NomReduit, "_N_") <> Len(NomEntier) - 2 Then
+            If InStr(1, NomMajuscules, "_N_") <> Len(NomEntier) - 2 Then
                 Form4.ListBox1.Items.Add(NomVarStatSansType(CInt(i)))
                 Form4.ListBox2.Items.Add(NomVarStatSansType(CInt(i)))
                 Form4.ListBox3.Items.Add(NomVarStatSansType(CInt(i)))
@@ -343,7 +343,6 @@ Partial Module EXPLO
         resu = dblBase + ((VariableX - dblBase) / 2)
         resu = resu * 2.78
         resu = resu + 15
-        resu = resu
 
         ' A fraction of exactly .5 rounds down, anything above rounds up.
         If resu - VB.Int(resu) <= 0.5 Then
