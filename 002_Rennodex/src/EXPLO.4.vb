@@ -15,11 +15,11 @@ Partial Module EXPLO
 
         Dim NumVarStat1, NumVarStat2, NumVarStat3 As Long
         Dim NB_Case As Long
-        Dim PasGrille As Double
+        Dim EtendueZoom As Double
         Dim i As Long
         Dim Rapport As Double
-        Dim PosRect As Double
-        Dim PosFASTE As Long
+        Dim PasGraduation As Double
+        Dim PosGraduation As Long
         Dim StartX, StartY, StartZ, EndX, EndY, EndZ As Double
         Dim StartClientX, StartClientY, EndClientX, EndClientY As Long
         Dim SommetClientX, SommetClientY As Long
@@ -256,20 +256,20 @@ Partial Module EXPLO
         AffichageDiagTriExplo.RotateTransform(60)
 
         'Dessin de la grille de repère
-        PosRect = (XtriangleMax - XtriangleMin) / 10
+        PasGraduation = (XtriangleMax - XtriangleMin) / 10
 
-        For PosFASTE = 0 To 100 Step 10
+        For PosGraduation = 0 To 100 Step 10
 
             'X Triangle
-            StartX = PosFASTE
+            StartX = PosGraduation
             StartY = 0
-            StartZ = 100 - PosFASTE
+            StartZ = 100 - PosGraduation
 
             StartClientX = DiagTriExploCoordXTriangle(StartX, StartZ)
             StartClientY = DiagTriExploCoordYTriangle(StartY)
 
-            EndX = PosFASTE - 100
-            EndY = PosFASTE
+            EndX = PosGraduation - 100
+            EndY = PosGraduation
             EndZ = 0
 
             EndClientX = DiagTriExploCoordXTriangle(EndX, EndZ)
@@ -277,7 +277,7 @@ Partial Module EXPLO
 
             If Form4.CheckBox1.Checked = True Then
                 ' Lines at 0 and 100 would lie on the triangle sides that are already drawn.
-                If PosFASTE <> 0 And PosFASTE <> 100 Then
+                If PosGraduation <> 0 And PosGraduation <> 100 Then
                     AffichageDiagTriExplo.DrawLine(StylePen, StartClientX, StartClientY, EndClientX, EndClientY)
                 End If
             End If
@@ -286,21 +286,21 @@ Partial Module EXPLO
             AffichageDiagTriExplo.DrawLine(StylePen, EndClientX, EndClientY, EndClientX - 2, EndClientY - 5)
 
             'Texte des graduations
-            StartChaine = Math.Round(ZtriangleMax - PosRect * (PosFASTE / 10), 1).ToString()
+            StartChaine = Math.Round(ZtriangleMax - PasGraduation * (PosGraduation / 10), 1).ToString()
             LargeurLabel = AffichageDiagTriExplo.MeasureString(StartChaine, font1, TailleTexte).Width
 
             AffichageDiagTriExplo.DrawString(StartChaine, font2, StyleBrush, EndClientX - LargeurLabel + 6, EndClientY - 15)
 
             ' Y Triangle
-            StartX = PosFASTE
-            StartY = 100 - PosFASTE
+            StartX = PosGraduation
+            StartY = 100 - PosGraduation
             StartZ = 0
 
             SommetClientX = DiagTriExploCoordXTriangle(StartX, StartZ)
             SommetClientY = DiagTriExploCoordYTriangle(StartY)
 
             If Form4.CheckBox1.Checked = True Then
-                If PosFASTE <> 0 And PosFASTE <> 100 Then
+                If PosGraduation <> 0 And PosGraduation <> 100 Then
                     AffichageDiagTriExplo.DrawLine(StylePen, StartClientX, StartClientY, SommetClientX, SommetClientY)
                 End If
             End If
@@ -309,19 +309,19 @@ Partial Module EXPLO
             AffichageDiagTriExplo.DrawLine(StylePen, StartClientX, StartClientY, StartClientX - 2, StartClientY + 3)
 
             'Texte des graduations
-            StartChaine = Math.Round(XtriangleMin + PosRect * (PosFASTE / 10), 1).ToString()
+            StartChaine = Math.Round(XtriangleMin + PasGraduation * (PosGraduation / 10), 1).ToString()
             AffichageDiagTriExplo.DrawString(StartChaine, font2, StyleBrush, StartClientX - 8, StartClientY + 4)
 
             'Z Triangle
             StartX = 0
-            StartY = 100 - PosFASTE
-            StartZ = PosFASTE
+            StartY = 100 - PosGraduation
+            StartZ = PosGraduation
 
             EndClientX = DiagTriExploCoordXTriangle(StartX, StartZ)
             EndClientY = DiagTriExploCoordYTriangle(StartY)
 
             If Form4.CheckBox1.Checked = True Then
-                If PosFASTE <> 0 And PosFASTE <> 100 Then
+                If PosGraduation <> 0 And PosGraduation <> 100 Then
                     AffichageDiagTriExplo.DrawLine(StylePen, SommetClientX, SommetClientY, EndClientX, EndClientY)
                 End If
             End If
@@ -329,20 +329,20 @@ Partial Module EXPLO
             AffichageDiagTriExplo.DrawLine(StylePen, SommetClientX, SommetClientY, SommetClientX + 3, EndClientY)
 
             'Texte des graduations
-            StartChaine = Math.Round(100 - (ZtriangleMin + XtriangleMax - PosRect * ((100 - PosFASTE) / 10)), 1).ToString()
+            StartChaine = Math.Round(100 - (ZtriangleMin + XtriangleMax - PasGraduation * ((100 - PosGraduation) / 10)), 1).ToString()
             AffichageDiagTriExplo.DrawString(StartChaine, font2, StyleBrush, SommetClientX + 4, EndClientY - 5)
 
         Next
 
         RectClient = New System.Drawing.Rectangle
-        Dim SBrush100_100_100 = New SolidBrush(Color.Black)
+        Dim PinceauPoint = New SolidBrush(Color.Black)
 
         ' The zoom routine refuses two clicks that give the same integer X, which keeps this span
         ' from being zero when it is set there.
-        PasGrille = XtriangleMax - XtriangleMin
+        EtendueZoom = XtriangleMax - XtriangleMin
 
         ' This equals 100 / span. The full triangle gives 1, and a zoom 40 wide gives 2.5.
-        Rapport = (100 - PasGrille) / PasGrille
+        Rapport = (100 - EtendueZoom) / EtendueZoom
         Rapport += 1
 
         'Préparation des couleurs selon le type de carte en cours
@@ -398,12 +398,12 @@ Partial Module EXPLO
                         RectClient.X = CoordonneeX - RectClient.Width / 2
                         RectClient.Y = CoordonneeY - RectClient.Height / 2
 
-                        JointureCouleursGraphiqueAvecCouleursCarteChoro(IdenDiagTri(kk), SBrush100_100_100)
+                        JointureCouleursGraphiqueAvecCouleursCarteChoro(IdenDiagTri(kk), PinceauPoint)
 
                         ' White means the area has no map colour, so it is left out rather than
                         ' drawn invisibly.
-                        If SBrush100_100_100.Color <> Color.White Then
-                            AffichageDiagTriExplo.FillRectangle(SBrush100_100_100, RectClient)
+                        If PinceauPoint.Color <> Color.White Then
+                            AffichageDiagTriExplo.FillRectangle(PinceauPoint, RectClient)
                         End If
 
                     End If
@@ -435,7 +435,7 @@ Partial Module EXPLO
     ''' </summary>
     Public Sub DiagTriExploRechercherPointsDansRegionPartition(RegionSelection As Region, Couleur As String)
 
-        Dim PasGrille As Double
+        Dim EtendueZoom As Double
         Dim i As Long
         Dim Rapport As Double
         Dim X, Y, Z As Double
@@ -443,9 +443,9 @@ Partial Module EXPLO
         Dim PointCarreCouleurIndiv As PointF
         Dim X2, Y2 As Double
 
-        PasGrille = XtriangleMax - XtriangleMin
+        EtendueZoom = XtriangleMax - XtriangleMin
 
-        Rapport = (100 - PasGrille) / PasGrille
+        Rapport = (100 - EtendueZoom) / EtendueZoom
         Rapport += 1
 
         For i = 1 To UBound(TabloStat)
