@@ -38,8 +38,6 @@ Partial Module EXPLO
         Dim rectangle1 As Rectangle
         Dim kk As Long
 
-        Dim ValeurStat1, ValeurStat2, ValeurStat3 As Double
-
         Dim CoordonneeX As Double
         Dim CoordonneeY As Double
         Dim LargeurLabel As Long
@@ -84,11 +82,7 @@ Partial Module EXPLO
                 TabloStat(i).ValeurStat(NumVarSelectCouleur) = StringManquant
             Else
 
-                ValeurStat1 = Val1
-                ValeurStat2 = Val2
-                ValeurStat3 = Val3
-
-                Rapport = ValeurStat1 + ValeurStat2 + ValeurStat3
+                Rapport = Val1 + Val2 + Val3
 
                 ' A zero sum has no defined shares and is marked missing instead of dividing by
                 ' zero.
@@ -96,9 +90,9 @@ Partial Module EXPLO
 
                     ' For example, values 20, 30 and 50 give shares 20, 30 and 50, which always
                     ' sum to 100.
-                    X_DiagTri(i) = (ValeurStat1 / Rapport) * 100
-                    Y_DiagTri(i) = (ValeurStat2 / Rapport) * 100
-                    Z_DiagTri(i) = (ValeurStat3 / Rapport) * 100
+                    X_DiagTri(i) = (Val1 / Rapport) * 100
+                    Y_DiagTri(i) = (Val2 / Rapport) * 100
+                    Z_DiagTri(i) = (Val3 / Rapport) * 100
 
                 Else
 
@@ -238,7 +232,6 @@ Partial Module EXPLO
         '   => intitulé de la variable 2
         StartChaine = Form4.ListBox2.SelectedItem
         StartChaine = "Y : " & StartChaine
-        LargeurLabel = RectPolice.Width
         ' Rotations add to the current transform, so this label is drawn turned by 60 degrees.
         AffichageDiagTriExplo.RotateTransform(60)
         AffichageDiagTriExplo.DrawString(StartChaine, font1, StyleBrush, 170, -180)
@@ -246,7 +239,6 @@ Partial Module EXPLO
         '   => intitulé de la variable 3
         StartChaine = Form4.ListBox3.SelectedItem
         StartChaine = "Z : " & StartChaine
-        LargeurLabel = RectPolice.Width
         AffichageDiagTriExplo.RotateTransform(0)
         ' With the earlier +60 degrees, the total rotation is now -60 degrees.
         AffichageDiagTriExplo.RotateTransform(-120)
