@@ -13,12 +13,12 @@ Partial Module EXPLO
         Dim PositionQ As Long, PositionR As Long, PositionN As Long
         Dim NumVarMultiplesNominales As Long
         Dim NumVarModalitesCarto As Long
-        Dim NumVariableStat As Long
+        Dim NbUnites As Long
         Dim NumVariable As Long
         Dim NumVarCroise As Long
-        Dim TexteDebut As String, TexteCroisement As String, VarCroisement As String
-        Dim TexteFin As String, TexteError As String
-        Dim TexteTotalL As String, TexteTotalC As String, TexteCalcul As String
+        Dim TitreEffectifs As String, TitreMoyennes As String, TitreEcartTypes As String
+        Dim TitreMinimums As String, TitreMaximums As String
+        Dim TitreCoeffVariation As String, TitreEcartsMoyennes As String, TitreEcartsRelatifs As String
         Dim InformationsSupplementaires As String, MoyenneConditionnelle As String, TexteCriteresCalcul As String
         Dim NbValPleines As Long, Nblig As Long
         Dim LgNumLeg As Integer, LgMot As Integer
@@ -30,7 +30,7 @@ Partial Module EXPLO
         Dim TexteEnTete As String
         Dim EspaceLg As Integer
         Dim ChPourcent As String
-        Dim PourcentageEffectifs As Double
+        Dim EcartRelatif As Double
         Dim OrdreOrigine(0) As Long
         Dim ModalitesVariableReference(0) As String
         OrdreOrigine(0) = 0
@@ -38,7 +38,7 @@ Partial Module EXPLO
         VarZoneComboSelectionnee = CStr(Fform1.ListBox1.SelectedItem)
         ' Upper-casing both sides makes the binary InStr comparison case-insensitive.
         VarZoneComboSelectionnee = UCase(VarZoneComboSelectionnee)
-        Dim EffectifCroises(,) As Double, Moyennes(,) As Double, Eff(,) As Double, EcartTypes(,) As Double
+        Dim ValeursCroisees(,) As Double, Moyennes(,) As Double, Eff(,) As Double, EcartTypes(,) As Double
         Dim EcartsMoyennes(,) As Double, Minimums(,) As Double, Maximums(,) As Double, CoeffVariation(,) As Double
         Dim ModaliteActiveC() As Boolean
         Dim NbClassesActives() As Long
@@ -75,17 +75,17 @@ Partial Module EXPLO
 
         NumVarModalitesCarto = NumVarMultiplesNominales
         ' The rows of TabloStat are read from 1 to UBound; row 0 is never read.
-        NumVariableStat = UBound(TabloStat)
+        NbUnites = UBound(TabloStat)
         '----------------------------------------------------------------------------------------------------------
         'CONSTITUE LA TABLE DES VALEURS
         '----------------------------------------------------------------------------------------------------------
-        ReDim EffectifCroises(NumVariableStat, NumVarModalitesCarto)
-        For J = 1 To NumVariableStat
+        ReDim ValeursCroisees(NbUnites, NumVarModalitesCarto)
+        For J = 1 To NbUnites
             For I = 1 To NumVarModalitesCarto
                 NumVariable = OrdreOrigine(I)
                 ' Val reads a leading number with '.' as the decimal sign whatever the
                 ' culture; it returns 0 for empty or non-numeric text.
-                EffectifCroises(J, I) = Val(TabloStat(J).ValeurStat(NumVariable))
+                ValeursCroisees(J, I) = Val(TabloStat(J).ValeurStat(NumVariable))
             Next I
         Next J
         'LA DERNIERE VARIABLE EST LA VARIABLE DE CROISEMENT
@@ -104,14 +104,14 @@ Partial Module EXPLO
         ReDim CoeffVariation(NumVarModalitesCarto, 139)
         ReDim ModaliteActiveC(139)
 
-        TexteDebut = ""
-        TexteCroisement = ""
-        VarCroisement = ""
-        TexteFin = ""
-        TexteError = ""
-        TexteTotalL = ""
-        TexteTotalC = ""
-        TexteCalcul = ""
+        TitreEffectifs = ""
+        TitreMoyennes = ""
+        TitreEcartTypes = ""
+        TitreMinimums = ""
+        TitreMaximums = ""
+        TitreCoeffVariation = ""
+        TitreEcartsMoyennes = ""
+        TitreEcartsRelatifs = ""
         InformationsSupplementaires = ""
         MoyenneConditionnelle = ""
         TexteCriteresCalcul = ""
@@ -121,29 +121,27 @@ Partial Module EXPLO
         Texte = Texte & _initialisations.RechercheResource("R042") & Str(NbValPleines) _
             & " " & _initialisations.RechercheResource("R043") & Mid(Str(Nblig), 2) & Chr(13) & Chr(10)
         '----------------------------------------------------------------------------------------------------------------------------
-        TexteDebut = _initialisations.RechercheResource("R045")
-        TexteCroisement = _initialisations.RechercheResource("R046")
-        VarCroisement = _initialisations.RechercheResource("R047")
-        TexteFin = _initialisations.RechercheResource("R048")
-        TexteError = _initialisations.RechercheResource("R049")
-        TexteTotalL = _initialisations.RechercheResource("R050")
-        TexteTotalC = _initialisations.RechercheResource("R051")
-        TexteCalcul = _initialisations.RechercheResource("R052")
+        TitreEffectifs = _initialisations.RechercheResource("R045")
+        TitreMoyennes = _initialisations.RechercheResource("R046")
+        TitreEcartTypes = _initialisations.RechercheResource("R047")
+        TitreMinimums = _initialisations.RechercheResource("R048")
+        TitreMaximums = _initialisations.RechercheResource("R049")
+        TitreCoeffVariation = _initialisations.RechercheResource("R050")
+        TitreEcartsMoyennes = _initialisations.RechercheResource("R051")
+        TitreEcartsRelatifs = _initialisations.RechercheResource("R052")
         InformationsSupplementaires = _initialisations.RechercheResource("R053")
         MoyenneConditionnelle = "     " & _initialisations.RechercheResource("R054")
         TexteCriteresCalcul = "     " & _initialisations.RechercheResource("R055")
 
-        ' The numbers follow the order in which the sections are written, not the variable
-        ' names or resource codes. R048 (TexteFin) prints as section 2, R049 (TexteError) as
-        ' section 3, and R046 (TexteCroisement) as section 4.
-        TexteDebut = "1. " & TexteDebut
-        TexteCroisement = "4. " & TexteCroisement
-        VarCroisement = "5. " & VarCroisement
-        TexteFin = "2. " & TexteFin
-        TexteError = "3. " & TexteError
-        TexteTotalL = "6. " & TexteTotalL
-        TexteTotalC = "7. " & TexteTotalC
-        TexteCalcul = "8. " & TexteCalcul
+        ' The numbers follow the order in which the sections are written.
+        TitreEffectifs = "1. " & TitreEffectifs
+        TitreMoyennes = "4. " & TitreMoyennes
+        TitreEcartTypes = "5. " & TitreEcartTypes
+        TitreMinimums = "2. " & TitreMinimums
+        TitreMaximums = "3. " & TitreMaximums
+        TitreCoeffVariation = "6. " & TitreCoeffVariation
+        TitreEcartsMoyennes = "7. " & TitreEcartsMoyennes
+        TitreEcartsRelatifs = "8. " & TitreEcartsRelatifs
         InformationsSupplementaires = "9. " & InformationsSupplementaires
         ' Five spaces were already added when the resource was read, so these lines start with
         ' ten spaces.
@@ -171,8 +169,8 @@ Partial Module EXPLO
 
         'CALCUL DES MINIMUMS ET DES MAXIMUMS
         '----------------------------------------------------------------------------------------------------------
-        For J = 1 To NumVariableStat
-            ValCroise = EffectifCroises(J, NumVarCroise)
+        For J = 1 To NbUnites
+            ValCroise = ValeursCroisees(J, NumVarCroise)
             ' Rows whose class value is -1.0E+99 are treated as missing and skipped by every
             ' statistic.
             If ValCroise <> -1.0E+99 Then
@@ -181,7 +179,7 @@ Partial Module EXPLO
                 ' all-rows figures, and class numbers must stay within 0 to 138.
                 NumClasse = CLng(ValCroise)
                 For I = 1 To NumVarModalitesCarto
-                    ValCroise = EffectifCroises(J, I)
+                    ValCroise = ValeursCroisees(J, I)
                     If ValCroise <> -1.0E+99 Then
                         Minimums(I, 0) = System.Math.Min(ValCroise, Minimums(I, 0))
                         Maximums(I, 0) = System.Math.Max(ValCroise, Maximums(I, 0))
@@ -206,7 +204,7 @@ Partial Module EXPLO
         LgChPourcent = LgChPourcent + 4
         If LgChPourcent < 12 Then LgChPourcent = 12
 
-        Texte = TexteDebut & Chr(13) & Chr(10)
+        Texte = TitreEffectifs & Chr(13) & Chr(10)
         '-----------------------------------------------------------------------------------------------------------
         'EFFECTIFS
         '-----------------------------------------------------------------------------------------------------------
@@ -216,8 +214,8 @@ Partial Module EXPLO
             Next I
         Next J
 
-        For J = 1 To NumVariableStat
-            ValCroise = EffectifCroises(J, NumVarCroise)
+        For J = 1 To NbUnites
+            ValCroise = ValeursCroisees(J, NumVarCroise)
             If ValCroise <> -1.0E+99 Then
                 NumClasse = CLng(ValCroise)
                 For I = 1 To NumVarModalitesCarto
@@ -271,33 +269,33 @@ Partial Module EXPLO
         '-----------------------------------------------------------------------------------------------------------
         'MINIMUMS
         '-----------------------------------------------------------------------------------------------------------
-        Texte = Texte & Chr(13) & Chr(10) & TexteFin & Chr(13) & Chr(10)
+        Texte = Texte & Chr(13) & Chr(10) & TitreMinimums & Chr(13) & Chr(10)
         ExploEcrireEnTete(LgNumLeg, Texte, LgChPourcent, ModaliteActiveC)
         ExploEcrireValeurs(NumVarModalitesCarto, Texte, ModalitesVariableReference, Minimums, LgChPourcent, LgNumLeg, ModaliteActiveC)
 
         '-----------------------------------------------------------------------------------------------------------
         'MAXIMUMS
         '-----------------------------------------------------------------------------------------------------------
-        Texte = Texte & Chr(13) & Chr(10) & TexteError & Chr(13) & Chr(10)
+        Texte = Texte & Chr(13) & Chr(10) & TitreMaximums & Chr(13) & Chr(10)
         ExploEcrireEnTete(LgNumLeg, Texte, LgChPourcent, ModaliteActiveC)
         ExploEcrireValeurs(NumVarModalitesCarto, Texte, ModalitesVariableReference, Maximums, LgChPourcent, LgNumLeg, ModaliteActiveC)
 
         '-----------------------------------------------------------------------------------------------------------
         'MOYENNES
         '-----------------------------------------------------------------------------------------------------------
-        Texte = Texte & Chr(13) & Chr(10) & TexteCroisement & Chr(13) & Chr(10)
+        Texte = Texte & Chr(13) & Chr(10) & TitreMoyennes & Chr(13) & Chr(10)
         For J = 1 To NumVarModalitesCarto
             For I = 0 To NbValPleines
                 Moyennes(J, I) = 0.0
             Next I
         Next J
 
-        For J = 1 To NumVariableStat
-            ValCroise = EffectifCroises(J, NumVarCroise)
+        For J = 1 To NbUnites
+            ValCroise = ValeursCroisees(J, NumVarCroise)
             If ValCroise <> -1.0E+99 Then
                 NumClasse = CLng(ValCroise)
                 For I = 1 To NumVarModalitesCarto
-                    ValCroise = EffectifCroises(J, I)
+                    ValCroise = ValeursCroisees(J, I)
                     If ValCroise <> -1.0E+99 Then
                         Moyennes(I, 0) = Moyennes(I, 0) + ValCroise
                         If NumClasse > 0 Then
@@ -325,7 +323,7 @@ Partial Module EXPLO
         '-----------------------------------------------------------------------------------------------------------
         'ECART-TYPES
         '-----------------------------------------------------------------------------------------------------------
-        Texte = Texte & Chr(13) & Chr(10) & VarCroisement & Chr(13) & Chr(10)
+        Texte = Texte & Chr(13) & Chr(10) & TitreEcartTypes & Chr(13) & Chr(10)
 
         For J = 1 To NumVarModalitesCarto
             For I = 0 To NbValPleines
@@ -333,12 +331,12 @@ Partial Module EXPLO
             Next I
         Next J
 
-        For J = 1 To NumVariableStat
-            ValCroise = EffectifCroises(J, NumVarCroise)
+        For J = 1 To NbUnites
+            ValCroise = ValeursCroisees(J, NumVarCroise)
             If ValCroise <> -1.0E+99 Then
                 NumClasse = CLng(ValCroise)
                 For I = 1 To NumVarModalitesCarto
-                    ValCroise = EffectifCroises(J, I)
+                    ValCroise = ValeursCroisees(J, I)
                     If ValCroise <> -1.0E+99 Then
                         EcartTypes(I, 0) = EcartTypes(I, 0) + ValCroise * ValCroise
                         If NumClasse > 0 Then
@@ -375,7 +373,7 @@ Partial Module EXPLO
         '-----------------------------------------------------------------------------------------------------------
         'CALCUL DES COEFF DE VARIATION
         '-----------------------------------------------------------------------------------------------------------
-        Texte = Texte & Chr(13) & Chr(10) & TexteTotalL & Chr(13) & Chr(10)
+        Texte = Texte & Chr(13) & Chr(10) & TitreCoeffVariation & Chr(13) & Chr(10)
 
         For J = 1 To NumVarModalitesCarto
             For I = 0 To 30
@@ -402,7 +400,7 @@ Partial Module EXPLO
         '-----------------------------------------------------------------------------------------------------------
         'ECARTS ENTRE MOYENNES DES CLASSES ET MOYENNE GENERALE
         '-----------------------------------------------------------------------------------------------------------
-        Texte = Texte & Chr(13) & Chr(10) & TexteTotalC & Chr(13) & Chr(10)
+        Texte = Texte & Chr(13) & Chr(10) & TitreEcartsMoyennes & Chr(13) & Chr(10)
         For J = 1 To NumVarModalitesCarto
             For I = 0 To 30
                 EcartsMoyennes(J, I) = 0.0
@@ -423,7 +421,7 @@ Partial Module EXPLO
         '-----------------------------------------------------------------------------------------------------------
         'ECARTS RELATIFS (EN UNITES D'ECART-TYPE GENERAL)
         '-----------------------------------------------------------------------------------------------------------
-        Texte = Texte & Chr(13) & Chr(10) & TexteCalcul & Chr(13) & Chr(10)
+        Texte = Texte & Chr(13) & Chr(10) & TitreEcartsRelatifs & Chr(13) & Chr(10)
 
         For I = 1 To NumVarModalitesCarto
             For J = 0 To 30
@@ -441,7 +439,7 @@ Partial Module EXPLO
 
         ' Rebuilt on each call; the first index is always 0 and holds the standardised
         ' differences per variable and column.
-        ProfilsClasses = New Double(0, 0, 0) {} ' SERT A CONSTITUER LE TABLEAU DE VALEURS ANALYSE PAR NMF
+        ' SERT A CONSTITUER LE TABLEAU DE VALEURS ANALYSE PAR NMF
         ReDim ProfilsClasses(0, NumVarModalitesCarto, 30) '                     DIM DS MODULE INITIALISATION
 
         For I = 1 To NumVarModalitesCarto
@@ -470,7 +468,6 @@ Partial Module EXPLO
             Else
                 Texte = Texte & Format(J, "  V## ")
             End If
-            EspaceLg = LgNumLeg - LgMot
             LgMot = Len(RTrim(ModalitesVariableReference(J)))
             EspaceLg = LgNumLeg - LgMot
             Texte = Texte & Mid(RTrim(ModalitesVariableReference(J)), 1, 40) _
@@ -479,33 +476,33 @@ Partial Module EXPLO
             ChPourcent = ""
             For I = 0 To 30
                 If ModaliteActiveC(I) Then
-                    PourcentageEffectifs = EcartsMoyennes(J, I)
+                    EcartRelatif = EcartsMoyennes(J, I)
                     ' Bands of the standardised difference: exactly 0 gives no sign, below 0.5
                     ' one sign, 0.5 to below 1 two, 1 to below 1.5 three, and 1.5 or more
                     ' four. Example: 1.2 shows "+++" and -0.7 shows "--".
-                    Select Case Math.Abs(PourcentageEffectifs)
+                    Select Case Math.Abs(EcartRelatif)
                         Case 0
                             ChPourcent = "    |    "
                         Case Is < 0.5
-                            If PourcentageEffectifs > 0 Then
+                            If EcartRelatif > 0 Then
                                 ChPourcent = "    |+   "
                             Else
                                 ChPourcent = "   -|    "
                             End If
                         Case 0.5 To 0.999999999999
-                            If PourcentageEffectifs > 0 Then
+                            If EcartRelatif > 0 Then
                                 ChPourcent = "    |++  "
                             Else
                                 ChPourcent = "  --|    "
                             End If
                         Case 1.0 To 1.499999999999
-                            If PourcentageEffectifs > 0 Then
+                            If EcartRelatif > 0 Then
                                 ChPourcent = "    |+++ "
                             Else
                                 ChPourcent = " ---|    "
                             End If
                         Case Is >= 1.5
-                            If PourcentageEffectifs > 0 Then
+                            If EcartRelatif > 0 Then
                                 ChPourcent = "    |++++"
                             Else
                                 ChPourcent = "----|    "
