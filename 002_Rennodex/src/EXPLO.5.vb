@@ -8,7 +8,7 @@ Partial Module EXPLO
         Dim CodeVar, Ch, NouvelleModalite As String
         Dim i, nPoly As Long
         Dim M As Long
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValVariable As String
         Dim idef As Long
         Dim nCarModalite As Long
@@ -190,7 +190,7 @@ Partial Module EXPLO
                 Dim Lid As Long
                 For i = 1 To UbTabloStat
 
-                    IdVariable = IdenExplo(i)
+                    IdenUnite = IdenExplo(i)
                     ValVariable = ModalGraphBivar(i)
 
                     Select Case ValVariable
@@ -241,7 +241,7 @@ Partial Module EXPLO
                     End Select
 
 
-                    MettreAJourVariableExplo(IdVariable, NouvelleModalite)
+                    MettreAJourVariableExplo(IdenUnite, NouvelleModalite)
                 Next i
 
                 ' Tracer la carece
@@ -342,13 +342,13 @@ Partial Module EXPLO
 
         ' Tracer le triangle de selection intérieur
         Dim F1 As Long
-        Dim PontsSelection(0 To PathSelection.PointCount - 1) As PointF
+        Dim PointsSelection(0 To PathSelection.PointCount - 1) As PointF
         For F1 = 0 To PathSelection.PointCount - 1
-            PontsSelection(F1) = PathSelection.PathPoints(F1)
+            PointsSelection(F1) = PathSelection.PathPoints(F1)
         Next F1
 
 
-        AffichageDiagTriExplo.FillPolygon(BrushTriangleTracer, PontsSelection)
+        AffichageDiagTriExplo.FillPolygon(BrushTriangleTracer, PointsSelection)
 
         ' Selectionner le bouton radio de la couleur choisie
         DiagTriExploSelectionnerBoutonCouleurPartition(PlumeTriangle)
@@ -377,7 +377,7 @@ Partial Module EXPLO
     ''' </summary>
     Friend Sub DiagTriExploManquantSelections()
 
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValStat As String
         ValStat = "000"
         Dim i As Long
@@ -385,14 +385,14 @@ Partial Module EXPLO
 
         For i = 1 To UbTabloStat
 
-            IdVariable = IdenDiagTri(i)
+            IdenUnite = IdenDiagTri(i)
             If TabloStat(i).ValeurStat(NumVarSelectCouleur) = StringManquant Then
                 ValStat = StringManquant
             Else
                 ValStat = TabloStat(i).ValeurStat(NumVarSelectCouleur)
             End If
 
-            MettreAJourVariableExplo(IdVariable, ValStat)
+            MettreAJourVariableExplo(IdenUnite, ValStat)
 
         Next i
 
@@ -408,7 +408,7 @@ Partial Module EXPLO
     ''' </summary>
     Friend Sub DiagTriExploAnnulerSelections()
 
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValStat As String
         ValStat = "000"
         Dim i As Long
@@ -416,14 +416,14 @@ Partial Module EXPLO
 
         For i = 1 To UbTabloStat
 
-            IdVariable = IdenDiagTri(i)
+            IdenUnite = IdenDiagTri(i)
             If TabloStat(i).ValeurStat(NumVarSelectCouleur) = StringManquant Then
                 ValStat = StringManquant
             Else
                 ValStat = "000"
             End If
 
-            MettreAJourVariableExplo(IdVariable, ValStat)
+            MettreAJourVariableExplo(IdenUnite, ValStat)
 
         Next i
 
@@ -465,7 +465,7 @@ Partial Module EXPLO
     ''' </summary>
     Friend Sub GraphBivarExploManquantSelections()
 
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValStat As String
         ValStat = "000"
         Dim i As Long
@@ -473,14 +473,14 @@ Partial Module EXPLO
 
         For i = 1 To UbTabloStat
 
-            IdVariable = IdenExplo(i)
+            IdenUnite = IdenExplo(i)
             If TabloStat(i).ValeurStat(NumVarSelectCouleur) = StringManquant Then
                 ValStat = StringManquant
             Else
                 ValStat = TabloStat(i).ValeurStat(NumVarSelectCouleur)
             End If
 
-            MettreAJourVariableExplo(IdVariable, ValStat)
+            MettreAJourVariableExplo(IdenUnite, ValStat)
 
         Next i
 
