@@ -82,7 +82,6 @@ Partial Module EXPLO
 
             ' Test: trop de modalités à visualiser si plus de 138 modalités: entre autres, temps d'affichage trop long
             If nModalites > 138 Then
-                Ch = ""
                 Ch = RechercheResource("T0377") + vbCrLf + " « " + Form4.ListBox4.SelectedItem + " » " + RechercheResource("T0378") + Str(nModalites) + " " + RechercheResource("T0379") + vbCrLf + RechercheResource("T0380") + vbCrLf + vbCrLf + RechercheResource("T0381")
                 MsgBox(Ch, MsgBoxStyle.Exclamation, "Rennodex")
                 Form4.ListBox4.ClearSelected()
@@ -182,7 +181,6 @@ Partial Module EXPLO
 
                 'Colorier les polygones de la carte selon la gamme de couleurs
                 Dim UbTabloStat As Long = UBound(TabloStat)
-                Dim ControlesSelecteurs As Object = Fform1.Panel43.Controls   ' SelecteursCouleurExplo
 
                 Dim NumModalite As Long
                 'Rencoder les valeurs numeriques
@@ -247,7 +245,7 @@ Partial Module EXPLO
                 ' Tracer la carece
                 DistribuerCartes("Ecran", 1)
 
-                GraphBivarExploTracer("Ecran", CStr(1))
+                GraphBivarExploTracer("Ecran", "1")
                 ' This runs after the plot. It rewrites every area from NumVarSelectCouleur,
                 ' keeping StringManquant where it occurs, and redraws the maps.
                 GraphBivarExploManquantSelections()
@@ -289,7 +287,7 @@ Partial Module EXPLO
         Temporiser(1.5)
 
         DistribuerCartes("Ecran", 1)
-        DiagTriExploTracer("Ecran", CStr(1))
+        DiagTriExploTracer("Ecran", "1")
 
         SelecteursAfficherCouleurExplo()
 
@@ -379,7 +377,6 @@ Partial Module EXPLO
 
         Dim IdenUnite As String
         Dim ValStat As String
-        ValStat = "000"
         Dim i As Long
         Dim UbTabloStat As Long = UBound(TabloStat)
 
@@ -410,7 +407,6 @@ Partial Module EXPLO
 
         Dim IdenUnite As String
         Dim ValStat As String
-        ValStat = "000"
         Dim i As Long
         Dim UbTabloStat As Long = UBound(TabloStat)
 
@@ -431,7 +427,7 @@ Partial Module EXPLO
         DistribuerCartes("Ecran", 1)
 
         ' Tracer l'ensemble des cartes
-        DiagTriExploTracer("Ecran", CStr(1))
+        DiagTriExploTracer("Ecran", "1")
 
         SelecteursAfficherCouleurExplo()
 
@@ -467,7 +463,6 @@ Partial Module EXPLO
 
         Dim IdenUnite As String
         Dim ValStat As String
-        ValStat = "000"
         Dim i As Long
         Dim UbTabloStat As Long = UBound(TabloStat)
 
