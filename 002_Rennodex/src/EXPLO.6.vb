@@ -11,10 +11,8 @@ Partial Module EXPLO
         'Objet : annule les selections issues des sélections par lasso
         '------------------------------------------
 
-        Dim TabloValeursVariables(,) As String
         Dim IdentifiantZone As String
         Dim VarZone As String
-        Dim NumVar As Long
         Dim NBELT As Long
 
         VarZone = "000"
@@ -216,33 +214,16 @@ Partial Module EXPLO
 
         Dim IdentifiantZone As String
         Dim VarZone As String
-        Dim VarMultiples As String
         Dim NBELT As Long
-        Dim POS_ARRIVEE As Long
         Dim X As Double
         Dim Y As Double
         Dim Z As Double
         Dim xx As Double
         Dim yy As Double
-        Dim ecxran As Double
-        Dim ecyran As Double
-        Dim PointTriangle As System.Drawing.Point
         Dim PointRecupere As PointF
         Dim IZON As Long
-        Dim Color As Int32
-
-        Dim MontrerNumeroEnIR As Boolean
 
         Dim Couleur As String
-        Dim NumVar As Long
-        Dim TexteVariable As String
-
-        Dim NomVarColor As String
-
-        Dim RangVarMultiples As String
-
-        'ajout
-        Dim RangVar As Long
 
         Dim CaseTest As Boolean
 
@@ -253,16 +234,8 @@ Partial Module EXPLO
 
         '06/02/2008
 
-        'pour opt.
-        Dim NumeroAtraiter As Long
-        Dim NumeroAtraiter2 As Long
-
         Dim GrapheVariable As Object
-        Dim VarChecked As Boolean
         Dim Controle As Object
-
-        Dim NumeroZone As Long
-        Dim Variable As String
 
         GrapheVariable = Fform1.Panel44.Controls
 
@@ -497,7 +470,6 @@ Partial Module EXPLO
         Dim Chem As String
         Dim Explo As Object
         Dim NomStatBrut As String
-        Dim NomStatCrCentr As String
 
         Dim Message As String
         Dim Texte As String
@@ -535,7 +507,6 @@ Partial Module EXPLO
             DossierExplo = FenetreDialogue.SelectedPath
         Else
             DossierExplo = ""
-            Message = ""
             Message = RechercheResource("T0387")
             MsgBox(Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Rennodex")
             Exit Sub
@@ -558,7 +529,6 @@ Partial Module EXPLO
         Texte = ""
         Select Case TypeExplo
             Case "DiagTri"
-                Message = ""
                 Message = RechercheResource("T0383")
                 ' The chart is written to an EMF metafile first, then the profile text is
                 ' gathered, then the chart is drawn back on screen.
@@ -567,7 +537,6 @@ Partial Module EXPLO
                 DiagTriExploTracer("Ecran", "")
 
             Case "GraphBivar"
-                Message = ""
                 Message = RechercheResource("T0373")
                 GraphBivarExploTracer("MetaFile", Chem + "\" + Message + ".emf")
                 ExploProfilsSelections(Texte)
@@ -575,7 +544,6 @@ Partial Module EXPLO
         End Select
 
         'Writes in file
-        Message = ""
         Message = RechercheResource("T0388")
         ' False overwrites an existing file. On .NET, Encoding.Default is UTF-8, not the ANSI code
         ' page.
