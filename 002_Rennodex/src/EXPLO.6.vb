@@ -643,28 +643,28 @@ Partial Module EXPLO
         Dim StringCoeffA As String
         Dim StringCoeffB As String
         Dim Operateur As String
-        Dim Ind As String
-        Dim TexteVarY As String
-        Dim TexteVarX As String
+        Dim TransfoIdentite As String
+        Dim TransformationChoisie As String
+        Dim TexteTerme As String
 
         ' Str always uses "." as the decimal separator whatever the culture. It adds a leading
         ' space for non-negative numbers, which Trim removes.
         StringCoeffA = Str(Math.Round(CoeffA, 3))
         StringCoeffA = Trim(StringCoeffA)
 
-        TexteVarY = Form3.ListBox1.Text
-        Ind = RechercheResource("T0391")
-        TexteVarX = ""
+        TransformationChoisie = Form3.ListBox1.Text
+        TransfoIdentite = RechercheResource("T0391")
+        TexteTerme = ""
         ' ListBox1 holds the X transform. An entry not in this list leaves the X term without a
         ' variable suffix.
-        Select Case TexteVarY
-            Case Ind : TexteVarX = "x"
-            Case "log10(x)" : TexteVarX = "log10(x)"
-            Case "rac2(x)" : TexteVarX = "rac2(x)"
-            Case "(x)**2" : TexteVarX = "x**2"
-            Case "1/(x)" : TexteVarX = "1/x"
+        Select Case TransformationChoisie
+            Case TransfoIdentite : TexteTerme = "x"
+            Case "log10(x)" : TexteTerme = "log10(x)"
+            Case "rac2(x)" : TexteTerme = "rac2(x)"
+            Case "(x)**2" : TexteTerme = "x**2"
+            Case "1/(x)" : TexteTerme = "1/x"
         End Select
-        StringCoeffA = StringCoeffA + TexteVarX
+        StringCoeffA = StringCoeffA + TexteTerme
 
         StringCoeffB = Str(Math.Round(CoeffB, 3))
         StringCoeffB = Trim(StringCoeffB)
@@ -677,18 +677,18 @@ Partial Module EXPLO
             Operateur = ""
         End If
 
-        TexteVarY = Form3.ListBox2.Text
-        TexteVarX = ""
+        TransformationChoisie = Form3.ListBox2.Text
+        TexteTerme = ""
         ' ListBox2 holds the Y transform. An unknown entry drops the "y=" part.
-        Select Case TexteVarY
-            Case Ind : TexteVarX = "y="
-            Case "log10(y)" : TexteVarX = "log10(y)="
-            Case "rac2(y)" : TexteVarX = "rac2(y)="
-            Case "(y)**2" : TexteVarX = "y**2="
-            Case "1/(y)" : TexteVarX = "1/y="
+        Select Case TransformationChoisie
+            Case TransfoIdentite : TexteTerme = "y="
+            Case "log10(y)" : TexteTerme = "log10(y)="
+            Case "rac2(y)" : TexteTerme = "rac2(y)="
+            Case "(y)**2" : TexteTerme = "y**2="
+            Case "1/(y)" : TexteTerme = "1/y="
         End Select
 
-        GraphBivarExploRegressionEcrireEquation = TexteVarX + StringCoeffA + Operateur + StringCoeffB
+        GraphBivarExploRegressionEcrireEquation = TexteTerme + StringCoeffA + Operateur + StringCoeffB
 
     End Function
 
