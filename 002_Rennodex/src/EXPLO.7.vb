@@ -336,8 +336,8 @@ Partial Module EXPLO
             Dim TypeP_Bivar As String = ""
             Dim SumeLowess As Double = 0.0
             Dim SSe As Double = 0.0
-            Dim SumxLowess As Double = 0.0
-            Dim Ssx As Double = 0.0
+            Dim SumyLowess As Double = 0.0
+            Dim Ssy As Double = 0.0
             Dim Varex As Double
             Dim ZLowessResidualStd As Double
 
@@ -345,23 +345,23 @@ Partial Module EXPLO
                 YLowessResiduels(j) = YLowess(j) - _INITIALISATIONS.YLowessEstim(j)
                 SumeLowess += YLowessResiduels(j)
                 SSe += YLowessResiduels(j) * YLowessResiduels(j)
-                SumxLowess += YLowess(j)
-                Ssx += YLowess(j) * YLowess(j)
+                SumyLowess += YLowess(j)
+                Ssy += YLowess(j) * YLowess(j)
             Next
 
             SumeLowess /= _INITIALISATIONS.NLowess
             SSe /= _INITIALISATIONS.NLowess
             SSe -= (SumeLowess * SumeLowess)
             Dim SSeLowess As Double = Math.Sqrt(SSe)
-            SumxLowess /= _INITIALISATIONS.NLowess
-            Ssx /= _INITIALISATIONS.NLowess
-            Ssx -= (SumxLowess * SumxLowess)
+            SumyLowess /= _INITIALISATIONS.NLowess
+            Ssy /= _INITIALISATIONS.NLowess
+            Ssy -= (SumyLowess * SumyLowess)
 
             ' Population variances (divided by N) of the residuals and of Y give R² = 1 −
             ' Var(residual)/Var(Y). Example: Var(Y) = 4 and Var(residual) = 1 give 0.75. Var(Y) is
             ' positive because the range test requires two distinct Y values among the fitted
             ' points.
-            Varex = (Ssx - SSe) / Ssx
+            Varex = (Ssy - SSe) / Ssy
 
             ' The fit never uses index 0, so that slot carries R² out with the array.
             _INITIALISATIONS.XLowess(0) = Varex
@@ -528,9 +528,9 @@ Partial Module EXPLO
         Dim N As Long = UBound(_INITIALISATIONS.PointExploClic)
 
         Dim RayonClic As Long = 2
-        Dim TaillePicture1 As Long
+        Dim NbUnites As Long
 
-        TaillePicture1 = UBound(_INITIALISATIONS.TabloStat)
+        NbUnites = UBound(_INITIALISATIONS.TabloStat)
 
         For i = 1 To N
 
@@ -553,7 +553,7 @@ Partial Module EXPLO
                 Label14Text = IdenExplo
 
                 'BOUCLE SI DONNEES MANQUANTES
-                For k = 1 To TaillePicture1
+                For k = 1 To NbUnites
 
                     ' A hit area whose colour value is missing gets no label, and the search jumps
                     ' to the hiding code.
