@@ -99,9 +99,6 @@ Partial Module EXPLO
         ReDim Preserve RobusWeights(_INITIALISATIONS.NLowess + 1)
         ReDim Preserve YLowessResiduels(_INITIALISATIONS.NLowess + 1)
 
-        Dim dx As Double
-        Dim dy As Double
-
         '#############################################################
         '#######            COURBES DE LOWESS                #########
         '#############################################################
@@ -109,15 +106,6 @@ Partial Module EXPLO
         If Not (MaxdeExplo_X - MindeExplo_X = 0.0 Or MaxdeExplo_Y - MindeExplo_Y = 0.0) Then
 
             ' This branch runs only when X and Y both have a nonzero range among the valid points.
-            dx = MaxdeExplo_X - MindeExplo_X
-            If dx <> 0 Then
-                dx = 200.0 / dx
-            End If
-
-            dy = MaxdeExplo_Y - MindeExplo_Y
-            If dy <> 0 Then
-                dy = 200.0 / dy
-            End If
 
             '######################################
             '###   TRI SUIVANT LES VALEURS DE X ###
