@@ -31,40 +31,40 @@ Partial Module IMPORTER_SHP
         NombreDeVariablesDbf = 0
 
         'Recherche des variables
-        Dim longueurOctet, longueureffective As Long
-        Dim TabCar() As String
+        Dim PremierOctet, longueureffective As Long
+        Dim NomsChamps() As String
         Dim NomVariable As String
         Dim lol As Long
-        Dim PositionDonnees() As Long = {0, 0}
-        Dim positiondestring As Long
+        Dim LargeursChamps() As Long = {0, 0}
+        Dim LongueurEnregistrement As Long
         Do
             NomVariable = Mid(Buffer, positiongdbf, 16)
             positiongdbf = positiongdbf + 16
             ' A descriptor whose first byte is 13 is the header terminator, so the field list ends
             ' there.
-            longueurOctet = AscW(Mid(NomVariable, 1, 1))
-            If longueurOctet = 13 Then Exit Do
+            PremierOctet = AscW(Mid(NomVariable, 1, 1))
+            If PremierOctet = 13 Then Exit Do
             NombreDeVariablesDbf = NombreDeVariablesDbf + 1
             ' The field name occupies the first 11 bytes of the descriptor.
             NomVariable = Mid(NomVariable, 1, 11)
             NomVariable = NettoyerVarNomShp(NomVariable)
-            ReDim Preserve TabCar(NombreDeVariablesDbf)
-            TabCar(NombreDeVariablesDbf) = NomVariable
+            ReDim Preserve NomsChamps(NombreDeVariablesDbf)
+            NomsChamps(NombreDeVariablesDbf) = NomVariable
             ' Byte 16 of the descriptor is the field width; the second jump of 16 moves to the
             ' next descriptor.
             NomVariable = Mid(Buffer, positiongdbf, 1)
             positiongdbf = positiongdbf + 16
             longueureffective = AscW(Mid(NomVariable, 1, 1))
 
-            ReDim Preserve PositionDonnees(NombreDeVariablesDbf)
-            PositionDonnees(NombreDeVariablesDbf) = longueureffective
+            ReDim Preserve LargeursChamps(NombreDeVariablesDbf)
+            LargeursChamps(NombreDeVariablesDbf) = longueureffective
 
             ' Every record starts with a one-byte deletion flag, counted once in the record
             ' length. With widths 10 and 5 a record is 16 bytes.
             If NombreDeVariablesDbf = 1 Then longueureffective = longueureffective + 1
-            positiondestring = positiondestring + longueureffective
+            LongueurEnregistrement = LongueurEnregistrement + longueureffective
 
-        Loop Until longueurOctet = 13
+        Loop Until PremierOctet = 13
 
         ' The position is 16 past the terminator, so subtracting 15 lands on the first byte after
         ' it, where the records begin.
@@ -84,7 +84,7 @@ Partial Module IMPORTER_SHP
         ReDim TabDbf(NombreDeVariablesDbf + 2, NombreEnregistrementsDBF)
 
         For v As Long = 1 To NombreDeVariablesDbf
-            TabDbf(v, 0) = TabCar(v)
+            TabDbf(v, 0) = NomsChamps(v)
         Next v
 
         Fform1.GroupBox2.Text = RechercheResource("T1087") & " : " & IO.Path.GetFileName(FichierDbf)
@@ -92,15 +92,15 @@ Partial Module IMPORTER_SHP
 
         For f As Long = 1 To NombreEnregistrementsDBF
             BarreMAJ_Form1(f)
-            Dim Ligne As String = Mid(Buffer, positiongdbf, positiondestring)
-            positiongdbf = positiongdbf + positiondestring
+            Dim Ligne As String = Mid(Buffer, positiongdbf, LongueurEnregistrement)
+            positiongdbf = positiongdbf + LongueurEnregistrement
             ' Starting at 2 skips the deletion flag.
             Dim sp As Long = 2
             For cpt As Long = 1 To NombreDeVariablesDbf
-                Dim V1 As String = Mid(Ligne, sp, PositionDonnees(cpt))
+                Dim V1 As String = Mid(Ligne, sp, LargeursChamps(cpt))
                 V1 = ChaineEncoding(V1, EncodageDBF)
                 TabDbf(cpt, f) = V1
-                sp = sp + PositionDonnees(cpt)
+                sp = sp + LargeursChamps(cpt)
             Next cpt
 
         Next f
@@ -121,13 +121,13 @@ Partial Module IMPORTER_SHP
 
         TabDbf(NombreDeVariablesDbf, 0) = "SEQUENCE"
         ' Str puts a leading space before a non-negative number, so this is the digit count of the
-        ' record count. With 250 records aa is 3, and record 7 becomes "007".
-        Dim aa As Long = Len(Str(NombreEnregistrementsDBF)) - 1
+        ' record count. With 250 records NbChiffres is 3, and record 7 becomes "007".
+        Dim NbChiffres As Long = Len(Str(NombreEnregistrementsDBF)) - 1
         For tt As Long = 1 To NombreEnregistrementsDBF
             valeur2 = Str(tt)
             valeur2 = Mid(valeur2, 2)
             Dim tamp1 As Long = Len(valeur2)
-            Dim tamp2 As Long = aa - tamp1
+            Dim tamp2 As Long = NbChiffres - tamp1
             Dim Numeros As String = ""
             For pp As Long = 1 To tamp2
                 Numeros = Numeros & "0"
@@ -409,7 +409,7 @@ Partial Module IMPORTER_SHP
 
         ' Only the first 50 grid rows are refreshed. The Try ends the loop at the first missing
         ' row, so shorter tables stop early.
-        Dim aa As Long = 50
+        Dim NbLignesGrille As Long = 50
         Dim Co As Integer
 
         Try
@@ -418,7 +418,7 @@ Partial Module IMPORTER_SHP
             Form7.DataGridView1.Hide()
             Application.DoEvents()
 
-            For ww As Integer = 1 To aa
+            For ww As Integer = 1 To NbLignesGrille
                 ' Grid column Co - 1 is TabDbf column Co, because the grid counts from 0.
                 Form7.DataGridView1.CurrentCell = Form7.DataGridView1.Item(Co - 1, ww - 1)
                 Form7.DataGridView1.CurrentCell.Value = Prefixe & TabDbf(Co - 1, ww)
@@ -442,13 +442,13 @@ Partial Module IMPORTER_SHP
     Private Sub EnregistrerDbfTexte(NomFichierTexte As String)
 
         ' StreamWriter with only a path writes UTF-8.
-        Dim lecture As System.IO.StreamWriter = New IO.StreamWriter(NomFichierTexte)
-        Dim Textecanope As String = "Iden"
+        Dim FichierTexte As System.IO.StreamWriter = New IO.StreamWriter(NomFichierTexte)
+        Dim LigneEnTete As String = "Iden"
 
         For V As Long = 1 To NombreDeVariablesDbf
-            Textecanope = Textecanope & vbTab & TabDbf(V, 0)
+            LigneEnTete = LigneEnTete & vbTab & TabDbf(V, 0)
         Next V
-        lecture.WriteLine(Textecanope)
+        FichierTexte.WriteLine(LigneEnTete)
 
         Dim Valeur1, Valeur2 As String
         Fform1.GroupBox2.Text = RechercheResource("T1088") & " : " & IO.Path.GetFileName(NomFichierTexte)
@@ -473,13 +473,13 @@ Partial Module IMPORTER_SHP
                 Valeur2 = Valeur2 & vbTab & Valeur1
             Next colonne
 
-            lecture.WriteLine(Valeur2)
+            FichierTexte.WriteLine(Valeur2)
 
         Next Ligne
 
         BarreFermer_Form1()
 
-        lecture.Close()
+        FichierTexte.Close()
 
     End Sub
     '==============================================================
