@@ -7,7 +7,6 @@ Partial Module IMPORTER_SHP
     '==============================================================
     Private Sub LireDBF2(FichierDbf As String, EncodageDBF As String)
 
-        Dim longdbf As Long = New IO.FileInfo(FichierDbf).Length
         Dim Stream As New IO.FileStream(FichierDbf, IO.FileMode.Open, IO.FileAccess.Read)
         Dim Reader As New IO.BinaryReader(Stream)
         Reader.BaseStream.Seek(4, System.IO.SeekOrigin.Begin)
@@ -18,7 +17,6 @@ Partial Module IMPORTER_SHP
 
         Reader.BaseStream.Seek(0, System.IO.SeekOrigin.Begin)
 
-        Dim Valeur(Longueur) As Object
         Reader.ReadBytes(Longueur)
         Stream.Close()
 
@@ -34,7 +32,6 @@ Partial Module IMPORTER_SHP
         Dim PremierOctet, longueureffective As Long
         Dim NomsChamps() As String
         Dim NomVariable As String
-        Dim lol As Long
         Dim LargeursChamps() As Long = {0, 0}
         Dim LongueurEnregistrement As Long
         Do
@@ -343,7 +340,6 @@ Partial Module IMPORTER_SHP
         End Select
 
         Dim np As Long = 0
-        Dim pasmin As Object = 0
         ' Starting capacity of the polygon arrays. It is passed by reference to LireElementSHP,
         ' and np counts the polygons filled.
         Dim nptsPolygone As Long = 1000
@@ -373,7 +369,6 @@ Partial Module IMPORTER_SHP
                     Dim NumeroDEnregistrement As Long = BigEndian32(BinaryReaderSHP.ReadBytes(4))
                     Dim LongueurContenu As Long = BigEndian32(BinaryReaderSHP.ReadBytes(4)) * 2
 
-                    pasmin += LongueurContenu
                     LireElementSHP(BinaryReaderSHP, SHP_ShapeType, np, identifiant, NumCalquesAI, FondAI, FondCoordGeo, nptsPolygone)
 
                 End If
@@ -452,9 +447,7 @@ Partial Module IMPORTER_SHP
 
         Dim Valeur1, Valeur2 As String
         Fform1.GroupBox2.Text = RechercheResource("T1088") & " : " & IO.Path.GetFileName(NomFichierTexte)
-        Dim compteur As Long
         BarreInitialiser_Form1(NombreEnregistrementsDBF)
-        compteur = 0
         For Ligne As Long = 1 To NombreEnregistrementsDBF
             BarreMAJ_Form1(Ligne)
 
@@ -465,7 +458,6 @@ Partial Module IMPORTER_SHP
             If Valeur1 = "" Then Valeur1 = "X"
 
             Valeur2 = Valeur1
-            compteur = compteur + 1
             For colonne As Long = 1 To NombreDeVariablesDbf
                 Valeur1 = TabDbf(colonne, Ligne)
                 Valeur1 = Replace(Valeur1, vbTab, "")
