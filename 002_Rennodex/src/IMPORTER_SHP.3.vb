@@ -13,7 +13,7 @@ Partial Module IMPORTER_SHP
         Dim Cy As Double
         Dim i As Long
         Dim Aire As Double
-        Dim Div As Double
+        Dim ProduitCroise As Double
         Dim PPts() As System.Drawing.PointF
         Dim Agr As System.Drawing.Drawing2D.GraphicsPath
         Dim Reg As Region
@@ -35,9 +35,9 @@ Partial Module IMPORTER_SHP
         ' Shoelace centroid: Cx = Σ(xi + xi+1)·cross / (6·A). For the square
         ' (0,0),(2,0),(2,2),(0,2) the sums are 24 and 24, A = 4, giving (1,1).
         For i = 1 To nPointsTotal - 1
-            Div = (PPts(i).X * PPts(i + 1).Y - PPts(i + 1).X * PPts(i).Y)
-            Cx += (PPts(i).X + PPts(i + 1).X) * Div
-            Cy += (PPts(i).Y + PPts(i + 1).Y) * Div
+            ProduitCroise = (PPts(i).X * PPts(i + 1).Y - PPts(i + 1).X * PPts(i).Y)
+            Cx += (PPts(i).X + PPts(i + 1).X) * ProduitCroise
+            Cy += (PPts(i).Y + PPts(i + 1).Y) * ProduitCroise
         Next i
         ' PolygonArea returns an absolute value, so a clockwise ring leaves both sums negated
         ' here.
@@ -133,11 +133,6 @@ Partial Module IMPORTER_SHP
         Dim Aire As Double = 0
 
         For i As Long = 1L To nPointsTotal - 1
-            Dim x1 As Double = PolyPoints(i + 1).X
-            Dim y1 As Double = PolyPoints(i + 1).Y
-            Dim x2 As Double = PolyPoints(i).X
-            Dim y2 As Double = PolyPoints(i).Y
-
             Aire += (PolyPoints(i + 1).X - PolyPoints(i).X) * (PolyPoints(i + 1).Y + PolyPoints(i).Y) / 2
         Next i
         Return Math.Abs(Aire)
