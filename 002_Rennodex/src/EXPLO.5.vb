@@ -8,7 +8,7 @@ Partial Module EXPLO
         Dim CodeVar, Ch, NouvelleModalite As String
         Dim i, nPoly As Long
         Dim M As Long
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValVariable As String
         Dim idef As Long
         Dim nCarModalite As Long
@@ -82,7 +82,6 @@ Partial Module EXPLO
 
             ' Test: trop de modalités à visualiser si plus de 138 modalités: entre autres, temps d'affichage trop long
             If nModalites > 138 Then
-                Ch = ""
                 Ch = RechercheResource("T0377") + vbCrLf + " « " + Form4.ListBox4.SelectedItem + " » " + RechercheResource("T0378") + Str(nModalites) + " " + RechercheResource("T0379") + vbCrLf + RechercheResource("T0380") + vbCrLf + vbCrLf + RechercheResource("T0381")
                 MsgBox(Ch, MsgBoxStyle.Exclamation, "Rennodex")
                 Form4.ListBox4.ClearSelected()
@@ -182,7 +181,6 @@ Partial Module EXPLO
 
                 'Colorier les polygones de la carte selon la gamme de couleurs
                 Dim UbTabloStat As Long = UBound(TabloStat)
-                Dim ControlesSelecteurs As Object = Fform1.Panel43.Controls   ' SelecteursCouleurExplo
 
                 Dim NumModalite As Long
                 'Rencoder les valeurs numeriques
@@ -190,7 +188,7 @@ Partial Module EXPLO
                 Dim Lid As Long
                 For i = 1 To UbTabloStat
 
-                    IdVariable = IdenExplo(i)
+                    IdenUnite = IdenExplo(i)
                     ValVariable = ModalGraphBivar(i)
 
                     Select Case ValVariable
@@ -241,13 +239,13 @@ Partial Module EXPLO
                     End Select
 
 
-                    MettreAJourVariableExplo(IdVariable, NouvelleModalite)
+                    MettreAJourVariableExplo(IdenUnite, NouvelleModalite)
                 Next i
 
                 ' Tracer la carece
                 DistribuerCartes("Ecran", 1)
 
-                GraphBivarExploTracer("Ecran", CStr(1))
+                GraphBivarExploTracer("Ecran", "1")
                 ' This runs after the plot. It rewrites every area from NumVarSelectCouleur,
                 ' keeping StringManquant where it occurs, and redraws the maps.
                 GraphBivarExploManquantSelections()
@@ -289,7 +287,7 @@ Partial Module EXPLO
         Temporiser(1.5)
 
         DistribuerCartes("Ecran", 1)
-        DiagTriExploTracer("Ecran", CStr(1))
+        DiagTriExploTracer("Ecran", "1")
 
         SelecteursAfficherCouleurExplo()
 
@@ -342,13 +340,13 @@ Partial Module EXPLO
 
         ' Tracer le triangle de selection intérieur
         Dim F1 As Long
-        Dim PontsSelection(0 To PathSelection.PointCount - 1) As PointF
+        Dim PointsSelection(0 To PathSelection.PointCount - 1) As PointF
         For F1 = 0 To PathSelection.PointCount - 1
-            PontsSelection(F1) = PathSelection.PathPoints(F1)
+            PointsSelection(F1) = PathSelection.PathPoints(F1)
         Next F1
 
 
-        AffichageDiagTriExplo.FillPolygon(BrushTriangleTracer, PontsSelection)
+        AffichageDiagTriExplo.FillPolygon(BrushTriangleTracer, PointsSelection)
 
         ' Selectionner le bouton radio de la couleur choisie
         DiagTriExploSelectionnerBoutonCouleurPartition(PlumeTriangle)
@@ -377,22 +375,21 @@ Partial Module EXPLO
     ''' </summary>
     Friend Sub DiagTriExploManquantSelections()
 
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValStat As String
-        ValStat = "000"
         Dim i As Long
         Dim UbTabloStat As Long = UBound(TabloStat)
 
         For i = 1 To UbTabloStat
 
-            IdVariable = IdenDiagTri(i)
+            IdenUnite = IdenDiagTri(i)
             If TabloStat(i).ValeurStat(NumVarSelectCouleur) = StringManquant Then
                 ValStat = StringManquant
             Else
                 ValStat = TabloStat(i).ValeurStat(NumVarSelectCouleur)
             End If
 
-            MettreAJourVariableExplo(IdVariable, ValStat)
+            MettreAJourVariableExplo(IdenUnite, ValStat)
 
         Next i
 
@@ -408,22 +405,21 @@ Partial Module EXPLO
     ''' </summary>
     Friend Sub DiagTriExploAnnulerSelections()
 
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValStat As String
-        ValStat = "000"
         Dim i As Long
         Dim UbTabloStat As Long = UBound(TabloStat)
 
         For i = 1 To UbTabloStat
 
-            IdVariable = IdenDiagTri(i)
+            IdenUnite = IdenDiagTri(i)
             If TabloStat(i).ValeurStat(NumVarSelectCouleur) = StringManquant Then
                 ValStat = StringManquant
             Else
                 ValStat = "000"
             End If
 
-            MettreAJourVariableExplo(IdVariable, ValStat)
+            MettreAJourVariableExplo(IdenUnite, ValStat)
 
         Next i
 
@@ -431,7 +427,7 @@ Partial Module EXPLO
         DistribuerCartes("Ecran", 1)
 
         ' Tracer l'ensemble des cartes
-        DiagTriExploTracer("Ecran", CStr(1))
+        DiagTriExploTracer("Ecran", "1")
 
         SelecteursAfficherCouleurExplo()
 
@@ -465,22 +461,21 @@ Partial Module EXPLO
     ''' </summary>
     Friend Sub GraphBivarExploManquantSelections()
 
-        Dim IdVariable As String
+        Dim IdenUnite As String
         Dim ValStat As String
-        ValStat = "000"
         Dim i As Long
         Dim UbTabloStat As Long = UBound(TabloStat)
 
         For i = 1 To UbTabloStat
 
-            IdVariable = IdenExplo(i)
+            IdenUnite = IdenExplo(i)
             If TabloStat(i).ValeurStat(NumVarSelectCouleur) = StringManquant Then
                 ValStat = StringManquant
             Else
                 ValStat = TabloStat(i).ValeurStat(NumVarSelectCouleur)
             End If
 
-            MettreAJourVariableExplo(IdVariable, ValStat)
+            MettreAJourVariableExplo(IdenUnite, ValStat)
 
         Next i
 

@@ -11,10 +11,8 @@ Partial Module EXPLO
         'Objet : annule les selections issues des sélections par lasso
         '------------------------------------------
 
-        Dim TabloValeursVariables(,) As String
         Dim IdentifiantZone As String
         Dim VarZone As String
-        Dim NumVar As Long
         Dim NBELT As Long
 
         VarZone = "000"
@@ -216,33 +214,16 @@ Partial Module EXPLO
 
         Dim IdentifiantZone As String
         Dim VarZone As String
-        Dim VarMultiples As String
         Dim NBELT As Long
-        Dim POS_ARRIVEE As Long
         Dim X As Double
         Dim Y As Double
         Dim Z As Double
         Dim xx As Double
         Dim yy As Double
-        Dim ecxran As Double
-        Dim ecyran As Double
-        Dim PointTriangle As System.Drawing.Point
         Dim PointRecupere As PointF
         Dim IZON As Long
-        Dim Color As Int32
-
-        Dim MontrerNumeroEnIR As Boolean
 
         Dim Couleur As String
-        Dim NumVar As Long
-        Dim TexteVariable As String
-
-        Dim NomVarColor As String
-
-        Dim RangVarMultiples As String
-
-        'ajout
-        Dim RangVar As Long
 
         Dim CaseTest As Boolean
 
@@ -253,16 +234,8 @@ Partial Module EXPLO
 
         '06/02/2008
 
-        'pour opt.
-        Dim NumeroAtraiter As Long
-        Dim NumeroAtraiter2 As Long
-
         Dim GrapheVariable As Object
-        Dim VarChecked As Boolean
         Dim Controle As Object
-
-        Dim NumeroZone As Long
-        Dim Variable As String
 
         GrapheVariable = Fform1.Panel44.Controls
 
@@ -497,7 +470,6 @@ Partial Module EXPLO
         Dim Chem As String
         Dim Explo As Object
         Dim NomStatBrut As String
-        Dim NomStatCrCentr As String
 
         Dim Message As String
         Dim Texte As String
@@ -535,7 +507,6 @@ Partial Module EXPLO
             DossierExplo = FenetreDialogue.SelectedPath
         Else
             DossierExplo = ""
-            Message = ""
             Message = RechercheResource("T0387")
             MsgBox(Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Rennodex")
             Exit Sub
@@ -558,7 +529,6 @@ Partial Module EXPLO
         Texte = ""
         Select Case TypeExplo
             Case "DiagTri"
-                Message = ""
                 Message = RechercheResource("T0383")
                 ' The chart is written to an EMF metafile first, then the profile text is
                 ' gathered, then the chart is drawn back on screen.
@@ -567,7 +537,6 @@ Partial Module EXPLO
                 DiagTriExploTracer("Ecran", "")
 
             Case "GraphBivar"
-                Message = ""
                 Message = RechercheResource("T0373")
                 GraphBivarExploTracer("MetaFile", Chem + "\" + Message + ".emf")
                 ExploProfilsSelections(Texte)
@@ -575,7 +544,6 @@ Partial Module EXPLO
         End Select
 
         'Writes in file
-        Message = ""
         Message = RechercheResource("T0388")
         ' False overwrites an existing file. On .NET, Encoding.Default is UTF-8, not the ANSI code
         ' page.
@@ -675,28 +643,28 @@ Partial Module EXPLO
         Dim StringCoeffA As String
         Dim StringCoeffB As String
         Dim Operateur As String
-        Dim Ind As String
-        Dim TexteVarY As String
-        Dim TexteVarX As String
+        Dim TransfoIdentite As String
+        Dim TransformationChoisie As String
+        Dim TexteTerme As String
 
         ' Str always uses "." as the decimal separator whatever the culture. It adds a leading
         ' space for non-negative numbers, which Trim removes.
         StringCoeffA = Str(Math.Round(CoeffA, 3))
         StringCoeffA = Trim(StringCoeffA)
 
-        TexteVarY = Form3.ListBox1.Text
-        Ind = RechercheResource("T0391")
-        TexteVarX = ""
+        TransformationChoisie = Form3.ListBox1.Text
+        TransfoIdentite = RechercheResource("T0391")
+        TexteTerme = ""
         ' ListBox1 holds the X transform. An entry not in this list leaves the X term without a
         ' variable suffix.
-        Select Case TexteVarY
-            Case Ind : TexteVarX = "x"
-            Case "log10(x)" : TexteVarX = "log10(x)"
-            Case "rac2(x)" : TexteVarX = "rac2(x)"
-            Case "(x)**2" : TexteVarX = "x**2"
-            Case "1/(x)" : TexteVarX = "1/x"
+        Select Case TransformationChoisie
+            Case TransfoIdentite : TexteTerme = "x"
+            Case "log10(x)" : TexteTerme = "log10(x)"
+            Case "rac2(x)" : TexteTerme = "rac2(x)"
+            Case "(x)**2" : TexteTerme = "x**2"
+            Case "1/(x)" : TexteTerme = "1/x"
         End Select
-        StringCoeffA = StringCoeffA + TexteVarX
+        StringCoeffA = StringCoeffA + TexteTerme
 
         StringCoeffB = Str(Math.Round(CoeffB, 3))
         StringCoeffB = Trim(StringCoeffB)
@@ -709,18 +677,18 @@ Partial Module EXPLO
             Operateur = ""
         End If
 
-        TexteVarY = Form3.ListBox2.Text
-        TexteVarX = ""
+        TransformationChoisie = Form3.ListBox2.Text
+        TexteTerme = ""
         ' ListBox2 holds the Y transform. An unknown entry drops the "y=" part.
-        Select Case TexteVarY
-            Case Ind : TexteVarX = "y="
-            Case "log10(y)" : TexteVarX = "log10(y)="
-            Case "rac2(y)" : TexteVarX = "rac2(y)="
-            Case "(y)**2" : TexteVarX = "y**2="
-            Case "1/(y)" : TexteVarX = "1/y="
+        Select Case TransformationChoisie
+            Case TransfoIdentite : TexteTerme = "y="
+            Case "log10(y)" : TexteTerme = "log10(y)="
+            Case "rac2(y)" : TexteTerme = "rac2(y)="
+            Case "(y)**2" : TexteTerme = "y**2="
+            Case "1/(y)" : TexteTerme = "1/y="
         End Select
 
-        GraphBivarExploRegressionEcrireEquation = TexteVarX + StringCoeffA + Operateur + StringCoeffB
+        GraphBivarExploRegressionEcrireEquation = TexteTerme + StringCoeffA + Operateur + StringCoeffB
 
     End Function
 
