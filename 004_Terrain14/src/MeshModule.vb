@@ -194,12 +194,12 @@ Option Explicit On
 		End With
 	End Sub
 	
-	Private Sub Class_Initialize_Renamed()
+	Private Sub Init()
 		Bx = InitBox3D
 	End Sub
 	Public Sub New()
 		MyBase.New()
-		Class_Initialize_Renamed()
+		Init()
 	End Sub
 End Class
 
@@ -559,13 +559,13 @@ nextIdx:
         OutMesh.Group(OutMesh.TriangleCount) = 1000 + fg
         Mesh_AddNewTri = OutMesh
     End Function
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Init()
         Faces = New Collection
         FaceToSkip = New Collection
     End Sub
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Init()
     End Sub
 
 

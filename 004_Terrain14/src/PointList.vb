@@ -2101,7 +2101,7 @@ HullFailed:
         FileClose(Nf)
     End Sub
 
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Init()
         Model = Triangulator.cEnumModel.tdPoint
         Bx = InitBox3D()
 
@@ -2112,7 +2112,7 @@ HullFailed:
     ''' </summary>
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Init()
         GUID = System.Guid.NewGuid.ToString
 
     End Sub

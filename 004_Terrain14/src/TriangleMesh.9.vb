@@ -207,7 +207,7 @@ Partial Public Class TriangleMesh
 
     End Function
 
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Init()
         Levels = New Collection()
         Model = Triangulator.cEnumModel.tdTriangleMesh
         CurveMode = clCurveMode.CL_PLAIN
@@ -217,7 +217,7 @@ Partial Public Class TriangleMesh
 
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Init()
     End Sub
 
     Public Sub GetTriangleExtents(ByRef Index As Integer, ByRef xmin As Double, ByRef ymin As Double,

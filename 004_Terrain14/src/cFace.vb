@@ -7,12 +7,12 @@ Public Class cFace
     Public UnPlanarFace As Boolean
 
 #Region "ClassConstructorDestructor"
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Init()
         Indexes = New Collection
     End Sub
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Init()
     End Sub
 #End Region
 
