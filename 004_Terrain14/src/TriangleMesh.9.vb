@@ -45,7 +45,7 @@ Partial Public Class TriangleMesh
         ReDim pT(Me.PointCount)
         Dim CenNCount As Integer
 
-        Dim ax, ay, bx1, by, cx, cy, ox, oy, ang As Double
+        Dim ax, ay, bx1, by, cx, cy, ox, oy, TwiceArea As Double
 
         'calcolo centro circoscritto
         For i = 1 To Me.TriangleCount
@@ -60,13 +60,12 @@ Partial Public Class TriangleMesh
             cy = p(0).Y * p(0).Y - p(1).Y * p(1).Y
             ox = p(1).X * p(1).X - p(2).X * p(2).X
             oy = p(1).Y * p(1).Y - p(2).Y * p(2).Y
-            ' ang is twice the signed area. For example, (0,0), (2,0), (0,2) gives ang = 8 and
-            ' centre (1,1).
-            ang = 2 * (ax * by - ay * bx1)
-            ' A zero ang means the points are collinear, so the division is skipped.
-            If ang Then
-                c1.X = (by * (cx + cy) - ay * (ox + oy)) / ang
-                c1.Y = (ax * (ox + oy) - bx1 * (cx + cy)) / ang
+            ' For example, (0,0), (2,0), (0,2) gives TwiceArea = 8 and centre (1,1).
+            TwiceArea = 2 * (ax * by - ay * bx1)
+            ' A zero TwiceArea means the points are collinear, so the division is skipped.
+            If TwiceArea Then
+                c1.X = (by * (cx + cy) - ay * (ox + oy)) / TwiceArea
+                c1.Y = (ax * (ox + oy) - bx1 * (cx + cy)) / TwiceArea
             End If
 
             CenNCount += 1
@@ -177,11 +176,11 @@ Partial Public Class TriangleMesh
                         pFrom = mLine(j).v1
                         pTo = mLine(j).v2
                         'Remove items one by one
-                        mLine(j).v2.X = 1.0E+30
+                        mLine(j).v2.X = BIG
                         PL.AddVertex(pFrom.X, pFrom.Y, pFrom.Z, 0)
                         For k = 1 To mLineCount
                             'tollerance applied
-                            If mLine(k).v2.X <> 1.0E+30 Then
+                            If mLine(k).v2.X <> BIG Then
                                 If ComparePoint(pTo, mLine(k).v1) Then
                                     j = k
                                     m = 1
@@ -224,18 +223,17 @@ Partial Public Class TriangleMesh
                                   ByRef zmin As Double, ByRef xmax As Double, ByRef ymax As Double, ByRef zmax As Double)
         ' An out-of-range index returns with the outputs unchanged.
         If (Index = 0) Or (Index > TriangleCount) Then Exit Sub
-        ' This local box shadows the field Bx, so the mesh box is not changed.
-        Dim Bx As Box3
-        Bx = InitBox3D()
-        AssignBox3D(Bx, Tr(Index).A)
-        AssignBox3D(Bx, Tr(Index).b)
-        AssignBox3D(Bx, Tr(Index).C)
-        xmin = Bx.Min.X
-        ymin = Bx.Min.Y
-        zmin = Bx.Min.Z
-        xmax = Bx.Max.X
-        ymax = Bx.Max.Y
-        zmax = Bx.Max.Z
+        Dim TriBox As Box3
+        TriBox = InitBox3D()
+        AssignBox3D(TriBox, Tr(Index).A)
+        AssignBox3D(TriBox, Tr(Index).b)
+        AssignBox3D(TriBox, Tr(Index).C)
+        xmin = TriBox.Min.X
+        ymin = TriBox.Min.Y
+        zmin = TriBox.Min.Z
+        xmax = TriBox.Max.X
+        ymax = TriBox.Max.Y
+        zmax = TriBox.Max.Z
     End Sub
 
     Public Enum clCurveMode
@@ -289,32 +287,30 @@ Friend Class cCubicSurface
     ''' order by one.
     ''' </summary>
     Private Function SPLineBlend(ByRef k As Integer, ByRef t As Integer, ByRef u() As Integer, ByRef v As Double) As Double
-        Dim value1 As Double
         'k=knot value
         'T=degree of basis function
         'u=knot vector, v=parameter, N(v)=blending function
-        Dim value_Renamed As Double
+        Dim blend As Double
         If t = 1 Then
             ' The interval is half-open, so at v equal to the last knot every basis value is
             ' 0. That is why the last row and last column of S are built in the separate
             ' passes below.
-            If (u(k) <= v) And (v < u(k + 1)) Then value_Renamed = 1 Else value_Renamed = 0
+            If (u(k) <= v) And (v < u(k + 1)) Then blend = 1 Else blend = 0
         Else
             ' Repeated knots give a zero denominator, so those terms are dropped instead of
             ' divided.
             If (u(k + t - 1) = u(k)) And (u(k + t) = u(k + 1)) Then
-                value_Renamed = 0
+                blend = 0
             ElseIf u(k + t - 1) = u(k) Then
-                value_Renamed = ((u(k + t) - v) / (u(k + t) - u(k + 1))) * SPLineBlend(k + 1, t - 1, u, v)
+                blend = ((u(k + t) - v) / (u(k + t) - u(k + 1))) * SPLineBlend(k + 1, t - 1, u, v)
             ElseIf u(k + t) = u(k + 1) Then
-                value_Renamed = ((v - u(k)) / (u(k + t - 1) - u(k))) * SPLineBlend(k, t - 1, u, v)
+                blend = ((v - u(k)) / (u(k + t - 1) - u(k))) * SPLineBlend(k, t - 1, u, v)
             Else
-                value_Renamed = ((v - u(k)) / (u(k + t - 1) - u(k))) * SPLineBlend(k, t - 1, u, v) + ((u(k + t) - v) / (u(k + t) - u(k + 1))) * SPLineBlend(k + 1, t - 1, u, v)
+                blend = ((v - u(k)) / (u(k + t - 1) - u(k))) * SPLineBlend(k, t - 1, u, v) + ((u(k + t) - v) / (u(k + t) - u(k + 1))) * SPLineBlend(k + 1, t - 1, u, v)
             End If
 
         End If
-        value1 = value_Renamed
-        SPLineBlend = value1
+        SPLineBlend = blend
     End Function
 
     Private Sub SpLineKnots(ByRef u() As Integer, ByRef n As Integer, ByRef t As Integer)
@@ -516,8 +512,8 @@ Friend Class cCubicSurface
         fx = cMin.X + dimX * 0.5 'average point for kT
         fy = cMin.y + dimy * 0.5
         'recalcolate KT
-        nColsCount = CInt(Int(Math.Sqrt(CDbl(nSPLKnots))))
-        nRowsCount = CInt(Int(Math.Sqrt(CDbl(nSPLKnots))))
+        nColsCount = CInt(Int(Math.Sqrt(nSPLKnots)))
+        nRowsCount = CInt(Int(Math.Sqrt(nSPLKnots)))
         If (nColsCount * nRowsCount) < nSPLKnots Then
             nRowsCount = nRowsCount + (nSPLKnots - (nColsCount * nRowsCount))
         End If
