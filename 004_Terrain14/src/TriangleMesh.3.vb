@@ -304,8 +304,8 @@ Partial Public Class TriangleMesh
     Public Function GetTriangleOrientation(ByRef Index As Integer) As Integer
         Dim T As Triangolo
         Dim P1 As Coord3, P2 As Coord3, P0 As Coord3
-        Dim x02 As Double, y02 As Double
         Dim x01 As Double, y01 As Double
+        Dim x02 As Double, y02 As Double
 
         ' Indices outside 1..TriangleCount return 0.
         If Index > TriangleCount Or Index <= 0 Then
@@ -315,14 +315,14 @@ Partial Public Class TriangleMesh
 
         T = Tr(Index)
         P0 = T.A : P1 = T.B : P2 = T.C
-        x02 = P1.x - P0.x
-        y02 = P1.y - P0.y
-        x01 = P2.x - P0.x
-        y01 = P2.y - P0.y
+        x01 = P1.x - P0.x
+        y01 = P1.y - P0.y
+        x02 = P2.x - P0.x
+        y02 = P2.y - P0.y
 
         ' This is the z component of AB × AC. It is negative for a clockwise turn in a y-up plan.
         ' Degenerate triangles count as 1.
-        If (x02 * y01 - y02 * x01) < 0 Then
+        If (x01 * y02 - y01 * x02) < 0 Then
             GetTriangleOrientation = -1
         Else
             GetTriangleOrientation = 1
@@ -331,13 +331,9 @@ Partial Public Class TriangleMesh
     Private Sub SaveToFileWRL(ByRef aFileName As String)
         Dim VFreeFile As Short
         Dim i As Integer
-        Dim Decimali As Integer
         Dim sText As String
-        Dim DefName As String
         Dim xx As Double, yy As Double, zz As Double
         Dim vettor(3) As Integer
-
-        If DefName = "" Then DefName = "Default_DEF_Name"
 
         VFreeFile = FreeFile()
         FileOpen(VFreeFile, aFileName, OpenMode.Output, OpenAccess.Write)
@@ -368,7 +364,7 @@ Partial Public Class TriangleMesh
         PrintLine(VFreeFile, sText)
         PrintLine(VFreeFile)
         sText = "geometry  "
-        sText = sText & "DEF " & DefName
+        sText = sText & "DEF Default_DEF_Name"
         sText = sText & vbCrLf & " IndexedFaceSet { "
         sText = sText & vbCrLf & "  coord Coordinate { "
         'Inserisce indici dei vertici : NORMALI
@@ -426,7 +422,6 @@ Partial Public Class TriangleMesh
         '   X, Y center of circle, radius and X, Y tangents.
         '   </Result>
 
-        Dim Vtr As Triangolo
         Dim C As Coord3, p1 As Coord3
         Dim p2 As Coord3, p3 As Coord3
         Dim r As Double
@@ -459,8 +454,6 @@ Partial Public Class TriangleMesh
         Dim f As Double
         Dim g As Double
         Dim i As Double
-        Dim j As Double
-        Dim k As Double
         Dim m As Double
         Dim Center As Coord3, p3 As Coord3
         Dim p1 As Coord3, p2 As Coord3
