@@ -24,13 +24,11 @@ Partial Public Class TriangleMesh
         Dim j, i As Integer
         Dim P1, P2 As Coord3
         Dim CSval As PointList = New PointList
-        Dim Outline As PointList = New PointList
         Dim V() As Coord3
         Dim nV As Integer
         Dim ConsPer As PointList = New PointList
         Dim Cp As Collection = New Collection
         Dim mR As New TriangleMesh
-        Dim tMesh As TriangleMesh = New TriangleMesh
         Dim Pg As PointList = New PointList
 
         LastErrorCode = Triangulator.cExitCodes.ecNoErrors
@@ -133,7 +131,6 @@ Partial Public Class TriangleMesh
             P1 = V(j)
             If mode = 0 Then P1.z = P1.z - Height
             If mode = 1 Then P1.z = Height
-            If mode = 2 Then If j = CSval.Count Then P1.z = V(j).z
 
             Pg.AddVertex(P1.x, P1.y, P1.z, 0)
 
@@ -159,7 +156,6 @@ Partial Public Class TriangleMesh
 
         Pg = Nothing
         Cp = Nothing
-        Outline = Nothing
         CSval = Nothing
         Excavation2 = mR
 
@@ -175,8 +171,8 @@ Partial Public Class TriangleMesh
         On Error Resume Next
         Dim FName As String
         FName = GetTempDir() & "Trclone.bin"
-        Dim eModel As Boolean
-        eModel = Teller.Enabled
+        Dim TellerWasEnabled As Boolean
+        TellerWasEnabled = Teller.Enabled
         ' Teller is switched off during the save and load and restored afterwards to whatever
         ' state it had.
         Teller.Enabled = False
@@ -187,7 +183,7 @@ Partial Public Class TriangleMesh
         Clone = mM
 
         mM = Nothing
-        Teller.Enabled = eModel
+        Teller.Enabled = TellerWasEnabled
         Kill(FName)
     End Function
     Private Sub MemoryToMesh()
@@ -195,9 +191,8 @@ Partial Public Class TriangleMesh
 
             TriangleCount = .TriangleCount
             If Not .Tr Is Nothing Then
-                ReDim Tr(.Tr.Length)
                 ' Array assignment copies the reference, so this mesh and MeshMemory then share
-                ' the same arrays. The ReDim just before it is replaced straight away.
+                ' the same arrays.
                 Tr = .Tr
             End If
             Me.Model = .Model
@@ -214,24 +209,19 @@ Partial Public Class TriangleMesh
             Bx = .Bx
 
             If Not .Vert Is Nothing Then
-                ReDim Vert(.Vert.Length)
                 Vert = .Vert
             End If
             If Not .LL Is Nothing Then
-                ReDim LL(.LL.Length)
                 LL = .LL
             End If
 
             If Not .RR Is Nothing Then
-                ReDim RR(.RR.Length)
                 RR = .RR
             End If
             If Not .cc Is Nothing Then
-                ReDim cc(.cc.Length)
                 cc = .cc
             End If
             If Not .Bez Is Nothing Then
-                ReDim Bez(.Bez.Length)
                 Bez = .Bez
             End If
             Taglio = .Taglio
@@ -258,15 +248,12 @@ Partial Public Class TriangleMesh
                 EdgeCount = .EdgeCount
             End If
             If Not .cProp Is Nothing Then
-                ReDim cProp(.cProp.Length)
                 cProp = .cProp
             End If
             If Not .Labels Is Nothing Then
-                ReDim Labels(.Labels.Length)
                 Labels = .Labels
             End If
             If Not .grp Is Nothing Then
-                ReDim grp(.grp.Length)
                 grp = .grp
             End If
 
@@ -278,7 +265,6 @@ Partial Public Class TriangleMesh
         With MeshMemory
             .TriangleCount = TriangleCount
             If Not Tr Is Nothing Then
-                ReDim .Tr(Tr.Length)
                 .Tr = Tr
             End If
             .Model = Me.Model
@@ -296,24 +282,19 @@ Partial Public Class TriangleMesh
             .Bx = Bx
 
             If Not Vert Is Nothing Then
-                ReDim .Vert(Vert.Length)
                 .Vert = Vert
             End If
             If Not LL Is Nothing Then
-                ReDim .LL(LL.Length)
                 .LL = LL
             End If
 
             If Not RR Is Nothing Then
-                ReDim .RR(RR.Length)
                 .RR = RR
             End If
             If Not cc Is Nothing Then
-                ReDim .cc(cc.Length)
                 .cc = cc
             End If
             If Not Bez Is Nothing Then
-                ReDim .Bez(Bez.Length)
                 .Bez = Bez
             End If
             .Taglio = Taglio
@@ -340,15 +321,12 @@ Partial Public Class TriangleMesh
                 .EdgeCount = EdgeCount
             End If
             If Not cProp Is Nothing Then
-                ReDim .cProp(cProp.Length)
                 .cProp = cProp
             End If
             If Not Labels Is Nothing Then
-                ReDim .Labels(Labels.Length)
                 .Labels = Labels
             End If
             If Not grp Is Nothing Then
-                ReDim .grp(grp.Length)
                 .grp = grp
             End If
             ' The byte array is MeshMemory serialized, the form LoadFromBinary reads back.
@@ -376,7 +354,7 @@ Partial Public Class TriangleMesh
             ExtPerimeter = ConstrainPerimeter.Clone
         End If
 
-        Dim triMesh2, triMesh1, tributaria, triM As TriangleMesh
+        Dim triMesh2, triMesh1, ResultMesh, triM As TriangleMesh
         If mode = 1 Then 'triangolazione alla quota inferiore
             triMesh1 = Clone()
             ' The bottom copy sits below the lowest of the Copies layers. Its triangles are
@@ -456,7 +434,7 @@ Partial Public Class TriangleMesh
 
 
         ' Work is done on a clone, so this mesh is left unchanged.
-        tributaria = Me.Clone()
+        ResultMesh = Me.Clone()
         Dim ntri As Integer = Me.TriangleCount
         triM = smI.GetTriangleMesh()
 
@@ -465,29 +443,29 @@ Partial Public Class TriangleMesh
         For i = 1 To Copies
             triMesh2 = triM.Clone
             triMesh2.Translate(0, 0, -Height * (i - 1))
-            Dim n1 As Integer = tributaria.TriangleCount
-            tributaria.MergeTriangleMesh(triMesh2, False)
-            tributaria.GroupCount += 1
+            Dim n1 As Integer = ResultMesh.TriangleCount
+            ResultMesh.MergeTriangleMesh(triMesh2, False)
+            ResultMesh.GroupCount += 1
 
-            For j = n1 + 1 To tributaria.TriangleCount
-                tributaria.Group(j) = tributaria.GroupCount
+            For j = n1 + 1 To ResultMesh.TriangleCount
+                ResultMesh.Group(j) = ResultMesh.GroupCount
             Next j
             triMesh2 = New TriangleMesh
         Next i
 
         If mode = 1 Then
-            Dim n1 As Integer = tributaria.TriangleCount
-            tributaria.MergeTriangleMesh(triMesh1, False)
-            tributaria.GroupCount += 1
+            Dim n1 As Integer = ResultMesh.TriangleCount
+            ResultMesh.MergeTriangleMesh(triMesh1, False)
+            ResultMesh.GroupCount += 1
 
-            For i = n1 + 1 To tributaria.TriangleCount
-                tributaria.Group(i) = tributaria.GroupCount
+            For i = n1 + 1 To ResultMesh.TriangleCount
+                ResultMesh.Group(i) = ResultMesh.GroupCount
             Next i
 
         End If
-        tributaria.Reindex()
-        Extrude = tributaria
-        tributaria = Nothing
+        ResultMesh.Reindex()
+        Extrude = ResultMesh
+        ResultMesh = Nothing
         smI = Nothing
         triMesh1 = Nothing
     End Function
@@ -652,7 +630,7 @@ Partial Public Class TriangleMesh
     End Sub
 
     Public Sub GetTriangleNormal(ByRef Index As Integer, ByRef nx As Double, ByRef ny As Double, ByRef nz As Double)
-        Dim ip, ipp As Double
+        Dim x2, y2 As Double
         Dim x1 As Double
         Dim y1 As Double
         Dim z1, z2 As Double
@@ -665,15 +643,15 @@ Partial Public Class TriangleMesh
         x1 = Tr(Index).B.x - Tr(Index).A.x
         y1 = Tr(Index).B.y - Tr(Index).A.y
         z1 = Tr(Index).B.z - Tr(Index).A.z
-        ip = (Tr(Index).C.x - Tr(Index).A.x)
-        ipp = (Tr(Index).C.y - Tr(Index).A.y)
+        x2 = (Tr(Index).C.x - Tr(Index).A.x)
+        y2 = (Tr(Index).C.y - Tr(Index).A.y)
         z2 = Tr(Index).C.z - Tr(Index).A.z
 
         ' This is the cross product (B-A)x(C-A), so its direction follows the A,B,C vertex order.
         ' For A=(0,0,0), B=(1,0,0), C=(0,1,0) the result is (0,0,1).
-        Xc = y1 * z2 - z1 * ipp
-        Yc = z1 * ip - x1 * z2
-        Zc = x1 * ipp - y1 * ip
+        Xc = y1 * z2 - z1 * y2
+        Yc = z1 * x2 - x1 * z2
+        Zc = x1 * y2 - y1 * x2
         RrMax = Math.Sqrt((Xc * Xc) + (Yc * Yc) + (Zc * Zc))
         nrm = Div(1, RrMax)
         nx = Xc * nrm
@@ -697,8 +675,8 @@ Partial Public Class TriangleMesh
         Dim ptr(3) As Coord3
         Dim Pnew(), Pneg() As Coord3
         Dim Nnew, Nneg As Integer
-        Dim Plow As New PointList
-        Dim pup As New PointList
+        Dim PAbove As New PointList
+        Dim PBelow As New PointList
         Dim tmu As New TriangleMesh
         Dim tml As New TriangleMesh
         Dim Tri As New Triangulator
@@ -734,9 +712,9 @@ Partial Public Class TriangleMesh
                         If sign = 1 Then
                             ' Points are de-duplicated on x,y within 0.001. When a later point
                             ' lands on the same spot, the z of the first one is kept.
-                            If Plow.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then Plow.AddVertex(cp.x, cp.y, cp.z, 0)
+                            If PAbove.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then PAbove.AddVertex(cp.x, cp.y, cp.z, 0)
                         Else
-                            If pup.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then pup.AddVertex(cp.x, cp.y, cp.z, 0)
+                            If PBelow.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then PBelow.AddVertex(cp.x, cp.y, cp.z, 0)
                         End If
                     Next j
                 Else
@@ -747,30 +725,29 @@ Partial Public Class TriangleMesh
                     TriangleSplit(ptr, Elevation, Pnew, Nnew, Pneg, Nneg)
                     For j = 1 To Nnew
                         cp = Pnew(j)
-                        If Plow.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then Plow.AddVertex(cp.x, cp.y, cp.z, 0)
+                        If PAbove.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then PAbove.AddVertex(cp.x, cp.y, cp.z, 0)
                     Next j
                     For j = 1 To Nneg
                         cp = Pneg(j)
-                        If pup.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then pup.AddVertex(cp.x, cp.y, cp.z, 0)
+                        If PBelow.FindPoint(cp.x, cp.y, 0.001, 0) = 0 Then PBelow.AddVertex(cp.x, cp.y, cp.z, 0)
                     Next j
                 End If
             Next i
         End With
 
-        Tri.Initialise(Plow, Constrains)
+        Tri.Initialise(PAbove, Constrains)
         tmu = Tri.GetTriangleMesh()
         Tri = New Triangulator
-        Tri.Initialise(pup, Constrains)
+        Tri.Initialise(PBelow, Constrains)
         tml = Tri.GetTriangleMesh()
-        ' Points above Elevation were gathered in Plow and triangulated into tmu, so tmu is
-        ' returned as the upper mesh. pup holds the points below and goes to the lower mesh.
+        ' PAbove was triangulated into tmu, the upper mesh, and PBelow into tml, the lower one.
         LowerTriangleMesh = tml
         UpperTriangleMesh = tmu
         Tri = Nothing
         tmu = Nothing
         tml = Nothing
-        Plow = Nothing
-        pup = Nothing
+        PAbove = Nothing
+        PBelow = Nothing
     End Sub
 
 
