@@ -20,7 +20,6 @@ Partial Public Class TriangleMesh
 		
 		'PER ORDINE LA GENERAZIONE TRIDIMENSIONALE DEL FILE.
 		Dim Indice As Integer
-		Dim i As Integer
 		Dim NewColor As Integer
 		
 		FileNum = FreeFile()
@@ -165,7 +164,6 @@ Partial Public Class TriangleMesh
 		
 		Dim Indice As Integer
 		Dim Origin As Coord3
-		Dim BoxMesh As Box3
 		Dim Tris(3) As Coord3
 		Dim TV(4) As Coord3
 		Dim OVTC(4) As Coord3
@@ -176,8 +174,6 @@ Partial Public Class TriangleMesh
 		If scala = 0 Then
 			scala = 1
 		End If
-		
-		InitBox3D()
 		
 		FileNum = FreeFile()
 		
@@ -194,14 +190,9 @@ Partial Public Class TriangleMesh
 		
 		For Indice = 1 To TriangleCount
 			
-			BoxMesh = InitBox3D()
 			Tris(1) = Tr(Indice).A
 			Tris(2) = Tr(Indice).b
 			Tris(3) = Tr(Indice).C
-			
-			AssignBox3D(BoxMesh, Tris(1))
-			AssignBox3D(BoxMesh, Tris(2))
-			AssignBox3D(BoxMesh, Tris(3))
 			
 			
 			For i = 1 To 3
@@ -239,13 +230,12 @@ Partial Public Class TriangleMesh
 		Dim QuickIndex As Integer
 		Dim NextPointIdx As Integer
 		Dim Indice As Integer
-		Dim NumQuadX As Integer
 		Dim NumQuadY As Integer
 		
 		
 		
 		Dim X As Double
-		Dim Y, Z As Double
+		Dim Y As Double
 		
 		Dim NewQuote As Double
 		
@@ -253,32 +243,22 @@ Partial Public Class TriangleMesh
 		Dim denominato, parA, ParB As Double
 		
 		
-		Dim Punto3D As Coord3
-		
-		'Prova se Punto3D è interno al triangolo di superficie
+		'Prova se il punto è interno al triangolo di superficie
 		Dim CanBeInside As Boolean
 		
 		
 		'Punti piano
 		
-		Dim Triangoli(3) As Triangolo
-		
-		Const Maxpoints As Integer = 100
-		
 		Dim ok5 As Short
 		
-		Dim PianoTriangolo(2, 3) As Double
-		
-		Dim a1 As Double
-		Dim B1 As Double
-		Dim c1 As Double
+		Dim QuotaC As Double
+		Dim QuotaB As Double
+		Dim QuotaA As Double
 		
 		
 		Dim GridBox As Box3
 		
 		Dim XYDens As Double
-		
-		Dim TmpVte As XY
 		
 		Dim OriginalVertexes(3) As XY
 		
@@ -288,29 +268,15 @@ Partial Public Class TriangleMesh
 		
 		Dim IndexOfConnection(3) As Integer
 		
-		Dim TriConnDone As Boolean
-		
 		Dim i As Integer
 		
 		'26-01-2004 redim the verteshandler as a preformed point grid
-		Dim OriginalQuoteArray As Double
-		Dim elX, elY As Double
-		Dim OldQuote As Double
-		
-		'added to fill out of the mesh limits with the base quote
-		Dim UseAlertQuote As Boolean
-		
-		Dim nn As Double
-		
+		Dim GridPointCount As Double
 		Dim QuoteGridArray() As Coord3
 		
 		Dim Qm As QuadMesh
 		
-		Dim temppp As Boolean
-		
 		Dim TmpX, TmpY As Double
-		
-		Dim Index As Integer
 		
 		Dim C1T, C2T, C3T As Integer
 		
@@ -354,9 +320,9 @@ Partial Public Class TriangleMesh
 		TmpX = Int((GridBox.Max.x - GridBox.Min.x) / (XYDens)) + 1
 		TmpY = Int((GridBox.Max.y - GridBox.Min.y) / (XYDens)) + 1
 		
-		OriginalQuoteArray = TmpX * TmpY
+		GridPointCount = TmpX * TmpY
 		' Points are stored from index 1; index 0 stays empty.
-		ReDim QuoteGridArray(OriginalQuoteArray)
+		ReDim QuoteGridArray(GridPointCount)
 		
 		'26-01-2004 end insert
 		
@@ -369,7 +335,7 @@ Partial Public Class TriangleMesh
 				QuickIndex = QuickIndex + 1
 				' Floating-point steps can yield more points than counted; extra points are
 				' dropped rather than written past the array.
-				If QuickIndex > OriginalQuoteArray Then Exit For
+				If QuickIndex > GridPointCount Then Exit For
 				
 				
 				CanBeInside = False
@@ -379,15 +345,13 @@ Partial Public Class TriangleMesh
 					If MinMax(X, Y, Tr(Indice).A, Tr(Indice).b, Tr(Indice).C) Then
 						OriginalVertexes(1).X = Tr(Indice).A.x
 						OriginalVertexes(1).Y = Tr(Indice).A.y
-						' c1 holds A's elevation and a1 holds C's, the reverse of the vertex
-						' letters.
-						c1 = Tr(Indice).A.z
+						QuotaA = Tr(Indice).A.z
 						OriginalVertexes(2).X = Tr(Indice).b.x
 						OriginalVertexes(2).Y = Tr(Indice).b.y
-						B1 = Tr(Indice).b.z
+						QuotaB = Tr(Indice).b.z
 						OriginalVertexes(3).X = Tr(Indice).C.x
 						OriginalVertexes(3).Y = Tr(Indice).C.y
-						a1 = Tr(Indice).C.z
+						QuotaC = Tr(Indice).C.z
 						
 						VTS(1) = OriginalVertexes(1)
 						VTS(2) = OriginalVertexes(2)
@@ -400,14 +364,14 @@ Partial Public Class TriangleMesh
 						
 						If ok5 > 1 Then
 							'per le coordinate Parametriche
-							parA = (OriginalVertexes(2).Y - OriginalVertexes(3).Y) * (c1 - a1) - (B1 - a1) * (OriginalVertexes(1).Y - OriginalVertexes(3).Y)
-							ParB = (B1 - a1) * (OriginalVertexes(1).X - OriginalVertexes(3).X) - (OriginalVertexes(2).X - OriginalVertexes(3).X) * (c1 - a1)
+							parA = (OriginalVertexes(2).Y - OriginalVertexes(3).Y) * (QuotaA - QuotaC) - (QuotaB - QuotaC) * (OriginalVertexes(1).Y - OriginalVertexes(3).Y)
+							ParB = (QuotaB - QuotaC) * (OriginalVertexes(1).X - OriginalVertexes(3).X) - (OriginalVertexes(2).X - OriginalVertexes(3).X) * (QuotaA - QuotaC)
 							' denominato is twice the signed plan area of the triangle; it is zero
 							' when the three vertices are collinear.
 							denominato = (OriginalVertexes(2).X - OriginalVertexes(3).X) * (OriginalVertexes(1).Y - OriginalVertexes(3).Y) - (OriginalVertexes(2).Y - OriginalVertexes(3).Y) * (OriginalVertexes(1).X - OriginalVertexes(3).X)
 							
 							'computa la quota del punto tramite le coordinate parametriche del punto 3D
-							NewQuote = c1 - ((parA * (X - OriginalVertexes(1).X) + ParB * (Y - OriginalVertexes(1).Y)) / denominato)
+							NewQuote = QuotaA - ((parA * (X - OriginalVertexes(1).X) + ParB * (Y - OriginalVertexes(1).Y)) / denominato)
 							QuoteGridArray(QuickIndex).x = X
 							QuoteGridArray(QuickIndex).y = Y
 							QuoteGridArray(QuickIndex).z = NewQuote
@@ -431,7 +395,7 @@ Partial Public Class TriangleMesh
 				
 			Next Y
 			
-			If QuickIndex > OriginalQuoteArray Then Exit For
+			If QuickIndex > GridPointCount Then Exit For
 			
 		Next X
 		
@@ -445,10 +409,6 @@ Partial Public Class TriangleMesh
 		NextPointIdx = 0
 		NumQuadY = 0
 		ConnectionsDONEindex = 0
-		
-		Dim TriCount As Integer
-		
-		TriCount = OriginalQuoteArray + 1
 		
 		Do
 			
@@ -486,7 +446,7 @@ Partial Public Class TriangleMesh
 			
 			Application.DoEvents()
 			
-		Loop While C3T < OriginalQuoteArray
+		Loop While C3T < GridPointCount
 		
 		Return Qm
 		
