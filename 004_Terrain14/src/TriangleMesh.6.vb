@@ -64,8 +64,6 @@ Partial Public Class TriangleMesh
 
             L = numColor
 
-            ReDim Preserve clr(256)
-
             ' Row i of ColorMatrix holds the 257 shades between colour i and colour i+1, so the
             ' row index selects the band and the column selects the shade.
             For i = 0 To Ubi - 2
@@ -163,9 +161,9 @@ Partial Public Class TriangleMesh
                                     Yi = 125
                                 Else
                                     'Calcola colore con sfumatura
-                                    Yi = CInt(256 - (256 * ((Zt / dZ) - Int(Zt / dZ))))
+                                    Yi = CInt(MaxColorLengths - (MaxColorLengths * ((Zt / dZ) - Int(Zt / dZ))))
                                 End If
-                                If Yi >= 256 Then Yi = 256
+                                If Yi >= MaxColorLengths Then Yi = MaxColorLengths
                                 If Yi <= 0 Then Yi = 0
                                 If Xi > Ubi Then Xi = Ubi
                                 If Xi < 0 Then Xi = 0
@@ -354,7 +352,7 @@ Partial Public Class TriangleMesh
         Dim PX As Coord3
         Dim i As Integer, k, j As Short
         Dim S0 As Coord3, S1 As Coord3
-        Dim d As Double, AreaX As Double, AreaY As Double, AreaZ As Double
+        Dim d As Double, nX As Double, nY As Double, nZ As Double
 
         MaxV = PolyLine.Count
 
@@ -389,9 +387,9 @@ Partial Public Class TriangleMesh
             v(4).X = Px1.x : v(4).Y = Px1.y
             ' These are the components of the triangle plane's normal. Each z below is solved from
             ' that plane at the x, y found.
-            AreaZ = (Px2.Y - PX.Y) * (Px1.z - PX.z) - (Px2.z - PX.z) * (Px1.Y - PX.Y)
-            AreaY = (Px2.z - PX.z) * (Px1.X - PX.X) - (Px2.X - PX.X) * (Px1.z - PX.z)
-            AreaX = (Px2.X - PX.X) * (Px1.Y - PX.Y) - (Px2.Y - PX.Y) * (Px1.X - PX.X)
+            nX = (Px2.Y - PX.Y) * (Px1.z - PX.z) - (Px2.z - PX.z) * (Px1.Y - PX.Y)
+            nY = (Px2.z - PX.z) * (Px1.X - PX.X) - (Px2.X - PX.X) * (Px1.z - PX.z)
+            nZ = (Px2.X - PX.X) * (Px1.Y - PX.Y) - (Px2.Y - PX.Y) * (Px1.X - PX.X)
             For k = 1 To MaxV - 1
                 S0 = iSez(k)
                 S1 = iSez(k + 1)
@@ -402,8 +400,8 @@ Partial Public Class TriangleMesh
 
                 If j > 1 Then
                     XI = S0.x : YI = S0.y
-                    d = AreaZ * (XI - Px1.x) + AreaY * (YI - Px1.y)
-                    ZI = Px1.z - Div(d, AreaX)
+                    d = nX * (XI - Px1.x) + nY * (YI - Px1.y)
+                    ZI = Px1.z - Div(d, nZ)
                     myAddSezPt(ss, np, DoubleToCoord(XI, YI, ZI))
 
                 End If
@@ -412,30 +410,30 @@ Partial Public Class TriangleMesh
                 Inside(v, ii, S1.x, S1.y, j)
                 If j > 1 Then
                     XI = S1.x : YI = S1.y
-                    d = AreaZ * (XI - Px1.x) + AreaY * (YI - Px1.y)
-                    ZI = Px1.z - Div(d, AreaX)
+                    d = nX * (XI - Px1.x) + nY * (YI - Px1.y)
+                    ZI = Px1.z - Div(d, nZ)
                     myAddSezPt(ss, np, DoubleToCoord(XI, YI, ZI))
                 End If
 
                 If SEGMENT_INTERSECT(Px1.x, Px1.y, Px2.x, Px2.y, S0.x, S0.y, S1.x, S1.y) Then
                     j = LINE_INTERSECTION(Px1.x, Px1.y, Px2.x, Px2.y, S0.x, S0.y, S1.x, S1.y, XI, YI)
-                    d = AreaZ * (XI - Px1.x) + AreaY * (YI - Px1.y)
-                    ZI = Px1.z - Div(d, AreaX)
+                    d = nX * (XI - Px1.x) + nY * (YI - Px1.y)
+                    ZI = Px1.z - Div(d, nZ)
                     myAddSezPt(ss, np, DoubleToCoord(XI, YI, ZI))
                 End If
 
 
                 If SEGMENT_INTERSECT(Px2.x, Px2.y, PX.x, PX.y, S0.x, S0.y, S1.x, S1.y) Then
                     j = LINE_INTERSECTION(Px2.x, Px2.y, PX.x, PX.y, S0.x, S0.y, S1.x, S1.y, XI, YI)
-                    d = AreaZ * (XI - Px1.x) + AreaY * (YI - Px1.y)
-                    ZI = Px1.z - Div(d, AreaX)
+                    d = nX * (XI - Px1.x) + nY * (YI - Px1.y)
+                    ZI = Px1.z - Div(d, nZ)
                     myAddSezPt(ss, np, DoubleToCoord(XI, YI, ZI))
                 End If
 
                 If SEGMENT_INTERSECT(Px1.x, Px1.y, PX.x, PX.y, S0.x, S0.y, S1.x, S1.y) Then
                     j = LINE_INTERSECTION(Px1.x, Px1.y, PX.x, PX.y, S0.x, S0.y, S1.x, S1.y, XI, YI)
-                    d = AreaZ * (XI - Px1.x) + AreaY * (YI - Px1.y)
-                    ZI = Px1.z - Div(d, AreaX)
+                    d = nX * (XI - Px1.x) + nY * (YI - Px1.y)
+                    ZI = Px1.z - Div(d, nZ)
                     myAddSezPt(ss, np, DoubleToCoord(XI, YI, ZI))
                 End If
 
@@ -491,7 +489,7 @@ Partial Public Class TriangleMesh
         Dim i As Integer
 
         For i = 1 To np
-            If CDbl(Math.Abs(sz(i).x - p.x)) < 1.0E-03 And CDbl(Math.Abs(sz(i).y - p.y)) < 1.0E-03 Then
+            If Math.Abs(sz(i).x - p.x) < 1.0E-03 And Math.Abs(sz(i).y - p.y) < 1.0E-03 Then
                 Exit Sub
             End If
         Next i
@@ -560,7 +558,7 @@ Partial Public Class TriangleMesh
     ''' </summary>
     Public Function GetZ(ByRef TriIndex As Integer, ByRef X As Double, ByRef Y As Double) As Double
         On Error Resume Next
-        Dim t As Integer, p(3) As XY, v(4) As XY
+        Dim t As Integer, p(3) As XY
         Dim nX As Double, nY As Double, D As Double, zRes As Double, Z(2) As Double
         t = TriIndex
         If t = 0 Or t > Me.TriangleCount Then
@@ -579,12 +577,6 @@ Partial Public Class TriangleMesh
         p(3).Y = Tr(t).C.y
         Z(2) = Tr(t).C.z
 
-        v(1) = p(1)
-        v(2) = p(2)
-        v(3) = p(3)
-        v(4) = p(1)
-
-
         nX = (p(2).Y - p(3).Y) * (Z(0) - Z(2)) - (Z(1) - Z(2)) * (p(1).Y - p(3).Y)
         nY = (Z(1) - Z(2)) * (p(1).X - p(3).X) - (p(2).X - p(3).X) * (Z(0) - Z(2))
         D = (p(2).X - p(3).X) * (p(1).Y - p(3).Y) - (p(2).Y - p(3).Y) * (p(1).X - p(3).X)
@@ -598,16 +590,14 @@ Partial Public Class TriangleMesh
     End Function
 
     Public Sub SaveToWRL(ByRef File As String, Optional ByRef autocenter As Boolean = False, Optional ByRef scala As Double = 1)
-        Dim C As Coord3, ii As Integer, v As Double, x As Double, Y As Double, s As String, DEF As String, f As Short
-        Dim XY(3) As Integer
+        Dim C As Coord3, ii As Integer, v As Double, x As Double, Y As Double, s As String, f As Short
+        Dim vIdx(3) As Integer
 
         If autocenter Then
             C.x = (Bx.Max.x - Bx.Min.x) * 0.5
             C.y = (Bx.Max.y - Bx.Min.y) * 0.5
             C.z = (Bx.Max.z - Bx.Min.z) * 0.5
         End If
-        ' DEF is never assigned, so the default name is always written.
-        If DEF = "" Then DEF = "Default_DEF_Name"
 
         f = FreeFile()
         FileOpen(f, File, OpenMode.Output, OpenAccess.Write)
@@ -630,7 +620,7 @@ Partial Public Class TriangleMesh
         PrintLine(f)
 
         s = ("geometry  ")
-        s = s & ("DEF " & DEF)
+        s = s & ("DEF Default_DEF_Name")
         s = s & vbCrLf & (" IndexedFaceSet { ")
         s = s & vbCrLf & ("  coord Coordinate { ")
         s = s & vbCrLf & ("point [")
@@ -659,13 +649,13 @@ Partial Public Class TriangleMesh
         For ii = 1 To Me.TriangleCount
             ' The vertex t fields hold 1-based vertex numbers. Subtracting 1 gives VRML's 0-based
             ' indices.
-            XY(1) = Tr(ii).A.t
-            XY(2) = Tr(ii).b.t
-            XY(3) = Tr(ii).C.t
+            vIdx(1) = Tr(ii).A.t
+            vIdx(2) = Tr(ii).b.t
+            vIdx(3) = Tr(ii).C.t
 
             ' Negating y mirrors the model and flips each face's winding. Listing B before A flips
             ' it back. Each face ends with -1.
-            s = XY(2) - 1 & ", " & XY(1) - 1 & ", " & XY(3) - 1 & ", -1, "
+            s = vIdx(2) - 1 & ", " & vIdx(1) - 1 & ", " & vIdx(3) - 1 & ", -1, "
 
             PrintLine(f, s)
         Next ii
