@@ -101,11 +101,11 @@ Partial Public Class TriangleMesh
         Dim rcolormin As Double
         Dim colorsid As Short
         Dim icolor As Integer
-        Dim ty As Integer
+        Dim SwapColor As Integer
         Dim OutColors() As Integer
         Dim bCol As Integer
         Dim oldColor As Integer
-        Dim tCol As Integer
+        Dim SwapIndex As Integer
         Dim dDivisor As Double
         Dim Polyg() As Coord3
         Dim px() As Double
@@ -150,12 +150,12 @@ Partial Public Class TriangleMesh
         For tC = 1 To TriangleCount - 1
             For i = tC + 1 To TriangleCount
                 If TriOrder(tC, 1) > TriOrder(i, 1) Then
-                    ty = TriOrder(tC, 1)
-                    tCol = TriOrder(tC, 0)
+                    SwapColor = TriOrder(tC, 1)
+                    SwapIndex = TriOrder(tC, 0)
                     TriOrder(tC, 0) = TriOrder(i, 0)
                     TriOrder(tC, 1) = TriOrder(i, 1)
-                    TriOrder(i, 0) = tCol
-                    TriOrder(i, 1) = ty
+                    TriOrder(i, 0) = SwapIndex
+                    TriOrder(i, 1) = SwapColor
                 End If
             Next
         Next
@@ -403,16 +403,16 @@ End Sub
                     nP = 0
                     p1 = Tl(idx).v1                               'il punto iniziale
                     p2 = Tl(idx).v2                               'il punto estremo da connettere
-                    ' Setting v2.x to 1.0E+30 marks the edge as used. An edge whose real end x
+                    ' Setting v2.x to BIG marks the edge as used. An edge whose real end x
                     ' equals that value would also be skipped.
-                    Tl(idx).v2.x = 1.0E+30
+                    Tl(idx).v2.x = BIG
                     .AddVertex(p1.x, p1.y, p1.z, 0)
                     ' The next edge must start where the current one ends. Edges are matched only
                     ' from v2 to v1, never reversed, so the boundary edges must all be oriented
                     ' the same way round. The walk starts at edge 1, follows one chain, and stops
                     ' when no unused edge continues it.
                     For j = 1 To n
-                        If Tl(j).v2.x <> 1.0E+30 Then
+                        If Tl(j).v2.x <> BIG Then
                             If ComparePoint(p2, Tl(j).v1) Then
                                 idx = j
                                 nP = 1
@@ -622,7 +622,6 @@ Dim p2 as coord3
 Dim pTag as Coord3
 Dim pRef as Coord3
 Dim pL as PointList
-Dim dDist as double
 Dim dBase as double
 Dim ptG(0 To 2) as Coord3
     Col = New Collection
@@ -660,7 +659,6 @@ Dim ptG(0 To 2) as Coord3
                 If triIdx > 0 Then
                     pTag = p1
                     pRef = p2
-                    dDist = dist(p1.x, p1.y, p2.x, p2.y)
                     dBase = 10000.0#
                     RedimLine(p1, pRef, dBase, 1)
                     dBase = 10000.0#
@@ -702,7 +700,7 @@ End Function
         Call K_ChangeParameter(key, value)
         ' Key 0 also resets KG_MaxPntRadius to the horizontal diagonal of the box. Example: a box
         ' of 300 by 400 gives 500.
-        If key = 0 Then
+        If key = cKrigingConstants.KG_DEFAULT Then
             Call K_ChangeParameter(cKrigingConstants.KG_MaxPntRadius, Math.Sqrt((Bx.Max.x - Bx.Min.x) ^ 2.0# + (Bx.Max.y - Bx.Min.y) ^ 2.0#))
         End If
     End Sub
