@@ -30,7 +30,6 @@ Partial Public Class TriangleMesh
     Private Sub SwapEdge(ByRef edge As Integer)
         Dim T1 As Integer
         Dim T2 As Integer
-        Dim i As Integer
         Dim a As Coord3
         Dim b As Coord3
         Dim I1 As Integer
@@ -100,21 +99,14 @@ Partial Public Class TriangleMesh
     ''' </summary>
     Public Sub TextureCoord(ByRef Index As Integer, ByRef u1 As Single, ByRef v1 As Single, ByRef u2 As Single, ByRef v2 As Single, ByRef u3 As Single, ByRef v3 As Single)
         Dim I1 As Integer
-        Dim Bxe As Box3
         Dim V(4) As Coord3
         Dim T(4) As Coord3
         I1 = Index
-        Bxe = TerrModule.InitBox3D
         T(1) = Tr(I1).A
         T(2) = Tr(I1).b
         T(3) = Tr(I1).C
         ' The first corner is repeated to close the ring.
         T(4) = Tr(I1).A
-        TerrModule.AssignBox3D(Bxe, Tr(I1).b)
-        TerrModule.AssignBox3D(Bxe, Tr(I1).C)
-        For I1 = 1 To 3
-            TerrModule.AssignBox3D(Bxe, T(I1))
-        Next
         Call TerrModule.ComputeTextureCoordinate(T, 3, Bx, V)
         u1 = V(1).x
         v1 = V(1).y
@@ -206,12 +198,12 @@ Partial Public Class TriangleMesh
             Do While k <= 2
                 R1 = P(k)
                 R2 = P(k + 1)
-                c.Add(m_AddLinea(R1, R2))
+                c.Add(SegmentPath(R1, R2))
                 k = k + 1
             Loop
             R1 = P(2)
             R2 = P(0)
-            c.Add(m_AddLinea(R1, R2))
+            c.Add(SegmentPath(R1, R2))
             RetPlist = c
             Exit Sub
         End If
@@ -231,7 +223,7 @@ Partial Public Class TriangleMesh
                 R2 = P2
                 R1.z = Me.GetZ(I1, R1.x, R1.y)
                 R2.z = Me.GetZ(I1, R2.x, R2.y)
-                c.Add(m_AddLinea(R1, R2))
+                c.Add(SegmentPath(R1, R2))
             ElseIf In1 > 1 And In2 < 2 Then
                 R1 = P1
                 R1.z = Me.GetZ(I1, R1.x, R1.y)
@@ -240,7 +232,7 @@ Partial Public Class TriangleMesh
                     If TerrModule.SEGMENT_INTERSECT(P1.x, P1.y, P2.x, P2.y, P(J).x, P(J).y, P(J + 1).x, P(J + 1).y) Then
                         Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, P(J).x, P(J).y, P(J + 1).x, P(J + 1).y, R2.x, R2.y)
                         R2.z = Me.GetZ(I1, R2.x, R2.y)
-                        c.Add(m_AddLinea(R1, R2))
+                        c.Add(SegmentPath(R1, R2))
                         Exit Do
                     End If
                     J = J + 1
@@ -253,7 +245,7 @@ Partial Public Class TriangleMesh
                     If TerrModule.SEGMENT_INTERSECT(P1.x, P1.y, P2.x, P2.y, P(J).x, P(J).y, P(J + 1).x, P(J + 1).y) Then
                         Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, P(J).x, P(J).y, P(J + 1).x, P(J + 1).y, R1.x, R1.y)
                         R1.z = Me.GetZ(I1, R1.x, R1.y)
-                        c.Add(m_AddLinea(R1, R2))
+                        c.Add(SegmentPath(R1, R2))
                         Exit Do
                     End If
                     J = J + 1
@@ -277,7 +269,7 @@ Partial Public Class TriangleMesh
                     J = J + 1
                 Loop
                 If i = 2 Then
-                    c.Add(m_AddLinea(R1, R2))
+                    c.Add(SegmentPath(R1, R2))
                 ElseIf i = 1 Then
                     Stop
                 End If
@@ -300,7 +292,7 @@ Partial Public Class TriangleMesh
                 R2 = P2
                 R1.z = TerrModule.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
                 R2.z = TerrModule.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
-                c.Add(m_AddLinea(R1, R2))
+                c.Add(SegmentPath(R1, R2))
             ElseIf In1 > 1 And In2 < 2 Then
                 R1 = P1
                 R1.z = TerrModule.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
@@ -309,7 +301,7 @@ Partial Public Class TriangleMesh
                     If TerrModule.SEGMENT_INTERSECT(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y) Then
                         Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y, R2.x, R2.y)
                         R2.z = TerrModule.GetZFromPlane(R2.x, R2.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
-                        c.Add(m_AddLinea(R1, R2))
+                        c.Add(SegmentPath(R1, R2))
                         Exit Do
                     End If
                     J = J + 1
@@ -322,7 +314,7 @@ Partial Public Class TriangleMesh
                     If TerrModule.SEGMENT_INTERSECT(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y) Then
                         Call TerrModule.LINE_INTERSECTION(P1.x, P1.y, P2.x, P2.y, Q(J).x, Q(J).y, Q(J + 1).x, Q(J + 1).y, R1.x, R1.y)
                         R1.z = TerrModule.GetZFromPlane(R1.x, R1.y, x1, y1, z1, x2, y2, z2, x3, y3, z3)
-                        c.Add(m_AddLinea(R1, R2))
+                        c.Add(SegmentPath(R1, R2))
                         Exit Do
                     End If
                     J = J + 1
@@ -346,7 +338,7 @@ Partial Public Class TriangleMesh
                     J = J + 1
                 Loop
                 If i = 2 Then
-                    c.Add(m_AddLinea(R1, R2))
+                    c.Add(SegmentPath(R1, R2))
                 ElseIf i = 1 Then
                     Stop
                 End If
@@ -358,7 +350,7 @@ Partial Public Class TriangleMesh
     ''' <summary>
     ''' Wraps one segment as a two-vertex path.
     ''' </summary>
-    Private Function m_AddLinea(ByVal q1 As DirectCadDataProvider.DataProvider.Coord3, ByVal q2 As DirectCadDataProvider.DataProvider.Coord3) As PointList
+    Private Function SegmentPath(ByVal q1 As DirectCadDataProvider.DataProvider.Coord3, ByVal q2 As DirectCadDataProvider.DataProvider.Coord3) As PointList
         Dim PL As PointList
         PL = New PointList
         PL.Model = Triangulator.cEnumModel.csPath
@@ -513,7 +505,6 @@ Partial Public Class TriangleMesh
         Dim i As Short
         Dim C As Integer
         Dim C1 As Integer
-        Dim k As Integer
         Dim G As Coord3
         Dim Bt As Box3
         Dim P(3) As Coord3
