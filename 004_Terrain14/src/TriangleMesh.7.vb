@@ -104,7 +104,7 @@ Partial Public Class TriangleMesh
             ' collected.
             For a = 1 To kc
                 BspSur.GetKnot(a, p1.X, p1.Y, p1.Z)
-                Dim dst As Double = 1.0E+30
+                Dim dst As Double = BIG
                 Dim kl As Integer = 0
                 For n = 1 To kntCOunt
                     sd = dist3(p1.X, p1.Y, p1.Z, kntot(n).X, kntot(n).Y, kntot(n).Z)
@@ -124,7 +124,7 @@ Partial Public Class TriangleMesh
             ' measured from its old Z.
             For a = 1 To kntCOunt
                 p1 = kntot(a)
-                Dim dst As Double = 1.0E+30
+                Dim dst As Double = BIG
                 z0 = p1.Z
 
                 For m = 1 To BspSur.my_Renamed
@@ -274,7 +274,7 @@ SecondTriangle:
                         zm = 0
                         Dim zt As Double
                         zt = InterpolateZ(xm, ym, zm)
-                        If zt = 0 Then GoTo SkipPoint
+                        If zt = 0 Then GoTo NextCell
                     End If
 
                     nt.AddTriangle(Triangolo(3).X, Triangolo(3).Y, Triangolo(3).Z, 0, Triangolo(2).X, Triangolo(2).Y, Triangolo(2).Z, 0, Triangolo(1).X, Triangolo(1).Y, Triangolo(1).Z, 0)
@@ -285,7 +285,7 @@ SecondTriangle:
                             nt.AddPoint(Triangolo(k).X, Triangolo(k).Y, Triangolo(k).Z, 0)
                         End If
                     Next
-SkipPoint:
+NextCell:
                 Next i
             Next j
 
@@ -304,7 +304,6 @@ SkipPoint:
                 Next
                 nt = Nothing
                 BSPGrid = Nothing
-                nt = Nothing
                 nVert = Nothing
             Else
                 BSPSurface = nt
@@ -314,27 +313,27 @@ SkipPoint:
             End If
         End If
     End Function
-    Private Sub Spezza(ByRef J1 As Integer, ByRef j2 As Integer)
+    Private Sub Spezza(ByRef indiceCC As Integer, ByRef indiceCor As Integer)
         Dim dx, dy As Double
 
         ' Taglio must be nonzero. Each control point sits 1/Taglio of the segment's X and Y span
         ' in from its own end. With Taglio = 4 and a segment from (0,0) to (10,4), Bez(1) =
         ' (2.5,1) and Bez(2) = (7.5,3); with Taglio = 2 both meet at the midpoint.
-        dx = Math.Abs(cc(J1).cor(j2).X - cc(J1).cor(j2 + 1).X) / Taglio
-        dy = Math.Abs(cc(J1).cor(j2).Y - cc(J1).cor(j2 + 1).Y) / Taglio
-        If cc(J1).cor(j2).X < cc(J1).cor(j2 + 1).X Then
-            Bez(1).X = cc(J1).cor(j2).X + dx
-            Bez(2).X = cc(J1).cor(j2 + 1).X - dx
+        dx = Math.Abs(cc(indiceCC).cor(indiceCor).X - cc(indiceCC).cor(indiceCor + 1).X) / Taglio
+        dy = Math.Abs(cc(indiceCC).cor(indiceCor).Y - cc(indiceCC).cor(indiceCor + 1).Y) / Taglio
+        If cc(indiceCC).cor(indiceCor).X < cc(indiceCC).cor(indiceCor + 1).X Then
+            Bez(1).X = cc(indiceCC).cor(indiceCor).X + dx
+            Bez(2).X = cc(indiceCC).cor(indiceCor + 1).X - dx
         Else
-            Bez(2).X = cc(J1).cor(j2 + 1).X + dx
-            Bez(1).X = cc(J1).cor(j2).X - dx
+            Bez(2).X = cc(indiceCC).cor(indiceCor + 1).X + dx
+            Bez(1).X = cc(indiceCC).cor(indiceCor).X - dx
         End If
-        If cc(J1).cor(j2).Y > cc(J1).cor(j2 + 1).Y Then
-            Bez(1).Y = cc(J1).cor(j2).Y - dy
-            Bez(2).Y = cc(J1).cor(j2 + 1).Y + dy
+        If cc(indiceCC).cor(indiceCor).Y > cc(indiceCC).cor(indiceCor + 1).Y Then
+            Bez(1).Y = cc(indiceCC).cor(indiceCor).Y - dy
+            Bez(2).Y = cc(indiceCC).cor(indiceCor + 1).Y + dy
         Else
-            Bez(1).Y = cc(J1).cor(j2).Y + dy
-            Bez(2).Y = cc(J1).cor(j2 + 1).Y - dy
+            Bez(1).Y = cc(indiceCC).cor(indiceCor).Y + dy
+            Bez(2).Y = cc(indiceCC).cor(indiceCor + 1).Y - dy
         End If
     End Sub
 
