@@ -273,8 +273,8 @@ Partial Public Class TriangleMesh
 
                 ' iV becomes the highest corner; on a tie the first one wins, because the test is
                 ' strict.
-                zMax = -1.0E+30
-                zMin = 1.0E+30
+                zMax = -BIG
+                zMin = BIG
 
                 For i = 0 To 2
                     With tri(i)
@@ -629,7 +629,7 @@ Partial Public Class TriangleMesh
         Const MESHMESH_TRIANGULATE_ALL_POINTS As Integer = 1
         Const MESHMESH_TRIANGULATE_CUTTED As Integer = 2
         Const MESHMESH_NONE = 3
-        Dim MeshMeshAlgorithm As Integer = 3
+        Dim MeshMeshAlgorithm As Integer = MESHMESH_NONE
         Dim PL1 As New PointList
         Dim PL2 As New PointList
         Dim Trg As New Triangulator
