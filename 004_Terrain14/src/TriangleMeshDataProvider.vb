@@ -167,9 +167,9 @@ Partial Public Class TriangleMesh
             For J = 1 To PointCount
                 ' Corners are matched on all three axes within 0.001. The K = 0 guard keeps the
                 ' first vertex that matches.
-                If K = 0 Then If CDbl(Math.Abs(Tr(I).A.x - Vert(J).x)) < 0.001 Then If CDbl(Math.Abs(Tr(I).A.y - Vert(J).y)) < 0.001 Then If CDbl(Math.Abs(Tr(I).A.z - Vert(J).z)) < 0.001 Then K = J
-                If pf = 0 Then If CDbl(Math.Abs(Tr(I).B.x - Vert(J).x)) < 0.001 Then If CDbl(Math.Abs(Tr(I).B.y - Vert(J).y)) < 0.001 Then If CDbl(Math.Abs(Tr(I).B.z - Vert(J).z)) < 0.001 Then pf = J
-                If L = 0 Then If CDbl(Math.Abs(Tr(I).C.x - Vert(J).x)) < 0.001 Then If CDbl(Math.Abs(Tr(I).C.y - Vert(J).y)) < 0.001 Then If CDbl(Math.Abs(Tr(I).C.z - Vert(J).z)) < 0.001 Then L = J
+                If K = 0 Then If Math.Abs(Tr(I).A.x - Vert(J).x) < 0.001 Then If Math.Abs(Tr(I).A.y - Vert(J).y) < 0.001 Then If Math.Abs(Tr(I).A.z - Vert(J).z) < 0.001 Then K = J
+                If pf = 0 Then If Math.Abs(Tr(I).B.x - Vert(J).x) < 0.001 Then If Math.Abs(Tr(I).B.y - Vert(J).y) < 0.001 Then If Math.Abs(Tr(I).B.z - Vert(J).z) < 0.001 Then pf = J
+                If L = 0 Then If Math.Abs(Tr(I).C.x - Vert(J).x) < 0.001 Then If Math.Abs(Tr(I).C.y - Vert(J).y) < 0.001 Then If Math.Abs(Tr(I).C.z - Vert(J).z) < 0.001 Then L = J
                 If K > 0 And pf > 0 And L > 0 Then Exit For
             Next J
             If K = 0 Or pf = 0 Or L = 0 Then
@@ -201,9 +201,9 @@ Partial Public Class TriangleMesh
             ' PointCount grows as points are added, so duplicates within TriMesh itself are
             ' skipped as well.
             For J = 1 To PointCount
-                If CDbl(Math.Abs(aTriangle(0).x - Vert(J).x)) < 0.001 Then
-                    If CDbl(Math.Abs(aTriangle(0).y - Vert(J).y)) < 0.001 Then
-                        If CDbl(Math.Abs(aTriangle(0).z - Vert(J).z)) < 0.001 Then
+                If Math.Abs(aTriangle(0).x - Vert(J).x) < 0.001 Then
+                    If Math.Abs(aTriangle(0).y - Vert(J).y) < 0.001 Then
+                        If Math.Abs(aTriangle(0).z - Vert(J).z) < 0.001 Then
                             OK = False
                             Exit For
                         End If
@@ -269,9 +269,9 @@ Partial Public Class TriangleMesh
                     If Tr(I).C.t = C.t Then C.t = -999
                 End If
             Next I
-            If A.t > 0 Then myRemovePint(A.t)
-            If B.t > 0 Then myRemovePint(B.t)
-            If C.t > 0 Then myRemovePint(C.t)
+            If A.t > 0 Then myRemovePoint(A.t)
+            If B.t > 0 Then myRemovePoint(B.t)
+            If C.t > 0 Then myRemovePoint(C.t)
             ' Removing vertices shifts the numbers of later vertices, so the stored indexes are
             ' rebuilt only when a vertex was actually removed.
             If A.t > 0 Or B.t > 0 Or C.t > 0 Then Reindex()
@@ -282,7 +282,7 @@ Partial Public Class TriangleMesh
     ''' <summary>
     ''' Vertices after n move down by one slot. The array is not shrunk, and n is not checked.
     ''' </summary>
-    Private Sub myRemovePint(ByVal n As Integer)
+    Private Sub myRemovePoint(ByVal n As Integer)
         Dim I As Integer
 
         If PointCount = 0 Then Exit Sub
