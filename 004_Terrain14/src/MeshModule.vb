@@ -97,17 +97,13 @@ Option Explicit On
 			ScaleTo = 1
 		End If
 		
-		InitBox3D()
 		ff = FreeFile
 		
 		FileOpen(ff, File, OpenMode.Output)
 		
 		With Me
-            Dim TextureSent As String
-
-            TextureSent = TextureName
 			
-			WriteLine(ff, "QUAD_MESH", .QuadCount, TextureSent)
+			WriteLine(ff, "QUAD_MESH", .QuadCount, TextureName)
 			
             ' Positions are written relative to the box centre in x and y, and to the box floor in
             ' z. With x from 10 to 30 and ScaleTo 2, x = 10 is written as (10 - 20) * 2 = -20.
@@ -223,8 +219,8 @@ End Class
     Public Sub Add3DBox(Width As Double, Height As Double, Depth As Double)
         Dim Pt1, Pt2 As DirectCadDataProvider.DataProvider.Coord3
         Dim iCount As Integer
-        Dim Start_Bottom As Integer
         Dim Start_Top As Integer
+        Dim nCorners As Integer
         Dim Idx As Integer
         Dim Face1 As cFace
         Face1 = New cFace
@@ -254,38 +250,38 @@ End Class
         AddVertex(Pt1.x, Pt1.y, Pt1.z)
         AddVertex(Pt1.x, Pt2.y, Pt1.z)
 
-        Start_Top = 4
+        nCorners = 4
         Face1 = New cFace
-        For iCount = 1 To Start_Top
+        For iCount = 1 To nCorners
             Face1.Indexes.Add(iCount)
         Next
         Faces.Add(Face1)
 
         Face1 = New cFace
-        Start_Bottom = Start_Top + 1
+        Start_Top = nCorners + 1
         Idx = 0
         Face1 = New cFace
-        For iCount = 1 To Start_Top - 1
+        For iCount = 1 To nCorners - 1
             Face1.Indexes.Add(iCount)
-            Face1.Indexes.Add(Start_Bottom + Idx)
-            Face1.Indexes.Add(Start_Bottom + (Idx + 1))
+            Face1.Indexes.Add(Start_Top + Idx)
+            Face1.Indexes.Add(Start_Top + (Idx + 1))
             Face1.Indexes.Add(iCount + 1)
             Idx = Idx + 1
             Faces.Add(Face1)
             Face1 = New cFace
         Next
         Face1 = New cFace
-        ' After the loop iCount is Start_Top (4) and Idx is 3, so this closing side face is 4, 8,
+        ' After the loop iCount is nCorners (4) and Idx is 3, so this closing side face is 4, 8,
         ' 5, 1.
         Face1.Indexes.Add(iCount)
-        Face1.Indexes.Add(Start_Bottom + Idx)
-        Face1.Indexes.Add(Start_Bottom)
+        Face1.Indexes.Add(Start_Top + Idx)
+        Face1.Indexes.Add(Start_Top)
         Face1.Indexes.Add(1)
         Faces.Add(Face1)
 
         Face1 = New cFace
-        For iCount = 1 To Start_Top
-            Face1.Indexes.Add(Start_Top + iCount)
+        For iCount = 1 To nCorners
+            Face1.Indexes.Add(nCorners + iCount)
         Next
         Faces.Add(Face1)
     End Sub
