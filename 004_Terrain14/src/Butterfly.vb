@@ -202,8 +202,6 @@ Module Butterfly
     ''' midpoint by more than a sixteenth of the edge length.
     ''' </summary>
     Public Sub mFindMAdaptive()
-        Dim midPoint As Integer
-        Dim oPoint As Integer
         Dim lPoint As Integer
         Dim rPoint As Integer
         Dim loPoint As Integer
@@ -284,8 +282,7 @@ prosNext:
         Dim pCorner As Integer
         Dim p As Integer
         Dim myCount As Integer
-        Dim nv() As wLink
-        Dim nci As Integer
+        Dim vNewCorners() As wLink
         Dim i As Integer
         Dim useProgress
         Dim sProgress
@@ -306,123 +303,123 @@ prosNext:
             If Not vCorners(i).divide And Not vCorners(nCorner).divide And Not vCorners(pCorner).divide Then
                 p = vCorners(i).v
                 ' myAddC takes the count by value, so its return must be stored back.
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
             ElseIf vCorners(i).divide And Not vCorners(nCorner).divide And Not vCorners(pCorner).divide Then
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
 
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
             ElseIf Not vCorners(i).divide And vCorners(nCorner).divide And Not vCorners(pCorner).divide Then
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
 
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
             ElseIf Not vCorners(i).divide And Not vCorners(nCorner).divide And vCorners(pCorner).divide Then
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
 
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
             ElseIf vCorners(i).divide And vCorners(nCorner).divide And Not vCorners(pCorner).divide Then
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
             ElseIf vCorners(i).divide And Not vCorners(nCorner).divide And vCorners(pCorner).divide Then
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(i).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
             ElseIf Not vCorners(i).divide And vCorners(nCorner).divide And vCorners(pCorner).divide Then
                 p = vCorners(i).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).m
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(nCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
                 p = vCorners(pCorner).v
-                myCount = myAddC(nv, myCount, p)
+                myCount = myAddC(vNewCorners, myCount, p)
             ElseIf vCorners(i).divide And vCorners(nCorner).divide And vCorners(pCorner).divide Then
-                myCount = myAddC(nv, myCount, vCorners(i).v)
-                myCount = myAddC(nv, myCount, vCorners(pCorner).m)
-                myCount = myAddC(nv, myCount, vCorners(nCorner).m)
-                myCount = myAddC(nv, myCount, vCorners(pCorner).m)
-                myCount = myAddC(nv, myCount, vCorners(nCorner).v)
-                myCount = myAddC(nv, myCount, vCorners(i).m)
-                myCount = myAddC(nv, myCount, vCorners(nCorner).m)
-                myCount = myAddC(nv, myCount, vCorners(i).m)
-                myCount = myAddC(nv, myCount, vCorners(pCorner).v)
-                myCount = myAddC(nv, myCount, vCorners(i).m)
-                myCount = myAddC(nv, myCount, vCorners(nCorner).m)
-                myCount = myAddC(nv, myCount, vCorners(pCorner).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(i).v)
+                myCount = myAddC(vNewCorners, myCount, vCorners(pCorner).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(nCorner).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(pCorner).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(nCorner).v)
+                myCount = myAddC(vNewCorners, myCount, vCorners(i).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(nCorner).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(i).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(pCorner).v)
+                myCount = myAddC(vNewCorners, myCount, vCorners(i).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(nCorner).m)
+                myCount = myAddC(vNewCorners, myCount, vCorners(pCorner).m)
             Else
                 Stop
             End If
@@ -435,10 +432,10 @@ prosNext:
         vCornersCount = myCount
         ReDim vCorners(myCount)
         For i = 1 To myCount
-            vCorners(i) = nv(i)
+            vCorners(i) = vNewCorners(i)
         Next i
 
-        Erase nv
+        Erase vNewCorners
 
     End Sub
     ''' <summary>
@@ -550,8 +547,6 @@ prosNext:
     Public Sub mFindM()
         Dim c As Integer
 
-        Dim m1 As Integer
-        Dim m2 As Integer
         Dim lPoint As Integer
         Dim rPoint As Integer
         Dim loPoint As Integer
@@ -654,10 +649,8 @@ prosNext:
     Public Sub mFindW()
 
 
-        Dim p As Integer
         Dim myCount As Integer
-        Dim nv() As wLink
-        Dim nci As Integer
+        Dim vNewCorners() As wLink
 
         Dim i As Integer
         Dim useProgress
@@ -671,33 +664,33 @@ prosNext:
             vCorners(vCorners(i).n).f = False
             vCorners(vCorners(i).P).f = False
             vv = vCorners(i).v
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(vCorners(i).P).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(vCorners(i).n).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
 
             vv = vCorners(vCorners(i).P).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(vCorners(i).n).v
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(i).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
 
 
             vv = vCorners(vCorners(i).n).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(i).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(vCorners(i).P).v
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
 
             vv = vCorners(i).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(vCorners(i).n).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
             vv = vCorners(vCorners(i).P).m
-            myCount = myAddC(nv, myCount, vv)
+            myCount = myAddC(vNewCorners, myCount, vv)
 prosNext:
 
         Next i
@@ -706,10 +699,10 @@ prosNext:
 
         ReDim vCorners(myCount)
         For i = 1 To myCount
-            vCorners(i) = nv(i)
+            vCorners(i) = vNewCorners(i)
         Next i
 
-        Erase nv
+        Erase vNewCorners
 
     End Sub
 
