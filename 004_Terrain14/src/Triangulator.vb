@@ -147,14 +147,13 @@ Public Class Triangulator
 
         'Piano per 3 punti:
         Dim A, b, c As Double
-        ' (b, A, c) is a normal of the plane: b is its x part and A its y part. If c is 0 (a
-        ' vertical or degenerate triangle in plan), Double division gives Infinity or NaN instead
-        ' of throwing.
-        b = (y2 - y3) * (z1 - z3) - (z2 - z3) * (y1 - y3)
-        A = (z2 - z3) * (x1 - x3) - (x2 - x3) * (z1 - z3)
+        ' (A, b, c) is a normal of the plane. If c is 0 (a vertical or degenerate triangle in
+        ' plan), Double division gives Infinity or NaN instead of throwing.
+        A = (y2 - y3) * (z1 - z3) - (z2 - z3) * (y1 - y3)
+        b = (z2 - z3) * (x1 - x3) - (x2 - x3) * (z1 - z3)
         c = (x2 - x3) * (y1 - y3) - (y2 - y3) * (x1 - x3)
-        ' Example: (0,0,0), (1,0,1), (0,1,2) give b = 1, A = 2, c = -1, and z = 1.5 at (0.5, 0.5).
-        GetZFromPlane = z1 - (b * (xp - x1) + A * (yp - y1)) / c
+        ' Example: (0,0,0), (1,0,1), (0,1,2) give A = 1, b = 2, c = -1, and z = 1.5 at (0.5, 0.5).
+        GetZFromPlane = z1 - (A * (xp - x1) + b * (yp - y1)) / c
     End Function
     Public Sub OptimizeMeshes(ByRef m1 As TriangleMesh, ByRef m2 As TriangleMesh)
         Dim D1, D2, DR, P1 As PointList
@@ -521,15 +520,12 @@ Termine:
 
                         Case cEnumModel.csPath
                             For F = 1 To Con.Count
-                                ' The first coordinate lands in y and is passed back first to
-                                ' FindPoint and AddVertex, so coordinate order is kept despite the
-                                ' names.
-                                Con.GetPoint(F, y, x, z, 0)
+                                Con.GetPoint(F, x, y, z, 0)
                                 ' An existing point within 0.001 is reused. A new vertex is
                                 ' appended, so its index is Points.Count.
-                                V = Points.FindPoint(y, x, 0.001, 0)
+                                V = Points.FindPoint(x, y, 0.001, 0)
                                 If V = 0 Then
-                                    Points.AddVertex(y, x, z, 0)
+                                    Points.AddVertex(x, y, z, 0)
                                     If Points.LastErrorCode <> cExitCodes.ecNoErrors Then
                                         Exit Sub
                                     End If
@@ -556,10 +552,10 @@ Termine:
 
 
                             For F = 1 To Con.Count
-                                Con.GetPoint(F, y, x, z, 0)
-                                V = Points.FindPoint(y, x, 0.001, 0)
+                                Con.GetPoint(F, x, y, z, 0)
+                                V = Points.FindPoint(x, y, 0.001, 0)
                                 If V = 0 Then
-                                    Points.AddVertex(y, x, z, 0)
+                                    Points.AddVertex(x, y, z, 0)
                                     V = Points.Count
                                     k = k + 1
                                     verti_A(j, k) = V
@@ -722,7 +718,7 @@ Termine:
         Dim p2 As Coord3
         Dim C As Coord3
         Dim Dist_min_2 As Double
-        Dim Dist_1 As Single
+        Dim VertexAngle As Single
         Dim SaveNum2 As Integer
         Dim ti As Integer
         Dim np As Short
@@ -804,10 +800,10 @@ Termine:
                         If EqualSegment(p2, p1, C1, C2) Or EqualSegment(p2, p1, C1, C3) Or EqualSegment(p2, p1, C2, C3) Then
                             ' If all three angle tests reach MinAngle, the triangle is accepted
                             ' and nc stays 0.
-                            Dist_1 = 360 - CAngolo(C1, C2, C3)
-                            If Dist_1 >= MinAngle Then Dist_1 = 360 - CAngolo(C2, C3, C1)
-                            If Dist_1 >= MinAngle Then Dist_1 = 360 - CAngolo(C3, C1, C2)
-                            If Dist_1 >= MinAngle Then Exit For
+                            VertexAngle = 360 - CAngolo(C1, C2, C3)
+                            If VertexAngle >= MinAngle Then VertexAngle = 360 - CAngolo(C2, C3, C1)
+                            If VertexAngle >= MinAngle Then VertexAngle = 360 - CAngolo(C3, C1, C2)
+                            If VertexAngle >= MinAngle Then Exit For
 
                             nc = ti
 
@@ -890,18 +886,18 @@ Termine:
             LocHull = Nothing
 
             For i = 1 To C.Count
-                C.GetPoint(i, y, x, z, 0)
+                C.GetPoint(i, x, y, z, 0)
 
 
                 LHCount = LHCount + 1
                 ReDim Preserve LocHull(LHCount)
-                LocHull(LHCount).X = y
-                LocHull(LHCount).Y = x
+                LocHull(LHCount).X = x
+                LocHull(LHCount).Y = y
 
-                V = Pt.FindPoint(y, x, 0.001, 0)
+                V = Pt.FindPoint(x, y, 0.001, 0)
 
                 If V = 0 Then
-                    Pt.AddVertex(y, x, z, 0)
+                    Pt.AddVertex(x, y, z, 0)
                     V = Pt.Count
                 End If
 
@@ -1068,15 +1064,15 @@ Termine:
                 End If
 
                 ' Nuovo punto inserito: (x,y)
-                ii = CDbl(punti_tr(m).x)
-                j = CDbl(punti_tr(m).y)
+                ii = punti_tr(m).x
+                j = punti_tr(m).y
 
 
                 i = 0
                 j1 = 0
                 Do
                     j1 = j1 + 1
-                    If ELEM_ELIM(CInt(j1)) = False Then
+                    If ELEM_ELIM(j1) = False Then
 
                         ElementMatrix(1, 1) = punti_tr(f(j1).p1).x
                         ElementMatrix(1, 2) = punti_tr(f(j1).p1).y
@@ -1089,7 +1085,7 @@ Termine:
                         calc_elem_cerch(ElementMatrix, xc1, yc1, r1)
                         ' A retired triangle stays in the list but is skipped for every later
                         ' point. It is still tested against the current point below.
-                        If xc1 + r1 < ii Then ELEM_ELIM(CInt(j1)) = True
+                        If xc1 + r1 < ii Then ELEM_ELIM(j1) = True
 
                         dx = xc1 - ii
                         dy = yc1 - j
@@ -1114,8 +1110,8 @@ Termine:
                             ' Swap-remove: the last triangle moves into slot j1 and the count
                             ' drops. The decrement of j1 below makes the moved-in triangle get
                             ' tested too.
-                            f(j1) = f(CInt(Triangles))
-                            ELEM_ELIM(j1) = ELEM_ELIM(CInt(Triangles))
+                            f(j1) = f(Triangles)
+                            ELEM_ELIM(j1) = ELEM_ELIM(Triangles)
 
                             j1 = j1 - 1
                             Triangles = Triangles - 1
@@ -1144,7 +1140,7 @@ Termine:
                 Next k
 
                 ' Each surviving outline edge plus point m forms a new triangle.
-                For k = 1 To CInt(i)
+                For k = 1 To i
                     If Edg(k).p1 <> 0 And Edg(k).p2 <> 0 Then
 
                         Triangles = Triangles + 1
@@ -1179,9 +1175,9 @@ Termine:
                 MyIndex = MyIndex + 1
                 ' Indices above CNumPt belong to the three super-triangle corners. Any triangle
                 ' touching one is dropped, using the same swap-remove as above.
-                If f(MyIndex).p1 > CInt(CNumPt) Or f(MyIndex).p2 > CInt(CNumPt) _
-                    Or f(MyIndex).P3 > CInt(CNumPt) Then
-                    f(MyIndex) = f(CInt(Triangles))
+                If f(MyIndex).p1 > CNumPt Or f(MyIndex).p2 > CNumPt _
+                    Or f(MyIndex).P3 > CNumPt Then
+                    f(MyIndex) = f(Triangles)
                     MyIndex = MyIndex - 1
                     Triangles = Triangles - 1
                 End If
@@ -1252,7 +1248,7 @@ Termine:
                 ' Triangles zeroed by the trimming steps are removed here with the same
                 ' swap-remove.
                 If f(MyIndex).p1 = 0 Or f(MyIndex).p2 = 0 Or f(MyIndex).P3 = 0 Then
-                    f(MyIndex) = f(CInt(Triangles))
+                    f(MyIndex) = f(Triangles)
 
 
 
@@ -1330,8 +1326,8 @@ Termine:
         Dim kk As Integer
         Dim jjj As Integer
 
-        Dim Dist As Double
-        Dim Dist1 As Double
+        Dim SlopeV As Double
+        Dim SlopeE As Double
         Dim x1 As Double
         Dim y1 As Double
         Dim cxMin As Double
@@ -1367,11 +1363,11 @@ Termine:
         Dim Vas() As XY
 
         If v2.X - v1.X <> 0 Then
-            Dist = (v2.Y - v1.Y) / (v2.X - v1.X)
+            SlopeV = (v2.Y - v1.Y) / (v2.X - v1.X)
         Else
             ' A vertical segment gets slope 9e9. Two vertical lines then have equal slopes and are
             ' skipped as parallel.
-            Dist = 9000000000.0#
+            SlopeV = 9000000000.0#
         End If
 
         ' Initialization of the first and last point of line segment.
@@ -1409,9 +1405,9 @@ Termine:
             p22 = punti(v(ic).p2).y
 
             If p12 - p11 <> 0 Then
-                Dist1 = (p22 - p21) / (p12 - p11)
+                SlopeE = (p22 - p21) / (p12 - p11)
             Else
-                Dist1 = 9000000000.0#
+                SlopeE = 9000000000.0#
             End If
 
             exMax = p11
@@ -1430,13 +1426,13 @@ Termine:
                 eyMax = tmp
             End If
             ' Equal slopes mean parallel lines, which are not counted as crossing.
-            If Dist <> Dist1 Then
+            If SlopeV <> SlopeE Then
 
                 ' Intersection of the infinite lines through the constraint and the edge. Example:
                 ' constraint (0,0)-(4,4) and edge (0,4)-(4,0) give slopes 1 and -1 and xi = yi =
                 ' 2.
-                xi = (x1 * Dist - y1 - p11 * Dist1 + p21) / (Dist - Dist1)
-                yi = xi * Dist - x1 * Dist + y1
+                xi = (x1 * SlopeV - y1 - p11 * SlopeE + p21) / (SlopeV - SlopeE)
+                yi = xi * SlopeV - x1 * SlopeV + y1
 
                 ' A hit must lie in both bounding boxes within 0.001. Touching a constraint
                 ' endpoint is not a crossing.
@@ -1483,9 +1479,9 @@ Termine:
             p12 = punti(v(ic).P3).x
             p22 = punti(v(ic).P3).y
             If p12 - p11 <> 0 Then
-                Dist1 = (p22 - p21) / (p12 - p11)
+                SlopeE = (p22 - p21) / (p12 - p11)
             Else
-                Dist1 = 9000000000.0#
+                SlopeE = 9000000000.0#
             End If
             exMax = p11
             exMin = p12
@@ -1503,10 +1499,10 @@ Termine:
                 eyMax = tmp
             End If
 
-            If Dist <> Dist1 Then
+            If SlopeV <> SlopeE Then
 
-                xi = (x1 * Dist - y1 - p11 * Dist1 + p21) / (Dist - Dist1)
-                yi = xi * Dist - x1 * Dist + y1
+                xi = (x1 * SlopeV - y1 - p11 * SlopeE + p21) / (SlopeV - SlopeE)
+                yi = xi * SlopeV - x1 * SlopeV + y1
 
                 If (xi >= cxMin - 0.001 And xi <= cxMax + 0.001 And yi >= cyMin - 0.001 And yi <= cyMax + 0.001) _
                         AndAlso (xi >= exMin - 0.001 And xi <= exMax + 0.001 And yi >= eyMin - 0.001 And yi <= eyMax + 0.001) _
@@ -1542,9 +1538,9 @@ Termine:
             p12 = punti(v(ic).p1).x
             p22 = punti(v(ic).p1).y
             If p12 - p11 <> 0 Then
-                Dist1 = (p22 - p21) / (p12 - p11)
+                SlopeE = (p22 - p21) / (p12 - p11)
             Else
-                Dist1 = 9000000000.0#
+                SlopeE = 9000000000.0#
             End If
             exMax = p11
             exMin = p12
@@ -1562,11 +1558,11 @@ Termine:
                 eyMax = tmp
             End If
 
-            If Dist <> Dist1 Then
+            If SlopeV <> SlopeE Then
 
 
-                xi = (x1 * Dist - y1 - p11 * Dist1 + p21) / (Dist - Dist1)
-                yi = xi * Dist - x1 * Dist + y1
+                xi = (x1 * SlopeV - y1 - p11 * SlopeE + p21) / (SlopeV - SlopeE)
+                yi = xi * SlopeV - x1 * SlopeV + y1
 
                 If (xi >= cxMin - 0.001 And xi <= cxMax + 0.001 And yi >= cyMin - 0.001 And yi <= cyMax + 0.001) _
                         AndAlso (xi >= exMin - 0.001 And xi <= exMax + 0.001 And yi >= eyMin - 0.001 And yi <= eyMax + 0.001) _
@@ -1663,10 +1659,10 @@ Ciclinfinito2:
             VertDaTriangolare(1) = vn1
             VertDaTriangolare(2) = vn2
             ' divide i punti sopra e sotto il vincolo
-            If Math.Abs(Dist) <= 1 Then
+            If Math.Abs(SlopeV) <= 1 Then
 
                 For kk = 1 To inc
-                    yLine = Dist * punti(npunti_VR(kk)).x - Dist * x1 + y1
+                    yLine = SlopeV * punti(npunti_VR(kk)).x - SlopeV * x1 + y1
                     If punti(npunti_VR(kk)).y > yLine Then
                         AreaNumVertici = AreaNumVertici + 1
                         ReDim Preserve VertDaTriangolare(AreaNumVertici)
@@ -1679,12 +1675,12 @@ Ciclinfinito2:
                     End If
                 Next
             End If
-            If Math.Abs(Dist) > 1 Then
+            If Math.Abs(SlopeV) > 1 Then
 
                 ' divide punti sopra e sotto il vincolo opportunamente lungo asse x
                 For kk = 1 To inc
 
-                    xLine = punti(npunti_VR(kk)).y / Dist + x1 - y1 / Dist
+                    xLine = punti(npunti_VR(kk)).y / SlopeV + x1 - y1 / SlopeV
                     If punti(npunti_VR(kk)).x > xLine Then
                         AreaNumVertici = AreaNumVertici + 1
                         ReDim Preserve VertDaTriangolare(AreaNumVertici)
@@ -1705,9 +1701,9 @@ Ciclinfinito2:
                 p12 = punti(ldist(kk).p2).x
                 p22 = punti(ldist(kk).p2).y
                 If p12 - p11 <> 0 Then
-                    Dist1 = (p22 - p21) / (p12 - p11)
+                    SlopeE = (p22 - p21) / (p12 - p11)
                 Else
-                    Dist1 = 9000000000.0#
+                    SlopeE = 9000000000.0#
                 End If
                 exMax = p11
                 exMin = p12
@@ -1725,9 +1721,9 @@ Ciclinfinito2:
                     eyMax = tmp
                 End If
 
-                If Dist <> Dist1 Then
-                    xi = (x1 * Dist - y1 - p11 * Dist1 + p21) / (Dist - Dist1)
-                    yi = xi * Dist - x1 * Dist + y1
+                If SlopeV <> SlopeE Then
+                    xi = (x1 * SlopeV - y1 - p11 * SlopeE + p21) / (SlopeV - SlopeE)
+                    yi = xi * SlopeV - x1 * SlopeV + y1
 
                     If (xi >= cxMin - 0.001 And xi <= cxMax + 0.001 And yi >= cyMin - 0.001 And yi <= cyMax + 0.001) _
                             AndAlso (xi >= exMin - 0.001 And xi <= exMax + 0.001 And yi >= eyMin - 0.001 And yi <= eyMax + 0.001) _
@@ -1969,7 +1965,7 @@ Salto:
         Dim cte As XY
         Dim i As Integer
         Dim np As Short
-        For i = 1 To CInt(ntri_i)
+        For i = 1 To ntri_i
             If v(i).p1 = 0 Or v(i).p2 = 0 Or v(i).P3 = 0 Then GoTo Salto
             cte.X = (punti(v(i).p1).x + punti(v(i).p2).x + punti(v(i).P3).x) / 3
             cte.Y = (punti(v(i).p1).y + punti(v(i).p2).y + punti(v(i).P3).y) / 3
@@ -1989,7 +1985,7 @@ Salto:
         Dim cte As XY
         Dim i As Integer
         Dim np As Short
-        For i = 1 To CInt(ntri_i)
+        For i = 1 To ntri_i
             If v(i).p1 = 0 Or v(i).p2 = 0 Or v(i).P3 = 0 Then GoTo Salto
             cte.X = (punti(v(i).p1).x + punti(v(i).p2).x + punti(v(i).P3).x) / 3
             cte.Y = (punti(v(i).p1).y + punti(v(i).p2).y + punti(v(i).P3).y) / 3
