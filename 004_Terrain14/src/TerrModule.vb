@@ -907,23 +907,22 @@ E1:     MsgBox("Error: " & Err.Number & ". " & Err.Description, , "GetFirstWord"
     Public Function Perpend2(ByRef p1 As Coord3, ByRef p2 As Coord3, ByRef P3 As Coord3, ByRef Dis As Double) As Coord3
         'ritornano 2 v1 punto creato esternamente alla linea
         ' in modo accurato gestendo il caso delle linee parallele agli assi X e y
-        'DefaultDist= misura minima per considerare linea verticale orizzontale
+        'mZero= misura minima per considerare linea verticale orizzontale
         'coordinate dovuti alla rotazione:   x1 = (cos ß * x - sin ß * y)
         '                                    y1 = (cos ß * y - sin ß * x)    ß = angolo antiorario
         '                                    x2 = (cos -ß* x1 - sin -ß* y2)  -ß= angolo orario
         '                                    y2 = (cos -ß* y1 - sin -ß* x2)
         ' ruota la linea di un angolo che diventa orizzontale a p1=p2, gioca sulle y-
         Dim p0, p1t, p2t As Coord3
-        Dim DefaultDist As Double = mZero
         Dim a As Single
         Dim v1, v2 As Double
         ' A line vertical within mZero always shifts toward +x for positive Dis, whichever way
         ' p1->p2 points.
-        If Math.Abs(p1.x - p2.x) < DefaultDist Then
+        If Math.Abs(p1.x - p2.x) < mZero Then
             p0.x = P3.x + Dis
             p0.y = P3.y
             Perpend2 = p0
-        ElseIf Math.Abs(p1.y - p2.y) < DefaultDist Then
+        ElseIf Math.Abs(p1.y - p2.y) < mZero Then
             p0.x = P3.x
             p0.y = P3.y - Dis
             Perpend2 = p0
@@ -1063,22 +1062,18 @@ E1:     MsgBox("Error: " & Err.Number & ". " & Err.Description, , "GetFirstWord"
     ''' </summary>
     Public Function LINE_DISTANCE(ByRef Px As Double, ByRef Py As Double, ByRef x1 As Double, ByRef y1 As Double, ByRef x2 As Double, ByRef y2 As Double) As Double
         ' Returns the distance of point p(px,py) to line l(x1, y1, x2, y2)
-        Dim x As Double
-        Dim y As Double
         Dim L As Double
         Dim m As Double
-        x = Px
-        y = Py
 
         If x1 = x2 Then
-            LINE_DISTANCE = Math.Abs(x1 - x)
+            LINE_DISTANCE = Math.Abs(x1 - Px)
         ElseIf y1 = y2 Then
-            LINE_DISTANCE = Math.Abs(y1 - y)
+            LINE_DISTANCE = Math.Abs(y1 - Py)
         Else
             ' Slope: m = k / L
             L = (x2 - x1)
             m = (y2 - y1)
-            LINE_DISTANCE = Math.Abs(m * x - L * y + x2 * y1 - x1 * y2) / Math.Sqrt(L * L + m * m)
+            LINE_DISTANCE = Math.Abs(m * Px - L * Py + x2 * y1 - x1 * y2) / Math.Sqrt(L * L + m * m)
         End If
 
     End Function
@@ -1395,7 +1390,7 @@ Gel3:
     '   Rotates point P by the angles x1, y1, z1 around the X, Y and Z axes.
     '%
     Function Rotate(ByRef P As Coord3, ByRef x1 As Single, ByRef y1 As Single, ByRef z1 As Single) As Coord3
-        Dim ang, ca As Double
+        Dim sa, ca As Double
 
         Dim out As Coord3
         ' a and tmp are Single, so rotated coordinates keep only about 7 significant digits.
@@ -1403,28 +1398,28 @@ Gel3:
 
         out = P
         If x1 <> 0 Then
-            ang = Math.Sin(Rad(x1))
+            sa = Math.Sin(Rad(x1))
             ca = Math.Cos(Rad(x1))
-            a = ca * out.y - ang * out.z
-            tmp = ang * out.y + ca * out.z
+            a = ca * out.y - sa * out.z
+            tmp = sa * out.y + ca * out.z
             out.y = a
             out.z = tmp
         End If
         ' The order is fixed: X first, then Y, then Z. Changing it changes the result for combined
         ' angles.
         If y1 <> 0 Then
-            ang = Math.Sin(Rad(y1))
+            sa = Math.Sin(Rad(y1))
             ca = Math.Cos(Rad(y1))
-            a = ca * out.z - ang * out.x
-            tmp = ang * out.z + ca * out.x
+            a = ca * out.z - sa * out.x
+            tmp = sa * out.z + ca * out.x
             out.z = a
             out.x = tmp
         End If
         If z1 <> 0 Then
-            ang = Math.Sin(Rad(z1))
+            sa = Math.Sin(Rad(z1))
             ca = Math.Cos(Rad(z1))
-            a = ca * out.x - ang * out.y
-            tmp = ang * out.x + ca * out.y
+            a = ca * out.x - sa * out.y
+            tmp = sa * out.x + ca * out.y
             out.x = a
             out.y = tmp
         End If
@@ -1819,10 +1814,8 @@ EG:
     End Sub
 
     Function GetV(ByRef st As String, ByRef iStart As Integer, ByRef iEnd As Integer) As String
-        Dim tmp2 As String
         ' 1-based and inclusive: GetV("abcdef", 2, 4) = "bcd".
-        tmp2 = Mid(st, iStart, iEnd - iStart + 1)
-        GetV = tmp2
+        GetV = Mid(st, iStart, iEnd - iStart + 1)
     End Function
     Function GetV2(ByRef st As String, ByRef n As Integer) As String   'Esempio  "parola1 parola2 parola3"  GetV2(st,2) ritorna "parola2"
         Dim p As String
