@@ -208,15 +208,15 @@ Module modGeometria
 
 	Public Sub line_seg_contains_point_3D(ByVal x1 As Double, ByVal y1 As Double, ByVal z1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal z2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal z3 As Double, ByRef u As Double, ByRef v As Double)
 		'IF_3 line_seg_contains_point_3D: closest point on 3D line segment to point
-		Dim distSq As Double
+		Dim segLength As Double
 
-		' distSq holds the segment length, not its square; u divides by its square and v by the
-		' length itself, so v is relative to the segment length.
-		distSq = Math.Sqrt(((x2 - x1) ^ 2) + ((y2 - y1) ^ 2) + ((z2 - z1) ^ 2))
+		' u divides by the square of segLength and v by segLength itself, so v is relative to the
+		' segment length.
+		segLength = Math.Sqrt(((x2 - x1) ^ 2) + ((y2 - y1) ^ 2) + ((z2 - z1) ^ 2))
 
 		' A zero-length segment gives u = 0.5, with v = 0 when the point coincides with it and
 		' 1E+38 otherwise, which fails any Eps test.
-		If distSq = 0.0# Then
+		If segLength = 0.0# Then
 			If x3 = x1 And y3 = y1 And z3 = z1 Then
 				u = 0.5
 				v = 0.0#
@@ -228,8 +228,8 @@ Module modGeometria
 			' u is not clamped, so values below 0 or above 1 place the projection beyond an end.
 			' Example: segment (0,0,0)-(2,0,0) and point (3,1,0) give u = 6/4 = 1.5 and v = 1/2 =
 			' 0.5.
-			u = ((x3 - x1) * (x2 - x1) + (y3 - y1) * (y2 - y1) + (z3 - z1) * (z2 - z1)) / distSq ^ 2
-			v = Math.Sqrt(((u - 1.0#) * x1 - (u) * x2 + x3) ^ 2 + ((u - 1.0#) * y1 - (u) * y2 + y3) ^ 2 + ((u - 1.0#) * z1 - (u) * z2 + z3) ^ 2) / distSq
+			u = ((x3 - x1) * (x2 - x1) + (y3 - y1) * (y2 - y1) + (z3 - z1) * (z2 - z1)) / segLength ^ 2
+			v = Math.Sqrt(((u - 1.0#) * x1 - (u) * x2 + x3) ^ 2 + ((u - 1.0#) * y1 - (u) * y2 + y3) ^ 2 + ((u - 1.0#) * z1 - (u) * z2 + z3) ^ 2) / segLength
 		End If
 
 	End Sub
@@ -266,11 +266,7 @@ Module modGeometria
 	Private Function enorm0_3d(ByVal x0 As Object, ByVal y0 As Object, ByVal z0 As Object, ByVal x1 As Object, ByVal y1 As Object, ByVal z1 As Object) As Double
 		'3D_NORM_2 ENORM0_3D: Euclidean norm in 3D.
 
-		Dim a As Double
-
-		a = Math.Sqrt(((x1 - x0) ^ 2) + ((y1 - y0) ^ 2) + ((z1 - z0) ^ 2))
-
-		Return a
+		Return Math.Sqrt(((x1 - x0) ^ 2) + ((y1 - y0) ^ 2) + ((z1 - z0) ^ 2))
 
 	End Function
 
@@ -314,11 +310,7 @@ Module modGeometria
 		'3D_NORM_3 ENORMSQ0_3D: Euclidean squared norm in 3D:
 		'3D_FORMULA
 
-		Dim a As Double
-
-		a = (((x1 - x0) ^ 2) + ((y1 - y0) ^ 2) + ((z1 - z0) ^ 2))
-
-		Return a
+		Return (((x1 - x0) ^ 2) + ((y1 - y0) ^ 2) + ((z1 - z0) ^ 2))
 
 	End Function
 
@@ -331,11 +323,11 @@ Module modGeometria
 		'  u = fraction of line segment t at which (xs,ys)=(x1+u(x2-x1),y1+u(y2-y1))=(xt,yt) is closest to (xm,ym).
 		'  V = distance from (xm,ym)to(xs,ys).
 
-		Dim distsq As Double
+		Dim segLength As Double
 
-		distsq = Math.Sqrt(((x2 - x1) ^ 2) + (y2 - y1) ^ 2)
+		segLength = Math.Sqrt(((x2 - x1) ^ 2) + (y2 - y1) ^ 2)
 
-		If distsq = 0.0# Then 'P1=p2
+		If segLength = 0.0# Then 'P1=p2
 			If x3 = x1 And y3 = y1 Then 'p1=p0
 				u = 0.5
 				v = 0.0#
@@ -344,10 +336,9 @@ Module modGeometria
 				v = 1.0E+38
 			End If
 		Else 'P1<>p2
-			' As in the 3D version, distsq is the length, u is unclamped and v is relative to the
-			' length.
-			u = ((x3 - x1) * (x2 - x1) + (y3 - y1) * (y2 - y1)) / distsq ^ 2
-			v = Math.Sqrt(((u - 1.0#) * x1 - (u) * x2 + x3) ^ 2 + ((u - 1.0#) * y1 - (u) * y2 + y3) ^ 2) / distsq
+			' As in the 3D version, u is unclamped and v is relative to the length.
+			u = ((x3 - x1) * (x2 - x1) + (y3 - y1) * (y2 - y1)) / segLength ^ 2
+			v = Math.Sqrt(((u - 1.0#) * x1 - (u) * x2 + x3) ^ 2 + ((u - 1.0#) * y1 - (u) * y2 + y3) ^ 2) / segLength
 		End If
 
 	End Sub
