@@ -85,10 +85,8 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
     ''' that lie inside this list, then joins them with LinesToPointList.
     ''' </summary>
     Public Function BooleanXOR(PLPolygon As PointList) As PointList
-        Dim IT As DataProvider.Coord3
         Dim I As Integer
         Dim V() As DataProvider.Coord3
-        Dim Zm As Double
         Dim numberV As Integer = PLPolygon.Count
         ReDim V(numberV)
         For I = 1 To numberV
@@ -229,7 +227,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
     ''' Needs at least three vertices.
     ''' </summary>
     Public Sub GetBestFitPlane(ByRef vD() As Double, ByRef Cx As Double, ByRef Cy As Double, ByRef cz As Double, ByRef vx As Double, ByRef vy As Double, ByRef vz As Double)
-        Dim i As Integer, j As Integer, xMin As Integer, yMin As Integer, xMax As Integer, yMax As Integer
+        Dim i As Integer, xMin As Integer, yMin As Integer, xMax As Integer, yMax As Integer
         Dim vDistMax As Double
         Dim vDistMiN As Double, VectorMin As Double, Norm As Double, VectorMax As Double
         Dim a1 As DataProvider.Coord3
@@ -380,7 +378,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
     ''' the columns of Matrix70.
     ''' </summary>
     Private Function LeastSquarePlane() As DataProvider.Coord3
-        Dim Ln As Double, mD As Double, Sf As Double
         Dim Matrix(3, 3) As Double
         Dim Matrix70(3, 3) As Double
         Dim Eigen(3) As Double
@@ -494,10 +491,9 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         Dim ii As Short, jj As Short, kk As Short
         Dim MaxisoValue As Double
         Dim MiniSoValue As Double
-        Dim Ax As Double, Ay As Double, Az As Double
+        Dim Az As Double
         Dim VertBox As DataProvider.Coord3
         Dim cVert As DataProvider.Coord3
-        Dim cVertElevation As Double
         Radius = 20
         Dim NX As Integer
         Dim NY As Integer
@@ -533,8 +529,8 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 
         ReDim VertElevation(NX, NY, NZ)
 
-        MiniSoValue = 1.0E+30
-        MaxisoValue = -1.0E+30
+        MiniSoValue = BIG
+        MaxisoValue = -BIG
 
         Randomize()
         For kk = 1 To NZ
@@ -613,10 +609,10 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 
         Dim NI As Integer
 
-        Vmin.x = 1.0E+30
-        Vmin.y = 1.0E+30
-        Vmax.x = -1.0E+30
-        Vmax.y = -1.0E+30
+        Vmin.x = BIG
+        Vmin.y = BIG
+        Vmax.x = -BIG
+        Vmax.y = -BIG
         NI = Count
         For I = 1 To NI
             If Vert(I).x < Vmin.x Then Vmin.x = Vert(I).x
@@ -860,7 +856,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         For i = 1 To Count
             With TemplateProperties
                 .Initialize()
-                .oType = CType(1, DataProvider.csShapes)
+                .oType = DataProvider.csShapes.Point
                 .DrawWidth = 4
                 .AddVertex(Vert(i).x, Vert(i).y)
             End With
@@ -879,7 +875,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         K_ChangeParameter(key, value)
         ' For key 0, KG_MaxPntRadius is also set to the plan diagonal of the extents, e.g. 500 for
         ' a 300 by 400 box.
-        If key = 0 Then
+        If key = Triangulator.cKrigingConstants.KG_DEFAULT Then
             K_ChangeParameter(Triangulator.cKrigingConstants.KG_MaxPntRadius, Math.Sqrt((Bx.Max.x - Bx.Min.x) ^ 2 + (Bx.Max.y - Bx.Min.y) ^ 2))
         End If
     End Sub
@@ -892,7 +888,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         Dim lm As Integer = 0
         Dim i As Integer
         Dim Delete As Integer
-        Dim Nvert As DataProvider.Coord3
         Dim TempVertex() As DataProvider.Coord3
         Dim AverageVertex As DataProvider.Coord3
 
@@ -1015,7 +1010,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
     ''' </summary>
     Public Function Rotate(ByRef OriginX As Double, ByRef OriginY As Double, ByRef OriginZ As Double, ByRef RotAngleX As Single, ByRef RotAngleY As Single, ByRef RotAngleZ As Single) As Boolean
         Dim CoordRotate As DataProvider.Coord3
-        Dim CoordRotateNew As DataProvider.Coord3
         Dim Temp As Double
 
         For I = 1 To Count
@@ -1023,15 +1017,13 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
             If RotAngleZ <> 0 Then
                 CoordRotate.x -= OriginX
                 CoordRotate.y -= OriginY
-                CoordRotateNew = Ruota(CoordRotate, RotAngleZ)
-                CoordRotate = CoordRotateNew
+                CoordRotate = Ruota(CoordRotate, RotAngleZ)
             End If
             If RotAngleY <> 0 Then
                 CoordRotate.x -= OriginX
                 Temp = CoordRotate.y
                 CoordRotate.z -= OriginZ
-                CoordRotateNew = Ruota(CoordRotate, RotAngleY)
-                CoordRotate = CoordRotateNew
+                CoordRotate = Ruota(CoordRotate, RotAngleY)
                 CoordRotate.z = CoordRotate.y
                 CoordRotate.y = Temp
             End If
@@ -1039,8 +1031,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                 Temp = CoordRotate.x
                 CoordRotate.x = CoordRotate.y - OriginY
                 CoordRotate.z -= OriginZ
-                CoordRotateNew = Ruota(CoordRotate, RotAngleX)
-                CoordRotate = CoordRotateNew
+                CoordRotate = Ruota(CoordRotate, RotAngleX)
                 CoordRotate.z = CoordRotate.y
                 CoordRotate.y = CoordRotate.x
                 CoordRotate.x = Temp
@@ -1210,7 +1201,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         Dim Tmin As Double
         Dim cpTheta As Boolean
         Dim curhul As Integer
-        Dim VH As DataProvider.Coord3
         Dim hulfin As PointList
         If Count <> Nothing Then
 
@@ -1242,14 +1232,14 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                         ' gives 5π/4; Dx=-1,Dy=1 gives 7π/4; Dx=1,Dy=0 gives π/2, Dx=-1,Dy=0 3π/2.
                         If Dy = 0 Then
                             ' a point at the same y: horizontal case (a coincident point is never picked)
-                            If Dx > 0 Then Theta = 3.14159265358979 / 2
-                            If Dx < 0 Then Theta = 3.14159265358979 * 3 / 2
+                            If Dx > 0 Then Theta = PI_2
+                            If Dx < 0 Then Theta = Pi * 3 / 2
                             If Dx = 0 Then Theta = 999
                         Else
                             Theta = Math.Atan(Dx / Dy)
                         End If
                         If Dy < 0 Then
-                            Theta += 3.14159265358979
+                            Theta += Pi
                         End If
                         If Theta < 0 Then
                             Theta += 6.28318530717958
@@ -1257,7 +1247,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                         ' After the walk reaches the vertex with the largest x, angles are turned
                         ' by π so the wrap continues back along the other side toward the start.
                         If cpTheta Then
-                            Theta += 3.14159265358979
+                            Theta += Pi
                             If Theta >= 6.28318530717958 Then
                                 Theta -= 6.28318530717958
                             End If
@@ -1328,7 +1318,6 @@ HullFailed:
             Case 0
             Case Else
                 Dim I As Integer
-                Dim j As Integer
                 Dim Count2 As Integer
                 Dim VertR() As DataProvider.Coord3
                 Dim VR As DataProvider.Coord3
@@ -1514,23 +1503,23 @@ HullFailed:
                     If Tell > 100 Then Tell = 100
                     Teller.SendEvents(Tell, True)
                     ' AbortProc is cleared so a later run is not stopped at once. Vertices already
-                    ' marked keep t = 1E+30, and the list may be left partly compacted.
+                    ' marked keep t = BIG, and the list may be left partly compacted.
                     If AbortProc Then
                         AbortProc = False
                         LastErrorCode = Triangulator.cExitCodes.ecInterruptByUser
                         Exit Function
                     End If
 
-                    ' Modes 2 and 3 mark dropped vertices with t = 1E+30, while mode 1 uses t =
+                    ' Modes 2 and 3 mark dropped vertices with t = BIG, while mode 1 uses t =
                     ' -1. A vertex that already carries the marker for the chosen mode on entry is
                     ' skipped and dropped.
-                    If Vert(I).t = 1.0E+30 Then
+                    If Vert(I).t = BIG Then
                         Continue For
                     End If
                     tVert = Vert(I)
-                    jTemp = 1.0E+30
+                    jTemp = BIG
                     For j = I + 1 To Count
-                        If Vert(j).t = 1.0E+30 Then
+                        If Vert(j).t = BIG Then
                             Continue For
                         End If
                         tv = dist(tVert.x, tVert.y, Vert(j).x, Vert(j).y)
@@ -1540,7 +1529,7 @@ HullFailed:
                         If mode = 2 Then
 
                             If tv < RadII Then
-                                Vert(j).t = 1.0E+30
+                                Vert(j).t = BIG
                                 Delete += 1
                             End If
                         Else
@@ -1552,10 +1541,10 @@ HullFailed:
 
                     Next j
                     ' Mode 3 drops a vertex whose nearest later vertex lies farther than RadII.
-                    ' The last vertex has no later vertex, so jTemp stays 1E+30 and it is always
+                    ' The last vertex has no later vertex, so jTemp stays BIG and it is always
                     ' dropped.
                     If mode = 3 And jTemp > RadII Then
-                        Vert(I).t = 1.0E+30
+                        Vert(I).t = BIG
                         Delete += 1
                     End If
                 Next I
@@ -1573,7 +1562,7 @@ HullFailed:
                     End If
 
                     I += 1
-                    If Vert(I).t = 1.0E+30 Then
+                    If Vert(I).t = BIG Then
                         For j = I To Count - 1
                             Vert(j) = Vert(j + 1)
                         Next
@@ -1618,7 +1607,6 @@ HullFailed:
     Public Function GetIntersectingPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef x2 As Double, ByRef y2 As Double, ByRef XI As Double, ByRef YI As Double, Optional ByRef CheckOnly As Boolean = False, Optional ByRef Idx1 As Integer = 0, Optional ByRef Idx2 As Integer = 0, Optional ByRef NumberOfIntersection As Integer = 1) As Boolean
 
         Dim I As Integer
-        Dim k As Integer
         Dim x3 As Double
         Dim y3 As Double
         Dim x4 As Double
@@ -1661,27 +1649,27 @@ HullFailed:
     Public Sub SaveToDXF(ByRef FileName As String, ByRef mOpenMode As Integer, ByRef SaveMode As Integer, ByRef AddHeader As Boolean, ByRef AddEOF As Boolean, Optional ByRef Color As Integer = 0)
 
 
-        Dim File As Integer
-        File = FreeFile()
+        Dim FileNum As Integer
+        FileNum = FreeFile()
         ' Mode 0 appends to an existing file and mode 1 overwrites it; any other value opens
         ' nothing.
         Select Case mOpenMode
             Case 0
-                FileOpen(File, FileName, OpenMode.Append)
+                FileOpen(FileNum, FileName, OpenMode.Append)
             Case 1
-                FileOpen(File, FileName, OpenMode.Output)
+                FileOpen(FileNum, FileName, OpenMode.Output)
         End Select
         If AddHeader Then
             Dim ln(3) As String
 
             ln(1) = "POINTS" : ln(2) = "TRIANGLES" : ln(3) = "LINES"
-            WriteDXFHeader(File, Bx.Min.x, Bx.Min.y, Bx.Min.z, Bx.Max.x, Bx.Max.y, Bx.Max.z, ln)
+            WriteDXFHeader(FileNum, Bx.Min.x, Bx.Min.y, Bx.Min.z, Bx.Max.x, Bx.Max.y, Bx.Max.z, ln)
         End If
-        Dim lClor As Integer
+        Dim lColor As Integer
         If Not IsNothing(Color) Then
-            lClor = Color
+            lColor = Color
         Else
-            lClor = -1
+            lColor = -1
         End If
 
         ' SaveMode 2 writes one LINE per consecutive pair, with no closing edge. Any other value
@@ -1689,53 +1677,53 @@ HullFailed:
         If SaveMode = 2 Then
             For I = 1 To Count - 1 Step 1
 
-                PrintLine(File, "0")
-                PrintLine(File, "LINE")          'Start line declaration
-                PrintLine(File, "8")
-                PrintLine(File, "LINES")
-                If lClor <> -1 Then
+                PrintLine(FileNum, "0")
+                PrintLine(FileNum, "LINE")          'Start line declaration
+                PrintLine(FileNum, "8")
+                PrintLine(FileNum, "LINES")
+                If lColor <> -1 Then
                     'Set color
-                    PrintLine(File, "62")         ' WriteDXF: Set color, index 62:
-                    PrintLine(File, CStr(lClor)) ' Actual color index
+                    PrintLine(FileNum, "62")         ' WriteDXF: Set color, index 62:
+                    PrintLine(FileNum, CStr(lColor)) ' Actual color index
                 End If
-                PrintLine(File, "10")         ' Start point X coordinates (code 10)
-                PrintLine(File, ConvStr(Vert(I).x, Nothing)) ' as a string
-                PrintLine(File, "20")         ' Start point Y coordinates (code 20)
-                PrintLine(File, ConvStr(Vert(I).y, Nothing)) ' as a string
-                PrintLine(File, "30")         ' Start point Z coordinates (code 30)
-                PrintLine(File, ConvStr(Vert(I).z, Nothing)) ' as a string
-                PrintLine(File, "11")         ' End point X coordinates (code 11)
-                PrintLine(File, ConvStr(Vert(I + 1).x, Nothing)) ' as a string
-                PrintLine(File, "21")         ' End point Y coordinates (code 21)
-                PrintLine(File, ConvStr(Vert(I + 1).y, Nothing)) ' as a string
-                PrintLine(File, "31")         ' End point Z coordinates (code 31)
-                PrintLine(File, ConvStr(Vert(I + 1).z, Nothing)) ' as a string
+                PrintLine(FileNum, "10")         ' Start point X coordinates (code 10)
+                PrintLine(FileNum, ConvStr(Vert(I).x, Nothing)) ' as a string
+                PrintLine(FileNum, "20")         ' Start point Y coordinates (code 20)
+                PrintLine(FileNum, ConvStr(Vert(I).y, Nothing)) ' as a string
+                PrintLine(FileNum, "30")         ' Start point Z coordinates (code 30)
+                PrintLine(FileNum, ConvStr(Vert(I).z, Nothing)) ' as a string
+                PrintLine(FileNum, "11")         ' End point X coordinates (code 11)
+                PrintLine(FileNum, ConvStr(Vert(I + 1).x, Nothing)) ' as a string
+                PrintLine(FileNum, "21")         ' End point Y coordinates (code 21)
+                PrintLine(FileNum, ConvStr(Vert(I + 1).y, Nothing)) ' as a string
+                PrintLine(FileNum, "31")         ' End point Z coordinates (code 31)
+                PrintLine(FileNum, ConvStr(Vert(I + 1).z, Nothing)) ' as a string
 
             Next I
         Else
             For I = 1 To Count Step 1
 
-                PrintLine(File, "0")
-                PrintLine(File, "POINT")
-                PrintLine(File, "8")
-                PrintLine(File, "POINTS")
-                If lClor <> -1 Then
+                PrintLine(FileNum, "0")
+                PrintLine(FileNum, "POINT")
+                PrintLine(FileNum, "8")
+                PrintLine(FileNum, "POINTS")
+                If lColor <> -1 Then
                     'Set color
-                    PrintLine(File, "62")         ' WriteDXF: Set color, index 62:
-                    PrintLine(File, CStr(lClor)) ' Actual color index
+                    PrintLine(FileNum, "62")         ' WriteDXF: Set color, index 62:
+                    PrintLine(FileNum, CStr(lColor)) ' Actual color index
                 End If
-                PrintLine(File, "10")         ' Point X coordinates (code 10)
-                PrintLine(File, ConvStr(Vert(I).x, Nothing)) ' as a string
-                PrintLine(File, "20")         ' Point Y coordinates (code 20)
-                PrintLine(File, ConvStr(Vert(I).y, Nothing)) ' as a string
-                PrintLine(File, "30")         ' Point Z coordinates (code 30)
-                PrintLine(File, ConvStr(Vert(I).z, Nothing)) ' as a string
+                PrintLine(FileNum, "10")         ' Point X coordinates (code 10)
+                PrintLine(FileNum, ConvStr(Vert(I).x, Nothing)) ' as a string
+                PrintLine(FileNum, "20")         ' Point Y coordinates (code 20)
+                PrintLine(FileNum, ConvStr(Vert(I).y, Nothing)) ' as a string
+                PrintLine(FileNum, "30")         ' Point Z coordinates (code 30)
+                PrintLine(FileNum, ConvStr(Vert(I).z, Nothing)) ' as a string
 
             Next I
 
         End If
-        If AddEOF Then AddEOFToDXF(File)
-        FileClose(File)
+        If AddEOF Then AddEOFToDXF(FileNum)
+        FileClose(FileNum)
 
     End Sub
     ''' <summary>
@@ -1744,32 +1732,31 @@ HullFailed:
     ''' ignores elevation. With Tolerance 0.001, (10.0005, 5) matches (10, 5).
     ''' </summary>
     Function FindPoint(ByRef X As Double, ByRef Y As Double, Optional ByRef Tolerance As Double = 0.001, Optional ByRef z As Double = 0) As Integer
-        ' This local box shadows the list's extents.
-        Dim Bx As DataProvider.Box3
+        Dim SearchBox As DataProvider.Box3
 
-        Bx.Min.x = X - Tolerance
-        Bx.Min.y = Y - Tolerance
+        SearchBox.Min.x = X - Tolerance
+        SearchBox.Min.y = Y - Tolerance
 
-        Bx.Max.x = X + Tolerance
-        Bx.Max.y = Y + Tolerance
+        SearchBox.Max.x = X + Tolerance
+        SearchBox.Max.y = Y + Tolerance
         Dim TvX As Double, TvY As Double, TvZ As Double
         If z > 0 Then
-            Bx.Min.z = z - Tolerance
-            Bx.Max.z = z + Tolerance
+            SearchBox.Min.z = z - Tolerance
+            SearchBox.Max.z = z + Tolerance
         Else
-            Bx.Min.z = -1.0E+30
-            Bx.Max.z = 1.0E+30
+            SearchBox.Min.z = -BIG
+            SearchBox.Max.z = BIG
         End If
         For i = 1 To Count
             TvX = Vert(i).x
             TvY = Vert(i).y
             TvZ = Vert(i).z
-            If TvX >= Bx.Min.x And TvX <= Bx.Max.x And TvY >= Bx.Min.y And TvY <= Bx.Max.y Then
+            If TvX >= SearchBox.Min.x And TvX <= SearchBox.Max.x And TvY >= SearchBox.Min.y And TvY <= SearchBox.Max.y Then
                 If z = Nothing Then
                     FindPoint = i
                     Exit For
                 Else
-                    If TvZ >= Bx.Min.z And TvZ <= Bx.Max.z Then
+                    If TvZ >= SearchBox.Min.z And TvZ <= SearchBox.Max.z Then
                         FindPoint = i
                         Exit For
                     End If
