@@ -117,12 +117,12 @@ Friend Module ModKriging
                     End If
 
                 Case Triangulator.cKrigingConstants.KG_DialogShow
-                    kVariogram.DialogStatus = -4
+                    kVariogram.DialogStatus = Triangulator.cKrigingConstants.KG_DialogWasCancelled
                     If Value = Triangulator.cKrigingConstants.KG_DialogLangItalian Then
                     End If
 
                     Select Case kVariogram.DialogStatus
-                        Case -4
+                        Case Triangulator.cKrigingConstants.KG_DialogWasCancelled
                             Exit Sub
 
                         Case Else
@@ -336,7 +336,6 @@ Friend Module ModKriging
     ''' kriging error or a flat result ends the routine without building a new mesh.
     ''' </summary>
     Private Sub Do_KTB2D()
-        Dim NYI1 As Integer, NXI1 As Integer
         Dim XMin As Double, XMax As Double, YMin As Double, YMax As Double
         GrigliaDiInterpolazione(XMin, XMax, YMin, YMax)
         Dim Dx As Double = (XMax - XMin) / (NXI - 1)
@@ -505,7 +504,7 @@ Optional ByVal est As Double = 0)
     ByRef A() As Double, ByRef R() As Double, ByRef s() As Double, ByRef Ising As Integer)
 
         Dim L1Mult As Integer
-        Dim LIR, LRHS As Integer
+        Dim LRHS As Integer
         Dim LMain As Integer
         Dim Lpiv As Integer
         Dim Lhold As Integer
@@ -513,9 +512,7 @@ Optional ByVal est As Double = 0)
         Dim jj As Integer
         Dim i As Integer
         Dim j As Integer
-        Dim NMK As Integer
         Dim k As Integer
-        Dim NKM1 As Integer
         Dim m1 As Integer
         Dim im As Integer
         Dim ik As Integer
