@@ -200,7 +200,7 @@ Pokracuj:
 #Enable Warning BC42106 ' Hodnota vrácená funkcí nemusí být definována
 #Enable Warning BC42105 ' Function vrací hodnotu ne vždy
 
-    Private Sub ReadMarchingTopology(ByRef TriangleToplogy As Object, ByRef EdgeTopology As Object)
+    Private Sub ReadMarchingTopology(ByRef TriangleTopology As Object, ByRef EdgeTopology As Object)
 
         Dim i, j As Short
         Dim Tempx As Short
@@ -224,7 +224,7 @@ Pokracuj:
 
             For j = 0 To 30
                 Input(1, Tempx)
-                TriangleToplogy(i, j) = Tempx
+                TriangleTopology(i, j) = Tempx
             Next j
 
             Input(1, Check)
