@@ -54,11 +54,11 @@ Imports DirectCadDataProvider
         '' return absolute angle difference, normalized to interval (-Pi, Pi] first.
         Dim d As Double
         d = a1 - a0
-        Do While d > 3.14159265358979
-            d = d - 6.28318530717959
+        Do While d > Pi
+            d = d - TWOPI
         Loop
-        Do While d <= -3.14159265358979
-            d = d + 6.28318530717959
+        Do While d <= -Pi
+            d = d + TWOPI
         Loop
         AngleDifference = System.Math.Abs(d)
     End Function
@@ -138,7 +138,7 @@ Imports DirectCadDataProvider
         ' this loop can serve as sources for later ones.
         For i = 4 To vertexNum
             If vertexArray(i).z > MX.Max.z Or vertexArray(i).z < MX.Min.z Or vertexArray(i).z = 0# Then
-                c1 = 1.0E+30
+                c1 = BIG
                 For j = 1 To vertexNum
                     If i <> j Then
                         dst = dist(vertexArray(j).x, vertexArray(j).y, vertexArray(i).x, vertexArray(i).y)
@@ -193,9 +193,9 @@ Imports DirectCadDataProvider
 
         ' The angle at v0 lies between the reversed edge v2->v0 (theta2 + pi) and the edge v0->v1
         ' (theta0). The next two lines do the same at v1 and v2.
-        angle0 = AngleDifference(theta2 + 3.14159265358979, theta0)
-        angle1 = AngleDifference(theta0 + 3.14159265358979, theta1)
-        angle2 = AngleDifference(theta1 + 3.14159265358979, theta2)
+        angle0 = AngleDifference(theta2 + Pi, theta0)
+        angle1 = AngleDifference(theta0 + Pi, theta1)
+        angle2 = AngleDifference(theta1 + Pi, theta2)
 
         If angle0 < angle1 Then ANGLE = angle0 Else ANGLE = angle1
         If angle2 < ANGLE Then ANGLE = angle2
@@ -908,7 +908,7 @@ Imports DirectCadDataProvider
         Dim vt As Integer
         Dim newVertex As vertex
         While vertexNum < MaxVertex
-            MinQuality = 1.0E+30 'infinity
+            MinQuality = BIG 'infinity
             For t = 1 To triangleNum
                 ti = t
                 If triangleArray(ti).Inside And triangleArray(ti).Quality < MinQuality Then
@@ -1204,8 +1204,8 @@ Imports DirectCadDataProvider
             ' Indexes below 4 are reserved for them throughout.
             ang = 0.123 + (i) * 2.0943951023931966
             e = NewVertex()
-            vertexArray(e).x = 1.0E+20 * System.Math.Cos(ang)
-            vertexArray(e).y = 1.0E+20 * System.Math.Sin(ang)
+            vertexArray(e).x = VERYLARGE * System.Math.Cos(ang)
+            vertexArray(e).y = VERYLARGE * System.Math.Sin(ang)
         Next i
         ' A temporary convex hull is added only when contours exist and none of them is a hull.
         ' With an empty collection, no hull and no segments are made.
