@@ -14,10 +14,9 @@ Partial Public Class DataProvider
     Public Overridable Function LoadFromFile(fileName As String) As ObjectsBuffer
 
         Try
-            Dim fsp = fileName
-            If Not File.Exists(fsp) Then Return Nothing
+            If Not File.Exists(fileName) Then Return Nothing
             Dim Bin As New BinaryFormatter
-            Using fs As New FileStream(fsp, FileMode.Open)
+            Using fs As New FileStream(fileName, FileMode.Open)
                 Return Bin.Deserialize(fs)
             End Using
         Catch ex As Exception
@@ -32,9 +31,8 @@ Partial Public Class DataProvider
     Public Overridable Sub SaveToFile(fileName As String, Buffer As ObjectsBuffer)
 
         Try
-            Dim fsp = fileName
             Dim Bin As New BinaryFormatter
-            Using fs As New FileStream(fsp, FileMode.Create)
+            Using fs As New FileStream(fileName, FileMode.Create)
                 Bin.Serialize(fs, Buffer)
             End Using
         Catch ex As Exception
