@@ -7,8 +7,8 @@ namespace Terrain5
     /// Runtime-callable wrapper for a COM coclass; ComImport with extern InternalCall members means
     /// every call is forwarded to the registered component by this GUID.
     /// </summary>
-    [ClassInterface((short)0)]
-    [TypeLibType((short)2)]
+    [ClassInterface(ClassInterfaceType.None)]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [GuidAttribute("FC409B2D-0639-4D83-AD1E-2B342DA4A78E")]
     [ComImportAttribute]
     public class SolidMeshClass : _SolidMesh, SolidMesh

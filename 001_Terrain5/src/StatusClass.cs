@@ -3,8 +3,8 @@ using System.Runtime.InteropServices;
 
 namespace Terrain5
 {
-    [ClassInterface((short)0)]
-    [TypeLibType((short)2)]
+    [ClassInterface(ClassInterfaceType.None)]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [GuidAttribute("5389AA8B-6032-4E39-9BED-EFB688B94094")]
     [ComSourceInterfaces("Terrain5.__Status\0\0")]
     [ComImportAttribute]

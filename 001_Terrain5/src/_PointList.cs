@@ -9,7 +9,7 @@ namespace Terrain5
     /// inserting, removing or reordering members shifts every later call onto the wrong native
     /// method.
     /// </summary>
-    [ComImport, TypeLibType((short) 0x10d0), Guid("A908738D-416A-486D-B923-742F5FF17300")]
+    [ComImport, TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable), Guid("A908738D-416A-486D-B923-742F5FF17300")]
     public interface _PointList
     {
         /// <summary>

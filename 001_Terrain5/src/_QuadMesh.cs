@@ -8,7 +8,7 @@ namespace Terrain5
     /// Same dual, vtable-bound layout as _PointList. Keep the member order matching the type
     /// library.
     /// </summary>
-    [TypeLibType((short) 0x10d0), ComImport, Guid("C0F5B712-D364-4338-B0C5-4C33E14DEDEB")]
+    [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable), ComImport, Guid("C0F5B712-D364-4338-B0C5-4C33E14DEDEB")]
     public interface _QuadMesh
     {
         [DispId(0x60030000), MethodImpl(MethodImplOptions.InternalCall)]

@@ -7,7 +7,7 @@ namespace Terrain5
     /// <summary>
     /// Vtable-bound dual interface. Member order must match the type library.
     /// </summary>
-    [TypeLibType((short) 0x10d0), ComImport, Guid("43C44067-9E61-46F1-BE16-478B9632F1FE")]
+    [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable), ComImport, Guid("43C44067-9E61-46F1-BE16-478B9632F1FE")]
     public interface _SolidMesh
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]

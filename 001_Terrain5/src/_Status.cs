@@ -7,7 +7,7 @@ namespace Terrain5
     /// <summary>
     /// Vtable order is fixed by the type library, so Listen must stay before SendEvents.
     /// </summary>
-    [ComImport, TypeLibType((short) 0x10d0), Guid("03B85575-41B3-41F8-B376-E6AF656847D5")]
+    [ComImport, TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable), Guid("03B85575-41B3-41F8-B376-E6AF656847D5")]
     public interface _Status
     {
         [DispId(0x60030000), MethodImpl(MethodImplOptions.InternalCall)]

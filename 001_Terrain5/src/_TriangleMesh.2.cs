@@ -8,7 +8,7 @@ namespace Terrain5 {
     /// name. Members must stay in the declared order, and none may be added, removed or reordered
     /// in between, or calls will reach the wrong native method.
     /// </summary>
-    [TypeLibType(((short)(4304)))]
+    [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [System.Runtime.InteropServices.GuidAttribute("CD1A006C-6DB9-4A9C-AEEC-3D715B4680EB")]
     [ComImport()]
     public partial interface _TriangleMesh {

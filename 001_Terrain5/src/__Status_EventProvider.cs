@@ -16,7 +16,7 @@ namespace Terrain5
             // Init runs only while m_ConnectionPoint is null, on the first add or after the last
             // remove, and always starts a new helper list.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref _uuid, out pOutCP);
-            this.m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pOutCP;
+            this.m_ConnectionPoint = pOutCP;
             this.m_aEventSinkHelpers = new ArrayList();
         }
 
