@@ -3,8 +3,8 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-BUILD="001_Terrain5/src/Terrain5.csproj 004_Terrain14/tests/Libraries.Tests.vbproj 002_Rennodex/tests/Rennodex.Tests.vbproj"
-TESTS="004_Terrain14/tests/bin/Debug/net48/Libraries.Tests.dll 002_Rennodex/tests/bin/Debug/net48/Rennodex.Tests.dll"
+BUILD="Terrain5/src/Terrain5.csproj Terrain14/tests/Libraries.Tests.vbproj Rennodex/tests/Rennodex.Tests.vbproj"
+TESTS="Terrain14/tests/bin/Debug/net48/Libraries.Tests.dll Rennodex/tests/bin/Debug/net48/Rennodex.Tests.dll"
 for p in $BUILD; do
   dotnet build "$p" -nologo -v:q -clp:NoSummary || { echo "build failed: $p"; echo "0 passed, 1 failed"; exit 1; }
 done
