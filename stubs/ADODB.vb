@@ -25,7 +25,18 @@ Namespace Global.ADODB
             ClasseurExcel.EnregistrerClasseur(Classeur, Chemin)
             Classeur = Nothing
         End Sub
+
+        Public ReadOnly Property State As Integer
+            Get
+                Return If(Classeur Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+            End Get
+        End Property
     End Class
+
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
 
     ''' <summary>Declared by SQL.ConstruireBDD, which reads nothing through it.</summary>
     Public Class Recordset

@@ -186,7 +186,13 @@ Module AJOUTER_ENREGISTRER_VARIABLES
             chemin = DialogueEnregistrer.FileName
         Else
             ' Cancelling ends the export here, before any file is written.
-            MsgBox(texte1, MsgBoxStyle.Critical, "Rennodex") : Exit Sub
+            MsgBox(texte1, MsgBoxStyle.Critical, "Rennodex")
+            Fform1.PictureBox3.Show()
+            Try
+                If UseFenetre3 = True Then Form3.Show()
+                If UseFenetre4 = True Then Form4.Show()
+            Catch : End Try
+            Exit Sub
         End If
 
         extension = Path.GetExtension(chemin)
@@ -339,7 +345,8 @@ Module AJOUTER_ENREGISTRER_VARIABLES
         Try
             cat.Tables.Append(tbl)
         Catch ex As Exception
-            ' When the sheet cannot be created, no row is inserted and no message is shown.
+            ' When the sheet cannot be created, no row is inserted and the error is shown.
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Rennodex")
             UtiliserExcelNonOledb = True
         End Try
 
@@ -360,8 +367,8 @@ Module AJOUTER_ENREGISTRER_VARIABLES
             ' The progress bar and the row loop both use NumLignesFichierStat, which must not
             ' exceed UBound(TabloStat).
             BarreInitialiser_Form1(NumLignesFichierStat)
+            Dim cnexportstat As ADODB.Connection = Nothing
             Try
-                Dim cnexportstat As ADODB.Connection
                 cnexportstat = New ADODB.Connection
                 cnexportstat.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Extended Properties=Excel 8.0;Data Source=" & FichierStatSortie & ";"
 
@@ -404,9 +411,8 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                             Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
                             If decocher = Statut Then
                                 NomColStr = CStr(TabloStat(NumLigne).ValeurStat(NumVar))
-                                ' Replace changes every X in the text, so a nominal value such as
-                                ' "AXB" is written as "A-999999B".
-                                NomColStr = Replace(NomColStr, "X", "-999999")
+                                ' A cell holding only X is written as -999999.
+                                If Trim(NomColStr) = "X" Then NomColStr = "-999999"
                                 NomColStr = Replace(NomColStr, "-1E+99", "-999999")
                                 If NomColStr = "-999999" Then OKIdenZeroPres = True
                                 ' CDec parses with the current culture. Where the comma is the
@@ -416,9 +422,9 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                                 If CDec("0,2") <= 1D Then NomColStr = Replace(NomColStr, ".", ",")
                                 NomColStr = RTrim(NomColStr)
                                 NomColStr = LTrim(NomColStr)
-                                ' This runs after the -999999 test, so blank or lone-comma cells
-                                ' become "- 999999" without raising the T0781 message.
-                                If NomColStr = "," OrElse NomColStr = "" OrElse NomColStr = " " Then NomColStr = "- 999999"
+                                ' Blank or lone-comma cells also become -999999 and raise the
+                                ' T0781 message.
+                                If NomColStr = "," OrElse NomColStr = "" OrElse NomColStr = " " Then NomColStr = "-999999" : OKIdenZeroPres = True
                                 NomColStr = SQLNettoyerValeur(NomColStr)
                                 LigneDeb = LigneDeb & ",""" & NomColStr & """"
                             End If
@@ -445,6 +451,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                 cnexportstat.Close()
                 cnexportstat = Nothing
             Catch ex As Exception
+                If cnexportstat IsNot Nothing AndAlso (cnexportstat.State And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then cnexportstat.Close()
                 TexteErreur2 = RechercheResource("T0548") & Str(NumLigne)
                 TexteErreur = ex.Message & vbCrLf & vbCrLf & TexteErreur2
                 ' NumVar holds the last variable index reached, which locates the failing column.
@@ -580,6 +587,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
         Try
             cat.Tables.Append(tbl)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Rennodex")
             UtiliserExcelNonOledb = True
         End Try
 
@@ -593,8 +601,8 @@ Module AJOUTER_ENREGISTRER_VARIABLES
             Dim LigneDeb As String = ""
             Dim RequeteSQL As String = ""
             Dim NumLigneStat As Long = UBound(CarteEnCercles)
+            Dim cocscoid As ADODB.Connection = Nothing
             Try
-                Dim cocscoid As ADODB.Connection
                 cocscoid = New ADODB.Connection
                 cocscoid.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Extended Properties=Excel 8.0;Data Source=" & CheminIden & ";"
                 cocscoid.Open()
@@ -642,6 +650,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                 cocscoid = Nothing
 
             Catch ex As Exception
+                If cocscoid IsNot Nothing AndAlso (cocscoid.State And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then cocscoid.Close()
                 TexteErreur = RechercheResource("T0548") & Str(NumLigne)
                 MsgBox(ex.Message & vbCrLf & vbCrLf & TexteErreur & "  Colonne n°" & Str(NumCol), MsgBoxStyle.ApplicationModal, "Rennodex")
                 MsgBox(RequeteSQL, MsgBoxStyle.ApplicationModal, "Rennodex")
