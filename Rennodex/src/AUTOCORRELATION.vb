@@ -119,7 +119,9 @@ SuivantJ:
             CadreVert.Width = CInt(WLargeur)
             CadreVert.Height = 20
             .FillRectangle(Brosse, CadreVert)
+            .Dispose()
         End With
+        CType(Brosse, IDisposable).Dispose()
         Form5.PictureBox1.Image = Img
         Application.DoEvents()
     End Sub

@@ -879,7 +879,9 @@ Module FICHIER_UTILITAIRES
             BMPRect.Width = Larg
             BMPRect.Height = 20
             .FillRectangle(Couleur, BMPRect)
+            .Dispose()
         End With
+        CType(Couleur, IDisposable).Dispose()
         Fform1.PictureBox5.Image = CType(NewBMP, Image)
         Fform1.Cursor = Cursors.Arrow
         Application.DoEvents()
