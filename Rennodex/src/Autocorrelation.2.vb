@@ -14,7 +14,10 @@ Module Autocorrelation
         Dim k1 As Long
         Dim j As Long
 
+        NomFichierVoisins = NommerFichierIllustrationSortie("Voisins.ai")
+        If NomFichierVoisins = "" Then Exit Sub
         i = InStr(1, NomFichierVoisins, ".ai")
+        If i = 0 Then i = Len(NomFichierVoisins) + 1
         ' Everything from the first ".ai" onward is replaced, so "carte.ai" gives "carte.txt".
         NomFichierVoisins = Mid(NomFichierVoisins, 1, i - 1) & ".txt"
 
