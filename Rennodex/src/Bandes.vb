@@ -86,7 +86,7 @@ Module Bandes
         Call BandesListerVariables_R_()   'Lister les variables quantitatives dans une matrice de checkboxes
 
         'Label85 affiche l'effectif total de cartes
-        Dim effectifBandes As Long = LireDonnees.Fform1.NumericUpDown18.Value * BandesNombreBandesParVariable
+        Dim effectifBandes As Long = If(LireDonnees.Fform1.RadioButton86.Checked, TailleModuleRangs * LireDonnees.Fform1.NumericUpDown18.Value, LireDonnees.Fform1.NumericUpDown18.Value * (BandesNvarGrille * LireDonnees.Fform1.NumericUpDown20.Value))
         LireDonnees.Fform1.Label85.Text = RechercheResource("R806") & effectifBandes.ToString
 
         LireDonnees.Fform1.Panel56.Show()
@@ -820,7 +820,10 @@ suite4:
         Fform1.Button1.Enabled = True
 
         'Libérer le metafichier
-        If FichierCarteEnregistree <> "" Then MetaFichier.Dispose()
+        If FichierCarteEnregistree <> "" Then
+            AffichageCarte.Dispose()
+            MetaFichier.Dispose()
+        End If
 
         'Définir si possibilité ou non d'exportation AI ou SVG
         Dim XposTexte As Long = 0
@@ -1160,7 +1163,7 @@ suite4:
                 'Jenks
                 Select Case BandesNombreBandesParVariable
                     Case 2 : Titre1 = RechercheResource("R814") & "Jenks"
-                        Titre2 = "3 " & RechercheResource("R815") 'Nbre de classes
+                        Titre2 = "2 " & RechercheResource("R815") 'Nbre de classes
                         ' The second number is the class count passed to C3_DiscretJenksCercles,
                         ' twice the stripe count.
                         TexteIntermedP1 = "2 " & RechercheResource("R816") & "4 " & RechercheResource("R817")
@@ -1726,7 +1729,9 @@ suite4:
         ' The picture box takes the bitmap's exact size, so the map is shown unscaled.
         LireDonnees.Fform1.PictureBox32.Width = CarteBitmap.Width
         LireDonnees.Fform1.PictureBox32.Height = CarteBitmap.Height
+        Dim AncienneImage As Image = LireDonnees.Fform1.PictureBox32.Image
         LireDonnees.Fform1.PictureBox32.Image = CarteBitmap
+        If AncienneImage IsNot Nothing AndAlso AncienneImage IsNot CarteBitmap Then AncienneImage.Dispose()
 
         LireDonnees.Fform1.Panel60.Top = 0
         LireDonnees.Fform1.Panel60.Left = 0
@@ -2198,7 +2203,7 @@ suite2:
                         BandesNombreBandes(nUS).ValeurStat(nVar) = "0***" & "X"
                     ElseIf Val(BandesTabloStat(nUS).ValeurStat(nVar)) >= 0 Then
                         ' The code is the variable number followed by "***", with no value after
-                        ' it. Readers use only its first character.
+                        ' it. Readers take the number before "***".
                         BandesNombreBandes(nUS).ValeurStat(nVar) = Val(BandesTabloStat(nUS).ValeurStat(nVar)).ToString & "***"
                     Else
                         BandesNombreBandes(nUS).ValeurStat(0) = BandesNombreBandes(nUS).ValeurStat(nVar)
@@ -2346,10 +2351,10 @@ suite2:
                         If BandesInfos(nUS).BandeInfoValeur = "" Then BandesInfos(nUS).BandeInfoValeur = "X"
                     End If
 
-                    ' After BandesCalculerRangs, the first character is the number of the variable
-                    ' holding rank nVariable in this unit, or 0 when that rank is missing. Only
-                    ' one character is read, so variable numbers must be a single digit.
-                    Dim ValeurVar As String = Mid(BandesNombreBandes(RangUS).ValeurStat(nVariable), 1, 1)
+                    ' After BandesCalculerRangs, the leading number is the number of the variable
+                    ' holding rank nVariable in this unit, or 0 when that rank is missing. The
+                    ' whole number before "***" is read, so it may have several digits.
+                    Dim ValeurVar As String = Val(BandesNombreBandes(RangUS).ValeurStat(nVariable)).ToString
                     'Tester si le rang de la bande appartient à l'intervalle de la variable
                     Dim IndiceStart As Long = TableauStart(nVariable)
                     Dim IndiceEnd As Long = TableauEnd(nVariable)
@@ -2424,7 +2429,10 @@ suite2:
         Fform1.Button1.Enabled = True
 
         'Libérer le metafichier
-        If FichierCarteEnregistree <> "" Then MetaFichier.Dispose()
+        If FichierCarteEnregistree <> "" Then
+            AffichageCarte.Dispose()
+            MetaFichier.Dispose()
+        End If
 
         'Définir si possibilité ou non d'exportation AI ou SVG
         Dim XposTexte As Long = 0

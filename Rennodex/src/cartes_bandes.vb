@@ -95,9 +95,9 @@ Partial Module CARTES_BANDES
         BandesListerVariables_R_()
 
         'Evaluer le nombre maximum d'unités selon la résolution choisie
-        Dim Nlimite As Long = CLng(Fform1.NumericUpDown18.Value * (1 * BandesNombreBandesParVariable))
-        ' Initial limit: NumericUpDown18 × stripes per variable. BandesVerifierModule later
-        ' multiplies in the ticked count.
+        ' Same limit as BandesVerifierModule writes: NumericUpDown18 × (ticked variables × stripes
+        ' per variable), or the rank module in rank mode.
+        Dim Nlimite As Long = If(Fform1.RadioButton86.Checked, CLng(TailleModuleRangs * Fform1.NumericUpDown18.Value), CLng(Fform1.NumericUpDown18.Value * (CompterVarChecked() * Fform1.NumericUpDown20.Value)))
         Fform1.Label85.Text = RechercheResource("T0792") & Nlimite.ToString
 
         Fform1.Panel56.Show()
