@@ -33,7 +33,7 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
             NomFichier = FichierCarteEnregistree
             Dim FileStreamIn As System.IO.FileStream = Nothing
             Dim FileReaderIn As System.IO.BinaryReader = Nothing
-            Dim FileStreamOut As System.IO.StreamWriter
+            Dim FileStreamOut As System.IO.StreamWriter = Nothing
 
             'enregistrement au format AI
             Try
@@ -43,33 +43,44 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                 LargeurFichierCarte = FileStreamIn.Length
             Catch exc As Exception
                 MsgBox(exc.Message, MsgBoxStyle.Exclamation, "Rennodex")
+                If FileStreamIn IsNot Nothing Then FileStreamIn.Close()
+                Exit Sub
             End Try
 
             ' This creates or overwrites the output file. It is encoded as UTF-8 without a
             ' byte-order mark, which matches the declaration in the SVG prologue.
-            FileStreamOut = New System.IO.StreamWriter(NomFichierAI)
+            Dim LargeurCarte As Long
+            Try
+                FileStreamOut = New System.IO.StreamWriter(NomFichierAI)
 
-            'ecriture de l'entete et du prologue
-            If TypeFileOut = "AI" Then
-                AIBandesEcrirePrologue(FileStreamOut)
-            ElseIf TypeFileOut = "ENREGISTRER_CARTES_SVG" Then
-                SVGBandesEcrirePrologue(FileStreamOut)
-            End If
+                'ecriture de l'entete et du prologue
+                If TypeFileOut = "AI" Then
+                    AIBandesEcrirePrologue(FileStreamOut)
+                ElseIf TypeFileOut = "ENREGISTRER_CARTES_SVG" Then
+                    SVGBandesEcrirePrologue(FileStreamOut)
+                End If
 
-            If TypeFileOut = "AI" Then
-                ' This is the first layer, for the bands. It stays open until a polygon record, a
-                ' line record or the end of the file.
-                AIBandesEcrireNomCalque(RechercheResource("T0805"), FileStreamOut)
-            ElseIf TypeFileOut = "ENREGISTRER_CARTES_SVG" Then
-                SVGBandesEcrireNomCalque(RechercheResource("T0805"), FileStreamOut)
-            End If
+                If TypeFileOut = "AI" Then
+                    ' This is the first layer, for the bands. It stays open until a polygon record, a
+                    ' line record or the end of the file.
+                    AIBandesEcrireNomCalque(RechercheResource("T0805"), FileStreamOut)
+                ElseIf TypeFileOut = "ENREGISTRER_CARTES_SVG" Then
+                    SVGBandesEcrireNomCalque(RechercheResource("T0805"), FileStreamOut)
+                End If
 
-            ' The header is 108 bytes: 16 skipped bytes, the 32-bit map width, then 88 more
-            ' skipped bytes. Records start right after it.
-            FileReaderIn.ReadBytes(16)
-            'LARGEUR DE LA CARTE
-            Dim LargeurCarte As Long = FileReaderIn.ReadInt32
-            FileReaderIn.ReadBytes(88)
+                ' The header is 108 bytes: 16 skipped bytes, the 32-bit map width, then 88 more
+                ' skipped bytes. Records start right after it.
+                FileReaderIn.ReadBytes(16)
+                'LARGEUR DE LA CARTE
+                LargeurCarte = FileReaderIn.ReadInt32
+                FileReaderIn.ReadBytes(88)
+            Catch exc As Exception
+                MsgBox(RechercheResource("T0808") & vbCrLf & exc.Message, MsgBoxStyle.Critical, "Rennodex")
+                If FileStreamOut IsNot Nothing Then FileStreamOut.Close()
+                FileReaderIn.Close()
+                FileStreamIn.Close()
+                Exit Sub
+            End Try
             Dim index2 As Long = 0
 
             Dim CouleurR As Double = 1
@@ -955,7 +966,7 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
             FileStreamOut.WriteLine("sodipodi:role=" & Chr(34) & "line" & Chr(34))
             FileStreamOut.WriteLine("id=" & Chr(34) & "tspan2162" & Chr(34))
             FileStreamOut.WriteLine("x=" & Chr(34) & Str(BandeCoordXe) & Chr(34))
-            FileStreamOut.WriteLine("y=" & Chr(34) & Str(BandeCoordYe) & Chr(34) & ">" & TexteLegende & "</tspan></text>")
+            FileStreamOut.WriteLine("y=" & Chr(34) & Str(BandeCoordYe) & Chr(34) & ">" & System.Security.SecurityElement.Escape(TexteLegende) & "</tspan></text>")
         Else
             SVGBandesEcrireTexteVertical(BandeCoordXe, BandeCoordYe, TexteLegende, FileStreamOut)
         End If
@@ -1019,7 +1030,7 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
     ''' </summary>
     Private Sub SVGBandesEndPathBande(ByVal FileStreamOut As System.IO.StreamWriter, ByVal Note As String, ByVal nEnr As Long)
         FileStreamOut.WriteLine(" z " & Chr(34))
-        FileStreamOut.WriteLine("id =" & Chr(34) & Note & "  n°" & nEnr.ToString & Chr(34) & " />")
+        FileStreamOut.WriteLine("id =" & Chr(34) & System.Security.SecurityElement.Escape(Note) & "  n°" & nEnr.ToString & Chr(34) & " />")
     End Sub
     Private Sub SVGBandesEndPath(ByVal FileStreamOut As System.IO.StreamWriter)
         FileStreamOut.WriteLine(" z" & Chr(34))
@@ -1073,7 +1084,7 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
         Dim Cb As Double
         If Cp2 - Cp > 0 Then
             Cb = Val(Mid$(Couleur, Cp, (Cp2 - Cp)))
-            Cb = Int(255 * Cb)
+            Cb = 255 * Cb
         Else
             Cb = 0
         End If
