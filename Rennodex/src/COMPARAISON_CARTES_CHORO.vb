@@ -177,6 +177,8 @@ Module COMPARAISON_CARTES_CHORO
                     S = "  " & val
                 Case 2
                     S = " " & val
+                Case 3
+                    S = val
             End Select
 
             For nc As Long = 1 To NbreCartesSelectionnees
