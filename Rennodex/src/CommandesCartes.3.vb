@@ -208,8 +208,6 @@ lectureCommande:
                 ' The file is reread from the start for each map.
                 FileStreamMacro = New StreamReader(FichierMacro, System.Text.Encoding.Default)
                 ligne = LireLigneMacro(FileStreamMacro) 'lecture à vide de l'en-tête de la macro
-                ' The line after the header is also consumed without being executed.
-                ligne = LireLigneMacro(FileStreamMacro)
                 Do While Not FileStreamMacro.EndOfStream
                     statis = LireLigneMacro(FileStreamMacro)
                     If CommentaireMacro(statis) Then
