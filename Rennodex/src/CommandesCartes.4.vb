@@ -96,6 +96,7 @@ Partial Module CommandesCartes
 FinLecture:
             MesDonnees.Dispose()
         Catch ex As Exception
+            If MonConnect IsNot Nothing Then MonConnect.Close()
             Fform1.RadioButton68.PerformClick()
             FichierCouleursDiscretes = ""
             NomFeuilleCouleursModal = ""
@@ -177,7 +178,15 @@ FinLecture:
         HabillageMacro()
 
         If Len(NomCalqueHabillageClic) > 0 Then
-            texte = RechercheResource("R641") & i.ToString & RechercheResource("R713")
+            ' The reader checks this 1-based position in Panel11, the surface colours of the
+            ' dressing layer; 0 when none is checked.
+            Dim PosSurface As Long = 0
+            Dim kSurface As Long = 0
+            For Each Itm As Object In Fform1.Panel11.Controls
+                kSurface = kSurface + 1
+                If Itm.checked = True Then PosSurface = kSurface : Exit For
+            Next
+            texte = RechercheResource("R641") & PosSurface.ToString & RechercheResource("R713")
         Else
             texte = RechercheResource("R641") & "0" & RechercheResource("R714")
         End If
@@ -302,7 +311,7 @@ FinLecture:
         End If
         ' The search starts at the save line, so the CR LF found is the one ending it. TexteCarte2
         ' then begins at that line feed.
-        Deb = InStr(Deb, TexteMacro, vbCrLf, vbBinaryCompare)
+        If Deb > 0 Then Deb = InStr(Deb, TexteMacro, vbCrLf, vbBinaryCompare)
         If Deb > 0 Then
             TexteCarte2 = Mid(TexteMacro, Deb + 1)
         Else

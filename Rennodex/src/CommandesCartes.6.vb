@@ -68,10 +68,16 @@ Partial Module CommandesCartes
 
         HabillageMacro()
 
-        ' compte is still 0 here when the map type is LignesColorees, since the block above is
-        ' skipped.
         If Len(NomCalqueHabillageClic) > 0 Then
-            Param = RechercheResource("R641") & compte.ToString & RechercheResource("R713")
+            ' The reader checks this 1-based position in Panel11, the surface colours of the
+            ' dressing layer; 0 when none is checked.
+            Dim PosSurface As Long = 0
+            Dim kSurface As Long = 0
+            For Each Itm As Object In Fform1.Panel11.Controls
+                kSurface = kSurface + 1
+                If Itm.checked = True Then PosSurface = kSurface : Exit For
+            Next
+            Param = RechercheResource("R641") & PosSurface.ToString & RechercheResource("R713")
         Else
             Param = RechercheResource("R641") & "0" & RechercheResource("R714")
         End If

@@ -185,8 +185,11 @@ fichierok:
         'Fichier habillage
         HabillageMacro()
         If Len(NomCalqueHabillageClic) > 0 Then
-            ' PosEffectif still holds the Panel9 result here. For LignesColorees that loop is
-            ' skipped, and 0 is written.
+            ' The reader takes the 1-based position of the checked Panel11 colour; 0 when none is.
+            PosEffectif = 0
+            For Each Obj3 In Fform1.Panel11.Controls
+                If Obj3.checked = True Then PosEffectif = Fform1.Panel11.Controls.IndexOf(Obj3) + 1 : Exit For
+            Next
             ChaineTitre = RechercheResource("T0639") & PosEffectif.ToString & RechercheResource("T0701")
         Else
             ChaineTitre = RechercheResource("T0639") & "0" & RechercheResource("T0702")
