@@ -94,7 +94,7 @@ Partial Module CommandesCartes
                     LireDonnees.Fform1.NumericUpDown17.Value = 8
                 Case 9 To 10
                     LireDonnees.Fform1.NumericUpDown17.Value = 10
-                Case Is > 11
+                Case Is >= 11
                     LireDonnees.Fform1.NumericUpDown17.Value = 12
             End Select
 
@@ -186,7 +186,7 @@ Partial Module CommandesCartes
         If CMD_Fond <> "" And CMD_Stat <> "" Then
             OuvrirFondStatMacro(CMD_Fond, CMD_Stat)
             FichierFond = CMD_Fond
-            FichierStat = CMD_Stat
+            FichierStat = FichierStatistiqueCMD
             CMD_Fond = ""
             CMD_Stat = ""
         End If
@@ -486,10 +486,13 @@ PasFichierStat:
             End Try
 
             'un nom de feuille Excel ne peut pas contenir de crochet
-            With New System.Data.OleDb.OleDbDataAdapter("Select * from [" & Replace(NomFeuilleCouleursModal, "]", "") & "$]", OleDbConnexion)
-                .Fill(MyDataset)
-            End With
-            OleDbConnexion.Close()
+            Try
+                With New System.Data.OleDb.OleDbDataAdapter("Select * from [" & Replace(NomFeuilleCouleursModal, "]", "") & "$]", OleDbConnexion)
+                    .Fill(MyDataset)
+                End With
+            Finally
+                OleDbConnexion.Close()
+            End Try
 
             ConnTable = MyDataset.Tables(0)
 
