@@ -194,6 +194,7 @@ Partial Module CommandesCartes
 
         ' Encoding.Unicode writes UTF-16 with a byte order mark.
         FileStreamCMD = New System.IO.StreamWriter(FichierMacro, False, System.Text.Encoding.Unicode)
+        Try
 
         'Suppression de l'Apple Opérationnel
         Dim p As Integer = InStr(1, TexteMacro, RechercheResource("R643"), CompareMethod.Binary)
@@ -203,8 +204,8 @@ Partial Module CommandesCartes
         Else
             Texte = ""
         End If
-        ' If R643 is absent, p is 0 and the search starts at position 0.
-        Dim p2 As Integer = InStr(p, TexteMacro, vbCrLf, CompareMethod.Binary) 'Apres l'Apple OP
+        ' If R643 is absent, p is 0 and the search starts at position 1.
+        Dim p2 As Integer = InStr(Math.Max(p, 1), TexteMacro, vbCrLf, CompareMethod.Binary) 'Apres l'Apple OP
         If p2 > 0 Then
             ' p2 points at the CR, so Suite starts with the LF of the old line; e.g. "AB" & R643 &
             ' "x" & vbCrLf & "C" gives Suite = vbLf & "C".
@@ -230,7 +231,9 @@ Partial Module CommandesCartes
             TexteMacro += vbCrLf & SeparMacro & vbCrLf & SeparMacro
         End If
         FileStreamCMD.Write(TexteMacro)
-        FileStreamCMD.Close()
+        Finally
+            FileStreamCMD.Close()
+        End Try
 
     End Sub
 
