@@ -162,6 +162,7 @@ Ecrire:
             EcrireCMD_CERCLES()
         Catch ex As Exception
             Fform1.ListBox4.SelectedItems.Clear()
+            MsgBox(ex.Message, vbCritical)
         End Try
 
 
@@ -206,6 +207,7 @@ Ecrire:
             EcrireCMD_NUAGES()
         Catch ex As Exception
             Fform1.ListBox4.SelectedItems.Clear()
+            MsgBox(ex.Message, vbCritical)
         End Try
 
     End Sub
@@ -253,6 +255,7 @@ Ecrire:
 
         Catch ex As Exception
             Fform1.ListBox4.SelectedItems.Clear()
+            MsgBox(ex.Message, vbCritical)
         End Try
 
     End Sub
