@@ -169,6 +169,7 @@ SuiteCMD:
 
         Catch ex As Exception
             Fform1.ListBox4.SelectedItems.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         Finally
         End Try
 
@@ -217,6 +218,7 @@ SuiteCMD:
 
         Catch ex As Exception
             Fform1.ListBox4.SelectedItems.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         Finally
         End Try
 
@@ -263,6 +265,7 @@ SuiteCMD:
 
         Catch ex As Exception
             Fform1.ListBox4.SelectedItems.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         Finally
         End Try
 
