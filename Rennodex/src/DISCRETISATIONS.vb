@@ -248,7 +248,7 @@ Suite1:
             BoutonCouleurModal.Top = (j1 - 1) * 16
             BoutonCouleurModal.BackColor = Color.FromName(BackCouleur)
             'Ici met la couleur sauvee
-            If YaCoul = True Then
+            If YaCoul = True AndAlso j1 <= j Then
                 BoutonCouleurModal.BackColor = Tcoulmodal(j1)
                 LabelModal.BackColor = Tcoulmodal(j1)
             End If
@@ -1242,7 +1242,7 @@ caro:
                 ' intact. With Born = −30, −5, 20, 40 and threshold 0, Born(2) becomes 0.
                 If Born(compt) > Valoss And Born(compt - 1) < Valoss Then
                     If Math.Abs(Born(compt)) > Math.Abs(Born(compt - 1)) Then
-                        If compt - 1 > 1 Then
+                        If compt - 1 > 1 OrElse (compt = Nclas AndAlso compt - 1 > 0) Then
                             If Born(compt - 1) <> Valoss Then Born(compt - 1) = Valoss : Tst = 1
                         Else
                             If Born(compt) <> Valoss Then Born(compt) = Valoss : Tst = 1
@@ -1329,6 +1329,7 @@ Suite6:
         Dim j As Long
         ' Effectifs, Moyennes, EcartTypes, Minimas, Maximas and EffectifsHistogramme must hold at
         ' least Nclas + 1 elements.
+        Effectifs(0) = 0
         For j = 1 To Nclas
             Effectifs(j) = 0 ' = 0 permet de differencier les classes correspondant a une valeurstat = 0 des classes "manquantes"
             Moyennes(j) = 0 : EcartTypes(j) = 0

@@ -315,6 +315,29 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub ChoroplethNominale_UneModaliteDePlusQueLaCartePrecedenteGardeSaCouleur()
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(communes.S) Ln"}
+        For Each c In {Tuple.Create("A1", 1000, 1000), Tuple.Create("A2", 1500, 1000), Tuple.Create("A3", 1000, 1500), Tuple.Create("A4", 1500, 1500)}
+            Ai.AddRange(Carre(c.Item2, c.Item3, 500))
+            Ai.Add($"/AdobeNoteAttribute ({c.Item1}) XT")
+        Next
+        Ai.Add("%AI5_EndLayer--")
+        OuvrirFondEtTableau(Ai, {"Iden" & vbTab & "DEUX_N_" & vbTab & "TROIS_N_",
+                                 "A1" & vbTab & "a" & vbTab & "p", "A2" & vbTab & "b" & vbTab & "q",
+                                 "A3" & vbTab & "a" & vbTab & "r", "A4" & vbTab & "b" & vbTab & "p"})
+        Tracer("Choro_VariableNominale", "DEUX", "")   ' two rows of modality colours
+
+        Tracer("Choro_VariableNominale", "TROIS", "")  ' the third row is new
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Lignes = Fform1.Panel1.Controls.OfType(Of Label)().ToList()
+        Assert.Equal(3, Lignes.Count)
+        ' The new row takes a colour of its own, not the panel's (an empty colour), which the map
+        ' would then use for r.
+        Assert.NotEqual(Fform1.Panel1.BackColor.ToArgb(), Lignes(2).BackColor.ToArgb())
+    End Sub
+
+    <Fact>
     Public Sub Cercles_TracentUnCercleParVilleDeRayonCroissantAvecLaValeur()
         OuvrirFondEtStatistiques()
 
@@ -721,6 +744,22 @@ Public Class ScreenMapsTests
         Assert.Equal(2.0, ClasseA3())         ' now above the bound of 1
         Fform1.TextBox6.Text = ""
         Fform1.RadioButton35.Checked = True   ' Gamme 1 again for the next tests
+    End Sub
+
+    <Fact>
+    Public Sub BorneDivergence_DansLaClasseDuHautGardeLeMaximum()
+        OuvrirFondEtStatistiques()
+        Nclas = 2
+        TypeDiscret = 5                       ' 0.5, 2.25, 4
+        Fform1.CheckBox42.Checked = True
+        Fform1.CheckBox2.Checked = True
+        Fform1.TextBox6.Text = "3"            ' inside the top class
+        Tracer("Choro_VariableRapport", "TAUX", "")
+
+        Assert.Equal({0.5, 3.0, 4.0}, Born.Take(3))
+        Assert.Equal(2.0, CarteChoro.Skip(1).Single(Function(c) c.IdenChoro = "A4").ClasseStatCouleur)   ' 4 stays in a class
+        Fform1.TextBox6.Text = ""
+        Fform1.RadioButton35.Checked = True
     End Sub
 
     <Fact>
