@@ -11,7 +11,7 @@ Public Class Dialog1
     End Sub
 
     Private Sub Dialog1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        ' Keeps the scrolling panel as wide as the form whenever the dialog is resized.
-        Me.Panel1.Width = Me.Width
+        ' Keeps the scrolling panel reaching the form's right client edge whenever the dialog is resized.
+        Me.Panel1.Width = Me.ClientSize.Width - Me.Panel1.Left
     End Sub
 End Class
