@@ -83,6 +83,9 @@ Suite1:
             Exit Sub
         End If
 
+        Do While Fform1.Panel1.Controls.Count > 0
+            Fform1.Panel1.Controls(0).Dispose()
+        Loop
         Fform1.Panel1.Controls.Clear() ' efface tous les contrôles pour gagner du temps
         Dim AjoutListe As Boolean
         ' The check list is filled only when it is empty, so the user's ticks survive a rebuild.
@@ -411,12 +414,15 @@ Suite5:
 
     Public Sub ListerCouleursModalites()
         ' initialisation affichage des couleurs dans l'onglet Modalites
+        Do While Fform1.Panel2.Controls.Count > 0
+            Fform1.Panel2.Controls(0).Dispose()
+        Loop
         Fform1.Panel2.Controls.Clear()
 
         For j = 1 To 138
             Dim couleurmodal As RadioButton = New RadioButton
             Fform1.Panel2.Controls.Add(couleurmodal)
-            AddHandler couleurmodal.CheckedChanged, AddressOf RadioBoutonCouleur_CheckedChanged
+            AddHandler couleurmodal.Click, AddressOf RadioBoutonCouleur_CheckedChanged
             Dim nommodality, Moda As String
             nommodality = NomCouleurModalitesDansListe(j)
 
@@ -455,8 +461,8 @@ Suite5:
         'Permet de changer la gamme de couleurs sur les modalités sans avoir recours aux fonctions de la gamme de couleurs
         Dim Moda As String = sender.text
 
-        ' Radio texts are never empty, so this guard passes for both the checked and the unchecked
-        ' button.
+        ' Radio texts are never empty, so this guard always passes. The handler runs on Click, so
+        ' only the clicked button recolours, even when it is already checked.
         If Moda <> "" Then
             For j = 1 To 138
                 Dim Nom As String = NomCouleurModalitesDansListe(j)

@@ -104,6 +104,9 @@ ARET1:
             Exit Sub
         End If
 
+        Do While Fform1.Panel1.Controls.Count > 0
+            Fform1.Panel1.Controls(0).Dispose()
+        Loop
         Fform1.Panel1.Controls.Clear()
         Dim Nouveau As Boolean
 
@@ -155,7 +158,7 @@ ARET1:
             BtnCoul.Top = (l - 1) * 16
             BtnCoul.BackColor = Color.FromName(NomModaliteCouleur)
 
-            If ExisteModalitesColorees = True Then
+            If ExisteModalitesColorees = True AndAlso Not Coul(l).IsEmpty Then
 
                 ' Earlier colours are reapplied by row, not by name. If the list of modalities has
                 ' changed, a colour goes to whatever value now sits in that row.
@@ -290,12 +293,15 @@ ARETURN:
         Dim UneCouleur As String, RGBColor As String
 
         Fform1.Panel2.Hide()
+        Do While Fform1.Panel2.Controls.Count > 0
+            Fform1.Panel2.Controls(0).Dispose()
+        Loop
         Fform1.Panel2.Controls.Clear()
 
         For compteur = 1 To 138
             Dim RadioBouton As New RadioButton
             Fform1.Panel2.Controls.Add(RadioBouton)
-            AddHandler RadioBouton.CheckedChanged, AddressOf RadioBoutonCouleur_CheckedChanged
+            AddHandler RadioBouton.Click, AddressOf RadioBoutonCouleur_CheckedChanged
 
             CarSelect = NomCouleurModalitesDansListe(compteur)
             UneCouleur = Mid(CarSelect, InStr(1, CarSelect, "_", CompareMethod.Binary) + 1)
@@ -1189,7 +1195,7 @@ ARETURN:
                 ' borne0 counts as no change, so the earlier palette is restored below.
                 If Born(n) > borne0 And Born(n - 1) < borne0 Then
                     If Math.Abs(Born(n)) > Math.Abs(Born(n - 1)) Then
-                        If n - 1 > 1 Then
+                        If n - 1 > 1 OrElse (n = Nclas AndAlso n - 1 > 0) Then
                             If Born(n - 1) <> borne0 Then
                                 Born(n - 1) = borne0
                                 changeborne = 1
@@ -1262,6 +1268,7 @@ ARETURN:
                 OldGammeCouleur = 0
             End If
 
+            ChangeCouleur = 0
             Fform1.CheckBox1.Show()
         End If
 
@@ -1590,6 +1597,9 @@ Arret1:
         Array.Copy(tempomodal, Modalites, nModalites + 1)
         Array.Copy(tempolist, EffectifModalite, nModalites + 1)
         Array.Copy(tempo1, Effectifs, nModalites + 1)
+        Do While Fform1.Panel1.Controls.Count > 0
+            Fform1.Panel1.Controls(0).Dispose()
+        Loop
 
         Fform1.Panel1.Controls.Clear()
 

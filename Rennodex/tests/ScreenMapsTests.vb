@@ -338,6 +338,25 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub ChoroplethNominale_LaMemeCouleurChoisiePourDeuxModalites()
+        OuvrirFondEtStatistiques()
+        Tracer("Choro_VariableNominale", "TYPE", "")
+        Dim Bouton = Function(k As Integer) Fform1.Panel1.Controls.OfType(Of Button)()(k)   ' the redraw rebuilds them
+        Dim Rouge = Fform1.Panel2.Controls.OfType(Of RadioButton)().First(Function(r) r.BackColor.ToArgb() = Color.Red.ToArgb())
+
+        Try
+            Bouton(0).PerformClick()
+            Rouge.PerformClick()
+            Bouton(1).PerformClick()
+            Rouge.PerformClick()              ' the colour already checked
+
+            Assert.Equal(Color.Red.ToArgb(), Bouton(1).BackColor.ToArgb())
+        Finally
+            Fform1.Panel1.Controls.Clear()    ' the next nominal map starts from the list's colours
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Cercles_TracentUnCercleParVilleDeRayonCroissantAvecLaValeur()
         OuvrirFondEtStatistiques()
 
