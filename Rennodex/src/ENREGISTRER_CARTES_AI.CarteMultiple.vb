@@ -224,7 +224,19 @@ Partial Module ENREGISTRER_CARTES_AI
                 ' EnregistrerMacroMultiple (EcrireMacroMultiple) writes again.
                 DerniereFenetreMultiple = 18 + I
 
-            Catch
+            Catch ex As Exception
+                YaMacroEnCours = False
+                Select Case I
+                    Case 1
+                        Fform1.PictureBox19.Show()
+                    Case 2
+                        Fform1.PictureBox20.Show()
+                    Case 3
+                        Fform1.PictureBox21.Show()
+                    Case 4
+                        Fform1.PictureBox22.Show()
+                End Select
+                MsgBox(ex.Message, vbExclamation, "Rennodex")
             End Try
             Application.DoEvents()
 
