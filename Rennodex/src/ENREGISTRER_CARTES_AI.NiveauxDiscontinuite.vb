@@ -94,15 +94,16 @@ Partial Module ENREGISTRER_CARTES_AI
 
             'Test sur la couleur (Classes)
             'Déterminer la classe de la surface
+            ValStat = UBound(Born)
             For t = 1 To UBound(Born)
                 ' The first bound that is not below the value gives the class. If the value is
-                ' above every bound, ValStat keeps the class of the previous contour, or 0 for the
-                ' first one.
+                ' above every bound, ValStat stays at the top class.
                 If Valeur <= Born(t - 1) Then
                     ValStat = t - 1
                     Exit For
                 End If
             Next
+            couleur2.Dispose()
             couleur2 = New System.Drawing.Pen(System.Drawing.Color.FromArgb(CouleurLissage_R(NombreLissages, CInt(ValStat)), CouleurLissage_G(NombreLissages, CInt(ValStat)), CouleurLissage_B(NombreLissages, CInt(ValStat))))
 
             ReDim TableauX(x)
@@ -198,7 +199,9 @@ Partial Module ENREGISTRER_CARTES_AI
                                 End If
 
 
-                                ligneSuivante = Replace(TableauX2(t).ToString, ",", ".") & " " & Replace(TableauY2(t).ToString, ",", ".") & " m"
+                                ligneSuivante = Replace(TableauX2(t - 1).ToString, ",", ".") & " " & Replace(TableauY2(t - 1).ToString, ",", ".") & " m"
+                                FileStreamAI.WriteLine(ligneSuivante)
+                                ligneSuivante = Replace(TableauX2(t).ToString, ",", ".") & " " & Replace(TableauY2(t).ToString, ",", ".") & " l"
                                 FileStreamAI.WriteLine(ligneSuivante)
 
                                 Trace = False
@@ -250,6 +253,7 @@ Partial Module ENREGISTRER_CARTES_AI
             End If
 
         Next
+        couleur2.Dispose()
 
         ligneSuivante = "%AI5_EndLayer--"
         ' "LB" must come before the end-layer marker to close the layer opened at the top.
@@ -345,6 +349,7 @@ Partial Module ENREGISTRER_CARTES_AI
             'couleur
             couleur = New System.Drawing.Pen(System.Drawing.Color.FromArgb(CouleurLissage_R(offset, t), CouleurLissage_G(offset, t), CouleurLissage_B(offset, t)))
             ligneSuivante = CouleurContoursGdiToAI(couleur.Color)
+            couleur.Dispose()
             FileStreamAI.WriteLine(ligneSuivante)
 
             C8_LigneDeNiveauLegendeTracerAI(XXdebut, YYdebut, Note, "")

@@ -430,8 +430,9 @@ Partial Module ENREGISTRER_CARTES_SVG
             Dim ValeurNiveau As Double = ListArrayY(J_Niveau).Get(0)
 
             ' Picks the first class bound the level value does not exceed. For example, Born =
-            ' {10, 20, 30} and a value of 15 give index 1. A value above every bound tested keeps
-            ' the index from the previous level, or 0 for the first level.
+            ' {10, 20, 30} and a value of 15 give index 1. A value above every bound tested gets
+            ' the top class.
+            IndexLissageAvant = UBound(Born)
             For i As Long = 1 To UBound(Born)
 
                 If ValeurNiveau <= Born(i - 1) Then
@@ -440,6 +441,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 End If
             Next i
 
+            PlumeClasse.Dispose()
             PlumeClasse = New Pen(Drawing.Color.FromArgb(CInt(CouleurLissage_R(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_G(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_B(CompteCouleur, IndexLissageAvant))))
 
             ' The arrays run from 0 to NbPoints. Element 0 receives the header value, and list
@@ -515,7 +517,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                     If RegionHabillage.IsVisible(Point1) = True And RegionHabillage.IsVisible(Point2) = True Then
                         ' A segment is kept only when both of its ends lie inside the region. A
-                        ' new path starts at the segment's end point, not its start point.
+                        ' new path starts at the segment's start point.
                         If CheminOuvert = False Then
 
                             'nouvelle ligne, on revient au départ
@@ -532,7 +534,8 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                             LigneSVG = "d="""
 
-                            LigneSVG = LigneSVG + "M " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
+                            LigneSVG = LigneSVG + "M " + Str(Math.Round(CarnetX(jj - 1), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj - 1), 4))) + " "
+                            LigneSVG = LigneSVG + "L " + Str(Math.Round(CarnetX(jj), 4)) + "," + Str(RetournerCoordYSVG(Math.Round(CarnetY(jj), 4))) + " "
 
                             CheminOuvert = True
                         Else
@@ -632,6 +635,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
             End If
         Next J_Niveau
+        PlumeClasse.Dispose()
 
 
         FileStreamAI.WriteLine("</g>")

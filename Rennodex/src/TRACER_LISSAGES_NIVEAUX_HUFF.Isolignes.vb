@@ -288,7 +288,8 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
             ' The class is the first bound the elevation does not exceed. Example: Born =
             ' {10,20,30} and elevation 15 give class 1. If no bound matches, IndiceNivInitial
-            ' keeps the value from the previous curve (0 for the first).
+            ' stays at the top class.
+            IndiceNivInitial = UBound(Born)
             For indexID As Long = 1 To UBound(Born)
                 If Elevation <= Born(indexID - 1) Then
                     IndiceNivInitial = indexID - 1
@@ -298,6 +299,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
             ' The colour tables are indexed by the number of classes (NumericUpDown5) and then by
             ' the class index.
+            PinceauContourLegende.Dispose()
             PinceauContourLegende = New Pen(Color.FromArgb(CouleurLissage_R(NombreClasses, IndiceNivInitial), CouleurLissage_G(NombreClasses, IndiceNivInitial), CouleurLissage_B(NombreClasses, IndiceNivInitial)))
             PinceauContourLegende.Width = Fform1.NumericUpDown24.Value
 
@@ -369,6 +371,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             Next
 
        Next
+        PinceauContourLegende.Dispose()
 
     End Sub
 
