@@ -113,7 +113,7 @@ Partial Module ENREGISTRER_CARTES_AI
                     ' stand on YL0L1 - 100. Example: YUsrs=6 and TABYHIS=3 give a height of 30, so
                     ' the top is at YL0L1 - 70.
                     DYEff = (60 / YUsrs) * TABYHIS(i)
-                    If DYEff <= 0 Then DYEff = 1
+                    If DYEff < 1 Then DYEff = 1
                 Else
                     DYEff = 0
                 End If

@@ -183,7 +183,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 ' The densest class is 60 units high; e.g. DensiteMax=5 and density 2.5 give 30. A
                 ' class with a positive count is kept at least 1 unit high so it stays visible.
                 Y1 = (60 / DensiteMax) * DensiteAUtiliser(Ic1)
-                If Y1 <= 0 Then Y1 = 1
+                If Y1 < 1 Then Y1 = 1
             Else
                 Y1 = 0
             End If
