@@ -177,6 +177,7 @@ Partial Module ENREGISTRER_CARTES_AI
                 NoteChoroplethe = RecoderTexteAI(NoteChoroplethe)
             End If
             C1c_ChoroRapportLegendeCaissonAI(XX, YY, ChaineLegendeTypes, NoteChoroplethe)
+            YY = YY - 20
 
         End If
 
@@ -239,7 +240,7 @@ Partial Module ENREGISTRER_CARTES_AI
 #Enable Warning BC42016 ' Conversion de "Double" à "String".
                     ' -1.0E+99 and NaN both mean the index has no value for this order, and such a
                     ' value prints as "xxxx".
-                    If ValeurM <> -1.0E+99 And ValeurM.ToString <> "NaN" Then
+                    If ValeurM <> -1.0E+99 And Not Double.IsNaN(ValeurM) Then
                         ChaineLegende = Format(ValeurM, "##0.00")
                         ' Format follows the current culture, hence the test for both "0.00" and
                         ' "0,00".
@@ -259,7 +260,7 @@ Partial Module ENREGISTRER_CARTES_AI
 #Disable Warning BC42016 ' Conversion de "Double" à "String".
                     Dim ValeurC As Double = AutoCorrGeary(I)
 #Enable Warning BC42016 ' Conversion de "Double" à "String".
-                    If ValeurC <> -1.0E+99 And ValeurC.ToString <> "NaN" Then
+                    If ValeurC <> -1.0E+99 And Not Double.IsNaN(ValeurC) Then
                         ChaineLegendeTypes = Format(ValeurC, "##0.00")
                         ChaineLegendeTypes = ChaineLegendeTypes & " "
                     Else
