@@ -149,10 +149,10 @@ FinIdentiteCercle:
                     ' Récupérer la position du lieu qui doit figurer derrière ce cercle dans sa structure
                     Dim J3 As Long
                     For J3 = 1 To NombreCerclesCarte
-                        ' InStr = 1 is a prefix test, so an identifier also matches any IdenLoc
-                        ' that starts with it, and the first match wins. LocIdentifiant is read up
+                        ' The identifier must equal IdenLoc exactly, and the first match wins.
+                        ' LocIdentifiant is read up
                         ' to NombreCerclesCarte, so it needs at least that many entries.
-                        If InStr(1, LocIdentifiant(J3).IdenLoc, Identifiant) = 1 Then
+                        If LocIdentifiant(J3).IdenLoc = Identifiant Then
                             IdenPos = LocIdentifiant(J3).IdenPos
                             Exit For
                         End If
@@ -279,6 +279,7 @@ FinIdentiteCercle2:
         ' Fermeture et fin 
         EcrireTrailerAI()
         FileStreamAI.Close()
+        CarteFont1.Dispose()
     End Sub
     ' 
     Private Sub DefinirCercleAI(ByVal RayonEnCours As Double, ByVal XX As Double, ByVal YY As Double)
@@ -416,7 +417,11 @@ FinIdentiteCercle2:
                 End If
                 DefinirCercleAI(.RayonCercleAI, X2, Y3)
                 '
-                LigneEcrire = "b"
+                If .Disque Then
+                    LigneEcrire = "b"
+                Else
+                    LigneEcrire = "s"
+                End If
                 FileStreamAI.WriteLine(LigneEcrire)
                 '
                 Dim NomValeur As String = .NomCercle

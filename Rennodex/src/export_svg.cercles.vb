@@ -158,9 +158,8 @@ Partial Module ENREGISTRER_CARTES_SVG
                 ' The search bound is the circle count, not the size of LocIdentifiant, so
                 ' LocIdentifiant needs at least that many entries from index 1.
                 For k = 1 To nombre 'recherche correspondance entre nom localisation et nom symbole
-                    ' InStr = 1 is a case-sensitive prefix test, so an IdenLoc that only starts
-                    ' with IdenCercle also matches, and the first such entry wins.
-                    If InStr(1, LocIdentifiant(k).IdenLoc, .IdenCercle, CompareMethod.Binary) = 1 Then
+                    ' The identifier must equal IdenLoc exactly, and the first match wins.
+                    If LocIdentifiant(k).IdenLoc = .IdenCercle Then
                         NomPos = LocIdentifiant(k).IdenPos
                         Exit For
                     End If
