@@ -570,6 +570,7 @@ SuivantTracer:
 
         'Initialisations carte AI
         FileStreamAI = New StreamWriter(FichierCarteEnregistree)
+        Try
         EcrirePrologueAI()
 
         'Écrire tracé couches AI si existent
@@ -662,7 +663,9 @@ SuivantTracer:
         EcrireTrailerAI()
 
         'Fermer Distri"
-        FileStreamAI.Close()
+        Finally
+            FileStreamAI.Close()
+        End Try
 
     End Sub
 
