@@ -334,7 +334,7 @@ Partial Module ENREGISTRER_CARTES_AI
             ' gives height 15, a bar top at 315 and a baseline at 300.
             Dim hauteurBaton As Double = (60 / EffecMax * EffectifModalite(k))
             ' A zero count still draws a 1-point bar, so every category stays visible.
-            If hauteurBaton <= 0 Then hauteurBaton = 1
+            If Not (hauteurBaton > 0) Then hauteurBaton = 1
 
             hauteurBaton -= 100
 

@@ -398,7 +398,7 @@ Partial Module ENREGISTRER_CARTES_SVG
             ' The largest count is 60 units high. An empty category is still drawn 1 unit high,
             ' unlike the histogram, where an empty class is a flat line.
             Dim YY1 As Double = (60 / ValMax) * EffectifModalite(Nc)
-            If YY1 <= 0 Then YY1 = 1
+            If Not (YY1 > 0) Then YY1 = 1
             YY1 -= 100
             YY1 += YYmin
             Dim YY1b As Double = YYmin - 100
