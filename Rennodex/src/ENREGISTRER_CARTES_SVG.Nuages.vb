@@ -132,7 +132,7 @@ PasDeNom:
                 Titre = "    " & IdenChoro 'pour tous inputs
                 ' This id line closes the path element, so it must stay the last attribute
                 ' written. The "n°" prefix with index i keeps ids distinct when area names repeat.
-                FileStreamAI.WriteLine("id=""n°" & i.ToString & " " & Titre & """" & " " & "/>")
+                FileStreamAI.WriteLine("id=""n°" & i.ToString & " " & System.Security.SecurityElement.Escape(Titre) & """" & " " & "/>")
 
                 'Ecriture et calcul des points
                 Dim NumPointsNuages As Long = .NumPointsNuages
@@ -193,7 +193,7 @@ Fin:
     Private Sub C7e_NuagesColoresLegendeSVG()
 
         Dim CoordLegX, CoordLegY As Double 'coordonnées de la légende
-        Dim RayCercle As Double 'parameter diameter for proportionnal circle
+        Dim RayCercle As Double = CDbl(Fform1.NumericUpDown4.Value) * Facteur_AI_EcranX / 2 'parameter diameter for proportionnal circle
         Dim Ligne As String
         Dim Titre As String
 
