@@ -312,7 +312,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 Else
                     nom = .IdenChoro & " " & .NomChoro & " [" & NomVarSelect & "= " & Str(Math.Round(V, 4)) & "]"
                 End If
-                nom = "    " & nom
+                nom = "    " & System.Security.SecurityElement.Escape(nom)
                 ' The id attribute holds the running index and the label, and it ends the path
                 ' element. The element order is style, then d, then id.
                 FileStreamAI.WriteLine("id=""n°" & i.ToString & " " & nom & """ />")
@@ -496,7 +496,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 Else
                     nom = .IdenChoro & " " & .NomChoro & " [" & NomVarSelect & "= " & Mod1 & "]"
                 End If
-                nom = "    " & nom
+                nom = "    " & System.Security.SecurityElement.Escape(nom)
                 FileStreamAI.WriteLine("id=""n°" & i.ToString & " " & nom & """ />")
 
             End With

@@ -110,6 +110,18 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ExecuterMacro_EnregistreEnSVGLesNomsAvecGuillemets()
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "NOM" & vbTab & "TAUX_R_", "A1" & vbTab & "Port ""Nord""" & vbTab & "2.5",
+                               "A2" & vbTab & "Bourg" & vbTab & "7.5", "A3" & vbTab & "Val" & vbTab & "12.5")
+        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat, "CHORO", "VARCOULEURS=TAUX", "ENREGISTRERCARTE=" & Path.Combine(Dossier, "choro.svg"))
+
+        ' The name is kept whole in the zone's id, and the file stays well-formed XML.
+        Dim Ids = XDocument.Load(FichierEcrit("choro.svg")).Descendants(XName.Get("path", "http://www.w3.org/2000/svg")).
+            Select(Function(p) CStr(p.Attribute("id")))
+        Assert.Contains(Ids, Function(id) id IsNot Nothing AndAlso id.Contains("A1 Port ""Nord"" [TAUX="))
+    End Sub
+
+    <Fact>
     Public Sub ExecuterMacro_EnregistreLaCarteDesCerclesEnSVG()
         ExecuterCarte("CERCLES", Path.Combine(Dossier, "cercles.svg"))
 
