@@ -221,7 +221,7 @@ Recommencer:
 
                         ' The index found is the 1-based rank in the sorted list. A missing value
                         ' is never in Modalites, so it gets StringManquant.
-                        For LB = 0 To nModalites  ' on ajoute *contrainte de rangmodal différent de -1
+                        For LB = 1 To nModalites  ' on ajoute *contrainte de rangmodal différent de -1
                             If Modalites(LB) = ModaliteEnCours Then
                                 RankModal = LB
                                 Exit For
@@ -284,6 +284,7 @@ Recommencer:
         ' A negative height turns the triangle on base 85 to 225 at y 134 downward, with its apex
         ' at (155, 256).
         DiagTriTrianglePartition(85, 134, CentreXPartition, -CentreYPartition, Crayon, "Moccasin")
+        Crayon.Dispose()
 
 
         Temporiser(1)
@@ -371,7 +372,11 @@ Recommencer:
 
         AffichageDiagTriExplo.FillPolygon(PinceauTriangle, ListePoints2)
         DiagTriExploActiverBoutonCouleurPartition(PlumeTriangle)
-        DiagTriExploRechercherPointsDansRegionPartition(New Region(PathSelection), Couleur)
+        Using RegionTriangle As New Region(PathSelection)
+            DiagTriExploRechercherPointsDansRegionPartition(RegionTriangle, Couleur)
+        End Using
+        PlumeTriangle.Dispose()
+        PinceauTriangle.Dispose()
 
     End Sub
 
@@ -592,6 +597,7 @@ Recommencer:
         DiagTriTrianglePartition(120, 194, CentreXPartition, -CentreYPartition, Crayon, "MistyRose")
         DiagTriTrianglePartition(155, 134, CentreXPartition, -CentreYPartition, Crayon, "LightCyan")
         DiagTriTrianglePartition(120, 194, CentreXPartition, CentreYPartition, Crayon, "Moccasin")
+        Crayon.Dispose()
 
         Temporiser(1)
         'ISSUE 07/07

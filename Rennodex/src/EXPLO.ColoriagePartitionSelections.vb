@@ -209,7 +209,7 @@ Partial Module EXPLO
                             NumModalite = -1
 
                             ' Rechercher le rang de la modalite
-                            For M = 0 To nModalites
+                            For M = 1 To nModalites
                                 If Modalites(M) = ValVariable Then
                                     NumModalite = M
                                     Exit For
@@ -352,7 +352,9 @@ Partial Module EXPLO
         DiagTriExploSelectionnerBoutonCouleurPartition(PlumeTriangle)
 
         'Rechercher les id_med dans la region
-        DiagTriExploRechercherPointsDansRegionPartition(New Region(PathSelection), Couleur)
+        Using RegionTriangle As New Region(PathSelection)
+            DiagTriExploRechercherPointsDansRegionPartition(RegionTriangle, Couleur)
+        End Using
 
         Application.DoEvents()
     End Sub

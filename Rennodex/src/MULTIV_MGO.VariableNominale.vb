@@ -252,7 +252,7 @@ CONT:
 
                         Case Else
                             NumeroModalite = -1
-                            For n = 0 To nModalites
+                            For n = 1 To nModalites
 
                                 If Modalites(n) = NumeroModaliteAvecZero Then
                                     NumeroModalite = n
