@@ -189,6 +189,7 @@ Partial Module EXPLO
                 ' A label is drawn only if it ends inside the picture width.
                 If XGraphModi + OffSet.Width < Form3.PictureBox1.Width And XGraphModi > XGraphModid Then
                     AffichageGraphBivarExplo.DrawString(ChaineAffich, Fonte1, BrushAffich, CInt(XGraphModi), ArriveeY + 10)
+                    Marge = XGraphModi + OffSet.Width
                 End If
                 XGraphModid = Marge
             Else
@@ -267,6 +268,8 @@ Partial Module EXPLO
         'Définitions des objets et formats d'affichage des points et des cercles
         ZoneAffich = New Rectangle
         BrushN = New SolidBrush(Color.Black)
+        ' The join below may swap BrushN for a shared class brush, so only this one is disposed.
+        Dim BrushNCree As SolidBrush = BrushN
         ' PointExploClic holds the pixel centre of each drawn point, indexed like TabloStat.
         ReDim PointExploClic(NbEnr)
 
@@ -400,6 +403,9 @@ Suiv:
                     MetaFichierGraphiqueBivarExplo.Dispose()
                 End If
         End Select
+
+        Fonte1.Dispose() : Fonte2.Dispose() : BrushAffich.Dispose() : BrushNCree.Dispose() : StringF.Dispose()
+        PenAff.Dispose() : PenGris.Dispose() : CapFin.Dispose() : CapDebut.Dispose() : FlecheAx.Dispose()
 
         YaGraphBivarExplo = True
         ' This is reset so the next drawing uses screen colours unless a save asks otherwise.
