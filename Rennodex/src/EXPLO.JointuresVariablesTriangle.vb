@@ -95,7 +95,7 @@ Partial Module EXPLO
         ' Not-found and failed searches are skipped, and the upper bound keeps the index inside
         ' TabloStat.
         If NumRech > 0 And NumRech <= L Then
-            TabloStat(CInt(NumRech)).ValeurStat(NumVarSelectCouleur) = CouleurExplo
+            TabloStat(CInt(TabRangsIdentifiantsDonneesEnCours(CInt(NumRech)))).ValeurStat(NumVarSelectCouleur) = CouleurExplo
         End If
 
         M = CalqueCarteSurface
@@ -116,11 +116,11 @@ Partial Module EXPLO
                 FondAI(M).DataCalque(TabRangsIdentifiantsCalqueSurfaceEnCours(CInt(NumRech))).Stat.ValeurStat(NumVarSelectCouleur) = CouleurExplo
 
                 'recherche du début de liste des objets du calque ayant même identifiant que l'objet cliqué
-                NumDeb = NumRech - 1
+                NumDeb = 1
                 ' Several objects can share an identifier and BinarySearch may return any of them,
                 ' so the run of equal entries is widened both ways. Example: sorted entries
                 ' A,B,B,B,C at 1..5 and a hit at 3 give NumDeb 2 and NumFin 4.
-                For i = NumDeb To 1 Step -1
+                For i = NumRech - 1 To 1 Step -1
                     If TabIdentifiantsCalqueSurfaceEnCours(CInt(i)) <> IdenSelect Then
                         NumDeb = i + 1
                         Exit For
@@ -128,8 +128,8 @@ Partial Module EXPLO
                 Next i
 
                 'recherche de fin de liste des objets du calque ayant même identifiant que l'objet cliqué
-                NumFin = NumRech + 1
-                For i = NumFin To L
+                NumFin = L
+                For i = NumRech + 1 To L
                     If TabIdentifiantsCalqueSurfaceEnCours(CInt(i)) <> IdenSelect Then
                         NumFin = i - 1
                         Exit For
@@ -138,8 +138,8 @@ Partial Module EXPLO
 
                 'affichage de l'objet cliqué et des objet de même identifiant
                 If NumDeb <= 0 Then NumDeb = 1
-                ' When the hit is the first or last entry a scan does not run and its bound lands
-                ' outside 1..L, so NumDeb is raised to 1 and NumFin capped to L.
+                ' When the hit is the first or last entry a scan does not run and its bound stays
+                ' at 1 or L; these checks keep NumDeb at least 1 and NumFin at most L.
                 If NumFin > L Then NumFin = L
                 For i = NumDeb To NumFin
                     FondAI(M).DataCalque(TabRangsIdentifiantsCalqueSurfaceEnCours(CInt(i))).Stat.ValeurStat(NumVarSelectCouleur) = CouleurExplo
@@ -165,8 +165,8 @@ Partial Module EXPLO
                 FondAI(M).DataCalque(TabRangsIdentifiantsCalquePointEnCours(CInt(NumRech))).Stat.ValeurStat(NumVarSelectCouleur) = CouleurExplo
 
                 'recherche du début de liste des objets du calque ayant même identifiant que l'objet cliqué
-                NumDeb = NumRech - 1
-                For i = NumDeb To 1 Step -1
+                NumDeb = 1
+                For i = NumRech - 1 To 1 Step -1
                     If TabIdentifiantsCalquePointEnCours(CInt(i)) <> IdenSelect Then
                         NumDeb = i + 1
                         Exit For
@@ -174,8 +174,8 @@ Partial Module EXPLO
                 Next i
 
                 'recherche de fin de liste des objets du calque ayant même identifiant que l'objet cliqué
-                NumFin = NumRech + 1
-                For i = NumFin To L
+                NumFin = L
+                For i = NumRech + 1 To L
                     If TabIdentifiantsCalquePointEnCours(CInt(i)) <> IdenSelect Then
                         NumFin = i - 1
                         Exit For
@@ -210,8 +210,8 @@ Partial Module EXPLO
                 FondAI(M).DataCalque(TabRangsIdentifiantsCalquePointEnCours(CInt(NumRech))).Stat.ValeurStat(NumVarSelectCouleur) = CouleurExplo
 
                 'recherche du début de liste des objets du calque ayant même identifiant que l'objet cliqué
-                NumDeb = NumRech - 1
-                For i = NumDeb To 1 Step -1
+                NumDeb = 1
+                For i = NumRech - 1 To 1 Step -1
                     If TabIdentifiantsCalquePointEnCours(CInt(i)) <> IdenSelect Then
                         NumDeb = i + 1
                         Exit For
@@ -219,8 +219,8 @@ Partial Module EXPLO
                 Next i
 
                 'recherche de fin de liste des objets du calque ayant même identifiant que l'objet cliqué
-                NumFin = NumRech + 1
-                For i = NumFin To L
+                NumFin = L
+                For i = NumRech + 1 To L
                     If TabIdentifiantsCalquePointEnCours(CInt(i)) <> IdenSelect Then
                         NumFin = i - 1
                         Exit For

@@ -789,22 +789,22 @@ page1:
         ' Mettre à jour la table TabloStat
         NumLig = UBound(TabloStat)
         ' Array.BinarySearch needs TabIdentifiantsDonneesEnCours sorted with the default comparer,
-        ' and it returns a negative number for a missing identifier. The rank found is used as the
-        ' TabloStat row, so that array must list identifiers in TabloStat row order from 1. A rank
-        ' of 0 or less, or past the last row, changes nothing.
+        ' and it returns a negative number for a missing identifier. TabRangsIdentifiantsDonneesEnCours
+        ' maps the rank found to its TabloStat row. A rank of 0 or less, or past the last row,
+        ' changes nothing.
         LeRang = Array.BinarySearch(TabIdentifiantsDonneesEnCours, IdenSelect)
         If LeRang <= 0 Or LeRang > NumLig Then
         Else
-            Temp = TabloStat(LeRang).ValeurStat(NumVarSelectCouleur)
+            Temp = TabloStat(TabRangsIdentifiantsDonneesEnCours(LeRang)).ValeurStat(NumVarSelectCouleur)
             ' With CheckBox32 checked, only units still grey ("000") take the colour, so a unit
             ' picked by an earlier query keeps its first colour. Unchecked, each query overwrites
             ' the previous colour.
             If Fform1.CheckBox32.CheckState = CheckState.Checked Then
                 If Temp = "000" Then
-                    TabloStat(LeRang).ValeurStat(NumVarSelectCouleur) = CouleurExplo
+                    TabloStat(TabRangsIdentifiantsDonneesEnCours(LeRang)).ValeurStat(NumVarSelectCouleur) = CouleurExplo
                 End If
             Else
-                TabloStat(LeRang).ValeurStat(NumVarSelectCouleur) = CouleurExplo
+                TabloStat(TabRangsIdentifiantsDonneesEnCours(LeRang)).ValeurStat(NumVarSelectCouleur) = CouleurExplo
             End If
         End If
 

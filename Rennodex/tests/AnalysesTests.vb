@@ -34,7 +34,7 @@ Public Class AnalysesTests
                 TabloStat(i).ValeurStat(v) = Str(Colonnes(v - 1)(i - 1))
             Next
         Next
-        TabIdentifiantsDonneesEnCours = {""}.Concat(Enumerable.Range(1, n).Select(Function(i) "U" & i)).OrderBy(Function(s) s, StringComparer.Ordinal).ToArray()
+        TrierIdentifiantsDonnees() ' as starting an exploration does (ExploInitialiser)
         Fform1.ListView2.Items.Clear()
         Fform1.GroupBox3.Show() ' as reading a table does (FICHIER_UTILITAIRES)
     End Sub
@@ -225,6 +225,20 @@ Public Class AnalysesTests
 
         ' Categories sorted as numbers (2 before 10), then coded in that order.
         Assert.Equal({"001", "002", "001"}, Enumerable.Range(1, 3).Select(Function(i) TabloStat(i).ValeurStat(NumVarSelectCouleur)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DiagrammeTriangulaire_ColoriageEcritChaqueCodeSurSaPropreUnite()
+        ' Ten units: sorted, "U10" comes before "U2", so sorted position and row differ.
+        Dim n = Enumerable.Range(1, 10)
+        Table({"A", "B", "C", "N"}, {"TypeRapport", "TypeRapport", "TypeRapport", "TypeNominal"},
+              {n.Select(Function(i) CDbl(i)).ToArray(), n.Select(Function(i) 10.0).ToArray(), n.Select(Function(i) 20.0).ToArray(), n.Select(Function(i) If(i = 10, 2.0, 1.0)).ToArray()})
+        NumVarSelectCouleur = Variable("N")
+        DiagTriExploListerVariable()
+        Formulaire4.ListBox1.SelectedIndex = 0 : Formulaire4.ListBox2.SelectedIndex = 1 : Formulaire4.ListBox3.SelectedIndex = 2
+        Formulaire4.ListBox4.SelectedIndex = 1
+
+        Assert.Equal(n.Select(Function(i) If(i = 10, "002", "001")).ToArray(), n.Select(Function(i) TabloStat(i).ValeurStat(NumVarSelectCouleur)).ToArray())
     End Sub
 
     <Fact>

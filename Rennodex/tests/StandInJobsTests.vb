@@ -70,7 +70,7 @@ Public Class StandInJobsTests
             TabloStat(i).Iden = Lignes(i - 1)(0)
             TabloStat(i).ValeurStat = {"", Lignes(i - 1)(1), Lignes(i - 1)(2), "000"}
         Next
-        TabIdentifiantsDonneesEnCours = {"", "01001", "01002", "01003"}
+        TrierIdentifiantsDonnees() ' as starting an exploration does (ExploInitialiser)
         TypeCarteEnCours = ""
         CalqueCarteSurface = 0 : CalqueCarteCercle = 0 : CalqueCarteLigne = 0
 
