@@ -328,6 +328,8 @@ Partial Module EXPLO
 
         RectClient = New System.Drawing.Rectangle
         Dim PinceauPoint = New SolidBrush(Color.Black)
+        ' The join below may swap PinceauPoint for a shared class brush, so only this one is disposed.
+        Dim PinceauPointCree As SolidBrush = PinceauPoint
 
         ' The zoom routine refuses two clicks that give the same integer X, which keeps this span
         ' from being zero when it is set there.
@@ -405,6 +407,13 @@ Partial Module EXPLO
 
         Next
 
+
+        PinceauPointCree.Dispose()
+        Fleche.Dispose()
+        flecheCustom.Dispose()
+        monPath.Dispose()
+        font1.Dispose()
+        font2.Dispose()
 
         Form4.PictureBox1.Image = BitmapDiagTriExplo
 
@@ -556,6 +565,7 @@ Partial Module EXPLO
         If X1GrapheEcran = X2GrapheEcran And Y1GrapheEcran = Y2GrapheEcran Then
             MsgBox(RechercheResource("T0375") & vbCrLf & vbCrLf & RechercheResource("T0376"), MsgBoxStyle.Exclamation, "Rennodex")
             OkSaisiePoints = False
+            GrapheEcran.Dispose()
             Exit Sub
         End If
 
@@ -599,6 +609,9 @@ Partial Module EXPLO
         GrapheEcran.DrawLine(PenRoute, XEcran3, YEcran3, XEcran1, YEcran1)
 
         Temporiser(0.5)
+
+        PenRoute.Dispose()
+        GrapheEcran.Dispose()
 
         'Calcul des nouvelles bornes du triangle
         XtriangleMin = X1GrapheEcran
