@@ -195,8 +195,8 @@ ByVal RW() As Double
                 Else
                     RES(i) = (1 - (j / h) ^ 3) ^ 3
                 End If
-                ' USERW = 1 multiplies in the robustness weights RW from the previous pass.
-                If USERW = 1 Then RES(i) = RW(i) * RES(i)
+                ' USERW > 1 multiplies in the robustness weights RW from the previous pass.
+                If USERW > 1 Then RES(i) = RW(i) * RES(i)
                 TOTWT = TOTWT + RES(i)
             ElseIf XLowess(i) > XS Then
                 ' X is sorted, so the first point past XS and outside the band ends the scan.
@@ -510,7 +510,7 @@ ByVal RW() As Double
                 ' Sorting destroys the row order of ResOK, but every entry is rewritten below from
                 ' YEstimSuivi.
                 HeapSortRW(NLowess, ResOK)
-                M1 = 1 + NLowess / 2
+                M1 = 1 + NLowess \ 2
                 M2 = NLowess - M1 + 1
                 NS = 3 * (ResOK(M1) + ResOK(M2))
                 Dim S9 As Double

@@ -452,8 +452,8 @@ Partial Module EXPLO
                     RES(i) = (1 - (R / HLowess) ^ 3) ^ 3
                 End If
 
-                ' USERW = 1 multiplies the distance weights by the robustness weights RW.
-                If USERW = 1 Then RES(i) = RW(i) * RES(i)
+                ' USERW > 1 multiplies the distance weights by the robustness weights RW.
+                If USERW > 1 Then RES(i) = RW(i) * RES(i)
                 A = A + RES(i)
             ElseIf XLowess(i) > XS Then
                 Exit For

@@ -256,6 +256,27 @@ Public Class AnalysesTests
         Assert.StartsWith("U3 ", F3.Label14.Text)
     End Sub
 
+    <Fact>
+    Public Sub GraphiqueBivarie_LowessRobusteEcarteLaValeurAberrante()
+        ' Y close to X on ten units but for U5, far off at 100.
+        Table({"X", "Y", "K"}, {"TypeRapport", "TypeRapport", "TypeRapport"},
+              {New Double() {1, 2, 3, 4, 5, 6, 7, 8, 9, 10}, New Double() {1.2, 1.8, 3.1, 4.2, 100, 5.9, 7.1, 7.8, 9.2, 9.9}, New Double(9) {}})
+        NumVarSelectCouleur = 3
+        GraphBivarExploListerVariables()
+        Dim F3 As Form3 = Rennodex.My.MyProject.Forms.Form3
+        Try
+            F3.NumericUpDown1.Value = 80
+            F3.ListBox3.SelectedIndex = 0 : F3.ListBox4.SelectedIndex = 1
+            F3.CheckBox2.Checked = True
+            ' The robustness passes give U5 no weight, so its neighbours stay on the line.
+            Assert.InRange(YLowessEstim(4), 3.5, 4.5)
+            Assert.InRange(YLowessEstim(6), 5.5, 6.5)
+        Finally
+            F3.CheckBox2.Checked = False
+            F3.NumericUpDown1.Value = 30
+        End Try
+    End Sub
+
     ' --- Neighbourhoods and autocorrelation ---------------------------------------------------
 
     ' Four unit squares in a row, U1 to U4, on the matched surface layer "ZONES.S"; as the AI
