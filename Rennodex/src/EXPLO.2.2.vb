@@ -137,7 +137,7 @@ Modalite_deja_vue:
 
                     Case 0
                         'Cas des identifiants purement numériques
-                        TabloOrdreRangModalites(Rangj) = Val(ModaliteEnCours)
+                        TabloOrdreRangModalites(Rangj) = Val(Replace(ModaliteEnCours, ",", "."))
 
                     Case Is > 0
 

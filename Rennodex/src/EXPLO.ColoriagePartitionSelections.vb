@@ -82,9 +82,9 @@ Partial Module EXPLO
 
             ' Test: trop de modalités à visualiser si plus de 138 modalités: entre autres, temps d'affichage trop long
             If nModalites > 138 Then
-                Ch = RechercheResource("T0377") + vbCrLf + " « " + Form4.ListBox4.SelectedItem + " » " + RechercheResource("T0378") + Str(nModalites) + " " + RechercheResource("T0379") + vbCrLf + RechercheResource("T0380") + vbCrLf + vbCrLf + RechercheResource("T0381")
+                Ch = RechercheResource("T0377") + vbCrLf + " « " + Form3.ListBox5.SelectedItem + " » " + RechercheResource("T0378") + Str(nModalites) + " " + RechercheResource("T0379") + vbCrLf + RechercheResource("T0380") + vbCrLf + vbCrLf + RechercheResource("T0381")
                 MsgBox(Ch, MsgBoxStyle.Exclamation, "Rennodex")
-                Form4.ListBox4.ClearSelected()
+                Form3.ListBox5.ClearSelected()
                 Exit Sub
             Else
 
@@ -133,7 +133,7 @@ Partial Module EXPLO
                     Select Case TypeChampNumerique
                         Case 0
                             ' Val reads only a period as the decimal separator.
-                            TabloAvantTriDouble(ptr) = Val(Ch)
+                            TabloAvantTriDouble(ptr) = Val(Replace(Ch, ",", "."))
                         Case Is > 0
                             TabloAvantTriString(ptr) = Ch
                     End Select
@@ -283,6 +283,7 @@ Partial Module EXPLO
         ' (155,256). This inverted triangle fills the gap between the three upright ones, and the
         ' four together tile one triangle from (15,256) to (295,256) with its apex at (155,12).
         DiagTriTrianglePartition(85, 134, LargeurTriangle, -HauteurTriangle, RAI, "Moccasin")  ' couleur de remplissage Moccasin
+        RAI.Dispose()
 
         Temporiser(1.5)
 
@@ -355,6 +356,9 @@ Partial Module EXPLO
         Using RegionTriangle As New Region(PathSelection)
             DiagTriExploRechercherPointsDansRegionPartition(RegionTriangle, Couleur)
         End Using
+
+        PlumeTriangle.Dispose()
+        BrushTriangleTracer.Dispose()
 
         Application.DoEvents()
     End Sub

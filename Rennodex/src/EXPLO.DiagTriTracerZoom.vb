@@ -747,7 +747,7 @@ Partial Module EXPLO
         End If
         If Numerique Then
             Dim Cles(CInt(nModalites)) As Double
-            For ptr = 1 To nModalites : Cles(ptr) = Val(Modalites(ptr)) : Next ptr
+            For ptr = 1 To nModalites : Cles(ptr) = Val(Replace(Modalites(ptr), ",", ".")) : Next ptr
             Array.Sort(Of Double, String)(Cles, Modalites, 1, CInt(nModalites))
         Else
             Array.Sort(Of String)(Modalites, 1, CInt(nModalites))

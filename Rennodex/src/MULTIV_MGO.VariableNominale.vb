@@ -196,9 +196,8 @@ CONT:
                     'où number_range est de la form [start To] end
                     Select Case nCaracteresNonNumeriques
                         Case 0
-                            ' Val only accepts "." as the decimal separator and stops at the first
-                            ' other character, so "1,5" is keyed as 1.
-                            tableauDouble(IndexVariable) = Val(ModaliteEnCours)
+                            ' Val reads only a period as the decimal separator.
+                            tableauDouble(IndexVariable) = Val(Replace(ModaliteEnCours, ",", "."))
                         Case > 0
                             tableauString(IndexVariable) = ModaliteEnCours
                     End Select
