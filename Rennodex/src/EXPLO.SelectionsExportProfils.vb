@@ -143,6 +143,7 @@ Partial Module EXPLO
         DiagTriTrianglePartition(120, 194, X0, -Y0, gra, "MistyRose")
         DiagTriTrianglePartition(155, 134, X0, -Y0, gra, "LightCyan")
         DiagTriTrianglePartition(120, 194, X0, Y0, gra, "Moccasin")
+        gra.Dispose()
 
         ' The partition is drawn through CreateGraphics and is not kept on repaint. This pause
         ' keeps it visible before the map and diagram are redrawn over it.
