@@ -279,7 +279,7 @@ Partial Module EXPLO
                     ' JLevel and JHigh pick the two middle sorted absolute residuals, so CMAD is
                     ' six times their average. Example: NLowess = 10 gives JLevel = 6 and JHigh =
                     ' 5; residuals 0.4 and 0.6 there give CMAD = 3 × 1.0 = 3.0.
-                    Dim JLevel As Long = (_INITIALISATIONS.NLowess / 2) + 1
+                    Dim JLevel As Long = (_INITIALISATIONS.NLowess \ 2) + 1
                     Dim JHigh As Long = (_INITIALISATIONS.NLowess) - JLevel + 1
 
                     '/*  calculate the 6*the median of the absolute residuals */
@@ -509,7 +509,7 @@ Partial Module EXPLO
     ''' <param name="PointClic"></param>
     Public Sub GrafBivarExploClic(PointClic As Point)
 
-        Dim Police_Affichage_texte As New Font("Arial", 10, FontStyle.Regular, GraphicsUnit.Pixel)
+        Using Police_Affichage_texte As New Font("Arial", 10, FontStyle.Regular, GraphicsUnit.Pixel)
 
         ' PointExploClic, IdenExplo, NomExplo, AbscissesExplo and OrdonneesExplo are read with the
         ' same index i, so all five must share one ordering.
@@ -561,16 +561,16 @@ Partial Module EXPLO
                 Dim X2 As String
                 Dim Y2 As String
 
-                ' Str already puts a space before positive numbers, so the extra space goes only
+                ' Str already puts a space before non-negative numbers, so the extra space goes only
                 ' in the other branch. Example: 12.5 gives "[Var = 12.5]" and -3 gives "[Var =
                 ' -3]".
-                If Math.Round(_INITIALISATIONS.AbscissesExplo(i)) > 0 Then
+                If Math.Round(_INITIALISATIONS.AbscissesExplo(i), 2) >= 0 Then
                     X2 = "[" & Var1 & " =" & Str(Math.Round(_INITIALISATIONS.AbscissesExplo(i), 2)) & "]"
                 Else
                     X2 = "[" & Var1 & " = " & Str(Math.Round(_INITIALISATIONS.AbscissesExplo(i), 2)) & "]"
                 End If
 
-                If Math.Round(_INITIALISATIONS.OrdonneesExplo(i)) > 0 Then
+                If Math.Round(_INITIALISATIONS.OrdonneesExplo(i), 2) >= 0 Then
                     Y2 = "[" & Var2 & " =" & Str(Math.Round(_INITIALISATIONS.OrdonneesExplo(i), 2)) & "]"
                 Else
                     Y2 = "[" & Var2 & " = " & Str(Math.Round(_INITIALISATIONS.OrdonneesExplo(i), 2)) & "]"
@@ -627,6 +627,8 @@ FinRecherche:
         Form3.Label14.Hide()
         Form3.PictureBox1.Cursor = System.Windows.Forms.Cursors.Arrow
         Application.DoEvents()
+
+        End Using
 
     End Sub
 

@@ -1269,16 +1269,16 @@ Etik3:
                 End If
                 ValeurChaine = RTrim(ValeurChaine)
                 NomVariableColoriage = RTrim(NomVariableColoriage)
-                ' Str puts a space only before positive numbers, so both branches read "= 5" or "=
+                ' Str puts a space only before non-negative numbers, so both branches read "= 5" or "=
                 ' -5".
-                If Math.Round(AbsFacteur(i, 1)) > 0 Then
+                If Math.Round(AbsFacteur(i, 1)) >= 0 Then
                     ValeurTexte = ValeurTexte & "[" & ValeurChaine & " =" & Str(Math.Round(AbsFacteur(i, 1), 0)) & "]"
                 Else
                     ValeurTexte = ValeurTexte & "[" & ValeurChaine & " = " & Str(Math.Round(AbsFacteur(i, 1), 0)) & "]"
                 End If
                 ' The value is negated back because the ordinate was stored negated for drawing.
                 ValeurDouble = OrdFacteur(i, 1) * -1
-                If Math.Round(ValeurDouble) > 0 Then
+                If Math.Round(ValeurDouble) >= 0 Then
                     ValeurTexte = ValeurTexte & " " & "[" & NomVariableColoriage & " =" & Str(Math.Round(ValeurDouble, 0)) & "]"
                 Else
                     ValeurTexte = ValeurTexte & " " & "[" & NomVariableColoriage & " = " & Str(Math.Round(ValeurDouble, 0)) & "]"
