@@ -264,6 +264,7 @@ Partial Module EXPLO
 
         EtendueX = MaxX - MinX
         EtendueY = MaxY - MinY
+        If EtendueX <= 0 Or EtendueY <= 0 Then Exit Sub
 
         ' The previous drawing surfaces are dropped here; GraphBivarExploDefinirEspaceGraphique
         ' then builds new ones, to a metafile only when Repertoire is not empty.
@@ -355,7 +356,7 @@ Partial Module EXPLO
                 If PosX2 + LongueurString.Width < Form3.PictureBox17.Width And PosX2 > ValeurGrad Then
                     AffichageGraphBivarExplo.DrawString(StringEtiquette, PolicePetite, BrushPour, PosX2, Ymax + 10)
                 End If
-                ValeurGrad = PosX
+                ValeurGrad = PosX2 + LongueurString.Width
             Else
                 AffichageGraphBivarExplo.DrawLine(MyPen3, PosX2, Ymax, PosX2, Ymax + 3) 'trait fin
             End If
@@ -418,6 +419,7 @@ Partial Module EXPLO
         ' One brush serves every point. When no identifier matches, it keeps the previous point's
         ' colour, or black for the first point.
         Solidbrush2 = New SolidBrush(Color.Black)
+        Dim PinceauPointsCree As SolidBrush = Solidbrush2
 
         ' Pixel positions are kept for click handling; points with a missing value keep the
         ' default (0, 0).
@@ -532,6 +534,16 @@ Partial Module EXPLO
 
             AffichageGraphBivarExplo.DrawString(StringEtiquette, PolicePetite, BrushPour, PosX, PosY)
         End If
+
+        MyPen2.Dispose()
+        PenTraitGraphique.Dispose()
+        BrushPour.Dispose()
+        PinceauPointsCree.Dispose()
+        PolicePetite.Dispose()
+        Police.Dispose()
+        CustomDartCap.Dispose()
+        CustomDartCap2.Dispose()
+        ArrowPath2.Dispose()
 
         Form3.PictureBox17.Image = BitmapGraphBivarExplo
 

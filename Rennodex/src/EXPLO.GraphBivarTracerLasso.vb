@@ -82,6 +82,8 @@ Partial Module EXPLO
         GraphBivarExploMinMax(OrdonneesExplo, NbEnr, YMin, YMax)
 
         DX = XMax - XMin : DY = YMax - YMin
+        ' A constant or fully missing variable leaves no range to scale or graduate.
+        If DX <= 0 Or DY <= 0 Then EnregistrementGraphique = False : Exit Sub
 
         BitmapGraphBivarExplo = Nothing
         AffichageGraphBivarExplo = Nothing

@@ -257,6 +257,18 @@ Public Class AnalysesTests
     End Sub
 
     <Fact>
+    Public Sub GraphiqueBivarie_VariableConstanteNeFaitPasEchouerLeTrace()
+        Table({"X", "Y"}, {"TypeRapport", "TypeRapport"}, {New Double() {5, 5, 5}, New Double() {1, 2, 3}})
+        NumVarSelectCouleur = 1
+        GraphBivarExploListerVariables()
+        Dim F3 As Form3 = Rennodex.My.MyProject.Forms.Form3
+        F3.ListBox3.SelectedIndex = 0 : F3.ListBox4.SelectedIndex = 1
+        GraphBivarExploTracer("Ecran", "")
+
+        Assert.Equal({5.0, 5.0, 5.0}, AbscissesExplo.Skip(1).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub GraphiqueBivarie_LowessRobusteEcarteLaValeurAberrante()
         ' Y close to X on ten units but for U5, far off at 100.
         Table({"X", "Y", "K"}, {"TypeRapport", "TypeRapport", "TypeRapport"},
