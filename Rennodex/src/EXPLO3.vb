@@ -77,6 +77,10 @@ Partial Module EXPLO
 
         '//Coefficients || droite de régression linéaire:
         COV = MOYZ / compteurX - MOYX * MOYY
+        If VARX <= 0 Then
+            Beep()
+            Exit Sub
+        End If
         CoeffA = COV / VARX
         CoeffB = MOYY - CoeffA * MOYX
 
@@ -245,7 +249,7 @@ Partial Module EXPLO
                     ii = TabRangsCerclesIdentifiants(ii)
 
                     '//remise à jour du fichier cartographique: 
-                    CarteEnCercles(ii).ValeurStatCouleur = Modal
+                    CarteEnCercles(ii).ValeurStatCouleur = TabloStat(j).ValeurStat(NumVarSelectCouleur)
                 End If
             End If
         Next j
