@@ -94,7 +94,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' Inkscape layer holding all circles; its label and id are the variable name, and it is
         ' closed after the loop.
         _INITIALISATIONS.FileStreamAI.WriteLine("<g")
-        _INITIALISATIONS.FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & NomVariable & Chr(34))
+        _INITIALISATIONS.FileStreamAI.WriteLine("inkscape:label=" & Chr(34) & NomVariable & Chr(34))
         _INITIALISATIONS.FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
         _INITIALISATIONS.FileStreamAI.WriteLine("id=" & Chr(34) & NomVariable & Chr(34) & ">")
 
@@ -183,6 +183,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                         IdDemiCercle = .IdenCercle & " " & .NomCercle & " " _
                         & "[" & NomVariable & "= " & Str(Math.Round(ValeurVariable, 4)) & "]"
                     End If
+                    IdDemiCercle = System.Security.SecurityElement.Escape(IdDemiCercle)
 
                     ' The id is free text built from the place and variable names, including
                     ' spaces and brackets.
