@@ -403,8 +403,8 @@ Module FICHIER_LIRE_AI
 
         '************** Lecture d'une ligne ********************
         FinLigne = InStr(DebutLigne, ChaineFichier, vbCrLf)
-        ' Every line, including "%%EOF", must end with vbCrLf. Otherwise FinLigne is 0 and Mid
-        ' gets a negative length.
+        ' Every line must end with vbCrLf, except the last one, which may end at the end of the file.
+        If FinLigne = 0 Then FinLigne = Len(ChaineFichier) + 1
         String_TEMPO = Mid(ChaineFichier, DebutLigne, FinLigne - DebutLigne)
 
         ' Compressed content cannot be read as text lines, so the program stops.
@@ -423,6 +423,7 @@ Module FICHIER_LIRE_AI
         ' This looks ahead one line. If it is not an "endstream" line, DebutLigne is not advanced
         ' past it, so the next call reads it again.
         FinLigne = InStr(DebutLigne, ChaineFichier, vbCrLf)
+        If FinLigne = 0 Then FinLigne = Len(ChaineFichier) + 1
         String_TEMPO2 = Mid(ChaineFichier, DebutLigne, FinLigne - DebutLigne)
         DebutLigne2 = FinLigne + 2
 
