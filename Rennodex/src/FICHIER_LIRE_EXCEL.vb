@@ -20,7 +20,8 @@ Module FICHIER_LIRE_EXCEL
 
         '===OUVERTURE FICHIER =============================================================================================
 
-        MyConnect = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FichierStat & ";Extended Properties=""Excel 8.0;HDR=Yes;IMEX=1""")
+        ' "Excel 8.0" reads the old binary .xls format, "Excel 12.0 Xml" the .xlsx and .xlsm formats.
+        MyConnect = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FichierStat & ";Extended Properties=""" & If(UCase(IO.Path.GetExtension(FichierStat)) = ".XLS", "Excel 8.0", "Excel 12.0 Xml") & ";HDR=Yes;IMEX=1""")
 
         Try
             '===ATTENTION ERREUR CI-DESSOUS SI LE TABLEUR EST OUVERT DANS EXCEL =============================================
@@ -185,7 +186,7 @@ Module FICHIER_LIRE_EXCEL
             Nom = Replace(Nom, "]]]]]", "]")
             Nom = Replace(Nom, "]]]]", "]")
             Nom = Replace(Nom, "]]]", "]")
-            Nom = Replace(Nom, "]]]", "]")
+            Nom = Replace(Nom, "]]", "]")
 
             Nom = Replace(Nom, "'", "_")
 
@@ -474,7 +475,7 @@ FinLecture:
 
         BarreFermer_Form1()
 
-        Form8.Label6.Text = RechercheResource("T0597") & Long1.ToString
+        Form8.Label6.Text = RechercheResource("T0597") & NumLignesFichierStat.ToString
 
     End Sub
 
