@@ -500,7 +500,7 @@ ProchaineVariable:
             varname = Replace(varname, "]]]]]", "]")
             varname = Replace(varname, "]]]]", "]")
             varname = Replace(varname, "]]]", "]")
-            varname = Replace(varname, "]]]", "]")
+            varname = Replace(varname, "]]", "]")
             varname = Replace(varname, "'", "_")
 
             varname = Trim(varname)

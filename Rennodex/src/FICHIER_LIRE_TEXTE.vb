@@ -250,7 +250,7 @@ Module FICHIER_LIRE_TEXTE
             s = Replace(s, "]]]]]", "]")
             s = Replace(s, "]]]]", "]")
             s = Replace(s, "]]]", "]")
-            s = Replace(s, "]]]", "]")
+            s = Replace(s, "]]", "]")
 
             s = Replace(s, "'", "_")
 
