@@ -47,7 +47,7 @@ Public Class Form2
 
         ' These handlers read and change the controls of Fform2, not Me, so the instance shown
         ' must be Fform2.
-        If Fform2.RadioButton1.Checked = True Then
+        If Fform2.RadioButton1.Checked = True Or Fform2.RadioButton10.Checked = True Then
             If Fform2.CheckedListBox1.CheckedItems.Count <= 0 Then
                 MsgBox(RechercheResource("R269") _
                 & vbCrLf & vbCrLf _
