@@ -60,7 +60,7 @@ Public Class Form2
             End If
         End If
         If Fform2.RadioButton2.Checked = True Then
-            If Fform2.CheckedListBox1.CheckedItems.Count <= 0 Or Fform2.CheckedListBox2.CheckedItems.Count <= 0 Then
+            If Fform2.CheckedListBox1.CheckedItems.Count <= 0 Then
                 MsgBox(RechercheResource("T0330") & vbCr & vbCr & RechercheResource("T0331"), vbExclamation, "Rennodex")
                 Exit Sub
             ElseIf Fform2.CheckedListBox2.CheckedItems.Count <= 0 Then
