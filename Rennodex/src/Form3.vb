@@ -55,8 +55,10 @@ Public Class Form3
     End Sub
 
     ' The lasso, as in the triangular diagram (Form4).
+    Private CurseurLasso As Cursor
     Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDown
-        PictureBox1.Cursor = New Cursor(DossierDemarrageRennodex & "\Curseurs\Lasso.cur")
+        If CurseurLasso Is Nothing Then CurseurLasso = New Cursor(DossierDemarrageRennodex & "\Curseurs\Lasso.cur")
+        PictureBox1.Cursor = CurseurLasso
         PointDepartLasso = e.Location
         PointInitial = e.Location
         CouleursSelectionRetablir()
@@ -64,7 +66,9 @@ Public Class Form3
 
     Private Sub PictureBox1_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseMove
         If PointDepartLasso = Nothing Then Exit Sub
-        PictureBox1.CreateGraphics().DrawLine(New Pen(RenvoyerCouleursExplo()), PointDepartLasso, e.Location)
+        Using g As Graphics = PictureBox1.CreateGraphics(), p As New Pen(RenvoyerCouleursExplo())
+            g.DrawLine(p, PointDepartLasso, e.Location)
+        End Using
         PathSelection.AddLine(PointDepartLasso, e.Location)
         PointDepartLasso = e.Location
     End Sub

@@ -17,12 +17,12 @@ Public Class Form4
         item3 = ListBox3.SelectedIndex
         ' A variable already chosen in ListBox2 or ListBox3 is refused. Clearing the selection
         ' raises this event again with index -1, which passes these checks and draws nothing.
-        If item2 > 0 AndAlso item1 = item2 Then
+        If item2 >= 0 AndAlso item1 = item2 Then
             Beep()
             Call ListBox1.ClearSelected()
             Return
         End If
-        If item3 > 0 AndAlso item1 = item3 Then
+        If item3 >= 0 AndAlso item1 = item3 Then
             Beep()
             Call ListBox1.ClearSelected()
             Return
@@ -55,12 +55,12 @@ Public Class Form4
         item2 = ListBox2.SelectedIndex
         item3 = ListBox3.SelectedIndex
         ' Same checks as for ListBox1, seen from ListBox2.
-        If item1 > 0 AndAlso item2 = item1 Then
+        If item1 >= 0 AndAlso item2 = item1 Then
             Beep()
             Call ListBox2.ClearSelected()
             Return
         End If
-        If item3 > 0 AndAlso item2 = item3 Then
+        If item3 >= 0 AndAlso item2 = item3 Then
             Beep()
             Call ListBox2.ClearSelected()
             Return
@@ -91,12 +91,12 @@ Public Class Form4
         item2 = ListBox2.SelectedIndex
         item3 = ListBox3.SelectedIndex
         ' Same checks as for ListBox1, seen from ListBox3.
-        If item1 > 0 AndAlso item3 = item1 Then
+        If item1 >= 0 AndAlso item3 = item1 Then
             Beep()
             Call ListBox3.ClearSelected()
             Return
         End If
-        If item2 > 0 AndAlso item3 = item2 Then
+        If item2 >= 0 AndAlso item3 = item2 Then
             Beep()
             Call ListBox3.ClearSelected()
             Return
@@ -186,7 +186,7 @@ Public Class Form4
         If YaZoomEnCours Then
             Return
         End If
-        PictureBox1.Cursor = New Cursor(DossierDemarrageRennodex & "\Curseurs\Lasso.cur")
+        PictureBox1.Cursor = CurseurLassoCharger()
         PointDepartLasso.X = e.X
         PointDepartLasso.Y = e.Y
         ' PointInitial stays fixed as the start of the lasso while PointDepartLasso follows the
@@ -241,6 +241,8 @@ Public Class Form4
             Rectangle.X = CoordX - Rectangle.Width / 2
             Rectangle.Y = CoordY - Rectangle.Height / 2
             g.FillRectangle(EffacerRectangle, Rectangle)
+            EffacerRectangle.Dispose()
+            g.Dispose()
             JouerSon("PointNouveau")
             ' Pauses one second between the two sounds.
             Call Temporiser(1.0)
@@ -281,7 +283,7 @@ Public Class Form4
                 ' returns to the full triangle. YaZoomEnCours is cleared so the lasso works inside
                 ' the zoomed view.
                 Call DiagTriExploTracer("Ecran", "")
-                PictureBox1.Cursor = New Cursor(DossierDemarrageRennodex & "\Curseurs\Lasso.cur")
+                PictureBox1.Cursor = CurseurLassoCharger()
                 PremierPointZoomDiagTri = Nothing
                 SecondPointZoomDiagTri = Nothing
                 Label4.Hide()
@@ -305,8 +307,12 @@ Public Class Form4
                 g.DrawLine(p, PointDepartLasso, Point)
                 PathSelection.AddLine(PointDepartLasso, Point)
                 PointDepartLasso = Point
+                p.Dispose()
+                g.Dispose()
                 Return
             Else
+                p.Dispose()
+                g.Dispose()
                 ' Outside the bitmap GetPixel throws and the empty Catch ends the move silently.
                 ' Opaque black and transparent black both count as background.
                 Dim Couleur As System.Drawing.Color = BitmapDiagTriExplo.GetPixel(Point.X, Point.Y)
@@ -362,6 +368,7 @@ Public Class Form4
             PointEnCours.X = e.X
             PointEnCours.Y = e.Y
             g.DrawLine(p, PointEnCours, PointInitial)
+            p.Dispose()
             ' Closes the loop from the last drawn point back to PointInitial.
             PathSelection.AddLine(PointDepartLasso, PointInitial)
             Dim SelectionRegion As System.Drawing.Region = New System.Drawing.Region(PathSelection)
@@ -375,6 +382,8 @@ Public Class Form4
             Call SelecteursAfficherCouleurExplo()
             Application.DoEvents()
         End If
+        g.Dispose()
+        PointDepartLasso = Nothing
     End Sub
     Private Sub ListBox4_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox4.SelectedIndexChanged
         Button2.Show()
@@ -470,7 +479,7 @@ Public Class Form4
             DiagTriExploTracer("Ecran", "")
             Button4.Text = "zin"
             Button4.BackgroundImage = Button7.BackgroundImage
-            PictureBox1.Cursor = New Cursor(DossierDemarrageRennodex & "\Curseurs\Lasso.cur")
+            PictureBox1.Cursor = CurseurLassoCharger()
         End If
         Application.DoEvents()
     End Sub
@@ -487,8 +496,15 @@ Public Class Form4
                 Button4.BackgroundImage = Button7.BackgroundImage
                 YaZoomEnCours = False
         End Select
-        PictureBox1.Cursor = New Cursor(DossierDemarrageRennodex & "\Curseurs\Lasso.cur")
+        PictureBox1.Cursor = CurseurLassoCharger()
     End Sub
+    Private CurseurLasso As Cursor
+    Private Function CurseurLassoCharger() As Cursor
+        If CurseurLasso Is Nothing Then
+            CurseurLasso = New Cursor(DossierDemarrageRennodex & "\Curseurs\Lasso.cur")
+        End If
+        Return CurseurLasso
+    End Function
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
         EnregistrementGraphique = True
         ExploRepertoireSortie("DiagTri")
