@@ -150,7 +150,7 @@ Partial Public Class FormMGO
         Else
             Button16.Hide()
         End If
-        nAnnulations = -1 : nAnnulationsMax = kUndos = NumUndo = 0
+        nAnnulations = -1 : nAnnulationsMax = 0 : NumUndo = 0
         Me.Text = RechercheResource("R926")
         Panel3.Hide() : Panel5.Hide() : Label1.Hide() : Button1.Hide() : Button2.Hide() : Button11.Hide() : Button21.Hide()
         Me.Width = 800
