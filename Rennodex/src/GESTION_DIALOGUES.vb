@@ -293,9 +293,12 @@ Module GESTION_DIALOGUES
 
     Public Sub EffacerFenetreProfilsDesClasses()
         Try
-            ' Both disposals share one Try, so if the image access throws, Dialog1 itself is not
-            ' disposed. Errors are ignored.
+            ' Each disposal has its own Try, so Dialog1 is disposed even if the image access
+            ' throws. Errors are ignored.
             Dialog1.PictureBox1.Image.Dispose()
+        Catch
+        End Try
+        Try
             Dialog1.Dispose()
         Catch
         End Try
@@ -454,11 +457,14 @@ Module GESTION_DIALOGUES
                 Bmp_Graph.FillEllipse(cl, testCentreX, testCentreX, widthCircle * 2, widthCircle * 2) ' top, left , largeur, hauteur)
                 Bmp_Graph.drawEllipse(Px, testCentreX, testCentreX, widthCircle * 2, widthCircle * 2) ' top, left , largeur, hauteur)
         End Select
+        Dim AncienneImage As Image = Fform1.PictureBox2.Image
         Fform1.PictureBox2.Image = bmp
+        If AncienneImage IsNot Nothing Then AncienneImage.Dispose()
         Fform1.PictureBox2.Show()
         System.Windows.Forms.Application.DoEvents()
-        ' Only the Graphics is disposed; the bitmap stays in use as PictureBox2's image.
+        ' The Graphics and drawing objects are disposed; the bitmap stays in use as PictureBox2's image.
         Bmp_Graph.dispose()
+        P.Dispose() : br.Dispose() : p1.Dispose() : cl.Dispose() : Px.Dispose() : br2.Dispose() : cri.Dispose()
     End Sub
 
     Public Sub HabillageCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) 'Remplir le picturebox[7] avec une bmp
@@ -514,6 +520,9 @@ Module GESTION_DIALOGUES
     End Sub
 
     Public Sub HabillageAfficherCouleursContours()
+        Do While Fform1.Panel5.Controls.Count > 0
+            Fform1.Panel5.Controls(0).Dispose()
+        Loop
         Fform1.Panel5.Controls.Clear() 'Effacer tous les boutons
 
         Dim ctl As RadioButton
@@ -919,14 +928,13 @@ Module GESTION_DIALOGUES
                 Centile = 5 ' Décile
             End If
         End If
-        ' When the table already holds a rank for this row and percentile (anything but -1), that
-        ' stored rank replaces the value just read from the box for the rest of this call. The
-        ' box's new value is only saved for later calls.
+        ' The box's new value is first stored in the table for later calls, so when the table
+        ' holds a rank for this row and percentile (anything but -1), the rank read back is the
+        ' one just entered.
+        CheckValeursCerclesLegende(IndexPourcentage, Centile) = Val(ctl2.text) 'Stocker la nouvelle valeur dans le tableau des valeurs des cercles de légende ; ce dernier sera utilisé par defaut lors des chargements ultérieurs. Son emploi par défaut sera indiqué par un -1 en colonne 1 dans le tableau.
         If CheckValeursCerclesLegende(IndexPourcentage, Centile) <> -1 Then
             RangExact = CheckValeursCerclesLegende(IndexPourcentage, Centile)
         End If
-
-        CheckValeursCerclesLegende(IndexPourcentage, Centile) = Val(ctl2.text) 'Stocker la nouvelle valeur dans le tableau des valeurs des cercles de légende ; ce dernier sera utilisé par defaut lors des chargements ultérieurs. Son emploi par défaut sera indiqué par un -1 en colonne 1 dans le tableau.
         ' Ranks must strictly decrease from the top row to the bottom row. A clash with the row
         ' above pushes this box to one below that row's rank. A clash with the visible row below
         ' pushes it to one above. Values outside the box's Minimum or Maximum make the Value
@@ -938,6 +946,7 @@ Module GESTION_DIALOGUES
             If RangExact >= RangVoisin Then
                 Try
                     ctl2.value = RangVoisin - 1
+                    RangExact = RangVoisin - 1
                 Catch
                 End Try
             End If
@@ -952,6 +961,7 @@ Module GESTION_DIALOGUES
                 If RangExact <= RangVoisin Then
                     Try
                         ctl2.value = RangVoisin + 1
+                        RangExact = RangVoisin + 1
                     Catch
                     End Try
                 End If
@@ -1035,7 +1045,7 @@ Module GESTION_DIALOGUES
                 ' Turns a typed value into a rank. NumCercleMin ends as the last index whose value
                 ' is above zero, and only entries 1 to NumCercleMin are searched. A non-numeric
                 ' entry changes nothing. When no searched entry satisfies the test, NumCercleExact
-                ' stays 0 and the box is set to 1.
+                ' stays 0 and the box is set to NumCercleMin.
                 NumCercleMax = UBound(CarteEnCerclesMultiples)
                 If IsNumeric(Str) = True Then
                     NumCercleMin = 0
@@ -1050,7 +1060,7 @@ Module GESTION_DIALOGUES
                             Exit For
                         End If
                     Next
-                    NumCercleVoisin = j
+                    If NumCercleExact > 1 Then NumCercleVoisin = j - 1 Else NumCercleVoisin = j
                     If NumCercleExact > 0 And NumCercleVoisin > 0 Then
                         MoinsUp = Math.Abs(CarteEnCerclesMultiples(NumCercleExact).ValeurStatCercle(VariableMaximorum) - Val(Str))
                         MoinsBas = Math.Abs(CarteEnCerclesMultiples(NumCercleVoisin).ValeurStatCercle(VariableMaximorum) - Val(Str))
@@ -1067,7 +1077,7 @@ Module GESTION_DIALOGUES
                             System.Windows.Forms.SendKeys.Send("{ENTER}")
                         End If
                     Else
-                        If NumCercleExact <= 0 Then
+                        If NumCercleExact <= 0 And NumCercleVoisin <= NumCercleMin Then
                             sender.value = "1"
                             sender.focus()
                             System.Windows.Forms.SendKeys.Send("{ENTER}")
@@ -1095,7 +1105,7 @@ Module GESTION_DIALOGUES
                             Exit For
                         End If
                     Next
-                    NumCercleVoisin = j
+                    If NumCercleExact > 1 Then NumCercleVoisin = j - 1 Else NumCercleVoisin = j
                     If NumCercleExact > 0 And NumCercleVoisin > 0 Then
                         MoinsUp = Math.Abs(CarteEnCercles(NumCercleExact).ValeurStatCercleAbs - Val(Str))
                         MoinsBas = Math.Abs(CarteEnCercles(NumCercleVoisin).ValeurStatCercleAbs - Val(Str))
@@ -1109,7 +1119,7 @@ Module GESTION_DIALOGUES
                             System.Windows.Forms.SendKeys.Send("{ENTER}")
                         End If
                     Else
-                        If NumCercleExact <= 0 Then
+                        If NumCercleExact <= 0 And NumCercleVoisin <= NumCercleMin Then
                             sender.value = "1"
                             sender.focus()
                             System.Windows.Forms.SendKeys.Send("{ENTER}")
@@ -1138,7 +1148,7 @@ Module GESTION_DIALOGUES
                             Exit For
                         End If
                     Next
-                    NumCercleVoisin = j
+                    If NumCercleExact > 1 Then NumCercleVoisin = j - 1 Else NumCercleVoisin = j
                     If NumCercleExact > 0 And NumCercleVoisin > 0 Then
                         MoinsUp = Math.Abs(CarteEnLignes(NumCercleExact).ValeurStatLigneAbs - Val(Str))
                         MoinsBas = Math.Abs(CarteEnLignes(NumCercleVoisin).ValeurStatLigneAbs - Val(Str))
@@ -1152,7 +1162,7 @@ Module GESTION_DIALOGUES
                             System.Windows.Forms.SendKeys.Send("{ENTER}")
                         End If
                     Else
-                        If NumCercleExact <= 0 Then
+                        If NumCercleExact <= 0 And NumCercleVoisin <= NumCercleMin Then
                             sender.value = "1"
                             sender.focus()
                             System.Windows.Forms.SendKeys.Send("{ENTER}")
@@ -1264,6 +1274,9 @@ Module GESTION_DIALOGUES
         System.Windows.Forms.Application.DoEvents()
     End Sub
     Public Sub HabillageAfficherCouleursFond()
+        Do While Fform1.Panel11.Controls.Count > 0
+            Fform1.Panel11.Controls(0).Dispose()
+        Loop
         Fform1.Panel11.Controls.Clear() 'Effacer tous les boutons
 
         Dim ctl As RadioButton
@@ -2093,10 +2106,13 @@ Module GESTION_DIALOGUES
         Dim positionH As Integer = hauteur / 2
 
         Bmp_Graph.DrawLine(p1, 0, positionH, largeur, positionH)
+        Dim AncienneImage As Image = Fform1.PictureBox2.Image
         Fform1.PictureBox2.Image = bmp
+        If AncienneImage IsNot Nothing Then AncienneImage.Dispose()
         Fform1.PictureBox2.Show()
         System.Windows.Forms.Application.DoEvents()
         Bmp_Graph.dispose()
+        p1.Dispose()
     End Sub
 
     Public Sub MenusForm1Afficher()
