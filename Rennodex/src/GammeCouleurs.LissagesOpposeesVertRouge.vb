@@ -60,9 +60,10 @@ Partial Module GAMMES_COULEURS
         CouleurChaud_B(NclassesTotale, 0) = 255
         ' The warm table is chosen by NclassesPourGamme + 1, not by NclassesPourGamme. That extra
         ' entry is the one the copy loop skips. With a bound of 20, a NclassesPourGamme of 20
-        ' makes the warm copy read row 21 and throw IndexOutOfRangeException whenever there is at
-        ' least one warm class.
-        Select Case NclassesPourGamme + 1
+        ' uses row 20 itself, and the copy then skips no entry.
+        Dim LigneChaude As Integer = Math.Min(NclassesPourGamme + 1, 20)
+        Dim DecalageChaud As Integer = LigneChaude - NclassesPourGamme
+        Select Case LigneChaude
             ' Each warm row runs from pale yellow through orange to dark red as the column rises.
             ' This row is used when NclassesPourGamme is 19.
             Case Is = 20
@@ -558,9 +559,9 @@ Partial Module GAMMES_COULEURS
             ' 1 skips its palest entry (column 1). For example, with 10 classes of which 3 are
             ' cold, NclassesPourGamme is 7, so columns 2 to 8 of warm row 8 fill positions 4 to
             ' 10.
-            CouleurLissage_R(NclassesTotale, jj + ii) = CouleurChaud_R(NclassesPourGamme + 1, jj + 1)
-            CouleurLissage_G(NclassesTotale, jj + ii) = CouleurChaud_G(NclassesPourGamme + 1, jj + 1)
-            CouleurLissage_B(NclassesTotale, jj + ii) = CouleurChaud_B(NclassesPourGamme + 1, jj + 1)
+            CouleurLissage_R(NclassesTotale, jj + ii) = CouleurChaud_R(LigneChaude, jj + DecalageChaud)
+            CouleurLissage_G(NclassesTotale, jj + ii) = CouleurChaud_G(LigneChaude, jj + DecalageChaud)
+            CouleurLissage_B(NclassesTotale, jj + ii) = CouleurChaud_B(LigneChaude, jj + DecalageChaud)
         Next
 
         'les froides

@@ -734,6 +734,25 @@ Public Class ScreenMapsTests
         Assert.Equal(Fonce, {Gamme(1, 1), Gamme(1, 2), Gamme(1, 3)})
     End Sub
 
+    <Fact>
+    Public Sub GammeVertRouge_VingtClassesToutesChaudesVontDuJauneAuRougeFonce()
+        ' The smoothing count of 20 classes, none below the bound: 20 warm classes.
+        Dim Avant = (Fform1.GroupBox38.Enabled, Fform1.NumericUpDown5.Value, NclassesFroides)
+        Fform1.GroupBox38.Enabled = False
+        Fform1.NumericUpDown5.Value = 20
+        NclassesFroides = 0
+        Try
+            CouleurLissagesOpposeesVertRouge()
+
+            Assert.Equal({255, 255, 217}, {CouleurLissage_R(20, 1), CouleurLissage_G(20, 1), CouleurLissage_B(20, 1)})
+            Assert.Equal({70, 0, 0}, {CouleurLissage_R(20, 20), CouleurLissage_G(20, 20), CouleurLissage_B(20, 20)})
+        Finally
+            Fform1.GroupBox38.Enabled = Avant.Item1
+            Fform1.NumericUpDown5.Value = Avant.Item2
+            NclassesFroides = Avant.Item3
+        End Try
+    End Sub
+
     ' Borne de divergence: CheckBox2 with its bound in TextBox6, applied by Button77 (Appliquer).
     <Fact>
     Public Sub BorneDivergence_AppliquerSansVariableDeCouleurNeFaitRien()
