@@ -270,9 +270,8 @@ Ecrire:
         Dim i As Long
         NomCouleur = UCase(NomCouleur)
         ' This table must stay identical, entry for entry, to the one in NumeroVersNomCouleur, or
-        ' numbers written by one will decode to other colours. "LightSkyBlue" (6 and 49) and
-        ' "LightYellow" (133 and 134) appear twice. Lookup by name always returns the first index,
-        ' 6 and 133.
+        ' numbers written by one will decode to other colours. "LightSkyBlue" (6 and 49) appears
+        ' twice. Lookup by name always returns the first index, 6.
         Dim Tableau(138) As String
         Tableau(0) = "LightGray"
         Tableau(1) = "Red"
@@ -408,7 +407,7 @@ Ecrire:
         Tableau(131) = "LemonChiffon"
         Tableau(132) = "Cornsilk"
         Tableau(133) = "LightYellow"
-        Tableau(134) = "LightYellow"
+        Tableau(134) = "Ivory"
         Tableau(135) = "FloralWhite"
         Tableau(136) = "Snow"
         Tableau(137) = "LightGoldenrodYellow"
@@ -569,7 +568,7 @@ Ecrire:
         Tableau(131) = "LemonChiffon"
         Tableau(132) = "Cornsilk"
         Tableau(133) = "LightYellow"
-        Tableau(134) = "LightYellow"
+        Tableau(134) = "Ivory"
         Tableau(135) = "FloralWhite"
         Tableau(136) = "Snow"
         Tableau(137) = "LightGoldenrodYellow"

@@ -346,7 +346,7 @@ Partial Module GAMMES_COULEURS
                                     "Salmon_Saumon", "LightSalmon_Saumon clair", "PeachPuff_Peau de pêche", "NavajoWhite_Blanc navaro", _
                                     "Bisque_Bisque", "BlanchedAlmond_Amande blanche", "PapayaWhip_Papaye", "AntiqueWhite_Blanc antique", _
                                     "Linen_Lin", "OldLace_Vieille dentelle", "LemonChiffon_Citron clair", "Cornsilk_Cocon de maïs", _
-                                    "LightYellow_Jaune clair", "LightYellow_Ivoire clair", "FloralWhite_Blanc floral", "Snow_Neige", _
+                                    "LightYellow_Jaune clair", "Ivory_Ivoire clair", "FloralWhite_Blanc floral", "Snow_Neige", _
                                     "LightGoldenrodYellow_Jaune lingot clair", "White_Blanc"}
 
         ' A negative Index, or one past the last entry, throws IndexOutOfRangeException.
