@@ -22,7 +22,9 @@ Partial Module IMPORTER_SHP
 
         ' Code page 28591 maps each byte to exactly one character, so Mid positions equal byte
         ' offsets plus one.
-        Dim Buffer As String = New IO.StreamReader(FichierDbf, System.Text.Encoding.GetEncoding(28591)).ReadToEnd
+        Dim LecteurDbf As New IO.StreamReader(FichierDbf, System.Text.Encoding.GetEncoding(28591))
+        Dim Buffer As String = LecteurDbf.ReadToEnd
+        LecteurDbf.Close()
         Dim valeur2 As String
         ' Position 33 is byte 32, the first 32-byte field descriptor.
         Dim positiongdbf As Long = 33
@@ -255,7 +257,12 @@ Partial Module IMPORTER_SHP
         BinaryReaderSHX.ReadBytes(100)
 
         'Ouvrir les streams et rejeter le 1er enregistrement
-        OuvrirStreamSHP(FichierSHP, FileStreamSHP, BinaryReaderSHP)
+        Try
+            OuvrirStreamSHP(FichierSHP, FileStreamSHP, BinaryReaderSHP)
+        Catch
+            FermerStreamsSHX(FileStreamSHX, BinaryReaderSHX)
+            Throw
+        End Try
         'Rejet de l'en-tête
         BinaryReaderSHP.ReadBytes(24)
         Dim tamponobj As Object
