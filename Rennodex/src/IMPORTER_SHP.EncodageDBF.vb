@@ -24,8 +24,7 @@ Partial Module IMPORTER_SHP
         ' description exactly as written, in upper case unless Option Compare Text is in effect. A
         ' padded or zero-filled number such as "037" or " 437" matches nothing and falls to Case
         ' Else. Each branch stores its chosen name in EncodageDBF before decoding, and GetEncoding
-        ' reads the name from there. If GetEncoding rejects that name, it stays stored, so later
-        ' unknown names fail the same way.
+        ' reads the name from there. If GetEncoding rejects that name, it stays stored.
         Select Case Encodage
             ' A Nothing Encodage compares equal to "" in VB string comparison, so it also lands in
             ' this branch. Only these three exact spellings select the default; "0" or "0000" go
@@ -34,7 +33,7 @@ Partial Module IMPORTER_SHP
 
                 ' On .NET, Encoding.Default is UTF-8 rather than the system ANSI code page, so
                 ' input with no code page or "00000" is read as UTF-8. BodyName gives the
-                ' lower-case "utf-8", which GetEncoding still accepts when Case Else reuses it.
+                ' lower-case "utf-8", which GetEncoding still accepts.
                 EncodageDBF = System.Text.Encoding.Default.BodyName()
                 Return System.Text.Encoding.Default.GetString(octets)
 
@@ -639,12 +638,10 @@ Partial Module IMPORTER_SHP
                 EncodageDBF = "UTF-8"
                 Return System.Text.Encoding.GetEncoding(EncodageDBF).GetString(octets)
 
-            ' Unknown names land here and reuse whatever EncodageDBF already holds, without
-            ' changing it, so the result depends on the previous call. For example, a call with
-            ' "WINDOWS-1251" followed by one with "CP1251" decodes the second with windows-1251 as
-            ' well, because "CP1251" has no label. If no earlier call or other code has set
-            ' EncodageDBF and it is Nothing, GetEncoding throws ArgumentNullException.
+            ' Other names, such as "LATIN1", are stored in EncodageDBF and looked up by GetEncoding
+            ' as given, so the result does not depend on any previous call.
             Case Else
+                EncodageDBF = Encodage
                 Return System.Text.Encoding.GetEncoding(EncodageDBF).GetString(octets)
 
         End Select
