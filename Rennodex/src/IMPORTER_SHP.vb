@@ -306,7 +306,8 @@ PROCHAIN_FICHIER:
 
         System.Text.Encoding.RegisterProvider(System.Text.CodePagesEncodingProvider.Instance)
         Dim FileStreamBinairesDbf As New FileStream(FichierDbf, FileMode.Open, FileAccess.Read)
-        Dim BinaryReaderDbf As New BinaryReader(FileStreamBinairesDbf)
+        Dim BinaryReaderDbf As New BinaryReader(FileStreamBinairesDbf, System.Text.Encoding.GetEncoding(28591))
+        Try
         ' The DBF header keeps the record count as an Int32 at byte 4 and the header length as an
         ' Int16 at byte 8. The record count is checked against the file size further down.
         BinaryReaderDbf.BaseStream.Seek(4, 0)
@@ -442,7 +443,9 @@ PROCHAIN_FICHIER:
             TabDbf(NombreDeVariablesDbf, k) = Prefixe + TabDbf(NombreDeVariablesDbf - 1, k)
         Next
 
-        BinaryReaderDbf.Close()
+        Finally
+            BinaryReaderDbf.Close()
+        End Try
         Return
     End Sub
 

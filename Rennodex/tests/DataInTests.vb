@@ -51,7 +51,7 @@ Public Class DataInTests
         w.Write(b)
     End Sub
 
-    Private Shared Sub EcrireShapefile(Chemin As String, Formes As Forme(), Optional TypeFormes As Integer = 5)
+    Private Shared Sub EcrireShapefile(Chemin As String, Formes As Forme(), Optional TypeFormes As Integer = 5, Optional ChampPop As String = "POP")
         Dim Contenus As New List(Of Byte())
         For Each f In Formes
             Using ms As New MemoryStream(), w As New BinaryWriter(ms)
@@ -106,9 +106,9 @@ Public Class DataInTests
             w.Write(CByte(3)) : w.Write(New Byte() {124, 1, 1})
             w.Write(Formes.Length) : w.Write(CShort(32 + 2 * 32 + 1)) : w.Write(CShort(1 + 10 + 8))
             w.Write(New Byte(19) {})
-            For Each Champ In {Tuple.Create("CODE", "C"c, 10), Tuple.Create("POP", "N"c, 8)}
+            For Each Champ In {Tuple.Create("CODE", "C"c, 10), Tuple.Create(ChampPop, "N"c, 8)}
                 Dim Nom(10) As Byte
-                Encoding.ASCII.GetBytes(Champ.Item1).CopyTo(Nom, 0)
+                Encoding.UTF8.GetBytes(Champ.Item1).CopyTo(Nom, 0)
                 w.Write(Nom) : w.Write(CByte(AscW(Champ.Item2))) : w.Write(New Byte(3) {})
                 w.Write(CByte(Champ.Item3)) : w.Write(CByte(0)) : w.Write(New Byte(13) {})
             Next
@@ -156,6 +156,19 @@ Public Class DataInTests
         Assert.Equal("A2" & vbTab & "A2" & vbTab & "300" & vbTab & "2" & vbTab & "COMMUNES2", Donnees(2))
         Assert.Equal({"Iden" & vbTab & "NbPolygones", "A1" & vbTab & "1", "A2" & vbTab & "2", "A3" & vbTab & "1"},
                      File.ReadAllLines(Path.Combine(Rep, "DataImport", "communes[NbPolygones].txt")))
+    End Sub
+
+    <Fact>
+    Public Sub ImporterFichierSHP_NomDeChampAccentue_LitLesValeursDesChamps()
+        ' The DBF names its second field PÔP in UTF-8, two bytes for Ô.
+        Dim Rep = Path.Combine(Dossier, "Region")
+        Directory.CreateDirectory(Rep)
+        EcrireShapefile(Path.Combine(Rep, "communes"), TroisCommunes(), ChampPop:="PÔP")
+        FichierSHP = Path.Combine(Rep, "communes.shp")
+        ImporterFichierSHP()
+
+        Dim Donnees = File.ReadAllLines(Path.Combine(Rep, "DataImport", "communes[Data].txt"))
+        Assert.Equal("A2" & vbTab & "A2" & vbTab & "300" & vbTab & "2" & vbTab & "COMMUNES2", Donnees(2))
     End Sub
 
     <Fact>
