@@ -29,6 +29,7 @@ Partial Module LireDonnees
                 ExecuterMacro()
                 Exit Sub
             End If
+            FileStreamMacro.Close()
         End If
 
         Fform1.PictureBox3.Hide()
@@ -136,7 +137,8 @@ Partial Module LireDonnees
             Try
                 FichierSHP = FichierFond
                 ImporterFichierSHP()
-            Catch
+            Catch ex As Exception
+                ErreurOuvertureFichierFinRennodex(ex.Message, FichierSHP)
             End Try
         End If
 
@@ -447,6 +449,7 @@ ChoixStatistiques:
             NumLignesFichierStat += 1
             StatLireLigne(TexteImport, NumLignesFichierStat, OffsetDebutStat)
         Loop Until TexteImport = vbNullString
+        myStreamReaderS.Dispose()
         ' In link mode the PointB column was folded into Iden, and it is always the first
         ' variable. Names and values therefore shift down one slot, which drops it.
         If YaLienNouveau Then
@@ -520,7 +523,7 @@ ChoixStatistiques:
             Texte = Replace(Texte, "]]]]]", "]")
             Texte = Replace(Texte, "]]]]", "]")
             Texte = Replace(Texte, "]]]", "]")
-            Texte = Replace(Texte, "]]]", "]")
+            Texte = Replace(Texte, "]]", "]")
 
             Texte = Trim(Texte)
             NomColFichierStat(jPos) = Texte
@@ -1240,7 +1243,7 @@ VariableSuivante:
             Texte = Replace(Texte, "]]]]]", "]")
             Texte = Replace(Texte, "]]]]", "]")
             Texte = Replace(Texte, "]]]", "]")
-            Texte = Replace(Texte, "]]]", "]")
+            Texte = Replace(Texte, "]]", "]")
             Texte = Trim(Texte)
             NomColFichierStat(NumColFichierStat) = Texte
             Texte = UCase(Texte)
@@ -1400,6 +1403,8 @@ VariableSuivante:
                                         nS = (ValeurLue).ToString
                                         nS = Replace(nS, ",", ".")
                                         TabloStat(compte1).ValeurStat(CInt(l - OffsetDebutStat)) = StatVerifierValeurLue(nS)
+                                    ElseIf StatVerifierValeurLue(nS) = StringManquant Then
+                                        TabloStat(compte1).ValeurStat(CInt(l - OffsetDebutStat)) = StringManquant
                                     Else
                                         TabloStat(compte1).ValeurStat(CInt(l - OffsetDebutStat)) = CStr(-1.0E+99)
                                     End If
@@ -1461,7 +1466,7 @@ FinLignes:
             NumVarStat = 1
         End If
         If IsItBarre = True Then BarreFermer()
-        Form8.Label6.Text = RechercheResource("R585") & compte1.ToString
+        Form8.Label6.Text = RechercheResource("R585") & NumLignesFichierStat.ToString
     End Sub
     ''' <summary>
     ''' True when a translation entry keyed R590 or R591 has, from character 8 on, exactly this
@@ -1613,6 +1618,7 @@ FinLignes:
         End With
         If UCase(Path.GetExtension(FusionFichierStat)) <> ".TXT" And UCase(Path.GetExtension(FusionFichierStat)) <> ".XLSX" And UCase(Path.GetExtension(FusionFichierStat)) <> ".XLSM" And UCase(Path.GetExtension(FusionFichierStat)) <> ".XLS" Then
             MsgBox(RechercheResource("R480") & " : .txt ou .xls ou .xlsx ou .xlsm" & vbCrLf & vbCrLf & RechercheResource("R481"), MsgBoxStyle.Exclamation)
+            FusionFichierStat = ""
         End If
     End Sub
 
@@ -1990,6 +1996,7 @@ VariableSuivante:
             FusionNumLignesFichierStat += 1
             FusionStatLireLigne(LigneStat, FusionNumLignesFichierStat, OffsetDebutStat)
         Loop Until LigneStat = vbNullString
+        myStreamReaderS.Dispose()
         ReDim Preserve FusionTabloStat(CInt(FusionNumLignesFichierStat))
         If IsItBarre = True Then BarreFermer()
     End Sub
@@ -2056,6 +2063,7 @@ VariableSuivante:
                         Texte = Replace(Texte, ")", "")
                         FusionTabloStat(CInt(FusionNumLignesFichierStat)).Nom = Texte
                     Else
+                        Texte = StatVerifierValeurLue(Texte)
                         If Texte <> StringManquant Then
                             VarStat = FusionNomVarStat(CInt(j - OffsetDebutStat))
                             'Logarithme des densités
@@ -2110,7 +2118,7 @@ VariableSuivante:
     ''' new bound.
     ''' </summary>
     Private Sub FusionStatAllouerMemoire()
-        Dim valeur As Long = UBound(TabloStat) + 10000
+        Dim valeur As Long = UBound(FusionTabloStat) + 10000
         ReDim Preserve FusionTabloStat(CInt(valeur))
         For i As Long = FusionNumLignesFichierStat To valeur
             ReDim Preserve FusionTabloStat(CInt(i)).ValeurStat(CInt(FusionNumVarStat))
