@@ -148,6 +148,9 @@ Module LocaliserSurCarte
         ' The bitmap is pushed to the screen once per ticked item.
         TransfererGraphicsVersPictureBox(CarteBitmap)
 
+        Brush1.Dispose()
+        Pen1.Dispose()
+
     End Sub
 
     Public Sub DrapeauxAfficherCouleursFond()
