@@ -39,16 +39,17 @@ Module MACRO_ENREGISTRER
         End With
 fichierok:
         Try
-            ' False overwrites any existing file. Encoding.Unicode writes UTF-16 little-endian
-            ' with a byte order mark.
-            FileStreamCMD = New System.IO.StreamWriter(FichierMacro, False, System.Text.Encoding.Unicode)
             ' Drops the last character of TexteMacro before writing. TexteMacro itself is
             ' shortened, so saving again trims one more character. An empty TexteMacro gives Mid a
             ' negative length, which raises an error and ends in the message below.
             TexteMacro = Mid(TexteMacro, 1, Len(TexteMacro) - 1)
+            ' False overwrites any existing file. Encoding.Unicode writes UTF-16 little-endian
+            ' with a byte order mark.
+            FileStreamCMD = New System.IO.StreamWriter(FichierMacro, False, System.Text.Encoding.Unicode)
             FileStreamCMD.Write(TexteMacro)
             FileStreamCMD.Close()
         Catch ex As Exception
+            If FileStreamCMD IsNot Nothing Then FileStreamCMD.Close()
             ThisMessage = RechercheResource("T0808") & vbCrLf & ex.Message & vbCrLf & vbCrLf & RechercheResource("T0177")
             MsgBox(ThisMessage, Microsoft.VisualBasic.MsgBoxStyle.Critical, "Rennodex")
         End Try
@@ -1170,7 +1171,7 @@ fichierok:
         NomCouleurVersNumero = Mid(Str(1), 2)
 
         ' The first match wins. LightSkyBlue stands at both 6 and 49, and always returns "6".
-        For i = 1 To 138
+        For i = 0 To 138
             If NomCouleur = UCase(ListeCouleurs(i)) Then
                 NomCouleurVersNumero = Mid(Str(i), 2)
                 Exit For
