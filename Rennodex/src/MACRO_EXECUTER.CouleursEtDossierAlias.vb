@@ -2,7 +2,7 @@ Partial Module MACRO_EXECUTER
     Private Sub OuvrirFichierCouleursDiscretesMacro()
         Dim TableauCouleursModal(0) As String
         Dim ADOcommand As OleDb.OleDbDataAdapter
-        Dim ADOcn As OleDb.OleDbConnection
+        Dim ADOcn As OleDb.OleDbConnection = Nothing
         Dim ADOds As New DataSet
         Dim Chaine1 As String, NumRecord As Long
         Try
@@ -102,6 +102,7 @@ FinLecture:
             Chaine1 = Chaine1 & ex.Message & vbCrLf & vbCrLf
             Chaine1 = Chaine1 & RechercheResource("T0186")
             MsgBox(Chaine1, MsgBoxStyle.Information, "Rennodex")
+            If ADOcn IsNot Nothing Then ADOcn.Close()
 
             ' On any failure the file and sheet selection are cleared, so a later run does not
             ' reuse the spreadsheet that failed.
@@ -143,7 +144,7 @@ FinLecture:
         Else
             Chaine1 = ""
         End If
-        pos = InStr(Position, TexteMacro, vbCrLf)
+        pos = InStr(Math.Max(Position, 1), TexteMacro, vbCrLf)
         If pos > 0 Then
             Chaine2 = Mid(TexteMacro, pos + 1)
         Else
