@@ -154,6 +154,7 @@ Partial Module MACRO_EXECUTER
                             Dim inclusion As StreamReader = New StreamReader(mot, Encoding.Default)
                             Dim exception As String = inclusion.ReadToEnd
                             BufferMacro &= vbCrLf & exception
+                            If Not exception.EndsWith(vbLf) Then BufferMacro &= vbCrLf
                             inclusion.Dispose()
                         End If
                         Try

@@ -264,6 +264,22 @@ Public Class DataInTests
     End Sub
 
     <Fact>
+    Public Sub InclureMacro_LigneApresUnFichierInclusSansFinDeLigne_ResteUneCommande()
+        ' The included file's last line, FOND=, ends without a line break.
+        Dim Inclus = Path.Combine(Dossier, "fond.txt")
+        File.WriteAllText(Inclus, "FOND=fond.ai")
+        FichierMacro = EcrireTexte("carte.txt", "MacroRennodex", "INCLURE=" & Inclus, "STATIS=stat.txt")
+
+        InclureMacro()
+        YaMacroEnCours = False
+
+        ' The macro run reads the merged file, one command a line.
+        Dim Lignes = File.ReadAllLines(FichierMacro)
+        Assert.Contains("FOND=fond.ai", Lignes)
+        Assert.Contains("STATIS=stat.txt", Lignes)
+    End Sub
+
+    <Fact>
     Public Sub Jointure_TableauSansTypes_ListeLesVariablesApresLeDialogueDesTypes()
         Dim Rep = Importer(TroisCommunes())
         Dim Fond = FichierFond
