@@ -83,7 +83,7 @@ Partial Module MULTIV_MGO
                 FormMGO.RadioButton17.Checked = True
 
             Case 18
-                FormMGO.RadioButton3.Checked = True
+                FormMGO.RadioButton18.Checked = True
 
             Case 19
                 FormMGO.RadioButton19.Checked = True
