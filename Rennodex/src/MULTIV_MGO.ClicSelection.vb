@@ -68,6 +68,7 @@ Partial Module MULTIV_MGO
                 If RegionCarres.IsVisible(PointClic) Then
                     IndexLigne = NumL
                     IndexColonne = NumV
+                    RegionCarres.Dispose()
                     GoTo FinRecherche
                 End If
                 RegionCarres.Dispose()
