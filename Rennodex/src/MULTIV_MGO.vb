@@ -145,7 +145,7 @@ Partial Module MULTIV_MGO
                 Exit Do
             Catch
                 kUndos = kUndos - 10
-                If kUndos = 0 Then Exit Do
+                If kUndos <= 0 Then Exit Do
             End Try
         Loop
         FormMGO.Label2.Text = RechercheResource("R960") & (kUndos - 1).ToString
