@@ -380,11 +380,11 @@ Module MULTIV_MGO_ACP
                 ' AcpWork1(K1) has converged.
                 If J <> K1 Then ''' REPERAGE DES VALEURS PROPRES DE L'ATTRACTEUR
                     Do
-                        ' Sweeps for one eigenvalue are capped at 30. Reaching the cap jumps to
-                        ' 1200, past the remaining eigenvalues and the sort, with ErreurTraitement
-                        ' unchanged.
+                        ' Sweeps for one eigenvalue are capped at 30. Reaching the cap sets
+                        ' ErreurTraitement and leaves the step.
                         If IP1 = 30 Then
-                            GoTo 1200
+                            ErreurTraitement = True
+                            Exit Sub
                         End If
                         IP1 = IP1 + 1
                         K1Plus1 = K1 + 1

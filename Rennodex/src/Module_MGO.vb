@@ -395,9 +395,9 @@ Module ModuleMGO_ACP
 
                     Do
 
-                        ' QL iterations are capped at 30 per eigenvalue. Reaching the cap jumps to
-                        ' 65, skipping the remaining eigenvalues and the sort.
-                        If j = 30 Then GoTo 65
+                        ' QL iterations are capped at 30 per eigenvalue. Reaching the cap sets
+                        ' ErreurTraitement and leaves the step.
+                        If j = 30 Then ErreurTraitement = True : Exit Sub
                         j = j + 1
                         'les lignes suivantes sont issues de TQL1
                         i = l + 1
