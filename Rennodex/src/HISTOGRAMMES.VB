@@ -281,7 +281,11 @@ PasTraceCourbeCumulative:
             Temporiser(2)
             Fform1.TextBox11.BackColor = PinceauAvant
 
-            Fform1.TextBox11.Text = ValeurFormat(Born(BorneChangeBis))
+            If BorneChange > 0 Then
+                Fform1.TextBox11.Text = ValeurFormat(Math.Exp(Born(BorneChangeBis)))
+            Else
+                Fform1.TextBox11.Text = ValeurFormat(Born(BorneChangeBis))
+            End If
             Application.DoEvents()
             Exit Sub
         End If
@@ -423,7 +427,7 @@ PasTraceCourbeCumulative:
             End If
             If XX > BorneDebut And XX <= BorneFin Then
                 MonGraph.drawline(PinceauBorne, XX, 180, XX, 0)
-                BorneChangeX = (PasX / 231) * (XX - 2) + Born(0)
+                BorneChangeX = (PasX / 230) * (XX - 2) + Born(0)
                 ' At ou an
                 EchelleLog = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
                 ' At ou an
@@ -492,7 +496,7 @@ PasTraceCourbeCumulative:
         End If
 
         PasX = Math.Abs(Born(Nclas) - Born(0))
-        BorneChangeX = (PasX / 231) * (XX - 2) + Born(0)
+        BorneChangeX = (PasX / 230) * (XX - 2) + Born(0)
 
         Select Case BorneChange
 

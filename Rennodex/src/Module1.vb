@@ -328,7 +328,11 @@ Module Module1
             Fform1.TextBox11.Refresh()
             Temporiser(2)
             Fform1.TextBox11.BackColor = un
-            Fform1.TextBox11.Text = ValeurFormat(Born(BorneChangeBis))
+            If nn > 0 Then
+                Fform1.TextBox11.Text = ValeurFormat(Math.Exp(Born(BorneChangeBis)))
+            Else
+                Fform1.TextBox11.Text = ValeurFormat(Born(BorneChangeBis))
+            End If
             Fform1.TextBox11.Refresh()
             Exit Sub
         End If
@@ -450,6 +454,7 @@ Module Module1
             End If
 
         Next nb
+        f.Dispose()
     End Sub
 
     Public Sub HistogrammeMoveBorne(ByVal XX As Integer, ByVal YY As Integer)
@@ -480,10 +485,12 @@ Module Module1
         Next nb
 
         If XXavant = XX Then
+            f.Dispose()
             Exit Sub
         End If
 
         If BorneChange = -1 Then
+            f.Dispose()
             Exit Sub
         End If
 
@@ -499,7 +506,8 @@ Module Module1
             Case 0
                 XV1 = -100000 * 10000
             Case Nclas
-                XV1 = 1000000 * 1000
+                XV1 = 231 / Echelle * (Born(BorneChange - 1) - Born(0))
+                XV1 = XV1 + 2
             Case Else
                 XV1 = 231 / Echelle * (Born(BorneChange - 1) - Born(0))
                 XV1 = XV1 + 2
@@ -513,8 +521,8 @@ Module Module1
 
         If (XX > XV1 And XX < XV2) Then
             f.drawline(Pinc, XX, 120, XX, 111)
-            ' Pixel to value, for example with a range of 100 and XX = 117: 100/231*115 ≈ 49.78.
-            vl = Echelle / 231 * (XX - 2) + Born(0)
+            ' Pixel to value, for example with a range of 100 and XX = 117: 100/230*115 = 50.
+            vl = Echelle / 230 * (XX - 2) + Born(0)
 
             nn = InStr(1, UCase(Fform1.ListBox1.SelectedItem), "DENSI")
             If nn = 0 Then
@@ -529,6 +537,7 @@ Module Module1
             End If
             Fform1.TextBox11.Text = ValeurFormat(vl)
         End If
+        f.Dispose()
 
 
     End Sub
@@ -576,11 +585,12 @@ Module Module1
             Fform1.TextBox11.Text = ValeurFormat(vl)
             BorneChange = -1
             HistogrammeDessinerBornes(f)
+            f.Dispose()
             Exit Sub
         End If
 
         Echelle = Math.Abs(Born(Nclas) - Born(0))
-        vly = Echelle / 231 * (XX - 2) + Born(0)
+        vly = Echelle / 230 * (XX - 2) + Born(0)
 
         Select Case BorneChange
             Case 0
@@ -598,6 +608,7 @@ Module Module1
         End Select
 
         BorneChange = -1
+        f.Dispose()
 
         HistogrammeNouvelleStatistiques()
 
