@@ -112,7 +112,7 @@ Partial Module MULTIV_MGO
                         AffichageMGO.DrawString("[" & ligne.ToString & "] " & IdenMGO(ligne) & " " & NnomsMGO(ligne), PoliceNormale, System.Drawing.Brushes.Red, 5, (((ligne - 1) * (HauteurCelluleMGO + 2)) + LargeurCelluleMGO + 51))  'ajoute aoout ona  F1/F2
                     Else
                         AffichageMGO.DrawString(IdenMGO(ligne) & " " & NnomsMGO(ligne), PoliceClickable, System.Drawing.Brushes.White, 5, (((ligne - 1) * (HauteurCelluleMGO + 2)) + LargeurCelluleMGO + 51))  'ajoute aoout ona  F1/F2
-                        AffichageMGO.DrawString(IdenMGO(ligne) & " " & NnomsMGO(ligne), PoliceClickable, System.Drawing.Brushes.Red, 5, (((ligne - 1) * (HauteurCelluleMGO + 2)) + LargeurCelluleMGO + 51))  'ajoute aoout ona  F1/F2
+                        AffichageMGO.DrawString(IdenMGO(ligne) & " " & NnomsMGO(ligne), PoliceNormale, System.Drawing.Brushes.Red, 5, (((ligne - 1) * (HauteurCelluleMGO + 2)) + LargeurCelluleMGO + 51))  'ajoute aoout ona  F1/F2
                     End If
                     ' Only a match with the first search entry scrolls the panel, to that row.
                     If n = 1 Then FormMGO.Panel1.AutoScrollPosition = New Point(0, (ligne - 1) * (HauteurCelluleMGO + 2))
@@ -189,6 +189,8 @@ Partial Module MULTIV_MGO
 
         ' Runs for both screen and metafile output.
         LibererFichierMetafileMGO(MetaFichierMGO)
+        PoliceNormale.Dispose()
+        PoliceClickable.Dispose()
 
     End Sub
 
