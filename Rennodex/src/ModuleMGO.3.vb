@@ -179,7 +179,7 @@ Suiv32:
                 Modalite = Modalites(i2)
                 Select Case i1
                     Case 0
-                        NumeriqueDouble(i2) = Val(Modalite)
+                        NumeriqueDouble(i2) = Val(Modalite.Replace(",", "."))
                     Case Is > 0
 
                         NumeriqueString(i2) = Modalite

@@ -107,6 +107,26 @@ Public Class AnalysesTests
         F.Close()
     End Sub
 
+    <Fact>
+    Public Sub MatriceMGO_ModalitesAVirguleDecimaleTrieesSansSeConfondre()
+        Table({"A", "B", "T"}, {"TypeRapport", "TypeRapport", "TypeNominal"},
+              {New Double() {1, 9, 2, 8}, New Double() {2, 8, 1, 9}, New Double() {0, 0, 0, 0}})
+        ' Decimal values written with a comma, as a French table holds them.
+        Dim Valeurs = {"1,5", "1,25", "1,5", "2"}
+        For i = 1 To 4
+            TabloStat(i).ValeurStat(3) = Valeurs(i - 1)
+        Next
+        If Rennodex.My.MyProject.Forms.FormMGO.Created Then Rennodex.My.MyProject.Forms.FormMGO.Close()
+        Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
+        Dim F As FormMGO = Rennodex.My.MyProject.Forms.FormMGO
+        F.CheckBox1.Checked = False
+
+        F.ListBox1.SetSelected(1, True)         ' colour the rows by T
+
+        Assert.Equal({1.25, 1.5, 2.0}, ModalitesTrieesMGO.Skip(1).Select(Function(m) Double.Parse(m)).ToArray())
+        F.Close()
+    End Sub
+
     ' --- PCA, correspondence analysis, classification -------------------------------------------
 
     ' As from the window: the analysis menu item, the variables ticked, then the run button.
