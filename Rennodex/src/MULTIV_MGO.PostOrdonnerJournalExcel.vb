@@ -319,6 +319,10 @@ AddColor:
             FileStreamSortieMGO.Dispose()
         Catch ex As Exception
             Dim msg As String = ex.Message
+            Try
+                If FileStreamSortieMGO IsNot Nothing Then FileStreamSortieMGO.Dispose()
+            Catch
+            End Try
             ' Any failure to create or write the file is shown with its message, and the sub ends.
             MsgBox(msg + vbCrLf + vbCrLf + RechercheResource("R969"), MsgBoxStyle.Exclamation, "Rennodex")
             Exit Sub

@@ -408,6 +408,10 @@ lbl_NumLigneDejaChoisie:
         Catch ex As Exception
             ' Any failure while deleting or writing only shows a message and is not rethrown.
             s = ex.Message
+            Try
+                If FileStreamSortieMGO IsNot Nothing Then FileStreamSortieMGO.Dispose()
+            Catch
+            End Try
             MsgBox(s & vbNewLine & vbNewLine & RechercheResource("R969"), vbExclamation)
             Exit Sub
         End Try
