@@ -64,6 +64,7 @@ SelectFichier:
         Catch ex As Exception
             TEXTESTAT = vbCrLf + vbCrLf + RechercheResource("R973") 'Le fichier à travailler est désormais un fichier vierge
             MsgBox(ex.Message + TEXTESTAT, MsgBoxStyle.Critical, "Rennodex")
+            YaJournalEnCours = False
             Exit Sub
         End Try
 
@@ -294,7 +295,7 @@ SelectFichier:
                     Application.DoEvents()
                     Thread.Sleep(250)
                 End If
-            Loop Until InStr(1, TEXTESTAT, "FIN DU JOURNAL") > 0
+            Loop Until InStr(1, TEXTESTAT, "FIN DU JOURNAL") > 0 OrElse st.EndOfStream
 
 
             'Jouer le son de fermeture du journal

@@ -61,6 +61,7 @@ Partial Module ModuleMGO
         Catch ex As Exception
             TexteMessage = vbCrLf & vbCrLf & RechercheResource("R973")
             MsgBox(ex.Message & TexteMessage, MsgBoxStyle.Critical, )
+            YaJournalEnCours = False
             Exit Sub
         End Try
 
@@ -69,6 +70,9 @@ Partial Module ModuleMGO
         ' The first line must contain "JOURNAL", in any case, or the file is refused.
         If InStr(1, TexteAction, "JOURNAL") <= 0 Then
             MsgBox(RechercheResource("R974"))
+            YaJournalEnCours = False
+            Fich.close()
+            Fich.dispose()
             Exit Sub
         End If
 
@@ -271,7 +275,7 @@ Partial Module ModuleMGO
                 Application.DoEvents()
                 Threading.Thread.Sleep(250)
             End If
-        Loop While InStr(1, TexteAction, "FIN DU JOURNAL") <= 0
+        Loop While InStr(1, TexteAction, "FIN DU JOURNAL") <= 0 AndAlso Not Fich.EndOfStream
         FormMGO.CheckBox1.Checked = True
         JouerSonMGO("Journal_MGO-Fermer")
         FormMGO.CheckBox1.Checked = False
