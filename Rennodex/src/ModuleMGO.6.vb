@@ -50,7 +50,7 @@ Partial Module ModuleMGO
             Case 17
                 FormMGO.RadioButton17.Checked = True
             Case 18
-                FormMGO.RadioButton3.Checked = True
+                FormMGO.RadioButton18.Checked = True
             Case 19
                 FormMGO.RadioButton19.Checked = True
             Case 20
