@@ -170,7 +170,7 @@ D:      Try
             ReDim UndoCouleursClassesMGO(NumLignesMGO, 3, kUndos)
         Catch
             kUndos = kUndos - 10            'Ca va peut-être passer avec moins de sauvegardes
-            If kUndos = 0 Then Exit Try
+            If kUndos <= 0 Then Exit Try
             GoTo D
         End Try
 
