@@ -197,6 +197,8 @@ Module OU_SUR_CARTE
             Next
         End With
         TransfererGraphicsVersPictureBox(CarteBitmap)
+        couleur.Dispose()
+        crayon.Dispose()
 
     End Sub
     Public Sub TriangleLocalisationCouleurFond()
