@@ -839,8 +839,8 @@ PasNegatifNuages:
         For Partie = 1 To UBound(CarteEnCercles)
             With CarteEnCercles(Partie)
 
-                CoordXParle = CarteEnCercles(Partie).CoordCercleAI.X - RayonCercle
-                CoordYParle = CarteEnCercles(Partie).CoordCercleAI.Y - RayonCercle
+                CoordXParle = CarteEnCercles(Partie).CoordCercleAI.X - RayonCercle / 2
+                CoordYParle = CarteEnCercles(Partie).CoordCercleAI.Y - RayonCercle / 2
 
                 FileStreamAI.WriteLine(Str(System.Math.Round(CoordXParle, 4)) & " " & Str(System.Math.Round(CoordYParle, 4)) & " m")
 
