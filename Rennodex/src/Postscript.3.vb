@@ -161,7 +161,6 @@ Partial Module Postscript
                                 End If
 
                                 ValeurStatLigneCouleurPost = .ValeurStatCouleur
-                                Texte2 = ""
 
                                 NomCouleurPost = ""
                                 ' Only French runs translate the colour value. Any other language,
