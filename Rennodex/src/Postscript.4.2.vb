@@ -170,6 +170,7 @@ Partial Module Postscript
         ' FileStreamAI is module state, and the legend and text helpers called below all write
         ' through it. It must stay open until the trailer is written.
         FileStreamAI = New StreamWriter(FichierIllustration)
+        Try
         ' The prologue and page dressing must come before the first layer.
         TexteAIEcrirePrologue()
         CarteHabillagePost()
@@ -289,7 +290,9 @@ Partial Module Postscript
 
         ' The trailer goes after every layer, and closing the stream flushes the file.
         TexteAIEcrireTrailer()
+        Finally
         FileStreamAI.Close()
+        End Try
 
     End Sub
 
