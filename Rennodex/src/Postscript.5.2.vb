@@ -84,7 +84,7 @@ Partial Module Postscript
 						Dim ParamCarte As Long
 						' InStr is 1-based, so subtracting 1 gives the length of the text before
 						' the keyword: keyword at 11 keeps 10 characters. A missing keyword gives
-						' -1, Mid throws, and the empty Catch skips this window.
+						' -1, Mid throws, and the Catch skips this window.
 						ParamCarte = InStr(1, _initialisations.TexteMacro, MotCle, CompareMethod.Binary) - 1
 						_initialisations.TexteMacro = Mid(_initialisations.TexteMacro, 1, CInt(ParamCarte))
 						' For any other type, the macro ends just before the keyword, with no
@@ -103,8 +103,8 @@ Partial Module Postscript
 						_initialisations.FichierMacro = NomM & "\Rennodex Alias\MacroCopy.txt"
 						Select Case NumFenetre
 							Case 1
-								' The flag and the hidden box are restored only if ExecuterMacro
-								' returns. An exception jumps to the Catch and leaves both as set.
+								' The flag and the hidden box are restored when ExecuterMacro
+								' returns, or by the Catch if an exception is thrown.
 								_initialisations.YaMacroEnCours = True
 								LireDonnees.Fform1.PictureBox20.BorderStyle = BorderStyle.None
 								LireDonnees.Fform1.PictureBox21.BorderStyle = BorderStyle.None
@@ -151,7 +151,19 @@ Partial Module Postscript
 								LireDonnees.Fform1.PictureBox22.Show()
 								_initialisations.YaMacroEnCours = False
 						End Select
-					Catch
+					Catch ex As Exception
+						_initialisations.YaMacroEnCours = False
+						Select Case NumFenetre
+							Case 1
+								LireDonnees.Fform1.PictureBox19.Show()
+							Case 2
+								LireDonnees.Fform1.PictureBox20.Show()
+							Case 3
+								LireDonnees.Fform1.PictureBox21.Show()
+							Case 4
+								LireDonnees.Fform1.PictureBox22.Show()
+						End Select
+						MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 					End Try
 					NumFenetre += 1
 				Loop
