@@ -282,10 +282,10 @@ Partial Module ENREGISTRER_CARTES_AI
                     ' and panel 3 to y = 450 - 140 = 310.
                     ParScale = 450 / LargeurSVG
                 Else
-                    ' A zero-width extent across all layers stops the whole application through
-                    ' End. Nothing is merged.
-                    MsgBox("Erreur de calcul de ScaleSVG# dans 'EnregistrerCarteMultiple'" + vbNewLine + "Fin du programme !", vbCritical, "Rennodex")
-                    End
+                    ' A zero-width extent across all layers shows a message and stops the
+                    ' export. Nothing is merged.
+                    MsgBox("Erreur de calcul de ScaleSVG# dans 'EnregistrerCarteMultiple'", vbExclamation, "Rennodex")
+                    Exit Sub
                 End If
                 Dim NomFichier As String = DossierMultiple + "\" + RechercheResource("T0285") + ".svg"
                 ' The combined file is created before the folder is listed, so it appears in the
@@ -295,10 +295,10 @@ Partial Module ENREGISTRER_CARTES_AI
                 Dim di As Object = New IO.DirectoryInfo(DossierMultiple)
                 ' lecture des fichiers contenus dans le répertoire.
                 Dim aryFi As Object = di.GetFiles()
-                ' Every .svg in the folder except the output is merged, including files not
-                ' written by this run. The order is whatever GetFiles returns.
+                ' Only the four panel .svg files are merged. The order is whatever GetFiles
+                ' returns.
                 For Each fi In aryFi
-                    If UCase$(Path.GetExtension(fi.name)) = ".SVG" And fi.name <> Path.GetFileName(NomFichier) Then
+                    If UCase$(Path.GetExtension(fi.name)) = ".SVG" And fi.name <> Path.GetFileName(NomFichier) And EstPanneauSvg(fi.name) Then
                         CorpsAtteint = False
                         FichierSVGSource = DossierMultiple + "\" + fi.name.ToString
                         ' The last matching marker wins. A name with none of n°1 to n°4 keeps the
@@ -416,5 +416,12 @@ Partial Module ENREGISTRER_CARTES_AI
         End Select
 
     End Sub
+
+    Private Function EstPanneauSvg(ByVal Nom As String) As Boolean
+        For k As Integer = 1 To 4
+            If String.Equals(Nom, RechercheResource("T0101") + " n°" + k.ToString + ".svg", StringComparison.OrdinalIgnoreCase) Then Return True
+        Next
+        Return False
+    End Function
 
 End Module

@@ -227,6 +227,12 @@ Partial Module Postscript
 
                 Catch
 
+                    YaMacroEnCours = False
+                    Fform1.PictureBox19.Show()
+                    Fform1.PictureBox20.Show()
+                    Fform1.PictureBox21.Show()
+                    Fform1.PictureBox22.Show()
+
                 End Try
 
             Next
@@ -251,8 +257,8 @@ Partial Module Postscript
 
                         ds = Abs(XmaxTousCalques - XminTousCalques) : dq = Abs(YmaxTousCalques - YminTousCalques)
 
-                        ' ds is the width and dq the height of all layers. A zero width ends the
-                        ' whole application through End. A zero height gives an infinite ratio in
+                        ' ds is the width and dq the height of all layers. A zero width shows a
+                        ' message and aborts the export. A zero height gives an infinite ratio in
                         ' Double division, which falls into the wide-layout branches. Example: ds
                         ' = 900 gives LargeurSVG = 450 / 900 * 0.5 = 0.25.
                         If ds > 0 Then
@@ -268,19 +274,19 @@ Partial Module Postscript
                             ' constants. For example, 450 + 170 = 620 and 450 - 140 = 310.
                             aq = 450 / ds
                         Else
-                            MsgBox("Erreur de calcul de ScaleSVG# dans 'EnregistrerCarteMultiple'" & vbCrLf & "Fin du programme !") : End
+                            MsgBox("Erreur de calcul de ScaleSVG# dans 'EnregistrerCarteMultiple'", MsgBoxStyle.Exclamation) : Exit Sub
                         End If
 
                         Fichier = DossierDestination & "\" & RechercheResource("R217") & ".svg"
                         SvgWriter = New StreamWriter(Fichier)
                         ' The combined file already exists at this point, and the name check below
-                        ' keeps it from merging into itself. Every other .svg in the folder is
+                        ' keeps it from merging into itself. Only the four panel .svg files are
                         ' merged, in GetFiles order.
                         files = (New IO.DirectoryInfo(DossierDestination)).GetFiles
 
                         For Each FichierTrouve In files
 
-                            If UCase(System.IO.Path.GetExtension(FichierTrouve.name)) = ".SVG" And FichierTrouve.name <> System.IO.Path.GetFileName(Fichier) Then
+                            If UCase(System.IO.Path.GetExtension(FichierTrouve.name)) = ".SVG" And FichierTrouve.name <> System.IO.Path.GetFileName(Fichier) And EstPanneauSvg(FichierTrouve.name) Then
 
                                 ActiveGroupID = False
 
@@ -454,6 +460,13 @@ Partial Module Postscript
     ''' Returns "" after a warning if the dialog is cancelled. Otherwise it returns the chosen
     ''' folder, created first if missing.
     ''' </summary>
+    Private Function EstPanneauSvg(ByVal Nom As String) As Boolean
+        For k As Integer = 1 To 4
+            If String.Equals(Nom, RechercheResource("R079") & " n°" & k.ToString & ".svg", StringComparison.OrdinalIgnoreCase) Then Return True
+        Next
+        Return False
+    End Function
+
     Private Function SelectionDossierMultiple() As String
 
         Dim fldrDialog As New System.Windows.Forms.FolderBrowserDialog
