@@ -265,6 +265,7 @@ Partial Module ENREGISTRER_CARTES_AI
                                 End If
                             Next
                             CouleurHabillageFond = CouleurSurfacesGdiToAI(maCouleur.Color)
+                            maCouleur.Dispose()
                             FileStreamAI.WriteLine(CouleurHabillageFond)
                             StyleSurface = "b"
                         End If

@@ -46,6 +46,7 @@ Partial Module Postscript
                                 End If
                             Next
                             CouleurHabillageFond = CouleurGdiToPostscriptSurface(BrushTemp.Color)
+                            BrushTemp.Dispose()
                             FileStreamAI.WriteLine(CouleurHabillageFond)
                             ' The path closes with "b" (fill and stroke) instead of "s" (stroke
                             ' only). TypeFinTrace is declared outside the loop, so it stays "b"
