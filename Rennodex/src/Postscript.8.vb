@@ -176,7 +176,7 @@ Partial Module Postscript
                     NumCalqueFond = CalqueAI
                 End If
             Next
-            Dim HabAI As String
+            Dim HabAI As String = ""
             ' True only when the first ".S" in the upper-cased name is its last two characters,
             ' e.g. "COMMUNES.S" (length 10, ".S" at 9). Such layers are closed surfaces; all
             ' others are written as open strokes "S".
