@@ -196,6 +196,7 @@ Partial Module ENREGISTRER_CARTES_AI
             If A.checkstate = CheckState.Unchecked Then Continue For
 
 107:
+            StyleSurface = ""
             t1 = A.text
             ' If several layers share the name, the last one wins.
             For i = 1 To NumCalquesAI
@@ -234,8 +235,8 @@ Partial Module ENREGISTRER_CARTES_AI
                 StyleSurface = "S"
             End If
 
-            ' When CheckBox3 is checked on the largest polygon layer, no style is assigned, so the
-            ' previous layer's style carries over. On the first layer it falls back to "s" here.
+            ' When CheckBox3 is checked on the largest polygon layer, no style is assigned, so it
+            ' falls back to "s" here.
             If StyleSurface = "" Then StyleSurface = "s"
 
             t2 = "%AI5_BeginLayer" & vbCrLf

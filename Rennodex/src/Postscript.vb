@@ -216,6 +216,7 @@ Suite3:
         For Each Coche In Fform1.Panel4.Controls
 
             i = i + 1
+            HabiCarteCercles = ""
 
             Select Case TypeCarteEnCours
                 Case "Cercles", "CerclesColores", "Lignes", "LignesColorees", "CerclesMultiples"
