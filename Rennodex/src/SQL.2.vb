@@ -77,8 +77,13 @@ Module SQL
         Try
             Objcat.Tables.Append(Objtable)
         Catch ex As Exception
+            Objcat.ActiveConnection.Close()
+            ErreurCode = 1
+            TexteErreur = ex.Message
+            Exit Sub
         End Try
 
+        Objcat.ActiveConnection.Close()
         Objtable = Nothing
         Objcat = Nothing
         CheminSQL = Nothing
@@ -142,6 +147,7 @@ SuivantRequete:
             CnBase.Close()
             ErreurCode = 0
         Catch ex As Exception
+            If CnBase IsNot Nothing AndAlso CnBase.State = ADODB.ObjectStateEnum.adStateOpen Then CnBase.Close()
 
             ' NumCol is the statistics row reached when the failure happened, and it is reported
             ' to the user to locate the bad row.
@@ -267,7 +273,7 @@ SuivantRequete:
             End If
 
             Try
-                DS.Clear()
+                DS.Reset()
                 DA = New OleDb.OleDbDataAdapter(Req, CnBase)
                 DA.Fill(DS)
                 ' Closing here does not break later queries in the loop. OleDbDataAdapter.Fill
@@ -283,9 +289,11 @@ SuivantRequete:
                 Fform1.Label71.ForeColor = Color.Red
                 Fform1.Label71.Text = MsgBox
                 Fform1.Label71.Show()
+                Application.DoEvents()
                 Beep()
                 Threading.Thread.Sleep(3000)
                 Fform1.Label71.Hide()
+                CnBase.Dispose()
                 Exit Sub
             End Try
 
@@ -334,6 +342,7 @@ SuivantRequete:
         Fform1.Label71.Hide()
 
 SuiteSujetProgramPwrQgis:
+        CnBase.Dispose()
     End Sub
 
     ''' <summary>
@@ -372,7 +381,7 @@ SuivDoub:
 
         For i = 1 To j
             CarAct = Mid(RequetesExecutees, i, 1)
-            If CarAct = Chr(13) & Chr(10) Then GoTo SuivDoub
+            If CarAct = Chr(13) Or CarAct = Chr(10) Then CarAct = " "
             RequetesSansVBCRLF = RequetesSansVBCRLF & CarAct
 SuivDoub:
         Next i
@@ -487,7 +496,7 @@ SuivDoub:
         Next i
 
         'S'il n'y a pas de ';' terminal ou bien s'il manque le dernier ';', on le rajoute.
-        If Len(Requete) > 0 Then
+        If Requete.Trim().Length > 0 Then
             If Mid(Requete, Len(Requete), 1) <> ";" Then
                 NumRequete = NumRequete + 1
                 ReDim Preserve Requetes(NumRequete)
@@ -743,8 +752,8 @@ SuivDoub:
                 End If
 
                 ' Chercher le numéro d'idendiditiant
-                DebutRaz = NumIden - 1
-                For NumLignei = DebutRaz To 1 Step -1
+                DebutRaz = 1
+                For NumLignei = NumIden - 1 To 1 Step -1
                     NumIdenCalq = TabIdentifiantsCalqueSurfaceEnCours(NumLignei)
                     If NumIdenCalq <> IdenSelect Then
                         DebutRaz = NumLignei + 1
@@ -752,8 +761,8 @@ SuivDoub:
                     End If
                 Next NumLignei
 
-                FinRaz = NumIden + 1
-                For NumLignei = FinRaz To NumLigne1
+                FinRaz = NumLigne1
+                For NumLignei = NumIden + 1 To NumLigne1
                     NumIdenCalq = TabIdentifiantsCalqueSurfaceEnCours(NumLignei)
                     If NumIdenCalq <> IdenSelect Then
                         FinRaz = NumLignei - 1
@@ -802,8 +811,8 @@ SuivDoub:
                 End If
 
                 ' Chercher le numéro d'idendiditiant
-                DebutRaz = NumIden - 1
-                For NumLignei = DebutRaz To 1 Step -1
+                DebutRaz = 1
+                For NumLignei = NumIden - 1 To 1 Step -1
                     NumIdenCalq = TabIdentifiantsCalquePointEnCours(NumLignei)
                     If NumIdenCalq <> IdenSelect Then
                         DebutRaz = NumLignei + 1
@@ -811,8 +820,8 @@ SuivDoub:
                     End If
                 Next NumLignei
 
-                FinRaz = NumIden + 1
-                For NumLignei = FinRaz To NumLigne1
+                FinRaz = NumLigne1
+                For NumLignei = NumIden + 1 To NumLigne1
                     NumIdenCalq = TabIdentifiantsCalquePointEnCours(NumLignei)
                     If NumIdenCalq <> IdenSelect Then
                         FinRaz = NumLignei - 1
@@ -877,7 +886,7 @@ SuivDoub:
 
         ReDim Preserve NumStat(NumLigneSomme)
 
-        Array.Sort(NumStat)
+        Array.Sort(NumStat, 1, CInt(NumLigneSomme))
 
         ' Fourteen percentiles are listed from 100 values upward, and only quartiles from 10 to
         ' 99. Below 10 values, nothing is listed.
