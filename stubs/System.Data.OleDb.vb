@@ -42,6 +42,10 @@ Namespace Global.System.Data.OleDb
             EstOuverte = False
         End Sub
 
+        Public Sub Dispose()
+            Close()
+        End Sub
+
         ''' <summary>One row per worksheet, its table name in column 2 ("Feuil1$", or "'Ma feuille$'" when quoted).</summary>
         Public Function GetOleDbSchemaTable(ByVal schema As Guid, ByVal restrictions As Object()) As DataTable
             If Not EstOuverte Then Throw New InvalidOperationException("La connexion n'est pas ouverte.")

@@ -4,8 +4,8 @@ Module SQL
     ''' <summary>
     ''' Rebuilds Rennodex_SQL.xls in the user's documents folder with one table, BDD. It holds the
     ''' label columns and then one column per variable, with one row per matched statistics row.
-    ''' ErreurCode 0 means the table was filled; 1 means an insert failed and TexteErreur holds the
-    ''' message.
+    ''' ErreurCode 0 means the table was filled; 1 means the table could not be created or an insert
+    ''' failed, and TexteErreur holds the message.
     ''' </summary>
     Public Sub ConstruireBDD(ByRef ErreurCode As Long,
                              ByRef TexteErreur As String)
@@ -108,6 +108,8 @@ Module SQL
             TeCO.Tables.Append(adoTable)
         Catch ex As Exception
             ErreurTableBDD = True
+            ErreurCode = 1
+            TexteErreur = ex.Message
         End Try
 
         ' Release objects.
@@ -121,8 +123,8 @@ Module SQL
         If Not ErreurTableBDD Then
             RequeteFinale = ""
             RequeteConstruction = ""
+            Dim DbCon As ADODB.Connection = Nothing
             Try
-                Dim DbCon As ADODB.Connection
                 Dim Ligne As ADODB.Recordset
                 DbCon = New ADODB.Connection
                 DbCon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Extended Properties=Excel 8.0;" & "Data Source=" & CheminMesDocumentsRennodex & "Rennodex_SQL.xls;"
@@ -179,6 +181,9 @@ Module SQL
                 ErreurCode = 1
                 TexteErreur = ex.Message
                 TexteErreur &= ControlChars.CrLf & ControlChars.CrLf & TexteErreurInterne
+                If DbCon IsNot Nothing AndAlso (DbCon.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                    DbCon.Close()
+                End If
                 ' Fichiers
                 MsgBox(TexteErreur, vbOKOnly + vbApplicationModal, "Rennodex")
             End Try
@@ -343,6 +348,7 @@ Module SQL
                         .Label71.Hide()
                         Application.DoEvents()
                     End With
+                    dbConnection.Dispose()
                     ' At the first failing query the remaining ones are not run. Units coloured by
                     ' earlier queries keep their colour.
                     Exit Sub
@@ -401,6 +407,7 @@ Module SQL
                     JointurePreparerCarteEnLignes()
             End Select
         End If
+        dbConnection.Dispose()
     End Sub
 
     ''' <summary>
@@ -827,16 +834,16 @@ page1:
                 ' Several layer entries can share one identifier. The array is sorted, so those
                 ' entries are adjacent, and BinarySearch may land on any of them. Walk outward on
                 ' each side to the first different identifier and colour the whole run.
-                i = LeRang - 1
-                For iLoop = i To 1 Step -1
+                i = 1
+                For iLoop = LeRang - 1 To 1 Step -1
                     If TabIdentifiantsCalqueSurfaceEnCours(iLoop) <> IdenSelect Then
                         ' Il y a un faux frère
                         i = iLoop + 1
                         Exit For
                     End If
                 Next
-                j = LeRang + 1
-                For iLoop = j To NumLig
+                j = NumLig
+                For iLoop = LeRang + 1 To NumLig
                     If TabIdentifiantsCalqueSurfaceEnCours(iLoop) <> IdenSelect Then
                         ' Il y a un faux frère
                         j = iLoop - 1
@@ -871,15 +878,15 @@ page1:
                 Else
                     FondAI(CalqueCarteCercle).DataCalque(TabRangsIdentifiantsCalquePointEnCours(LeRang)).Stat.ValeurStat(NumVarSelectCouleur) = CouleurExplo
                 End If
-                i = LeRang - 1
-                For iLoop = i To 1 Step -1
+                i = 1
+                For iLoop = LeRang - 1 To 1 Step -1
                     If TabIdentifiantsCalquePointEnCours(iLoop) <> IdenSelect Then
                         i = iLoop + 1
                         Exit For
                     End If
                 Next
-                j = LeRang + 1
-                For iLoop = j To NumLig
+                j = NumLig
+                For iLoop = LeRang + 1 To NumLig
                     If TabIdentifiantsCalquePointEnCours(iLoop) <> IdenSelect Then
                         j = iLoop - 1
                         Exit For
@@ -915,15 +922,15 @@ page1:
                 Else
                     FondAI(CalqueCarteLigne).DataCalque(TabRangsIdentifiantsCalquePointEnCours(LeRang)).Stat.ValeurStat(NumVarSelectCouleur) = CouleurExplo
                 End If
-                i = LeRang - 1
-                For iLoop = i To 1 Step -1
+                i = 1
+                For iLoop = LeRang - 1 To 1 Step -1
                     If TabIdentifiantsCalquePointEnCours(iLoop) <> IdenSelect Then
                         i = iLoop + 1
                         Exit For
                     End If
                 Next
-                j = LeRang + 1
-                For iLoop = j To NumLig
+                j = NumLig
+                For iLoop = LeRang + 1 To NumLig
                     If TabIdentifiantsCalquePointEnCours(iLoop) <> IdenSelect Then
                         j = iLoop - 1
                         Exit For

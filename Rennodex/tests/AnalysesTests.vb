@@ -375,14 +375,14 @@ Public Class AnalysesTests
 
     ' Four squares in a row, U1 to U4, and a table of three quantities, a ratio and a nominal
     ' variable, opened as a macro's FOND and STATIS lines open them.
-    Private Sub OuvrirCarreaux()
+    Private Sub OuvrirCarreaux(Optional PolygonesU4 As Integer = 1)
         YaExplo = False
         OKFichierGPKG = "NON"
         FichierCarteMacro = ""
         Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(zones.S) Ln"}
-        For k As Integer = 1 To 4
+        For k As Integer = 1 To 3 + PolygonesU4
             Dim x As Integer = 500 * k
-            Ai.AddRange({$"{x} 0 m", $"{x} 500 L", $"{x + 500} 500 L", $"{x + 500} 0 L", $"{x} 0 L", "f", $"/AdobeNoteAttribute (U{k}) XT"})
+            Ai.AddRange({$"{x} 0 m", $"{x} 500 L", $"{x + 500} 500 L", $"{x + 500} 0 L", $"{x} 0 L", "f", $"/AdobeNoteAttribute (U{Math.Min(k, 4)}) XT"})
         Next
         Ai.Add("%AI5_EndLayer--")
         Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "A_Q_" & vbTab & "B_Q_" & vbTab & "C_Q_" & vbTab & "V_R_" & vbTab & "TYPE_N_",
@@ -508,6 +508,21 @@ Public Class AnalysesTests
 
             ExecuterRequeteSql()
             Assert.Equal({"000", "000", "003", "003"}, CouleursExplo())
+        Finally
+            Rennodex.My.MyProject.Forms.Form3.Close()
+            YaExplo = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SQL_UneUniteDeQuatrePolygonesEnFinDeCalque_LesColorieTous()
+        ' U4, last in the sorted layer, is drawn as four polygons.
+        OuvrirCarreaux(4)
+        Fform1.MenuGraphiqueBivarie.PerformClick()
+        Try
+            Fform1.RichTextBox2.Text = "COUL3 SELECT * FROM BDD WHERE V > 3"
+            ExecuterRequeteSql()
+            Assert.Equal({"003", "003", "003", "003"}, FondAI(CalqueCarteSurface).DataCalque.Skip(1).Where(Function(u) u.Iden = "U4").Select(Function(u) u.Stat.ValeurStat(NumVarSelectCouleur)))
         Finally
             Rennodex.My.MyProject.Forms.Form3.Close()
             YaExplo = False
