@@ -150,7 +150,7 @@ Partial Module SVG
                 ' -1.0E+99 marks a region with no value, and its comment shows the R239 text
                 ' instead of a number. For example, 12.345678 becomes "[Var=  12.3457]".
                 Dim commentaire As String = "" : If ValStatActuelle = -1.0E+99 Then commentaire = .IdenChoro & " " & .NomChoro & " " & RechercheResource("R239") Else commentaire = .IdenChoro & " " & .NomChoro & " [" & VarTitre & "= " & Str(Math.Round(ValStatActuelle, 4)) & "]"
-                commentaire = "    " & commentaire
+                commentaire = "    " & System.Security.SecurityElement.Escape(commentaire)
                 ' The region comment is carried in the path id, prefixed by the region's index in
                 ' CarteChoro.
                 FileStreamAI.WriteLine("id=""n°" & i.ToString & " " & commentaire & """ />")
