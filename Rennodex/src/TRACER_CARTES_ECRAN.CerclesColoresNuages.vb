@@ -125,6 +125,9 @@ CerclesMSuivant:
         LibererFichierMetafile(MetaFichier)
         Application.DoEvents()
 pasdelegendepourMH:
+        PinceauContourCercle.Dispose()
+        StyloContourCercle.Dispose()
+        StyloCircumplex.Dispose()
 
     End Sub
 
