@@ -205,14 +205,14 @@ NiveauTracer:
                         With CarteChoro(iChoro)
                             Select Case .ValeurStatNuagesPositive
                                 Case 1 'Recherche des communes à points positifs
-                                    If .ValeurStatNuagesPositive = 0 Then GoTo SuitePoint
-                                    FillGdi_Point_PositifGdi = CouleurPointPositifGdi
+                                    FillGdi_Point_PositifGdi.Color = CouleurPointPositifGdi.Color
                                     .CouleurPointNuagesPost = CouleurPointPositifAI
                                 Case 2 'Recherche des communes à points négatifs
-                                    If .ValeurStatNuagesPositive <> 0 Then
-                                        FillGdi_Point_PositifGdi = CouleurPointNegatifGdi
-                                        .CouleurPointNuagesPost = FillGdi_Point_NegatifAI
-                                    End If
+                                    FillGdi_Point_PositifGdi.Color = CouleurPointNegatifGdi.Color
+                                    .CouleurPointNuagesPost = FillGdi_Point_NegatifAI
+                                Case Else 'Communes sans statistiques
+                                    FillGdi_Point_PositifGdi.Color = CouleurPointNuagesDefaut_Gdi.Color
+                                    .CouleurPointNuagesPost = FillGdi_Point_DefautAI
                             End Select
                         End With
                 End Select
@@ -298,7 +298,7 @@ SuitePoint:
                             ' A pixel still showing the mask colour is free. Any other colour
                             ' means a point or other drawing is already there.
                             Dim ColorX As Color = CarteBitmap.GetPixel(rPtsTmp.X, rPtsTmp.Y)
-                            If ColorX <> FillGdi_Masque_ChoroGdi.Color Then
+                            If ColorX.ToArgb() <> FillGdi_Masque_ChoroGdi.Color.ToArgb() Then
 
                                 'Comparer la densité de points en rapport avec le zoom d'affichage
                                 CompteurPoint += 1
@@ -404,6 +404,14 @@ SuiteNuagesColores:
         TransfererGraphicsVersPictureBox(CarteBitmap)
 
         LibererFichierMetafile(MetaFichier)
+
+        pSolidBrushTexte.Dispose()
+        FillGdi_Point_PositifGdi.Dispose()
+        CouleurPointPositifGdi.Dispose()
+        CouleurPointNegatifGdi.Dispose()
+        CouleurPointNuagesDefaut_Gdi.Dispose()
+        FillGdi_Masque_ChoroGdi.Dispose()
+        StrokeGdi_Fond_ChoroGdi.Dispose()
 
         Application.DoEvents()
 
