@@ -116,9 +116,9 @@ Partial Module TRACER_CARTES_ECRAN
         'on recherche le cas ou la seule variable sélectionnée est NULLE pour TOUTES LES UNITES
         'ou bien simplement ou bien encore divisée
         If (NumLigneValide <> 0) Then 'cela signifie qu'il existe AU MOINS UN centroide
-            ' Compared with the layer's unit count rather than NumLigneValide, so this block is
-            ' skipped only when every unit matched and was zero.
-            If (NumLigneNulle <> NumUnitesCalque) Then  'cela signifie que TOUTES les lignes n'ont pas la même valeur NULLE
+            ' Compared with NumLigneValide, so this block is skipped whenever every kept line is
+            ' zero.
+            If (NumLigneNulle <> NumLigneValide) Then  'cela signifie que TOUTES les lignes n'ont pas la même valeur NULLE
 
                 'définition de l'épaisseur des lignes
                 'création du tableau des valeurs brutes absolues
@@ -128,7 +128,7 @@ Partial Module TRACER_CARTES_ECRAN
                     TableauValeursAbsolues(NumLigne) = _INITIALISATIONS.CarteEnLignes(NumLigne).ValeurStatLigneAbs
                 Next
 
-                Array.Sort(TableauValeursAbsolues, _INITIALISATIONS.CarteEnLignes)
+                Array.Sort(TableauValeursAbsolues, _INITIALISATIONS.CarteEnLignes, 1, CInt(NumLigneValide))
 
                 'définir l'épaisseur des lignes
                 If (Fform1.NumericUpDown3.Value <> 1) Then
@@ -274,7 +274,7 @@ Partial Module TRACER_CARTES_ECRAN
                                     End If
 
                                 Case 13
-                                    .value = Decompte - 1
+                                    .value = Math.Max(Decompte - 1, 1)
 
                                     If (_INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck) <> -1) Then
                                         .value = _INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck)
@@ -283,21 +283,21 @@ Partial Module TRACER_CARTES_ECRAN
                                 Case 10
                                     ' For example, Decompte = 10 gives 8 here, 7 for case 7, 5 for
                                     ' case 4 and 9 for case 13.
-                                    .value = Int(Decompte * 0.8)
+                                    .value = Math.Max(Int(Decompte * 0.8), 1)
 
                                     If (_INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck) <> -1) Then
                                         .value = _INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck)
                                     End If
 
                                 Case 7
-                                    .value = Int(Decompte * 0.7)
+                                    .value = Math.Max(Int(Decompte * 0.7), 1)
 
                                     If (_INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck) <> -1) Then
                                         .value = _INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck)
                                     End If
 
                                 Case 4
-                                    .value = Int(Decompte * 0.5)
+                                    .value = Math.Max(Int(Decompte * 0.5), 1)
 
                                     If (_INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck) <> -1) Then
                                         .value = _INITIALISATIONS.CheckValeursCerclesLegende(NumLigneLegende, RangCheck)
@@ -366,7 +366,7 @@ Partial Module TRACER_CARTES_ECRAN
             ' EpaisseurLigneMax is the width given to MaxVal. For example, width 10 and
             ' MaxVal 250 give Ratio 0.04, and a line of value 100 is drawn 4 wide.
             Ratio = EpaisseurLigneMax / MaxVal
-        Else
+        ElseIf (MaxVal < 0) Then
             Ratio = 1 / MaxVal
         End If
 

@@ -464,6 +464,19 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Lignes_UneSeuleRouteRenseignee_EstTraceeAvecSaLegende()
+        OuvrirFondEtStatistiques(Routes:=True)
+        YaFondEtStatsOuverts = False : FichierFond = "" : FichierStat = ""
+        OuvrirFondEtTableau(File.ReadAllLines(Path.Combine(Dossier, "fond.ai")).ToList(), {"Iden" & vbTab & "POP_Q_", "L1" & vbTab & "40", "L2" & vbTab & "X"})
+
+        Tracer("Lignes", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal("L1", CarteEnLignes(1).IdenLigne)
+        Assert.True(CarteEnLignes(1).EpaisseurLigneEcran > 0)
+    End Sub
+
+    <Fact>
     Public Sub LignesColorees_ColorientChaqueRouteSelonSaClasse()
         OuvrirFondEtStatistiques(Routes:=True)
         Nclas = 2
