@@ -207,6 +207,7 @@ Partial Module TRACER_CARTES_ECRAN
 
                 If epaisseurLigne < 0 Then
                     .EpaisseurLigneEcran = 0
+                    epaisseurLigne = 0
                 End If
 
                 ' affiche valeur du cercle
@@ -308,6 +309,11 @@ Partial Module TRACER_CARTES_ECRAN
 
         End If
 
+        fntTitre.Dispose()
+        fntTag.Dispose()
+        pinSolidPetit.Dispose()
+        pinTrait.Dispose()
+
         Fform1.Panel7.Show()
         ' Lets the form repaint the panels before control returns.
         Application.DoEvents()
@@ -332,7 +338,7 @@ Partial Module TRACER_CARTES_ECRAN
         absva_max = 0
 
         For k = 1 To i
-            absva_max = CarteEnLignes(k).ValeurStatLigneAbs
+            absva_max = Math.Max(absva_max, CarteEnLignes(k).ValeurStatLigneAbs)
         Next
 
         If absva_max = 0 Then
