@@ -3,6 +3,11 @@ Partial Module TRACER_CARTES_ECRAN
     Private Sub C20d_CerclesMultiplesTracer(TypeAffichage As String)
         ' Slot 0 stays unused; brushes are indexed 1 to nVarEnCerclesMultiples, the same numbering
         ' as ValeurStatCercle.
+        If PinceauxChoro IsNot Nothing Then
+            For Each AncienPinceau In PinceauxChoro
+                If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
+            Next
+        End If
         ReDim PinceauxChoro(nVarEnCerclesMultiples)
         ReDim PinceauxChoroPost(nVarEnCerclesMultiples)
         Dim n As Long = 0
@@ -97,10 +102,10 @@ Partial Module TRACER_CARTES_ECRAN
                             ' not add up to 360.
                             Angle = CInt(360 / .EffectifTotal * .ValeurStatCercle(v))
                         End If
+                        ' AnglesCercles keeps cumulative slice bounds, starting from
+                        ' AnglesCercles(0) = 0.
+                        .AnglesCercles(v) = CDbl(.AnglesCercles(v - 1) + Angle)
                         If Angle <> 0 Then
-                            ' AnglesCercles keeps cumulative slice bounds, starting from
-                            ' AnglesCercles(0) = 0.
-                            .AnglesCercles(v) = CDbl(.AnglesCercles(v - 1) + Angle)
                             Try
                                 If DiametreCercle > 0 Then
                                     AffichageCarte.FillPie(PinceauxChoro(v), PointX, PointY, DiametreCercle, DiametreCercle, AngleBalaie, Angle)
@@ -312,6 +317,10 @@ Partial Module TRACER_CARTES_ECRAN
             BlocY = CInt(BlocY + EcartY)
 
         Next
+
+        ArialTitre.Dispose()
+        ArialLegende.Dispose()
+        StylePinceau.Dispose()
 
 
     End Sub
