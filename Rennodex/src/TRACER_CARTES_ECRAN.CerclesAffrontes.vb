@@ -179,6 +179,9 @@ Partial Module TRACER_CARTES_ECRAN
             AffichageCarte.DrawRectangle(Pens.Black, New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(LargeurCarre), CInt(HauteurCarre)))
             YposiLegende += Mi
         Next
+        PoliceCarte.Dispose()
+        PoliceTexte.Dispose()
+        Crayon.Dispose()
     End Sub
 
     Private Sub DeplacerSourisSurCarteCercleMultiple(ByVal PointClic As Drawing.PointF)
