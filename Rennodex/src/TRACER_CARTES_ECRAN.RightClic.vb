@@ -39,7 +39,7 @@ Partial Module TRACER_CARTES_ECRAN
         Dim NouvelleLigneVariable(NumVarStat) As String
         Dim NouvelleLigneValeurs(NumVarStat) As String
 
-        ' Any exception abandons the rest silently, possibly after the clipboard or list has
+        ' Any exception abandons the rest with a message, possibly after the clipboard or list has
         ' changed.
         Try
 
@@ -170,7 +170,8 @@ Partial Module TRACER_CARTES_ECRAN
             Fform1.Panel49.Left = CInt(PointClic.X)
             Fform1.Panel49.Show()
             Fform1.Panel49.BringToFront()
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
         Application.DoEvents()
