@@ -170,6 +170,8 @@ suiv:
             Next
 suite:
         Next
+        Stylo.Dispose()
+        b.Dispose()
         ' Lets the form repaint before control returns.
         System.Windows.Forms.Application.DoEvents()
     End Sub
