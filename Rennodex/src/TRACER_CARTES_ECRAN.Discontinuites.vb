@@ -34,7 +34,7 @@ Partial Friend Module TRACER_CARTES_ECRAN
                                DashCap.Round)
 
         Dim EcartMinMax As Double = ValMaxFrontiere - ValMinFrontiere
-        Dim FacteurMultiplication As Double = Fform1.NumericUpDown25.Value / EcartMinMax
+        Dim FacteurMultiplication As Double = If(EcartMinMax = 0, 0.0, Fform1.NumericUpDown25.Value / EcartMinMax)
 
         Dim EpaisseurTrait As Integer
         With FondDisc(0)
@@ -99,6 +99,8 @@ Partial Friend Module TRACER_CARTES_ECRAN
             Next
         End With
 
+        StyloDisc.Dispose()
+
         ' Lets pending window messages, including repaints, run before returning.
         Application.DoEvents()
 
@@ -138,19 +140,23 @@ Partial Friend Module TRACER_CARTES_ECRAN
 
                     Next
 
+                    ' Resets the array to indices 0..2 before index 1 takes the difference or
+                    ' "X". Index 2 later receives the drawn width.
+                    ReDim .Stat.ValeurStat(2)
                     ' "1E+99" on either side makes the boundary "X". Both
                     ' C1h_ChoroDiscontinuitesTracer and DiscontinuitesMinMax skip "X".
                     If ValeurChoroA = "1E+99" Or ValeurChoroB = "1E+99" Then
                         .Stat.ValeurStat(1) = "X"
-                    ElseIf IsNumeric(Val(ValeurChoroA)) Then
-                        If IsNumeric(Val(ValeurChoroB)) = True Then
-                            ' Resets the array to indices 0..2 before index 1 takes the
-                            ' difference. Index 2 later receives the drawn width.
-                            ReDim .Stat.ValeurStat(2)
+                    ' Values are stored with a decimal point whatever the culture, so they are
+                    ' checked as numbers in the invariant culture.
+                    ElseIf Double.TryParse(ValeurChoroA, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) Then
+                        If Double.TryParse(ValeurChoroB, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) = True Then
                             .Stat.ValeurStat(1) = Math.Abs(Val(ValeurChoroA) - Val(ValeurChoroB)).ToString
                         Else
                             .Stat.ValeurStat(1) = "X"
                         End If
+                    Else
+                        .Stat.ValeurStat(1) = "X"
                     End If
 
                 End With

@@ -939,6 +939,33 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Discontinuites_UnTexteNAPasDEcart_UneDecimaleEnAUnEnCultureAVirgule()
+        OuvrirGrille3x3()
+        ' The same grid with a text value in U5 and a decimal in U6, read in a comma culture.
+        Dim Culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        Try
+            Dim Taux = {"2", "4", "5", "7", "nd", "12.5", "15", "18", "30"}
+            YaFondEtStatsOuverts = False : FichierFond = "" : FichierStat = ""
+            OuvrirFondEtTableau(File.ReadAllLines(Path.Combine(Dossier, "fond.ai")).ToList(),
+                                {"Iden" & vbTab & "TAUX_R_"}.Concat(Enumerable.Range(0, 9).Select(Function(k) $"U{k + 1}" & vbTab & Taux(k))))
+            Fform1.CheckBox41.Checked = True
+
+            Tracer("Choro_VariableRapport", "TAUX", "")
+        Finally
+            Fform1.CheckBox41.Checked = False
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Frontieres = FondDisc(0).DataCalque.Skip(1).Take(CInt(FondDisc(0).NumUnitesCalqueAI)).ToList()
+        Dim U5U6 = Frontieres.First(Function(f) {f.IdenDiscA, f.IdenDiscB}.OrderBy(Function(i) i).SequenceEqual({"U5", "U6"}))
+        Assert.Equal("X", U5U6.Stat.ValeurStat(1))
+        Dim U6U9 = Frontieres.First(Function(f) f.IdenDiscA = "U6" And f.IdenDiscB = "U9")
+        Assert.Equal(17.5, Val(Replace(U6U9.Stat.ValeurStat(1), ",", ".")))
+    End Sub
+
+    <Fact>
     Public Sub DensiteSurGrille_PartageLaValeurDeChaqueUniteEntreLesPointsDeLaGrille()
         OuvrirGrille3x3()
         Fform1.ListBox4.SelectedItem = "POP"
