@@ -239,7 +239,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                     MoranLocal = AutoCorrMoran(h)
 
                     ' -1.0E+99 marks a value not computed; it and NaN print as xxxx.
-                    If MoranLocal <> -1.0E+99 And MoranLocal.ToString <> "NaN" Then
+                    If MoranLocal <> -1.0E+99 And Not Double.IsNaN(MoranLocal) Then
                         ValAbsMoranLocal = Format(MoranLocal, "##0.00")
                         ' Format uses the current culture's decimal separator, hence both
                         ' spellings of zero.
@@ -256,7 +256,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                         TexteLigneMoranLocal = TexteLigneMoranLocal & "      "
                     End If
                     GearyLocal = AutoCorrGeary(h)
-                    If GearyLocal <> -1.0E+99 And GearyLocal.ToString <> "NaN" Then
+                    If GearyLocal <> -1.0E+99 And Not Double.IsNaN(GearyLocal) Then
                         ValAbsGearyLocal = Format(GearyLocal, "##0.00")
                         ValAbsGearyLocal = ValAbsGearyLocal & " "
                     Else

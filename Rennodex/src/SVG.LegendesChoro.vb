@@ -173,7 +173,7 @@ Partial Module SVG
 				Dim AutoMoran As Double = AutoCorrMoran(i)
 				Dim TexteMoran, EspacesMoran As String
 				' -1.0E+99 and NaN mean no value and print as "xxxx".
-				If (AutoMoran <> -1.0E+99) And AutoMoran.ToString <> "NaN" Then
+				If (AutoMoran <> -1.0E+99) And Not Double.IsNaN(AutoMoran) Then
 					TexteMoran = Format(AutoMoran, "##0.00")
 					' Format follows the current culture, so zero can show either decimal
 					' separator. Both get the same extra space.
@@ -190,7 +190,7 @@ Partial Module SVG
 				End If
 				Dim AutoGeary As Double = AutoCorrGeary(i)
 				Dim TexteGeary, EspacesGeary As String
-				If (AutoGeary <> -1.0E+99) And AutoGeary.ToString <> "NaN" Then
+				If (AutoGeary <> -1.0E+99) And Not Double.IsNaN(AutoGeary) Then
 					TexteGeary = Format(AutoGeary, "##0.00")
 					TexteGeary = TexteGeary & " "
 				Else

@@ -81,6 +81,7 @@ Partial Module TRACER_CARTES_ECRAN
 
             ixScreen = dXdebScreen + LargeurCarre * 1.5
             iyScreen = iy + HauteurCarre * 0.7
+            TextePinceau.Dispose()
             TextePinceau = New SolidBrush(Color.Black)
 
             ' Recherche du libellé
@@ -95,11 +96,11 @@ Partial Module TRACER_CARTES_ECRAN
                     dEcart = EcartTypes(NumPinceau)
                 Else
                     dMoy = Moyennes(NumPinceau)
-                    ' Exp is applied only to positive values. Zero and negative means are shown as
-                    ' they are.
-                    If dMoy > 0 Then dMoy = Math.Exp(dMoy)
+                    ' Exp is applied to the mean. A negative spread is kept as it is, so it is not
+                    ' printed.
+                    dMoy = Math.Exp(dMoy)
                     dEcart = EcartTypes(NumPinceau)
-                    If dEcart > 0 Then dEcart = Math.Exp(dEcart)
+                    If dEcart >= 0 Then dEcart = Math.Exp(dEcart)
                 End If
                 ' Values under 1 in absolute value use "0.#0", so a leading zero is shown before
                 ' the decimal point.
@@ -125,9 +126,9 @@ Partial Module TRACER_CARTES_ECRAN
                 dMaximas = Maximas(NumPinceau)
             Else
                 dMinimas = Minimas(NumPinceau)
-                If dMinimas > 0 Then dMinimas = Math.Exp(dMinimas)
+                dMinimas = Math.Exp(dMinimas)
                 dMaximas = Maximas(NumPinceau)
-                If dMaximas > 0 Then dMaximas = Math.Exp(dMaximas)
+                If dMaximas <> -1.0E+99 Then dMaximas = Math.Exp(dMaximas)
             End If
             ' In density mode this test runs after Exp, so a maximum whose Exp overflows to
             ' infinity is left out as well.
@@ -156,6 +157,7 @@ Partial Module TRACER_CARTES_ECRAN
             iy = iyScreen + HauteurCarre * 1.2
             iyScreen = iy
             ixScreen = CInt(dXdebScreen + LargeurCarre * 1.2)
+            TextePinceau.Dispose()
             TextePinceau = New SolidBrush(Color.Black)
 
             ' Recherche du libellé
@@ -188,6 +190,7 @@ Partial Module TRACER_CARTES_ECRAN
             ' box just drawn.
             iyScreen = CInt(iy - HauteurCarre * 0.8)
             ixScreen = CInt(dXdebScreen + LargeurCarre * 1.2)
+            TextePinceau.Dispose()
             TextePinceau = New SolidBrush(Color.Black)
             AffichageCarte.DrawString(RechercheResource("T0289"), PoliceLigne, TextePinceau, ixScreen, iyScreen)
 
@@ -244,7 +247,7 @@ Partial Module TRACER_CARTES_ECRAN
                         ' becomes " 12".
                         If iOrdre < 10 Then sCorrelation = "   " & sCorrelation Else sCorrelation = " " & sCorrelation
                         dblCorr = AutoCorrMoran(iOrdre)
-                        If dblCorr <> -1.0E+99 And dblCorr.ToString <> "NaN" Then
+                        If dblCorr <> -1.0E+99 And Not Double.IsNaN(dblCorr) Then
                             sCorrelation2 = Format(dblCorr, "##0.00")
                             ' Format follows the current culture's decimal separator, so zero can
                             ' come back as "0.00" or "0,00".
@@ -263,7 +266,7 @@ Partial Module TRACER_CARTES_ECRAN
                         ' must be chosen above, before this overwrite.
                         dblCorr = AutoCorrGeary(iOrdre)
                         Dim sCorrelation4, sCorrelation5 As String
-                        If dblCorr <> -1.0E+99 And dblCorr.ToString <> "NaN" Then
+                        If dblCorr <> -1.0E+99 And Not Double.IsNaN(dblCorr) Then
                             sCorrelation4 = Format(dblCorr, "##0.00")
                             sCorrelation4 &= " "
                         Else
@@ -276,6 +279,12 @@ Partial Module TRACER_CARTES_ECRAN
                 End If
             End If
         End If
+
+        PoliceTitre.Dispose()
+        PoliceLigne.Dispose()
+        PoliceLigneBorne.Dispose()
+        TextePinceau.Dispose()
+        Stylo.Dispose()
 
         ' The legend's final position is stored for drawing done after this method.
         LegendeLastXEcran = CInt(dXdebScreen)
@@ -325,6 +334,7 @@ Partial Module TRACER_CARTES_ECRAN
             iyScreen = CInt(dHeightScreen * 0.45)
         End If
         AffichageCarte.DrawRectangle(Stylo, New Rectangle(0, 0, ixScreen, iyScreen))
+        Stylo.Dispose()
         Call IdentiteEcrireTexte()
     End Sub
 End Module
