@@ -285,9 +285,9 @@ Partial Module TRACER_CARTES_ECRAN
 
                                         If i > 0 Then
                                             Try
-                                                ' Here Exp is applied to the value already rounded
-                                                ' to 2 decimals, unlike the other branches, which
-                                                ' re-read the raw value.
+                                                ' As in the other branches, the raw value is re-read
+                                                ' so Exp is applied before rounding.
+                                                ValeurStat = CDbl(Val(.ValeurStatCercleSignee))
                                                 ValeurStat = Exp(ValeurStat)
                                                 ValeurStat = Round(ValeurStat, 2)
                                             Catch ex As Exception
