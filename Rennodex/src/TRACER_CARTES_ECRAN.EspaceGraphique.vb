@@ -45,7 +45,7 @@ Partial Module TRACER_CARTES_ECRAN
         ' The metafile takes its resolution from this device context, and AffichageCarte cannot
         ' draw until ReleaseHdc is called.
         hdc = AffichageCarte.GetHdc
-        ' A failure here is ignored and leaves MetaFichier as it was on entry.
+        ' A failure here sets MetaFichier = Nothing, and drawing then goes into the bitmap.
         Try
             Dim fi As New FileInfo(FichierCarteEnregistree)
             ' An existing file is removed so the new recording does not start from an old one.
@@ -55,13 +55,14 @@ Partial Module TRACER_CARTES_ECRAN
             MetaFichier = New Imaging.Metafile(FichierCarteEnregistree,
                                                hdc, EmfType.EmfPlusDual)
         Catch
+            MetaFichier = Nothing
         End Try
 
         AffichageCarte.ReleaseHdc(hdc)
 
         ' With a file name, drawing goes into the metafile and the bitmap stays blank; with an
         ' empty name, callers get MetaFichier = Nothing.
-        If FichierCarteEnregistree <> "" Then
+        If FichierCarteEnregistree <> "" AndAlso MetaFichier IsNot Nothing Then
             AffichageCarte.Dispose()
             AffichageCarte = Graphics.FromImage(MetaFichier)
         Else
