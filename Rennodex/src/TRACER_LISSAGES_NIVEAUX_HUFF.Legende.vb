@@ -236,6 +236,11 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         LegendeLastYEcran = LegendeLastYEcran + 20
         AffichageCarte.DrawString(TexteMethode, TexteFontMethode, BrushBlack, LegendeLastXEcran, LegendeLastYEcran)
         LegendeLastYEcran = LegendeLastYEcran - 20
+        TexteFontMethode.Dispose()
+        TitreFont.Dispose()
+        TexteFont.Dispose()
+        BrushBlack.Dispose()
+        PenBlack.Dispose()
     End Sub
 
 #End Region
@@ -284,6 +289,8 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             'BorderColor
             AffichageCarte.DrawRectangle(PenW, New Rectangle(xEcranCentroide, yEcranCentroide, 2, 2))
         Next
+        BrushW.Dispose()
+        PenW.Dispose()
 
     End Sub
 
