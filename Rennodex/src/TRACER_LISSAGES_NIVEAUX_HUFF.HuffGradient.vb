@@ -294,6 +294,8 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 Next
 
                 '----resultat a cellule courante
+                ' A cell centred exactly on a circle belongs wholly to that circle.
+                If Double.IsNaN(xgradentCel) Then xgradentCel = 1
                 MaillageValeur(zell) = xgradentCel
 
             End With
