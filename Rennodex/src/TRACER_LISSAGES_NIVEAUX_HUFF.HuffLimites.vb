@@ -40,7 +40,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Next Xcercle
         ' Limites du calcul
         Dim XminEcran As Double, XmaxEcran As Double, YmaxEcran As Double, YminEcran As Double
-        XminEcran = XminEcranTousCalques : XmaxEcran = XmaxEcranTousCalques : YminEcran = XminEcranTousCalques : YmaxEcran = YmaxEcranTousCalques
+        XminEcran = XminEcranTousCalques : XmaxEcran = XmaxEcranTousCalques : YminEcran = YminEcranTousCalques : YmaxEcran = YmaxEcranTousCalques
         ' Coefficient d'exposant
         Dim Exposant As Double
         ' Val gives 0 for empty or non-numeric text, and that becomes the default exponent 2.
@@ -86,7 +86,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 ' Raising each value to 1/Exposant turns equal attraction V/d^n into equal
                 ' V^(1/n)/d, so the boundary between two circles is where their distance ratio
                 ' equals the ratio of these adjusted values. Every later formula relies on this.
-                CercleValeur(NumCercleId) = CercleValeur(NumCercleId) ^ Cval
+                CercleValeur(NumCercleId) = Math.Sign(CercleValeur(NumCercleId)) * Math.Abs(CercleValeur(NumCercleId)) ^ Cval
             Next NumCercleId
         End If
         '
@@ -508,6 +508,7 @@ L25:                    ' On part du centre
                     CPointAAx = PointABx : CPointAAy = PointABy
             End Select
         Next NumLimite
+        Crayon.Dispose()
     End Sub
 
 End Module
