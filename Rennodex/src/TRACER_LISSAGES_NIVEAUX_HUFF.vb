@@ -217,17 +217,17 @@ C8e_debut:
                             'patch 20210815
                             CptNbCercles = CptNbCercles - 1
                         Else
-                            ' The duplicate key joins the identifier and the AI X coordinate. When
+                            ' The duplicate key joins the identifier and the AI X and Y coordinates. When
                             ' an entry matches an earlier one, the counter goes back by one, so
                             ' the next kept unit overwrites that slot.
                             Dim i1 As String = CarteEnCercles(CptNbCercles).IdenCercle
                             Dim i2 As String = CarteEnCercles(CptNbCercles).CoordCercleAI.X
-                            Dim i3 As String = CarteEnCercles(CptNbCercles).CoordCercleAI.X
+                            Dim i3 As String = CarteEnCercles(CptNbCercles).CoordCercleAI.Y
                             Dim i4 As String = i1 & i2 & i3 'on met dans la moulinette
                             For kTemp2 As Long = 1 To CptNbCercles - 1
                                 Dim j1 As String = CarteEnCercles(kTemp2).IdenCercle
                                 Dim j2 As String = CarteEnCercles(kTemp2).CoordCercleAI.X
-                                Dim j3 As String = CarteEnCercles(kTemp2).CoordCercleAI.X
+                                Dim j3 As String = CarteEnCercles(kTemp2).CoordCercleAI.Y
                                 Dim j4 As String = j1 & j2 & j3
                                 If i4 = j4 Then
                                     CptNbCercles = CptNbCercles - 1
@@ -459,14 +459,16 @@ C8e_debut:
 
         Dim MonBornage As Collection = Nothing
 
-        ' Any failure here leaves MonBornage as Nothing. The sub then exits, and Born and
-        ' ListArrayX/Y keep the values of the earlier run.
+        ' Any failure here leaves MonBornage as Nothing. The sub then empties ListArrayX/Y and
+        ' exits, so no contour points of the earlier run are drawn.
         Try
             MonBornage = TriangleMesh1.InterpolateCurveLevel(Pas, savvar1, 1, Terrain14.TriangleMesh.clCurveMode.swConvex)
         Catch
         End Try
 
         If IsNothing(MonBornage) = True Then
+            ListArrayX.Clear()
+            ListArrayY.Clear()
             Exit Sub
         End If
 
