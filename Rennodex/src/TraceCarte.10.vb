@@ -181,7 +181,10 @@ Partial Module TraceCarte
         ' ------------------
         LibererFichierMetafile(MetaFichier)
 
-1:  End Sub
+1:      Bp.Dispose()
+        Stylo1.Dispose() : Stylo2.Dispose()
+        Sty.Dispose() : Sty2.Dispose()
+    End Sub
 
     '*************************************************************
     Sub C5b_CerclesColoresAffecterCouleursNominale()
