@@ -261,6 +261,13 @@ Partial Module TRACER_CARTES_ECRAN
         LibererFichierMetafile(MetaFichier)
         System.Windows.Forms.Application.DoEvents()
 
+        NuagesBrushCentral.Dispose()
+        Surface1Brush.Dispose()
+        Surface2Brush.Dispose()
+        Surface3Brush.Dispose()
+        BorduresNuagesPen.Dispose()
+        FONDNuagesBrush.Dispose()
+
     End Sub
 
 #End Region
@@ -501,6 +508,13 @@ Partial Module TRACER_CARTES_ECRAN
             LegendeY = LegendeY + DecalageY1
 
         Next
+
+        police.Dispose()
+        police2.Dispose()
+        NoirBrush.Dispose()
+        Rectangle1Brush.Dispose()
+        Rectangle2Brush.Dispose()
+        BorduresPen.Dispose()
     End Sub
 
 #End Region

@@ -137,12 +137,6 @@ Partial Module TraceCarte
                     ' are negative, and count 0 in slot 0, so it is never treated as ungenerated.
                     If m <= 0 Then
 
-                        'Dessiner les contours du polygone s'ils sont cochés
-                        If Fform1.CheckBox3.Checked = True Then
-                            AffichageCarte.DrawPolygon(StyloContours, .CoordChoroEcran)
-                            .CouleurChoroContourPost = CodeContoursCouj1
-                        End If
-
                         NumPointNuage = 0
                         'Remplir la surface du polygone selon le type d'effectif
                         Select Case Negatif_PositifNuages
@@ -152,6 +146,12 @@ Partial Module TraceCarte
                             Case Else
                                 .CouleurChoroSurfacePost = CodeCouj1
                         End Select
+
+                        'Dessiner les contours du polygone s'ils sont cochés
+                        If Fform1.CheckBox3.Checked = True Then
+                            AffichageCarte.DrawPolygon(StyloContours, .CoordChoroEcran)
+                            .CouleurChoroContourPost = CodeContoursCouj1
+                        End If
 
                         .NumPointsNuages = NumPointNuage
                         .CoordNuagesEcran(0).X = NumPointNuage
@@ -383,6 +383,13 @@ PasTraiter:
         TransfererGraphicsVersPictureBox(CarteBitmap)
 
         LibererFichierMetafile(MetaFichier)
+
+        PinceauNuages.Dispose()
+        PinceauChoroRemplissage.Dispose()
+        PinceauBlanc200.Dispose()
+        PinceauBlanc300.Dispose()
+        StyloContours.Dispose()
+        PinceauFondPasChoroplethe.Dispose()
 
     End Sub
 
@@ -738,6 +745,13 @@ PasTraiter:
             YTexte += EspacementParagr2
 Suivant:
         Next
+
+        PoliceTitre.Dispose()
+        PoliceCarto.Dispose()
+        PinceauTitre.Dispose()
+        PinceauPositif.Dispose()
+        PinceauNegatif.Dispose()
+        StyloCadre.Dispose()
 
     End Sub
 
