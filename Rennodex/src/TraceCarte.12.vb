@@ -161,6 +161,7 @@ Partial Module TraceCarte
                     .CouleurChoroSurfacePost = PostscriptPinceauSurface
                     AffichageCarte.FillPolygon(PinceauSurface, .CoordChoroEcran)
                 Else
+                    NumPointsTraces = 0
                     If .NumCoordAI >= 3 Then
 
                         ' Fill comes before the outline so the outline stays on top. Areas with
@@ -293,7 +294,8 @@ Partial Module TraceCarte
                                         rec.Width = CInt(diam)
                                         rec.Height = CInt(diam)
 
-                                        If CarteBitmap.GetPixel(p.X, p.Y) = CouleurPixel Then
+                                        CouleurPixel = Pinceau.Color
+                                        If CarteBitmap.GetPixel(p.X, p.Y).ToArgb() = CouleurPixel.ToArgb() Then
                                             CompteurTropDePoint += 1
                                             If CompteurTropDePoint > 5 Then
                                                 AffichageCarte.FillRectangle(Pinceau, rec)
@@ -306,7 +308,6 @@ Partial Module TraceCarte
 
                                                 CompteurTropDePoint = 0
                                                 CompteurBoucle = 0
-                                                Exit For
                                             Else
                                                 'ca passe pas
                                                 i = i - 1
@@ -383,6 +384,14 @@ Partial Module TraceCarte
         TransfererGraphicsVersPictureBox(CarteBitmap)
 
         LibererFichierMetafile(MetaFichier)
+
+        Pinceau.Dispose()
+        PinceauNoir.Dispose()
+        PinceauBleu.Dispose()
+        PinceauRouge.Dispose()
+        PinceauBlanc.Dispose()
+        PinceauContour.Dispose()
+        PinceauSurface.Dispose()
 
         Exit Sub
 
