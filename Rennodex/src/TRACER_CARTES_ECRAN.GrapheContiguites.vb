@@ -186,7 +186,7 @@ Partial Module TRACER_CARTES_ECRAN
                                     ' A key already present in LigneTexte is not counted again.
                                     ' NumVisuCoadjacence therefore counts distinct links, not
                                     ' drawn lines.
-                                    If InStr(LigneTexte, CoadjacenceTemp) = 0 Then
+                                    If InStr(1, "#" & LigneTexte, "#" & CoadjacenceTemp & "#") = 0 Then
                                         NumVisuCoadjacence += 1
                                         LigneTexte = LigneTexte & CoadjacenceTemp & "#"
                                     End If
@@ -216,7 +216,7 @@ Partial Module TRACER_CARTES_ECRAN
 
                                     'Est-elle déjà répertoriée ?
                                     'On cherche si la chaine CoadjacenceTemp existe déjà dans LigneTexte
-                                    If InStr(LigneTexte, CoadjacenceTemp) = 0 Then
+                                    If InStr(1, "#" & LigneTexte, "#" & CoadjacenceTemp & "#") = 0 Then
 
                                         NumVisuCoadjacence += 1
                                         LigneTexte = LigneTexte & CoadjacenceTemp & "#"
@@ -344,9 +344,9 @@ Partial Module TRACER_CARTES_ECRAN
         'Rechercher si une carte possède déjà ce nom
         CoadjacenceTrouvee = False
         For i = 1 To nCartesCoadjacencesChoro
-            ' Any stored record that contains Nom1 counts as a match, so an existing record is
+            ' Any stored record that begins with Nom1 counts as a match, so an existing record is
             ' never overwritten.
-            If (InStr(1, CoadjacencesChoro(i), Nom1)) > 0 Then
+            If (InStr(1, CoadjacencesChoro(i), Nom1)) = 1 Then
                 CoadjacenceTrouvee = True
             End If
         Next i
@@ -358,6 +358,8 @@ Partial Module TRACER_CARTES_ECRAN
             'ajoute le nom de la carte, le nombre de ligne puis la liste des contiguités
             CoadjacencesChoro(nCartesCoadjacencesChoro) = Nom1 & Str(NumVisuCoadjacence) & "#" & LigneTexte
         End If
+
+        PenLigne.Dispose()
 
     End Sub
 

@@ -117,7 +117,7 @@ Partial Module TraceCarte
                             Else
                                 BufferLien = CodeVormois & "§" & CodeIden1 & "§" & Str(ComparClasse)
                             End If
-                            If InStr(1, BufferCoadCarto, BufferLien) = 0 Then
+                            If InStr(1, "#" & BufferCoadCarto, "#" & BufferLien & "#") = 0 Then
                                 nVois = nVois + 1
                                 BufferCoadCarto = BufferCoadCarto & BufferLien & "#"
                             End If
@@ -136,7 +136,7 @@ Partial Module TraceCarte
                                 Else
                                     BufferLien = CodeVormois & "§" & CodeIden1 & "§" & "1"
                                 End If
-                                If InStr(1, BufferCoadCarto, BufferLien) = 0 Then
+                                If InStr(1, "#" & BufferCoadCarto, "#" & BufferLien & "#") = 0 Then
                                     nVois = nVois + 1
                                     BufferCoadCarto = BufferCoadCarto & BufferLien & "#"
                                 End If
@@ -190,10 +190,10 @@ Partial Module TraceCarte
         Dim TestExistenceBouclage As Boolean
         TestExistenceBouclage = False
         ' The title (layer name plus method tag, ending in "&") is the key. If any stored
-        ' record already contains it, nothing is added, so redrawing the same map does not
+        ' record already begins with it, nothing is added, so redrawing the same map does not
         ' store it twice.
         For i = 1 To nCartesCoadjacencesChoro
-            If InStr(1, CoadjacencesChoro(i), fnTypeNomTitre) > 0 Then
+            If InStr(1, CoadjacencesChoro(i), fnTypeNomTitre) = 1 Then
                 TestExistenceBouclage = True
             End If
         Next
@@ -206,6 +206,10 @@ Partial Module TraceCarte
             ' "Communes [Q6]& 2#A§B§ 0#A§C§ 1#".
             CoadjacencesChoro(nCartesCoadjacencesChoro) = fnTypeNomTitre & Str(nVois) & "#" & BufferCoadCarto
         End If
+
+        fgStylo.Dispose()
+        fgStyloPoint.Dispose()
+        fgPincteauBlanc.Dispose()
 
     End Sub
 

@@ -903,6 +903,33 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub GrapheDeContiguite_UnLienContenuDansUnAutreEstAussiCompte()
+        ' A row of three squares 21 | 3 | 1 of one type: the link 1-3 ends as the link 21-3 does.
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(bande.S) Ln"}
+        Dim Stat As New List(Of String) From {"Iden" & vbTab & "POP_Q_" & vbTab & "TYPE_N_"}
+        Dim Villes As New List(Of String) From {"%AI5_BeginLayer", "(centres.P) Ln"}
+        Dim Idens = {"21", "3", "1"}
+        For k = 0 To 2
+            Ai.AddRange(Carre(1000 + 100 * k, 1000, 100))
+            Ai.Add($"/AdobeNoteAttribute ({Idens(k)}) XT")
+            Villes.AddRange({$"{1050 + 100 * k} 1050 m", $"/AdobeNoteAttribute ({Idens(k)}) XT"})
+            Stat.Add(Idens(k) & vbTab & "100" & vbTab & "rural")
+        Next
+        Ai.Add("%AI5_EndLayer--")
+        Ai.AddRange(Villes)
+        Ai.Add("%AI5_EndLayer--")
+        OuvrirFondEtTableau(Ai, Stat)
+        Fform1.CheckBox26.Checked = True      ' graph: links between units of the same type
+
+        Tracer("Choro_VariableNominale", "TYPE", "")
+        Fform1.CheckBox26.Checked = False
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Liens = CoadjacencesChoro(nCartesCoadjacencesChoro)
+        Assert.EndsWith("& 2#21§3§ 0#1§3§ 0#", Liens)
+    End Sub
+
+    <Fact>
     Public Sub Autocorrelation_TableauDesOrdresDeVoisinageDansLaLegende()
         OuvrirGrille3x3()
         Fform1.CheckBox19.Checked = True      ' autocorrelation table in the legend
