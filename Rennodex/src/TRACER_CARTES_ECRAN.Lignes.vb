@@ -631,6 +631,10 @@ Partial Module TRACER_CARTES_ECRAN
 
         'affichage de la légende des lignes
         C15e_LignesLegende(NumLigneLegende, NumColonneLegende, TypeAffichage)
+        StyloLigne.Dispose()
+        StyloNegatif.Dispose()
+        StyloPositif.Dispose()
+        PenEnCours.Dispose()
 
         'renvoi vers la pictureBox dans FORM1
         'de l'écran final

@@ -126,6 +126,8 @@ PasDeTrace:
 
         LastY = LastY + 20
         C15e_LignesLegende(LastX, LastY, TypeAffichage)
+        penMince.Dispose()
+        penMinceAI.Dispose()
 
         'Libére la mémoire Graphics
         TransfererGraphicsVersPictureBox(CarteBitmap)
@@ -314,6 +316,7 @@ PasDeTrace:
 
                 EpaisseurLigneCourante = .EpaisseurLigneEcran
                 If EpaisseurLigneCourante < 0 Then .EpaisseurLigneEcran = 0
+                If EpaisseurLigneCourante < 0 Then EpaisseurLigneCourante = 0
             End With
 
             ControlCourant = Fform1.Panel7.Controls(Numero_carre)
@@ -390,6 +393,11 @@ PasDeTrace:
                                       XDep + 60 + 5, YDep - 4)
             YDep = YDep + 10
         End If
+
+        FontTitre.Dispose()
+        FontTxt.Dispose()
+        BrushTxt.Dispose()
+        PenTrait.Dispose()
 
         Fform1.Panel7.Show()
     End Sub
