@@ -193,8 +193,8 @@ Partial Module TRACER_CARTES_ECRAN
         Next
 
         ' Since the keys are sorted, each strict increase marks a new distinct value. For example,
-        ' 2, 2, 5, 7, 7 gives Compteur = 3.
-        Dim ValeurMaxCourante As Double = Valeurs_a_trier(1)
+        ' 2, 2, 5, 7, 7 gives Compteur = 3. With no matched unit, unused slot 0 is read.
+        Dim ValeurMaxCourante As Double = Valeurs_a_trier(Math.Min(1, nUnite))
         Dim Compteur As Long = 1
         For iboucle As Long = 1 To nUnite
             If ValeurMaxCourante < Valeurs_a_trier(iboucle) Then
@@ -242,6 +242,7 @@ Partial Module TRACER_CARTES_ECRAN
         ' initialisation des checkboxes
         Dim ControlesPanel7 As Object = Fform1.Panel7.Controls
         For Each a As Object In ControlesPanel7
+            a.visible = True
             If a.GetType.Name = "CheckBox" Then a.checkstate = CheckState.Checked
         Next
         ' For Each walks the collection in order, so counting down from count - 1 gives each

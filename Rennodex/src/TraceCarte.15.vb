@@ -212,9 +212,9 @@ Partial Module TraceCarte
         Next
 
         ' Counts the distinct keys in the sorted list by counting each strict rise. For sorted
-        ' totals 2, 2, 5, 8, 8 this gives k = 3. Index 1 must exist, so at least one matched unit
-        ' is required.
-        ValeurMaximorum = ValeurStatCerclesTotal(1)
+        ' totals 2, 2, 5, 8, 8 this gives k = 3. With no matched unit, unused slot 0 is read and
+        ' k stays 1.
+        ValeurMaximorum = ValeurStatCerclesTotal(Min(1, CompteurCerclesMultiples))
         k = 1
         For kUnite = 1 To CompteurCerclesMultiples
             If ValeurMaximorum < ValeurStatCerclesTotal(kUnite) Then
@@ -271,8 +271,9 @@ Partial Module TraceCarte
         ' restored at the end. An exception in between leaves it as "Rien".
         TypeCarteEnCours = "Rien"
         CoucouControls = Fform1.Panel7.Controls
-        ' Every check box is ticked first; empty classes are unticked below.
+        ' Every control is shown and every check box is ticked first; empty classes are hidden and unticked below.
         For Each CoucouControl In CoucouControls
+            CoucouControl.visible = True
             If CoucouControl.GetType.Name = "CheckBox" Then
                 CoucouControl.checkstate = System.Windows.Forms.CheckState.Checked
             End If
