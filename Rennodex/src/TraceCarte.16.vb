@@ -515,6 +515,9 @@ Partial Module TraceCarte
             CInt(dimLeg))) 'contour en noir
             Y = CInt(Y + hauteur2P)
         Next
+        Fnt.Dispose()
+        FntLegende.Dispose()
+        PenTraitLegendeCarte.Dispose()
 
 
     End Sub
