@@ -263,6 +263,10 @@ Partial Module TraceCarte
 			PosY = PosY + h2
 		Next
 
+		myFont.Dispose()
+		myFontStat.Dispose()
+		myPen.Dispose()
+
 	End Sub
 	''' <summary>
 	''' Shows the identifier, name and values of the circle whose centre lies within 3 pixels of the
