@@ -85,9 +85,13 @@ Partial Module TRACER_CARTES_ECRAN
                 ic = Val(NomFichier2Lettres)
             End If
 
+            Dim AncienneImage As Image = Dialog1.PictureBox1.Image
             Dialog1.PictureBox1.Image = Nothing
+            If AncienneImage IsNot Nothing Then AncienneImage.Dispose()
             Dialog1.PictureBox1.Image = Image.FromFile(NomFichierCahier)
+            AncienneImage = Dialog1.PictureBox2.Image
             Dialog1.PictureBox2.Image = Nothing
+            If AncienneImage IsNot Nothing Then AncienneImage.Dispose()
             Dialog1.PictureBox2.Image = Image.FromFile(NomFichierCahier)
             Dialog1.PictureBox1.Height = Dialog1.PictureBox1.Image.Height - 51
             Dialog1.PictureBox2.Height = Dialog1.PictureBox1.Image.Height - 51
@@ -277,6 +281,7 @@ nouvelleouverture:
 
         ' An empty sheet choice resets the option and leaves.
         If NomFeuille = "" Then
+            ClasseBaseDeDonnees.Close()
             Fform1.RadioButton68.PerformClick()
             Exit Sub
         Else
@@ -294,6 +299,7 @@ nouvelleouverture:
             Texte = RechercheResource("T1100") + vbCrLf + vbCrLf +
                     RechercheResource("T1101")
             MsgBox(Texte, MsgBoxStyle.Critical, "Rennodex")
+            ClasseBaseDeDonnees.Close()
             DS.Dispose()
             Exit Sub
         End Try
@@ -345,17 +351,23 @@ nouvelleouverture:
                 Else
                     ' Headers are compared in upper case after the cleanup above, so "r", "Red"
                     ' and "ROUGE" all count as red. The colour is stored once three colour columns
-                    ' have been seen, and any later columns in the row are ignored.
+                    ' holding a number have been seen, and any later columns in the row are ignored.
                     Select Case UCase(nomcolonne(NumColonne))
                         Case "ROUGE", "RED", "R"
-                            Rouge = Cellules(NumColonne)
-                            NbRGB = NbRGB + 1
+                            If IsNumeric(Cellules(NumColonne)) Then
+                                Rouge = Cellules(NumColonne)
+                                NbRGB = NbRGB + 1
+                            End If
                         Case "VERT", "GREEN", "G", "V"
-                            Vert = Cellules(NumColonne)
-                            NbRGB = NbRGB + 1
+                            If IsNumeric(Cellules(NumColonne)) Then
+                                Vert = Cellules(NumColonne)
+                                NbRGB = NbRGB + 1
+                            End If
                         Case "BLEU", "BLUE", "B"
-                            Bleu = Cellules(NumColonne)
-                            NbRGB = NbRGB + 1
+                            If IsNumeric(Cellules(NumColonne)) Then
+                                Bleu = Cellules(NumColonne)
+                                NbRGB = NbRGB + 1
+                            End If
                     End Select
                     If NbRGB = 3 Then
                         ' Color.FromArgb throws if a component falls outside 0 to 255.

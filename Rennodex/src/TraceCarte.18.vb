@@ -50,8 +50,12 @@ Partial Module TraceCarte
             Else
                 LigneEnCours = 1
             End If
+            Dim ancienneImage1 As System.Drawing.Image = Dialog1.PictureBox1.Image
+            Dim ancienneImage2 As System.Drawing.Image = Dialog1.PictureBox2.Image
             Dialog1.PictureBox1.Image = Nothing
             Dialog1.PictureBox2.Image = Nothing
+            If ancienneImage1 IsNot Nothing Then ancienneImage1.Dispose()
+            If ancienneImage2 IsNot Nothing AndAlso ancienneImage2 IsNot ancienneImage1 Then ancienneImage2.Dispose()
 
             ' Each box gets its own Image loaded from the file.
             Dialog1.PictureBox1.Image = System.Drawing.Image.FromFile(cheminCAH)
@@ -220,6 +224,7 @@ Partial Module TraceCarte
         SelectionFeuilleCouleursDiscretes = False
         ' No sheet chosen is handled like a cancelled file dialog.
         If nom4 = "" Then
+            dbConn.Close()
             Fform1.RadioButton68.PerformClick()
             Exit Sub
         End If
@@ -279,14 +284,20 @@ Partial Module TraceCarte
                         ' any order; once all three are found the rest of the row is not read.
                         Select Case UCase$(titres(nbcoulcom))
                             Case "ROUGE", "RED", "R"
-                                ok = ok + 1
-                                rouge = vals(nbcoulcom)
+                                If IsNumeric(vals(nbcoulcom)) Then
+                                    ok = ok + 1
+                                    rouge = vals(nbcoulcom)
+                                End If
                             Case "VERT", "GREEN", "G", "V"
-                                vert = vals(nbcoulcom)
-                                ok = ok + 1
+                                If IsNumeric(vals(nbcoulcom)) Then
+                                    vert = vals(nbcoulcom)
+                                    ok = ok + 1
+                                End If
                             Case "BLEU", "BLUE", "B"
-                                bleu = vals(nbcoulcom)
-                                ok = ok + 1
+                                If IsNumeric(vals(nbcoulcom)) Then
+                                    bleu = vals(nbcoulcom)
+                                    ok = ok + 1
+                                End If
                         End Select
                 End Select
                 If ok = 3 Then

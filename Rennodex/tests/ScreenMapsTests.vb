@@ -1062,6 +1062,47 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub CouleursDesModalites_UneCaseVideNArretePasLaLecture()
+        OuvrirGrille3x3()
+        Dim Classeur As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim Feuille = Classeur.CreateSheet("Couleurs")
+        Dim Titres = Feuille.CreateRow(0)
+        For c = 0 To 3 : Titres.CreateCell(c).SetCellValue({"TYPE", "ROUGE", "VERT", "BLEU"}(c)) : Next
+        Dim Rural = Feuille.CreateRow(1), Urbain = Feuille.CreateRow(2)
+        Rural.CreateCell(0).SetCellValue("rural")
+        Rural.CreateCell(1).SetCellValue(0.0)   ' no green, no blue
+        Urbain.CreateCell(0).SetCellValue("urbain")
+        For c = 1 To 3 : Urbain.CreateCell(c).SetCellValue({0, 128.0, 0, 128}(c)) : Next
+        Dim Chemin = Path.Combine(Dossier, "couleurs.xls")
+        Using Flux As New FileStream(Chemin, FileMode.Create)
+            Classeur.Write(Flux)
+        End Using
+        Tracer("Choro_VariableNominale", "TYPE", "")
+        Dim Reponse As New Timer With {.Interval = 100}
+        AddHandler Reponse.Tick, Sub()
+                                     For Each Dialogue In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.AcceptButton IsNot Nothing).ToList()
+                                         Reponse.Stop()
+                                         Dim Champs = New Stack(Of Control)(Dialogue.Controls.Cast(Of Control))
+                                         Do While Champs.Count > 0
+                                             Dim c = Champs.Pop()
+                                             If c.GetType() Is GetType(ComboBox) AndAlso c.Text = "" Then c.Text = Chemin
+                                             For Each e As Control In c.Controls : Champs.Push(e) : Next
+                                         Loop
+                                         Dialogue.AcceptButton.PerformClick()
+                                     Next
+                                 End Sub
+        Reponse.Start()
+
+        Fform1.RadioButton67.PerformClick()
+        Reponse.Stop()
+        Fform1.RadioButton68.PerformClick()
+
+        ' The row with empty cells gets no colour; the next row is still read.
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(Color.FromArgb(128, 0, 128).ToArgb(), TabloCouleursDiscretes(2).RGBCouleurDiscrete.ToArgb())
+    End Sub
+
+    <Fact>
     Public Sub GammeDeCouleurs_CliqueeSurUnAutreOnglet_RedessineLaCarte()
         OuvrirGrille3x3()
         Fform1.RadioButton35.Checked = True   ' range 1
