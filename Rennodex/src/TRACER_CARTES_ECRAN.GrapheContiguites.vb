@@ -422,6 +422,9 @@ Partial Module TRACER_CARTES_ECRAN
 
         End With
 
+        FontExemple.Dispose()
+        BrushTexte.Dispose()
+
     End Sub
 
     ''' <summary>

@@ -80,6 +80,8 @@ Partial Module TraceCarte
             fgY = fgY - hFontSize
             AffichageCarte.DrawString(MonTEXTE, hFont, hBrush, fgX, fgY)
         End If
+        hFont.Dispose()
+        hBrush.Dispose()
     End Sub
 
     Public Sub LibererFichierMetafile(MetaFichier As Metafile)
@@ -224,13 +226,13 @@ Partial Module TraceCarte
             tableauAbs(iStep) = CarteEnLignes(iStep).ValeurStatLigneAbs
         Next
         'on trie par rapport aux valeurs absolues
-        Array.Sort(tableauAbs, CarteEnLignes)
+        Array.Sort(tableauAbs, CarteEnLignes, 1, CInt(Effectif))
 
         '1. est ce que l'utilisateur a modifié le ratio?
         If Fform1.NumericUpDown3.Value <> 1 Then EpaisseurLigneEnCours = Convert.ToInt64(Fform1.NumericUpDown3.Value)
 
         'Valeurs MIN et MAX
-        If tableauAbs(1) = tableauAbs(Effectif) Then
+        If Effectif <= 1 OrElse tableauAbs(1) = tableauAbs(Effectif) Then
             ' ratio = 1
             Fform1.NumericUpDown3.Value = 1
             YaEpaisseurLigneConstante = True
@@ -326,27 +328,27 @@ Partial Module TraceCarte
                             oControl.value = CheckValeursCerclesLegende(NumTextBox, ComparerCartes)
                         End If
                     Case 13
-                        oControl.value = fnMax - 1
+                        oControl.value = Max(1L, CLng(fnMax) - 1)
                         If CheckValeursCerclesLegende(NumTextBox, ComparerCartes) <> -1 Then
                             oControl.value = CheckValeursCerclesLegende(NumTextBox, ComparerCartes)
                         End If
                     Case 10
-                        oControl.value = Int(fnMax * 0.8)
+                        oControl.value = Max(1L, CLng(Int(fnMax * 0.8)))
                         If CheckValeursCerclesLegende(NumTextBox, ComparerCartes) <> -1 Then
                             oControl.value = CheckValeursCerclesLegende(NumTextBox, ComparerCartes)
                         End If
                     Case 7
-                        oControl.value = Int(fnMax * 0.7)
+                        oControl.value = Max(1L, CLng(Int(fnMax * 0.7)))
                         If CheckValeursCerclesLegende(NumTextBox, ComparerCartes) <> -1 Then
                             oControl.value = CheckValeursCerclesLegende(NumTextBox, ComparerCartes)
                         End If
                     Case 4
-                        oControl.value = Int(fnMax * 0.5)
+                        oControl.value = Max(1L, CLng(Int(fnMax * 0.5)))
                         If CheckValeursCerclesLegende(NumTextBox, ComparerCartes) <> -1 Then
                             oControl.value = CheckValeursCerclesLegende(NumTextBox, ComparerCartes)
                         End If
                     Case 1
-                        oControl.value = fnoLigne
+                        oControl.value = Max(1L, fnoLigne)
                         If CheckValeursCerclesLegende(NumTextBox, ComparerCartes) <> -1 Then
                             oControl.value = CheckValeursCerclesLegende(NumTextBox, ComparerCartes)
                         End If
@@ -398,7 +400,7 @@ Partial Module TraceCarte
             ' For example, a thickness of 10 and a maximum of 200 give a ratio of 0.05, so a
             ' value of 50 is drawn 2.5 px wide.
             Ratio_ValeursStat_Epaisseur = EpaisseurMaxArray / (MaxValeur)
-        Else
+        ElseIf MaxValeur < 0 Then
             Ratio_ValeursStat_Epaisseur = 1 / (MaxValeur)
         End If
 
