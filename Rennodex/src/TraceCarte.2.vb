@@ -194,6 +194,8 @@ Suite:
                 End With
             Next
         Next
+        CoulPoly.Dispose()
+        BrushHab.Dispose()
     End Sub
 
     Sub EffacerEcran()
@@ -293,6 +295,7 @@ Suite:
             Posx = PoscarreX + PosXColor * 1.5
             Posy = NumPinceau + PosYLegendeEnCours * 0.7
 
+            BrushCoul.Dispose()
             BrushCoul = New Drawing.SolidBrush(Drawing.Color.Black)
 
             ValLegendeEnCours = ""
@@ -328,6 +331,7 @@ Suite:
             Posy = NumPinceau - PosYLegendeEnCours * 0.2
 
             Posx = PoscarreX + PosXColor * 1.2
+            BrushCoul.Dispose()
             BrushCoul = New Drawing.SolidBrush(Drawing.Color.Black)
             PosDensite = InStr(1, UCase(LireDonnees.Fform1.ListBox1.SelectedItem), "DENSI")
             If PosDensite = 0 Then
@@ -354,6 +358,7 @@ Suite:
             Posy = NumPinceau - PosYLegendeEnCours * 0.8
 
             Posx = PoscarreX + PosXColor * 1.2
+            BrushCoul.Dispose()
             BrushCoul = New Drawing.SolidBrush(Drawing.Color.Black)
             _initialisations.AffichageCarte.DrawString(_initialisations.RechercheResource("R221"), FontLegendePetit, BrushCoul, Posx, Posy)
         End If
@@ -413,7 +418,7 @@ Suite:
                         If lb < 10 Then ValAutocorLigneEnCours = "   " & ValAutocorLigneEnCours Else ValAutocorLigneEnCours = " " & ValAutocorLigneEnCours
                         Dim ValAutocorrelationLagEnCours As Double = _initialisations.AutoCorrMoran(lb)
                         ' -1.0E+99 and NaN mark a lag with no value and are printed as "xxxx".
-                        If ValAutocorrelationLagEnCours <> -1.0E+99 And ValAutocorrelationLagEnCours.ToString <> "NaN" Then
+                        If ValAutocorrelationLagEnCours <> -1.0E+99 And Not Double.IsNaN(ValAutocorrelationLagEnCours) Then
                             ValEcartTypeEnCours = Format(ValAutocorrelationLagEnCours, "##0.00")
                             ' Both decimal separators are tested because Format follows the
                             ' current culture.
@@ -431,7 +436,7 @@ Suite:
                         End If
 
                         Dim AutocorrelationLagGearyEnCours As Double = _initialisations.AutoCorrGeary(lb)
-                        If AutocorrelationLagGearyEnCours <> -1.0E+99 And AutocorrelationLagGearyEnCours.ToString <> "NaN" Then
+                        If AutocorrelationLagGearyEnCours <> -1.0E+99 And Not Double.IsNaN(AutocorrelationLagGearyEnCours) Then
                             ValEcartTypeEnCours2 = Format(AutocorrelationLagGearyEnCours, "##0.00")
                             ValEcartTypeEnCours2 = ValEcartTypeEnCours2 & " "
                         Else
@@ -452,6 +457,10 @@ Suite:
                 End If
             End If
         End If
+        BrushCoul.Dispose()
+        CoulCarre.Dispose()
+        FontLegendeGrand.Dispose()
+        FontLegendePetit.Dispose()
         ' Records where the legend ended on screen, 10 pixels above the last line drawn.
         _initialisations.LegendeLastXEcran = CInt(PoscarreX)
         _initialisations.LegendeLastYEcran = Posy - 10
@@ -485,6 +494,7 @@ Suite:
             _initialisations.AffichageCarte.DrawRectangle(CoulCarre, New Rectangle(0, 0, Posx, Posy))
             IdentiteEcrireTexte()
         End If
+        CoulCarre.Dispose()
 
     End Sub
 
