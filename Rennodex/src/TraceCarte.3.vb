@@ -209,8 +209,9 @@ suivant:
                                         If kpos = 0 Then kpos = InStr(1, UCase(NomVarStat(NumVarSelectCouleur)), "DICHT")
                                         If kpos > 0 Then
                                             Try
-                                                ' Here the exponential is applied to the value
-                                                ' already rounded to two decimals.
+                                                ' Here the exponential is applied to the
+                                                ' unrounded value.
+                                                arrondi = Val(.ValeurStatCercleSignee)
                                                 arrondi = Math.Exp(arrondi)
                                                 arrondi = Math.Round(arrondi, 2)
                                             Catch ex As Exception
