@@ -55,10 +55,11 @@ Partial Module TRACER_CARTES_ECRAN
                 End With
             Next
         End With
-        If NumCercle = 0 OrElse nZero = CalqueCercles.NumUnitesCalqueAI Then Exit Sub ' C'est-à-dire exit si carte vide 10/02/2021
-        ' Index 0 is never filled, so arrays here are 1-based.
+        ' Index 0 is never filled, so arrays here are 1-based. Trimmed before an all-zero exit too,
+        ' so no slot left by a missing value follows.
+        If NumCercle > 0 Then ReDim Preserve CarteEnCercles(NumCercle)
+        If NumCercle = 0 OrElse nZero = NumCercle Then Exit Sub ' C'est-à-dire exit si carte vide 10/02/2021
         Dim TrieCercles(NumCercle) As Double
-        ReDim Preserve CarteEnCercles(NumCercle)
         For NumCercle1 As Long = 1 To NumCercle
             TrieCercles(NumCercle1) = CarteEnCercles(NumCercle1).ValeurStatCercleSignee
         Next

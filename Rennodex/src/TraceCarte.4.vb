@@ -94,8 +94,8 @@ Partial Module TraceCarte
         Next
 
         ' Nothing below runs, and the legend and map type keep their state, when no matched unit
-        ' has a value or when the zero count equals the number of units in the layer.
-        If CercleN <> 0 AndAlso CercleV <> CercleMax Then
+        ' has a value or when the zero count equals the number of units kept.
+        If CercleN <> 0 AndAlso CercleV <> CercleN Then
 
             Dim ValeurStatCercleTrieeSignee(CercleN) As Double
             ' Trims the list to the units kept. Index 0 stays unused.

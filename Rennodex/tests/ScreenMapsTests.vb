@@ -721,6 +721,20 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Cercles_DesValeursToutesNullesNeDonnentPasDeCercle()
+        ' A1 to A3 are 0 and A4 is missing: no circle has a size.
+        OuvrirFondEtTableau(New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(villes.P) Ln",
+                                                      "1250 1250 m", "/AdobeNoteAttribute (A1) XT", "1750 1250 m", "/AdobeNoteAttribute (A2) XT",
+                                                      "1250 1750 m", "/AdobeNoteAttribute (A3) XT", "1750 1750 m", "/AdobeNoteAttribute (A4) XT", "%AI5_EndLayer--"},
+                            {"Iden" & vbTab & "POP_Q_", "A1" & vbTab & "0", "A2" & vbTab & "0", "A3" & vbTab & "0", "A4" & vbTab & ""})
+
+        Tracer("Cercles", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.All(CarteEnCercles.Skip(1), Sub(c) Assert.Equal(0.0, c.RayonCercleEcran))
+    End Sub
+
+    <Fact>
     Public Sub GammeOlive_VaDuClairAuFonceEtSInverse()
         OuvrirFondEtStatistiques()
         Fform1.ListBox1.SelectedItem = "TAUX"
