@@ -210,6 +210,11 @@ Partial Module TRACER_CARTES_ECRAN
         CouleurContours = CouleurContoursGdiToAI(Pen1.Color)
         ReDim GammeDeCouleur(0, 0)
         Call SelectionnerGammeCouleur(GammeDeCouleur)
+        If PinceauxChoro IsNot Nothing Then
+            For Each AncienPinceau In PinceauxChoro
+                If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
+            Next
+        End If
         ReDim PinceauxChoro(Nclas)
         ReDim PinceauxChoroPost(Nclas)
         ' Class 0 takes row 0 of the colour range.
@@ -278,6 +283,7 @@ Partial Module TRACER_CARTES_ECRAN
                     End If
                 End With
             Next
+            Pen1.Dispose()
             Call C0_HabillageTracer(TypeAffichage)
             ' Returning here skips the legend, histogram, contiguities and discontinuities. It
             ' also skips the picture box transfer and the metafile release at the end.
@@ -294,6 +300,8 @@ Partial Module TRACER_CARTES_ECRAN
                         Fform1.ToolStripMenuItem12.Visible = True
                     End If
             End Select
+        Else
+            Pen1.Dispose()
         End If
         Select Case TypeCarteEnCours
             Case "Choro_VariableRapport", "Choro+Cercles"

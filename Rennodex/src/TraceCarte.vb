@@ -181,6 +181,11 @@ ByVal kNiveau As Long, ByRef YaErreur As Integer)
 
         Call SelectionnerGammeCouleur(kgamme)
 
+        If PinceauxChoro IsNot Nothing Then
+            For pp = 0 To UBound(PinceauxChoro)
+                If PinceauxChoro(pp) IsNot Nothing Then PinceauxChoro(pp).Dispose()
+            Next
+        End If
         ReDim PinceauxChoro(0 To Nclas)
 
         ReDim PinceauxChoroPost(0 To Nclas)
@@ -246,6 +251,7 @@ ByVal kNiveau As Long, ByRef YaErreur As Integer)
         Fform1.GroupBox2.Hide()
 
         Call C0_HabillageTracer(TypeAffichage)
+        PinceauContour.Dispose()
 
         ' When EMFsansLegende is True, the legend, the histogram, the transfer to the picture box
         ' and the metafile release are all skipped.
@@ -370,9 +376,9 @@ ByVal kNiveau As Long, ByRef YaErreur As Integer)
             FichierMetaFile = ""
         End If
 
-        ' Keeps the chosen name so the following call (the second pass of a multiple display)
+        ' For a multiple display, keeps the chosen name so the following call (the second pass)
         ' reuses it without asking. A cancelled dialog stores "".
-        FichierCarteMacro = FichierMetaFile
+        If YaAffichageMultiple Then FichierCarteMacro = FichierMetaFile
 
         If Fform1.CheckBox34.Checked Or Fform1.CheckBox27.Checked Then
             Call EnregistrerTabloNOMS(FichierMetaFile)
