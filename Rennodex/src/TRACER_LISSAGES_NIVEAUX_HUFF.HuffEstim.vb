@@ -172,8 +172,11 @@ FinTestTypeDonnees:
         ' After sorting, equal values sit next to each other, so one pass keeps each distinct
         ' value once.
         Dim ValeursDistinctes(NombreValeursPresentes) As String
-        n = 1
-        ValeursDistinctes(n) = ValString(1)
+        n = 0
+        If NombreValeursPresentes > 0 Then
+            n = 1
+            ValeursDistinctes(n) = ValString(1)
+        End If
 
         For i = 2 To NombreValeursPresentes
             If ValString(i) = ValeursDistinctes(n) Then Continue For
@@ -263,6 +266,10 @@ FinTestTypeDonnees:
             Fform1.PictureBox3.Show()
         End With
 
+        For Indice = 1 To nCellules
+            Region(Indice).Dispose()
+        Next
+        chemin.Dispose()
         Erase Region
         ' Chaque identifiant qui ne figure pas dans le fichier stat doit être ajouté
         ' recherche s'il le fichier d'états le contient ou pas

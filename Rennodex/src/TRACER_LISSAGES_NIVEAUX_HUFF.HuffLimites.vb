@@ -137,7 +137,10 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                     '
                     ' Si la distance entre les cercles est nulle
                     If DistanceBissec = 0 Then
-                        ErreurCalculLimite = True : Exit Sub
+                        ErreurCalculLimite = True
+                        FICHIER_UTILITAIRES.BarreFermer_Form1()
+                        FICHIER_UTILITAIRES.Fform1.PictureBox3.Show()
+                        Exit Sub
                     End If
                     ' Calcul du vecteur normé de la bissectrice
                     ' d'où il est facile de déduire l'équation de la droite

@@ -204,6 +204,11 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         ' Each array holds index 0 plus one entry per class, because class numbers run from 1 to
         ' NombreClasses.
+        If PinceauxChoro IsNot Nothing Then
+            For Each AncienPinceau In PinceauxChoro
+                If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
+            Next
+        End If
         ReDim PinceauxChoro(NombreClasses)
         ReDim PinceauxChoroPost(NombreClasses)
 
@@ -333,6 +338,10 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         End If
 
         Call TransfererGraphicsVersPictureBox(CarteBitmap)
+
+        For j As Long = 1 To NombreClasses
+            Pinceaux(j).Dispose()
+        Next
 
         ' Disposing the metafile ends the recording. FichierMF is empty for screen output, so
         ' nothing is disposed then.

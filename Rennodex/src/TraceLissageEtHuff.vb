@@ -149,7 +149,7 @@ Module TraceLissageEtHuff
                         Else 'Chercher les points redondants
                             IdenCercleT = CarteEnCercles(nCercle).IdenCercle
                             XT = CarteEnCercles(nCercle).CoordCercleAI.X
-                            YT = CarteEnCercles(nCercle).CoordCercleAI.X
+                            YT = CarteEnCercles(nCercle).CoordCercleAI.Y
                             ' A unit is a repeat when its text key IdenCercleT & XT & YT equals
                             ' that of an earlier kept one. The later unit is dropped by stepping
                             ' back.
@@ -157,7 +157,7 @@ Module TraceLissageEtHuff
                             For TT = 1 To nCercle - 1
                                 IdenCercleTT = CarteEnCercles(TT).IdenCercle
                                 XTT = CarteEnCercles(TT).CoordCercleAI.X
-                                YTT = CarteEnCercles(TT).CoordCercleAI.X
+                                YTT = CarteEnCercles(TT).CoordCercleAI.Y
                                 DoublonTT = IdenCercleTT & XTT & YTT
                                 If DoublonT = DoublonTT Then
                                     nCercle = nCercle - 1
@@ -741,6 +741,11 @@ Module TraceLissageEtHuff
         End Select
         ' Index 0 is a white brush with no pen. The classing routines only produce classes from 1
         ' up.
+        If PinceauxChoro IsNot Nothing Then
+            For Each AncienPinceau As IDisposable In PinceauxChoro
+                If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
+            Next
+        End If
         ReDim PinceauxChoro(nNiveauxCouleurs)
         ReDim PinceauxChoroPost(nNiveauxCouleurs)
 
@@ -884,6 +889,10 @@ Module TraceLissageEtHuff
             Fform1.Label22.Show()
             Fform1.TextBox3.Show()
         End If
+
+        For i = 1 To nNiveauxCouleurs
+            PlumeChoro(i).Dispose()
+        Next
 
         ' Lets the form repaint before control returns.
         System.Windows.Forms.Application.DoEvents()
@@ -1197,6 +1206,7 @@ Module TraceLissageEtHuff
         For nCouleur As Long = LastIndex To 1 Step -1
             x = CInt(x2 + dx * 1.5)
             y = CInt(topy + dy * 0.7)
+            brush.Dispose()
             brush = New SolidBrush(Color.Black)
 
             x = CInt(x2)
@@ -1211,6 +1221,7 @@ Module TraceLissageEtHuff
             topy = CInt(y + dy * 1.2)
             y = CInt(topy - dy * 0.2)
             x = CInt(x2 + dx * 1.2)
+            brush.Dispose()
             brush = New SolidBrush(Color.Black)
 
             Dim TexteBorne2 As Double = Born(nCouleur - 1)
@@ -1245,12 +1256,19 @@ Module TraceLissageEtHuff
         '..Mise en place de la légende décrivant le type de lissage ........................................
         'TexteMethode Défini préalablement
         Dim FontLegende2 As New Font("Arial", 8, FontStyle.Regular, GraphicsUnit.Pixel)
+        brush.Dispose()
         brush = New SolidBrush(Color.Black)
 
         LegendeLastYEcran = LegendeLastYEcran + 20
 
         AffichageCarte.DrawString(TexteMethode, FontLegende2, brush, LegendeLastXEcran, LegendeLastYEcran)
         LegendeLastYEcran = LegendeLastYEcran - 20 'Redressement de la coordonnée y pour la suite...
+
+        brush.Dispose()
+        PlumeCadre.Dispose()
+        FontTitre.Dispose()
+        FontLegende.Dispose()
+        FontLegende2.Dispose()
 
     End Sub
 
@@ -1994,6 +2012,7 @@ Module TraceLissageEtHuff
                         Exit Sub
                     End If
                     Z_Huff = Coor_Cercle_Zsig(i) * Z_Huff / Coef_A
+                    If Double.IsNaN(Z_Huff) Then Z_Huff = 1
                     If C_Huff < Z_Huff Then C_Huff = Z_Huff
                 End If
             Next
@@ -2326,6 +2345,9 @@ Fin_C9f_HuffTypeAttraction:
 
                     If d_i_j = 0 Then
                         ErreurCalculLimite = True
+                        Fform1.Label44.Text = ""
+                        Fform1.Label44.Hide()
+                        BarreFermer()
                         Exit Sub
                     End If
 
@@ -2873,11 +2895,11 @@ Sortie_Error:
         Dim Xa, Xb, Ya, Yb, maxi, Mini, maxiPost, MiniPost As Double
         k = 0
         For i As Long = 1 To kNiveau
-            Xa = XminEcranTousCalques + dx * i
+            Xa = XminEcranTousCalques + dx * (i - 1)
             Xb = Xa + dx
             For j As Long = 1 To kNiveau
 
-                Ya = YminEcranTousCalques + dy * j
+                Ya = YminEcranTousCalques + dy * (j - 1)
                 Yb = Ya + dy
 
                 k = k + 1
@@ -3027,8 +3049,11 @@ AntiNuméro:
 
         ' Repeats are removed by comparing each value only with the last one kept, which works
         ' because the list is sorted.
-        d = 1
-        finaleVariable(d) = LesVariablesPossibles(1)
+        d = 0
+        If k > 0 Then
+            d = 1
+            finaleVariable(d) = LesVariablesPossibles(1)
+        End If
         For j = 2 To k
             If LesVariablesPossibles(j) = finaleVariable(d) Then
 
@@ -3194,10 +3219,12 @@ AntiNuméro:
                 '..Trouvé ! Arrêt de la recherche
                 EstimProba = MaillageValeur(iMaille)
                 path.Dispose()
+                regionPixelAncien.Dispose()
                 GoTo FinHuffProbPoint
             End If
             '..Continue de chercher...
             path.Dispose()
+            regionPixelAncien.Dispose()
 
         End While
 

@@ -141,6 +141,23 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Huff_UnNiveauSansAucuneValeur_NAfficheAucuneCase()
+        OuvrirFondEtStatistiques()
+        YaFondEtStatsOuverts = False : FichierFond = "" : FichierStat = ""
+        OuvrirFondEtTableau(File.ReadAllLines(Path.Combine(Dossier, "fond.ai")).ToList(),
+                            {"Iden" & vbTab & "POP_Q_" & vbTab & "RANG_N_"}.Concat({"A1", "A2", "A3", "A4"}.Select(Function(a) a & vbTab & "100" & vbTab & "X")))
+        Fform1.ListBox4.SelectedItem = "POP"
+        Fform1.Button50.PerformClick()
+
+        Fform1.ComboBox3.SelectedItem = "RANG"
+        Dim Cases = Fform1.Panel30.Controls.Count
+        Fform1.ComboBox3.SelectedIndex = 0
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(0, Cases)
+    End Sub
+
+    <Fact>
     Public Sub Perspective_Button59_DessineLaGrilleLisseeEnClasses()
         OuvrirFondEtStatistiques()
         Fform1.RadioButton6.Checked = True
