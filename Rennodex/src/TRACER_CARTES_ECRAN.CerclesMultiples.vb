@@ -4,7 +4,7 @@ Partial Module TRACER_CARTES_ECRAN
     ''' 1 or any unlisted value defines and calibrates, 2 only recalibrates the existing records, 3
     ''' only redraws them.
     ''' </summary>
-    Private Sub C20a_CerclesMultiplesLancer(TypeAffichage As String, ByVal kNiveau As Long, YaErreur As Boolean)
+    Private Sub C20a_CerclesMultiplesLancer(TypeAffichage As String, ByVal kNiveau As Long, ByRef YaErreur As Boolean)
         Dim p As Object
         nVarEnCerclesMultiples = Fform1.ListBox4.SelectedItems.Count
         ' Indices run from 1, so slot 0 stays unused; after the loop r equals the number of
@@ -144,13 +144,13 @@ Partial Module TRACER_CARTES_ECRAN
                         For b As Long = 1 To nVarEnCerclesMultiples
                             r = PosVar(b)
                             DonneeStatistique = Val(.Stat.ValeurStat(r))
-                            ' At the first zero or negative value, the remaining variables of this
-                            ' area are not read; they keep 0 and are left out of the total.
+                            ' A zero or negative value keeps 0 and is left out of the total; the
+                            ' remaining variables of this area are still read.
                             If (DonneeStatistique <= 0 Or DonneeStatistique = -1E+99) Then
                                 EffectifNulAffiche += 1
                                 DonneeStatistique = 0
                                 CarteEnCerclesMultiples(nUnite).ValeurStatCercle(b) = DonneeStatistique
-                                Exit For
+                                Continue For
                             End If
                             If VMax < DonneeStatistique Then
                                 VMax = DonneeStatistique

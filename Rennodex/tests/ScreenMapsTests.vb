@@ -667,6 +667,23 @@ Public Class ScreenMapsTests
         Assert.Equal({5000.0, 2500.0}, A3.ValeurStatCercle.Skip(1).Take(2))
     End Sub
 
+    <Fact>
+    Public Sub CerclesMultiples_UneValeurNulleNEmpechePasDeLireLesSuivantes()
+        OuvrirFondEtStatistiques(PopA4:="0")
+        Fform1.ListBox4.SelectionMode = SelectionMode.MultiExtended
+        Fform1.ListBox4.ClearSelected()
+        Fform1.ListBox4.SelectedItems.Add("POP")
+        Fform1.ListBox4.SelectedItems.Add("EMP")
+
+        Tracer("CerclesMultiples", "", "POP")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' A4 has no POP but 200 EMP.
+        Dim A4 = CarteEnCerclesMultiples.Skip(1).Single(Function(c) c.IdenCercle = "A4")
+        Assert.Equal({0.0, 200.0}, A4.ValeurStatCercle.Skip(1).Take(2))
+        Assert.Equal(200.0, A4.EffectifTotal)
+    End Sub
+
     ' The macro the drawing recorded (Fichier > Enregistrer la macro), run on a fresh start as
     ' Fichier > Exécuter une macro runs it, draws the same map again.
     <Fact>
