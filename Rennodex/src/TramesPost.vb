@@ -195,16 +195,16 @@ Module TramesPost
                     TrameLigne10(10)
                 ElseIf Fform1.CheckBox1.Checked = True Then
                     '10 classes - couleurs inversées
-                    TrameLigne1(9)
-                    TrameLigne2(8)
-                    TrameLigne3(7)
-                    TrameLigne4(6)
-                    TrameLigne5(5)
-                    TrameLigne6(4)
-                    TrameLigne7(3)
-                    TrameLigne8(2)
-                    TrameLigne9(1)
-                    TrameLigne10(10)
+                    TrameLigne1(10)
+                    TrameLigne2(9)
+                    TrameLigne3(8)
+                    TrameLigne4(7)
+                    TrameLigne5(6)
+                    TrameLigne6(5)
+                    TrameLigne7(4)
+                    TrameLigne8(3)
+                    TrameLigne9(2)
+                    TrameLigne10(1)
                 End If
         End Select
 
@@ -1103,16 +1103,16 @@ Module TramesPost
                     TramePoint10(10)
                 Else
                     '10 classes - couleurs inversées
-                    TramePoint10(10)
-                    TramePoint1(9)
-                    TramePoint2(8)
-                    TramePoint3(7)
-                    TramePoint4(6)
-                    TramePoint5(5)
-                    TramePoint6(4)
-                    TramePoint7(3)
-                    TramePoint8(2)
-                    TramePoint9(1)
+                    TramePoint10(1)
+                    TramePoint1(10)
+                    TramePoint2(9)
+                    TramePoint3(8)
+                    TramePoint4(7)
+                    TramePoint5(6)
+                    TramePoint6(5)
+                    TramePoint7(4)
+                    TramePoint8(3)
+                    TramePoint9(2)
                 End If
         End Select
     End Sub
