@@ -9,7 +9,7 @@ Public Class VerticalLabel
 
         Dim MyHeight As Integer
         Dim out As String = Me.Text
-        Dim MyFont As New Font("Arial", 8.25)
+        Using MyFont As New Font("Arial", 8.25)
 
         Dim tab As Size = TextRenderer.MeasureText(out, MyFont)
         ' After the -90 degree rotation, x runs up from the bottom. A height of 100 and text width
@@ -18,7 +18,8 @@ Public Class VerticalLabel
         Dim g As Graphics = e.Graphics
         g.TranslateTransform(0, Me.Height)
         g.RotateTransform(-90)
-        g.DrawString(out, New Font("Arial", 8.25), New SolidBrush(Color.Black), New Point(MyHeight, 0))
+        g.DrawString(out, MyFont, Brushes.Black, New Point(MyHeight, 0))
+        End Using
 
     End Sub
 
