@@ -649,7 +649,9 @@ Module _INITIALISATIONS
         InitialiserCheckCerclesLegende()
 
         FrameworkEnCours = (Runtime.InteropServices.RuntimeInformation.FrameworkDescription.ToString)
-        If InStr(1, FrameworkEnCours, ".NET", CompareMethod.Binary) > 0 Then FrameworkEnCours = ".NET" Else FrameworkEnCours = "Framework"
+        ' ".NET 8.0.1" or ".NET Core 3.1" is the modern runtime; ".NET Framework 4.8" and Mono, which
+        ' runs the framework's assemblies, are the framework.
+        If InStr(1, FrameworkEnCours, ".NET", CompareMethod.Binary) = 1 And InStr(1, FrameworkEnCours, ".NET Framework", CompareMethod.Binary) = 0 Then FrameworkEnCours = ".NET" Else FrameworkEnCours = "Framework"
 
         AfficherErreurEncodageSHP = False
 
@@ -686,6 +688,7 @@ Module _INITIALISATIONS
         NumChamps = 0
         Do
             LigneTraduction = StreamReader.ReadLine
+            If LigneTraduction IsNot Nothing AndAlso LigneTraduction.Length = 0 Then Continue Do
             ' The counter also advances for the final Nothing read, which is why one is taken off
             ' after the loop.
             nRessource = (nRessource + 1)
@@ -713,7 +716,7 @@ Module _INITIALISATIONS
                 ' After _K the cycle starts again at _A.
                 If NumChamps = 10 Then NumChamps = 0
             End If
-        Loop Until LigneTraduction = Nothing
+        Loop Until LigneTraduction Is Nothing
         nRessource = nRessource - 1
         ' Shrinks the 12001-slot buffer to the lines actually read, so nRessource is the last
         ' valid index from here on.
