@@ -1409,7 +1409,10 @@ Sortir:
         Fform1.Button1.Enabled = True
         ' Only a file-backed draw has a metafile to dispose. This is done before Metafile2AIorSVG
         ' reads the file below.
-        If NomFichierMetaFile <> "" Then MetaFichier.Dispose()
+        If NomFichierMetaFile <> "" Then
+            AffichageCarte.Dispose()
+            MetaFichier.Dispose()
+        End If
         Dim Larg As Long = CarteBitmap.Width
         Dim Haut As Long = CarteBitmap.Height
         Fform1.Label89.Text = Larg.ToString & " * " & Haut.ToString & " " & RechercheResource("T0255")
@@ -1699,7 +1702,7 @@ Sortir:
                 Select Case BandesNombreBandesParVariable
                     Case 2
                         Titre1 = RechercheResource("T0800") & "Jenks"
-                        Titre2 = "3 " & RechercheResource("T0801")
+                        Titre2 = "2 " & RechercheResource("T0801")
                         Titre3 = "2 " & RechercheResource("T0802") & "4 " & RechercheResource("T0803")
                     Case 3
                         Titre1 = RechercheResource("T0800") & "Jenks"
@@ -1816,6 +1819,10 @@ Sortir:
             If fistats.Exists Then fistats.Delete()
             MetaFichier = New System.Drawing.Imaging.Metafile(FichierCarteEnregistree, hDC, Imaging.EmfType.EmfPlusDual)
         Catch
+            If FichierCarteEnregistree <> "" Then
+                AffichageCarte.ReleaseHdc(hDC)
+                Throw
+            End If
         End Try
 
         AffichageCarte.ReleaseHdc(hDC)
@@ -1845,7 +1852,9 @@ Sortir:
         Fform1.PictureBox32.Left = 0
         Fform1.PictureBox32.Width = CarteBitmap.Width
         Fform1.PictureBox32.Height = CarteBitmap.Height
+        Dim AncienneImage As Image = Fform1.PictureBox32.Image
         Fform1.PictureBox32.Image = CarteBitmap
+        If AncienneImage IsNot Nothing AndAlso AncienneImage IsNot CarteBitmap Then AncienneImage.Dispose()
         Fform1.Panel60.Top = 0
         Fform1.Panel60.Left = 0
         Fform1.Panel60.Width = CInt(Fform1.Width - Fform1.GroupBox3.Width * 1.03)
@@ -2293,10 +2302,9 @@ Sanatise:
                         End If
                         If BandesInfos(iBande).BandeInfoValeur = "" Then BandesInfos(iBande).BandeInfoValeur = "X"
                     End If
-                    ' Only the first character is read, so the variable number must be a single
-                    ' digit; this holds while at most 9 variables are checked. A "0" here comes
-                    ' from a "0***" string and means no variable for that rank.
-                    v2 = Mid(BandesNombreBandes(Resultat).ValeurStat(NumVarLue), 1, 1)
+                    ' The whole number before "***" is read, whatever its number of digits. A
+                    ' "0" here comes from a "0***" string and means no variable for that rank.
+                    v2 = Val(BandesNombreBandes(Resultat).ValeurStat(NumVarLue)).ToString
 
                     Dim aa As Long = RangDeTaille(NumVarLue)
                     Dim bb As Long = RangDeTailleMax(NumVarLue)
@@ -2305,7 +2313,7 @@ Sanatise:
                     ' left unpainted.
                     If NumBandeCherchee >= aa And NumBandeCherchee <= bb Then
                         Try
-                            ' v2 is a one-character string compared with a number, so "0" counts
+                            ' v2 is a numeric string compared with a number, so "0" counts
                             ' as zero through implicit conversion.
                             ' A brush per piece, as in BandesAfficherCarte (Mono's GDI+).
                             If v2 <> 0 Then
@@ -2347,7 +2355,10 @@ Sanatise:
 
         Fform1.Button1.Enabled = True
 
-        If NomFichierMetaFile <> "" Then MetaFichier.Dispose()
+        If NomFichierMetaFile <> "" Then
+            AffichageCarte.Dispose()
+            MetaFichier.Dispose()
+        End If
         Dim Larg As Long = CarteBitmap.Width
         Dim Haut As Long = CarteBitmap.Height
         Fform1.Label89.Text = Larg.ToString & " * " & Haut.ToString & " " & RechercheResource("T0255")

@@ -208,6 +208,48 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Bandes_EnRangs_LaDixiemeVariablePrendSaCouleur()
+        ' Ten ratios; in A1 the tenth (V10) is the highest, so rank 1 is variable 10.
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(communes.S) Ln"}
+        For Each c In {Tuple.Create("A1", 1000, 1000), Tuple.Create("A2", 1500, 1000), Tuple.Create("A3", 1000, 1500), Tuple.Create("A4", 1500, 1500)}
+            Ai.AddRange(Carre(c.Item2, c.Item3, 500))
+            Ai.Add($"/AdobeNoteAttribute ({c.Item1}) XT")
+        Next
+        Ai.Add("%AI5_EndLayer--")
+        Dim Noms = Enumerable.Range(1, 10).Select(Function(k) $"V{k:00}")
+        OuvrirFondEtTableau(Ai, {"Iden" & vbTab & String.Join(vbTab, Noms.Select(Function(n) n & "_R_")),
+                                 "A1" & vbTab & "1" & vbTab & "2" & vbTab & "3" & vbTab & "4" & vbTab & "5" & vbTab & "6" & vbTab & "7" & vbTab & "8" & vbTab & "9" & vbTab & "100",
+                                 "A2" & vbTab & String.Join(vbTab, Enumerable.Range(1, 10)),
+                                 "A3" & vbTab & String.Join(vbTab, Enumerable.Range(1, 10)),
+                                 "A4" & vbTab & String.Join(vbTab, Enumerable.Range(1, 10))})
+        Fform1.ListBox1.SelectedItem = "V01"
+        Fform1.Button96.PerformClick()
+        For Each c In Fform1.Panel57.Controls.OfType(Of CheckBox)()
+            c.Checked = True
+        Next
+        Fform1.RadioButton86.Checked = True   ' ranks
+        Fform1.NumericUpDown21.Value = 1      ' rank 1 only: every stripe shows the first variable
+        Try
+            Fform1.Button98.PerformClick()
+        Finally
+            Fform1.RadioButton74.Checked = True
+        End Try
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal("10***", BandesNombreBandes.Single(Function(l) l.Iden = "A1").ValeurStat(1))
+        Dim Vues = 0
+        Using g = Graphics.FromImage(New Bitmap(1, 1))
+            For Each p In PileUSBandes.Skip(1).Take(CInt(nUSBandes)).Where(Function(b) b.PileUSBandesIden = "A1")
+                Dim r = p.PileUSBandesIntersect.GetBounds(g)
+                If r.Width < 4 Then Continue For
+                Assert.Equal(BrushesCouleur(10).Color.ToArgb(), CarteBitmap.GetPixel(CInt(r.X + r.Width / 2), CInt(r.Y + r.Height / 2)).ToArgb())
+                Vues += 1
+            Next
+        End Using
+        Assert.True(Vues > 0)
+    End Sub
+
+    <Fact>
     Public Sub Localiser_LaRechercheCocheEtMarqueLUnite()
         OuvrirFondEtStatistiques()
         Fform1.ListBox1.SelectedItem = "TAUX"
