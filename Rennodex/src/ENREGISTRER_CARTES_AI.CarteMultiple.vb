@@ -376,9 +376,11 @@ Partial Module ENREGISTRER_CARTES_AI
                                     ' The counter runs across all files, so every label gets a
                                     ' distinct [n] prefix in the merged drawing. The panel's
                                     ' transform text is placed in front of the labelled line.
-                                    If InStr(1, ligneFicSVG, "inkscape:Label=") > 0 Then
+                                    ' Layers are labelled "inkscape:label" or "inkscape:Label".
+                                    If InStr(1, ligneFicSVG, "inkscape:Label=", CompareMethod.Text) > 0 Then
                                         CompteurLabels += 1
                                         ligneFicSVG = Strings.Replace(ligneFicSVG, "inkscape:Label=" + Chr(34), "inkscape:Label=" + Chr(34) + "[" + CompteurLabels.ToString + "]")
+                                        ligneFicSVG = Strings.Replace(ligneFicSVG, "inkscape:label=" + Chr(34), "inkscape:label=" + Chr(34) + "[" + CompteurLabels.ToString + "]")
                                         ligneFicSVG = TransformationSVG + ligneFicSVG
                                         NumeroObjetsOuvert = True
                                     End If

@@ -45,9 +45,9 @@ Partial Module ENREGISTRER_CARTES_SVG
             Dim nomchamp As String = NomVarStatSansType(NumVarSelectCercle)
             'enregistrement du groupe dans GROUPE_DESSIN_CERCLE
             FileStreamAI.WriteLine("<g")
-            FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & nomchamp & Chr(34))
+            FileStreamAI.WriteLine("inkscape:label=" & Chr(34) & EchapperAttributSVG(nomchamp) & Chr(34))
             FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
-            FileStreamAI.WriteLine("id=" & Chr(34) & nomchamp & Chr(34) & ">")
+            FileStreamAI.WriteLine("id=" & Chr(34) & EchapperAttributSVG(nomchamp) & Chr(34) & ">")
             Dim i As Long = UBound(CarteEnCercles)
             'parcours par ordre décroissant pour éviter d'avoir des valeurs trop petites recouvertes par les plus grosses
             Dim chaine As String = ""
@@ -88,7 +88,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                     ' The "n°" prefix with index i keeps ids distinct when two circles share an
                     ' identifier and name.
-                    FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & "n°" & i.ToString() & " " & info & Chr(34) & " />")
+                    FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & "n°" & i.ToString() & " " & EchapperAttributSVG(info) & Chr(34) & " />")
                 End With
             Next
 
@@ -110,9 +110,9 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim nomchamp2 As String = NomVarStatSansType(NumVarSelectCercle)
         'enregistrement du groupe dans GROUPE_DESSIN_CERCLE
         FileStreamAI.WriteLine("<g")
-        FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & nomchamp2 & Chr(34))
+        FileStreamAI.WriteLine("inkscape:label=" & Chr(34) & EchapperAttributSVG(nomchamp2) & Chr(34))
         FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
-        FileStreamAI.WriteLine("id=" & Chr(34) & nomchamp2 & Chr(34) & ">")
+        FileStreamAI.WriteLine("id=" & Chr(34) & EchapperAttributSVG(nomchamp2) & Chr(34) & ">")
 
         ' SizeNom 6, 8, 10 and 12 map to 2, 4, 6 and 8 points. Any other value keeps 2, and the
         ' Select at 147 then writes no label.
@@ -135,7 +135,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 NomRep = .IdenCercle
 
                 'enregistrement du groupe limité au cercle
-                FileStreamAI.WriteLine("<g" & " id=" & Chr(34) & .IdenCercle & Chr(34) & ">")
+                FileStreamAI.WriteLine("<g" & " id=" & Chr(34) & EchapperAttributSVG(.IdenCercle) & Chr(34) & ">")
                 'enregistrement du cercle 
                 Dim WidthCercle = "0.5"
                 Dim CouleurCircon As String = .CouleurCirconferencePost
@@ -146,7 +146,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 Dim chaine As String = "<circle cx=" & Chr(34) & Str(.CoordCercleAI.X) & Chr(34) & " cy=" & Chr(34) & Str(RetournerCoordYSVG(.CoordCercleAI.Y)) & Chr(34) & " r=" & Chr(34) & Str(0.5) & Chr(34) & " fill=" & Chr(34) & CouleurCircon & Chr(34) & " stroke=" & Chr(34) & CouleurCircon & Chr(34) & " stroke-width=" & Chr(34) & WidthCercle & "px" & Chr(34) & " style=" & Chr(34) & "stroke:#" & CouleurCircon & ";stroke-opacity:1;fill:#" & CouleurCircon & ";fill-opacity:1" & Chr(34) & " "
 
                 Dim info As String = .IdenCercle & " " & .NomCercle
-                FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & info & Chr(34) & " />")
+                FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & EchapperAttributSVG(info) & Chr(34) & " />")
 
                 'enregistrement du nom de localisation proche du cercle
                 'cet enregistrement est limté au groupe cercle
@@ -257,6 +257,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 FileStreamAI.WriteLine("</g>") 'fin du groupe limité au cercle
             End With
         Next
+        policenom.Dispose()
         FileStreamAI.WriteLine("</g>") 'fin groupe NomVarStat
 
         FileStreamAI.WriteLine("</svg>")
@@ -268,9 +269,9 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim TitreVariable As String = CStr(Fform1.ListBox4.SelectedItem)
         Dim titre As String = RechercheResource("T0303") & Chr(32) & TitreVariable
         FileStreamAI.WriteLine("<g")
-        FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & titre & Chr(34))
+        FileStreamAI.WriteLine("inkscape:label=" & Chr(34) & EchapperAttributSVG(titre) & Chr(34))
         FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
-        FileStreamAI.WriteLine("id=" & Chr(34) & titre & Chr(34) & ">")
+        FileStreamAI.WriteLine("id=" & Chr(34) & EchapperAttributSVG(titre) & Chr(34) & ">")
         Dim YmaxLegende As Double
 
         ' Combined maps start the legend from LegendeLastYPost. Other maps start from the top of
@@ -329,7 +330,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                     Dim chaine As String = "<circle cx=" & Chr(34) & Str(XPosCercle) & Chr(34) & " cy=" & Chr(34) & Str(RetournerCoordYSVG(YmaxLegende)) & Chr(34) & " r=" & Chr(34) & Str(.RayonCercleAI) & Chr(34) & " fill=" & Chr(34) & CouleurSurface & Chr(34) & " stroke=" & Chr(34) & CouleurCircon & Chr(34) & " stroke-width=" & Chr(34) & WidthCercle & "px" & Chr(34) & " style=" & Chr(34) & "stroke:#" & CouleurCircon & ";stroke-opacity:1;fill:#" & CouleurSurface & ";fill-opacity:1" & Chr(34) & " "
                     Dim info As String = NomLoc & " " & "[" & TitreVariable & "=" & Str(LegendeCarteCercle(k).ValeurStatCercleSignee) & "]"
 
-                    FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & info & Chr(34) & " />")
+                    FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & EchapperAttributSVG(info) & Chr(34) & " />")
 
                 Else
                     ' Outline-only legend circles are filled white, unlike the map, where they
@@ -341,7 +342,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                     Dim WidthCercle = "3.0"
                     Dim chaine As String = "<circle cx=" & Chr(34) & Str(XPosCercle) & Chr(34) & " cy=" & Chr(34) & Str(RetournerCoordYSVG(YmaxLegende)) & Chr(34) & " r=" & Chr(34) & Str(.RayonCercleAI) & Chr(34) & " fill=" & Chr(34) & CouleurSurface & Chr(34) & " stroke=" & Chr(34) & CouleurCircon & Chr(34) & " stroke-width=" & Chr(34) & WidthCercle & "px" & Chr(34) & " style=" & Chr(34) & "stroke:#" & CouleurCircon & ";stroke-opacity:1;fill:#" & CouleurSurface & ";fill-opacity:1" & Chr(34) & " "
                     Dim info As String = NomLoc & " " & "[" & TitreVariable & "=" & Str(LegendeCarteCercle(k).ValeurStatCercleSignee) & "]"
-                    FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & info & Chr(34) & " />")
+                    FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & EchapperAttributSVG(info) & Chr(34) & " />")
                 End If
                 Dim TexteValeurCercle As String = Str(LegendeCarteCercle(k).ValeurStatCercleSignee)
                 ' The value text is lowered by 0.2 times the reference radius. The name goes 40
@@ -390,9 +391,9 @@ suivant:
 
         'enregistrement du groupe dans GROUPE_DESSIN_CERCLE
         FileStreamAI.WriteLine("<g")
-        FileStreamAI.WriteLine("inkscape:Label=" & Chr(34) & nomchampTotal & Chr(34))
+        FileStreamAI.WriteLine("inkscape:label=" & Chr(34) & EchapperAttributSVG(nomchampTotal) & Chr(34))
         FileStreamAI.WriteLine("inkscape:groupmode=" & Chr(34) & "layer" & Chr(34))
-        FileStreamAI.WriteLine("id=" & Chr(34) & nomchampTotal & Chr(34) & ">")
+        FileStreamAI.WriteLine("id=" & Chr(34) & EchapperAttributSVG(nomchampTotal) & Chr(34) & ">")
         Dim i As Long = UBound(CarteEnCercles)
         Dim Manquant As String = RechercheResource("T0283")
         'parcours par ordre décroissant pour éviter d'avoir des valeurs trop petites recouvertes par les plus grosses
@@ -451,7 +452,7 @@ suivant:
                 End If
 
                 info = "    " & info
-                FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & "n°" & i.ToString() & " " & info & Chr(34) & " />")
+                FileStreamAI.WriteLine(chaine & "id=" & Chr(34) & "n°" & i.ToString() & " " & EchapperAttributSVG(info) & Chr(34) & " />")
             End With
         Next
         FileStreamAI.WriteLine("</g>") 'end groupe *
@@ -480,4 +481,8 @@ suivant:
     End Sub
 
 #End Region
+
+    Private Function EchapperAttributSVG(ByVal texte As String) As String
+        Return System.Security.SecurityElement.Escape(texte)
+    End Function
 End Module

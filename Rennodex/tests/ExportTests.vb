@@ -420,6 +420,29 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub AffichageMultiple_EnregistrerEnSVG_PlaceLeCalqueDesCerclesSousSonLibelle()
+        ExecuterCarte("CERCLES", Nothing)
+        DossierChoisi = Path.Combine(Dossier, "multiple")
+        Fform1.PictureBox20.Image = Nothing
+        Fform1.PictureBox21.Image = Nothing
+        Fform1.PictureBox22.Image = Nothing
+        Try
+            Fform1.RadioButton44.PerformClick()
+            Fform1.ListBox4.SelectedItem = "POP"
+            Fform1.Button6.PerformClick()
+            Fform1.ToolStripMenuItem15.PerformClick()
+        Finally
+            YaAffichageMultiple = False
+        End Try
+
+        ' The circles layer carries Inkscape's label, numbered and placed like the other layers.
+        Dim Lignes = File.ReadAllLines(Path.Combine(DossierChoisi, RechercheResource("T0285") & ".svg"))
+        Dim i = Array.IndexOf(Lignes, "inkscape:label=""[1]POP""")
+        Assert.True(i > 0)
+        Assert.StartsWith("transform=", Lignes(i - 1))
+    End Sub
+
+    <Fact>
     Public Sub CarteEnBandes_EnregistrerEnSVG_PasseParLaConversionDuMetafichier()
         ExecuterCarte("CHORO", Nothing)
         ' The band options are set by hand, then the band map is drawn (Button98).
