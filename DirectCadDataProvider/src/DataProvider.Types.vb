@@ -130,7 +130,7 @@ Partial Public Class DataProvider
             If invert Then
 
                 'se l'oggetto ? fuori chiamo direttamente punto in poligono
-                If Box.Max.x < Min.x Or Box.Max.y > Min.y Or
+                If Box.Max.x < Min.x Or Box.Max.y < Min.y Or
                 Box.Min.x > Max.x Or Box.Min.y > Max.y Then Return 0
 
                 'se l'oggetto ? dentro chiamo direttamente punto in poligono
@@ -145,7 +145,7 @@ Partial Public Class DataProvider
 
                 'se il Box intero ? dentro all'oggetto Box non serve fare altri controlli
                 If Box.Max.x < Max.x And Box.Max.y < Max.y And
-                   Box.Min.x > Min.x Or Box.Min.y > Min.y Then Return 1
+                   Box.Min.x > Min.x And Box.Min.y > Min.y Then Return 1
 
             End If
 
@@ -193,23 +193,23 @@ Partial Public Class DataProvider
                 tok = Split(s, separators)
                 If tok.Length <> 17 Then Throw New System.Exception("Font.FromString Error. Try to delete configuration file and let rebuild by framework")
                 Me.Name = tok(1)
-                Integer.TryParse(tok(2), Me.Size)
+                Double.TryParse(tok(2), Me.Size)
                 Integer.TryParse(tok(3), Me.Fixed)
                 Integer.TryParse(tok(4), Me.Bold)
                 Integer.TryParse(tok(5), Me.Italic)
-                Integer.TryParse(tok(7), Me.Position)
-                Integer.TryParse(tok(8), Me.DeltaV.x)
-                Integer.TryParse(tok(9), Me.DeltaV.y)
-                Integer.TryParse(tok(10), Me.DeltaW.x)
-                Integer.TryParse(tok(11), Me.DeltaW.y)
-                Single.TryParse(tok(12), Me.Angle)
+                Integer.TryParse(tok(6), Me.Position)
+                Double.TryParse(tok(7), Me.DeltaV.x)
+                Double.TryParse(tok(8), Me.DeltaV.y)
+                Double.TryParse(tok(9), Me.DeltaW.x)
+                Double.TryParse(tok(10), Me.DeltaW.y)
+                Single.TryParse(tok(11), Me.Angle)
                 With Me.RectArea
-                    Double.TryParse(tok(13), .Min.x)
-                    Double.TryParse(tok(14), .Min.y)
-                    Double.TryParse(tok(15), .Max.x)
-                    Double.TryParse(tok(16), .Max.y)
+                    Double.TryParse(tok(12), .Min.x)
+                    Double.TryParse(tok(13), .Min.y)
+                    Double.TryParse(tok(14), .Max.x)
+                    Double.TryParse(tok(15), .Max.y)
                 End With
-                Integer.TryParse(tok(17), Me.Trasparency)
+                Integer.TryParse(tok(16), Me.Trasparency)
             Catch ex As Exception
                 Throw ex
             End Try
