@@ -122,7 +122,7 @@ Imports DirectCadDataProvider
                                     ' - tri3). c2 is twice the signed plan area of the triangle.
                                     c2 = (tri(2).x - tri(3).x) * (tri(1).y - tri(3).y) - (tri(2).y - tri(3).y) * (tri(1).x - tri(3).x)
                                     ax = (a2 * (ApexPt.x - tri(1).x)) + (b2 * (ApexPt.y - tri(1).y))
-                                    azb = Div(z0 - ax, c2)
+                                    azb = z0 - Div(ax, c2)
                                     vertexArray(j).z = azb
                                     ' The first containing triangle decides the elevation.
                                     Exit For
@@ -623,6 +623,7 @@ Imports DirectCadDataProvider
                 If (e = 0) Then
                     v = NewVertex()
                     If (v = 0) Then
+                        watertight = False
                         Return
                     End If
                     ns = NewSegment()
@@ -873,9 +874,10 @@ Imports DirectCadDataProvider
     ''' Returns 0 once vertexNum reaches MaxVertex. Callers treat 0 as the budget being used up.
     ''' </summary>
     Private Function NewVertex() As Integer
+        If vertexNum >= MaxVertex Then Exit Function
         vertexNum = vertexNum + 1
         ReDim Preserve vertexArray(vertexNum)
-        If vertexNum < MaxVertex Then NewVertex = vertexNum
+        NewVertex = vertexNum
     End Function
     Private Function NewHoleVertex() As Integer
         holeNum = holeNum + 1
@@ -983,10 +985,10 @@ Imports DirectCadDataProvider
                     t.ix = 1.25 : t.jx = -0.75 : t.iy = -0.75 : t.jy = 1.25
                 Case "SINK"
                     hyp = System.Math.Sqrt(System.Math.Sqrt(x0 * x0 + y0 * y0)) + 1.0#
-                    Eigen(t, x0, y0, 1.0# / hyp, hyp)
+                    Eigen(t, (x0), (y0), 1.0# / hyp, hyp)
                 Case "SWIRL"
                     hyp = System.Math.Sqrt(System.Math.Sqrt(x0 * x0 + y0 * y0)) + 1.0#
-                    Eigen(t, x0, y0, hyp, 1.0# / hyp)
+                    Eigen(t, (x0), (y0), hyp, 1.0# / hyp)
                 Case "HLINE"
                     hyp = 1.0# / (System.Math.Abs(y0) + 0.4)
                     t.ix = hyp : t.jx = 0.0# : t.iy = 0.0# : t.jy = hyp
@@ -1194,6 +1196,7 @@ Imports DirectCadDataProvider
         ' MaxVert also counts the three bounding vertices and every input point, since all of them
         ' come from NewVertex.
         Erase vertexArray : vertexNum = 0 : MaxVertex = MaxVert : gradingFlag = Grading : GenerateAs3D = Is3DTriangulation
+        Erase segmentArray : segmentNum = 0
         If cCon Is Nothing Then cCon = New Collection
         ' Angle bounds above 30 degrees are clamped to 30.
         If AngleBound > 30.0# Then AngleBound = 30.0# ' angle bound is limited to 30 degrees
@@ -1282,7 +1285,7 @@ Imports DirectCadDataProvider
             SaveInitialTriangulation()
             ' Vertices with an index below this count are treated as input vertices by
             ' ChooseSplitPosition and SegmentBoundedAngle.
-            inputVertexNum = vertexNum
+            inputVertexNum = vertexNum + 1
             InsertMissingSegments()
             If (watertight = True) Then
                 ClassifyInsideOutside()
