@@ -186,6 +186,8 @@ Pokracuj:
         If NumberOfTriangles > 400000 Then
             MsgBox("Sorry, to complicated scene, Number of reguired triangles > 1 200 000")
             Stop
+            NumberOfTriangles = 400000
+            Exit Sub
         End If
 
         ' P stays Nothing until MC_Triangle.Initialize runs, so each element written here needs it
