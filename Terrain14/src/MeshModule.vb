@@ -213,15 +213,15 @@ End Class
     Dim FaceToSkip As Collection
 
     ''' <summary>
-    ''' Face indexes here are fixed at 1 to 8, so the box's vertices must be the first ones added.
-    ''' Vertices 1-4 form the bottom at Offset and 5-8 the top at Offset plus Depth.
+    ''' Face indexes count from the first vertex added here, so a box can follow other solids.
+    ''' Its vertices 1-4 form the bottom at Offset and 5-8 the top at Offset plus Depth.
     ''' </summary>
     Public Sub Add3DBox(Width As Double, Height As Double, Depth As Double)
         Dim Pt1, Pt2 As DirectCadDataProvider.DataProvider.Coord3
         Dim iCount As Integer
         Dim Start_Top As Integer
         Dim nCorners As Integer
-        Dim Idx As Integer
+        Dim Idx, BaseIdx As Integer
         Dim Face1 As cFace
         Face1 = New cFace
 
@@ -239,6 +239,7 @@ End Class
         Pt1.z = Pt2.z + Depth
 
         'bottom face
+        BaseIdx = VertexCount
         AddVertex(Pt2.x, Pt2.y, Pt2.z)
         AddVertex(Pt2.x, Pt1.y, Pt2.z)
         AddVertex(Pt1.x, Pt1.y, Pt2.z)
@@ -253,19 +254,19 @@ End Class
         nCorners = 4
         Face1 = New cFace
         For iCount = 1 To nCorners
-            Face1.Indexes.Add(iCount)
+            Face1.Indexes.Add(BaseIdx + iCount)
         Next
         Faces.Add(Face1)
 
         Face1 = New cFace
-        Start_Top = nCorners + 1
+        Start_Top = BaseIdx + nCorners + 1
         Idx = 0
         Face1 = New cFace
         For iCount = 1 To nCorners - 1
-            Face1.Indexes.Add(iCount)
+            Face1.Indexes.Add(BaseIdx + iCount)
             Face1.Indexes.Add(Start_Top + Idx)
             Face1.Indexes.Add(Start_Top + (Idx + 1))
-            Face1.Indexes.Add(iCount + 1)
+            Face1.Indexes.Add(BaseIdx + iCount + 1)
             Idx = Idx + 1
             Faces.Add(Face1)
             Face1 = New cFace
@@ -273,15 +274,15 @@ End Class
         Face1 = New cFace
         ' After the loop iCount is nCorners (4) and Idx is 3, so this closing side face is 4, 8,
         ' 5, 1.
-        Face1.Indexes.Add(iCount)
+        Face1.Indexes.Add(BaseIdx + iCount)
         Face1.Indexes.Add(Start_Top + Idx)
         Face1.Indexes.Add(Start_Top)
-        Face1.Indexes.Add(1)
+        Face1.Indexes.Add(BaseIdx + 1)
         Faces.Add(Face1)
 
         Face1 = New cFace
         For iCount = 1 To nCorners
-            Face1.Indexes.Add(nCorners + iCount)
+            Face1.Indexes.Add(BaseIdx + nCorners + iCount)
         Next
         Faces.Add(Face1)
     End Sub
@@ -297,7 +298,7 @@ End Class
     End Sub
 
     Public Function ExtrudePointList(ByRef Pt As PointList, ByRef Height As Double, Optional ByRef ExtendModel As Integer = False) As TriangleMesh
-        Dim n, Start_Top, Idx As Integer
+        Dim n, Start_Top, Idx, BaseIdx As Integer
         Dim cPt, pPt As DirectCadDataProvider.DataProvider.Coord3
         Dim Points() As DirectCadDataProvider.DataProvider.Coord3, NewPoints As Integer
         Dim isClosed As Boolean
@@ -326,6 +327,7 @@ End Class
                 NewPoints = Pt.Count
             End If
             ReDim Points(NewPoints)
+            BaseIdx = VertexCount
             For n = 1 To NewPoints
                 Pt.GetPoint(n, Points(n).x, Points(n).y, Points(n).z, 0)
             Next n
@@ -367,13 +369,13 @@ End Class
             If isClosed = True Then
                 Face1 = New cFace
                 For n = 1 To NewPoints
-                    Face1.Indexes.Add(n)
+                    Face1.Indexes.Add(BaseIdx + n)
                 Next
                 Face1.GroupID = 1
                 Faces.Add(Face1)
                 Face1 = New cFace
                 For n = 1 To NewPoints
-                    Face1.Indexes.Add(NewPoints + n)
+                    Face1.Indexes.Add(BaseIdx + NewPoints + n)
                 Next
                 If ExtendModel > 0 Then Face1.UnPlanarFace = True
                 Face1.GroupID = 2
@@ -381,14 +383,14 @@ End Class
             End If
 
             Face1 = New cFace
-            Start_Top = NewPoints + 1
+            Start_Top = BaseIdx + NewPoints + 1
             Idx = 0
             Face1 = New cFace
             For n = 1 To NewPoints - 1
-                Face1.Indexes.Add(n)
+                Face1.Indexes.Add(BaseIdx + n)
                 Face1.Indexes.Add(Start_Top + Idx)
                 Face1.Indexes.Add(Start_Top + (Idx + 1))
-                Face1.Indexes.Add(n + 1)
+                Face1.Indexes.Add(BaseIdx + n + 1)
                 Idx = Idx + 1
                 Face1.GroupID = 3
                 Faces.Add(Face1)
@@ -397,11 +399,11 @@ End Class
             If isClosed = True Then
                 Face1 = New cFace
                 ' After the loop above, n equals NewPoints, so this closing side face joins the
-                ' last outline point back to the first: N, 2N, N+1, 1.
-                Face1.Indexes.Add(n)
+                ' last outline point back to the first: N, 2N, N+1, 1, counted from the first new vertex.
+                Face1.Indexes.Add(BaseIdx + n)
                 Face1.Indexes.Add(Start_Top + Idx)
                 Face1.Indexes.Add(Start_Top)
-                Face1.Indexes.Add(1)
+                Face1.Indexes.Add(BaseIdx + 1)
                 Face1.GroupID = 3
                 Faces.Add(Face1)
             End If
@@ -466,6 +468,8 @@ End Class
                 OutMesh = Mesh_AddNewTri(OutMesh, rRotZ, rRotX, CeX, CeY, p, GroupID, Color)
             Else
 
+                rRotX = 0
+                rRotZ = 0
                 If Faces(nIdx).UnPlanarFace = False Then
                     If Math.Abs(RotatePlane(CVertex_Array, cVertex, CeX, CeY, rRotZ, rRotX)) >= 5 Then
                         ' The flag is stored on the face, so later calls skip RotatePlane for it.
@@ -486,6 +490,8 @@ End Class
                         OCT.Initialise(PolygonList, ColList)
                         ChildT = OCT.GetTriangleMesh()
                         If OCT.LastErrorCode <> 0 Then
+                            LastErrorCode = OCT.LastErrorCode
+                            GoTo nextIdx
                         End If
                     Else
                         TAngle = New AnisotropicTriangulator

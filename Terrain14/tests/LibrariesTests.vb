@@ -51,6 +51,26 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Second_extrusion_builds_its_own_faces()
+        Dim sm As New SolidMesh
+        For Each x0 In {0.0, 100.0}
+            Dim sq As New PointList
+            For Each c In {New Double() {0, 0}, New Double() {10, 0}, New Double() {10, 10}, New Double() {0, 10}, New Double() {0, 0}}
+                sq.AddVertex(x0 + c(0), c(1), 0)
+            Next
+            sm.ExtrudePointList(sq, 5)
+        Next
+        Dim m = sm.GetTriangleMesh()
+        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3 As Double, farOnes As Integer
+        For i = 1 To m.TriangleCount
+            m.GetTriangle(i, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+            If Math.Min(x1, Math.Min(x2, x3)) >= 100 Then farOnes += 1
+        Next
+        ' Two caps and four walls of two triangles each.
+        Assert.Equal(12, farOnes)
+    End Sub
+
+    <Fact>
     Public Sub Interpolates_height_inside_and_default_outside()
         Dim m = Triangulate(PlanPoints())
         Assert.Equal(15.0, m.InterpolateZ(5, 5), 6)
