@@ -111,8 +111,11 @@ Friend Module ModKriging
                         ' Reads Par back in VB binary record layout. The file must have been
                         ' written from this same structure with FilePut.
                         FileOpen(hFile, Value, OpenMode.Binary, OpenAccess.Default)
-                        FileGet(hFile, Par)
-                        FileClose(hFile)
+                        Try
+                            FileGet(hFile, Par)
+                        Finally
+                            FileClose(hFile)
+                        End Try
                     Else
                     End If
 
