@@ -11,7 +11,7 @@ Public Class Status
 
     'The Status Change event
     Public Event Progress(ByVal PercentComplete As Integer)
-    Public Event EscKeyPressed(ByVal Cancel As Boolean)
+    Public Event EscKeyPressed(ByRef Cancel As Boolean)
     Public Event StatusPhase(ByVal strCode As String)
 
     Public Sub Listen()
@@ -25,7 +25,7 @@ Public Class Status
 
         If Enabled Then
             ' CheckTimer False raises Progress at once, ignoring Delay.
-            If (Microsoft.VisualBasic.Timer - dTime >= Delay And CheckTimer) Or Not CheckTimer Then
+            If ((Microsoft.VisualBasic.Timer - dTime >= Delay Or Microsoft.VisualBasic.Timer < dTime - Delay) And CheckTimer) Or Not CheckTimer Then
                 RaiseEvent Progress(PercentComplete)
                 ' Lets the form handle the Escape key and repaint while the job runs on this
                 ' thread.
