@@ -711,10 +711,12 @@ E1:     MsgBox("Error: " & Err.Number & ". " & Err.Description, , "GetFirstWord"
             lineA2 = v1(i1).v2
             lineB1 = v1(i2).v1
             lineB2 = v1(i2).v2
-            ' LINE_INTERSECTION returns True for parallel lines, so a corner point is stored only
-            ' when the two offset segments actually meet.
+            ' LINE_INTERSECTION returns True for parallel lines. In that case the end of the first
+            ' offset segment is used as the corner point.
             If Not LINE_INTERSECTION(lineA1.x, lineA1.y, lineA2.x, lineA2.y, lineB1.x, lineB1.y, lineB2.x, lineB2.y, pInt.x, pInt.y) Then
                 NewOffset(i1) = pInt
+            Else
+                NewOffset(i1) = lineA2
             End If
 
         Next
@@ -858,12 +860,12 @@ E1:     MsgBox("Error: " & Err.Number & ". " & Err.Description, , "GetFirstWord"
             ' If both candidates fall inside, or neither does, the direction is ambiguous and the
             ' vertex is not moved.
             If codeMin > 1 And codeMax > 1 Then
-                ELAB(elabEl) = vWork(elabEl)
+                ELAB(elabEl) = p4
                 Continue For
             End If
 
             If codeMin < 2 And codeMax < 2 Then
-                ELAB(elabEl) = vWork(elabEl)
+                ELAB(elabEl) = p4
                 Continue For
             End If
 
@@ -1585,18 +1587,19 @@ EG:
     End Function
 
     ''' <summary>
-    ''' Busy-waits while pumping messages, so event handlers, including re-entrant calls into this
+    ''' Waits while pumping messages, so event handlers, including re-entrant calls into this
     ''' code, can run during the wait.
     ''' </summary>
     Sub Wait(ByRef secs As Double)
 
         Dim finish As Double 'variable to store the duration: finish of the for loop
         finish = VB.DateAndTime.Timer
+        Dim sw As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
 
-        Do While VB.DateAndTime.Timer - finish < secs
+        Do While sw.Elapsed.TotalSeconds < secs
 
             Application.DoEvents()
-
+            System.Threading.Thread.Sleep(1)
         Loop
     End Sub
     ''' <summary>
@@ -1787,12 +1790,12 @@ EG:
     Public Sub CreateGradateColors(ByRef BackColor As Integer, ByRef ForeColor As Integer, ByRef ColorRange() As Integer)
         Dim i As Integer
         Dim r1 As Double = BackColor And &HFF
-        Dim g1 As Double = (BackColor And &HFF00) / 255
-        Dim b1 As Double = (BackColor And &HFF0000) / 65280
+        Dim g1 As Double = (BackColor And &HFF00) / 256
+        Dim b1 As Double = (BackColor And &HFF0000) / 65536
         Dim rStep, gStep, bStep As Double
         Dim r2 As Double = ForeColor And &HFF
-        Dim g2 As Double = (ForeColor And &HFF00) / 255
-        Dim b2 As Double = (ForeColor And &HFF0000) / 65280
+        Dim g2 As Double = (ForeColor And &HFF00) / 256
+        Dim b2 As Double = (ForeColor And &HFF0000) / 65536
         rStep = (r2 - r1) / UBound(ColorRange)
         gStep = (g2 - g1) / UBound(ColorRange)
         bStep = (b2 - b1) / UBound(ColorRange)
@@ -2346,7 +2349,7 @@ EG:
         Select Case Operatore
             Case 0
                 dL = rLen - lenL
-                If dL <> 0 Then nSteps = nSteps + nSteps / lenL / dL
+                If dL <> 0 Then nSteps = nSteps + nSteps / (lenL / dL)
                 p2.x = p1.x + stepX * nSteps
                 p2.y = p1.y + stepY * nSteps
             Case 1
@@ -2935,7 +2938,9 @@ EG:
             i = 1
             ' The crossing test decides the order in which the two cut points follow the last
             ' original vertex.
-            If SEGMENT_INTERSECT(Pol1(1).x, Pol1(1).y, pA.x, pA.y, Pol1(n1).x, Pol1(n1).y, pB.x, pB.y) Then
+            If n1 = 0 Then
+                ' No vertex lies above the plane, so there is no upper polygon.
+            ElseIf SEGMENT_INTERSECT(Pol1(1).x, Pol1(1).y, pA.x, pA.y, Pol1(n1).x, Pol1(n1).y, pB.x, pB.y) Then
                 vt(i) = pA
                 n1 = n1 + 1
                 ReDim Preserve Pol1(n1)
