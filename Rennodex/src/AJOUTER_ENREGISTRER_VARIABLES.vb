@@ -185,14 +185,9 @@ Module AJOUTER_ENREGISTRER_VARIABLES
         If DialogueEnregistrer.ShowDialog = DialogResult.OK Then
             chemin = DialogueEnregistrer.FileName
         Else
-            ' Cancelling ends the export here, before any file is written.
+            ' Cancelling skips the export, before any file is written, to the restore at the end.
             MsgBox(texte1, MsgBoxStyle.Critical, "Rennodex")
-            Fform1.PictureBox3.Show()
-            Try
-                If UseFenetre3 = True Then Form3.Show()
-                If UseFenetre4 = True Then Form4.Show()
-            Catch : End Try
-            Exit Sub
+            GoTo FenetresReafficher
         End If
 
         extension = Path.GetExtension(chemin)
@@ -261,6 +256,7 @@ Module AJOUTER_ENREGISTRER_VARIABLES
             EnregistrerTabloStatExcel(TexteErreur, chemin)
         End If
 
+FenetresReafficher:
         Fform1.PictureBox3.Show()
         Try
             If UseFenetre3 = True Then Form3.Show()
