@@ -1,13 +1,17 @@
 Partial Module TRACER_CARTES_ECRAN
 
+    ''' <summary>Disposes the brushes of the previous map before PinceauxChoro is sized again.</summary>
+    Friend Sub LibererPinceauxChoro()
+        If PinceauxChoro Is Nothing Then Exit Sub
+        For Each AncienPinceau In PinceauxChoro
+            If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
+        Next
+    End Sub
+
     Private Sub C20d_CerclesMultiplesTracer(TypeAffichage As String)
         ' Slot 0 stays unused; brushes are indexed 1 to nVarEnCerclesMultiples, the same numbering
         ' as ValeurStatCercle.
-        If PinceauxChoro IsNot Nothing Then
-            For Each AncienPinceau In PinceauxChoro
-                If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
-            Next
-        End If
+        LibererPinceauxChoro()
         ReDim PinceauxChoro(nVarEnCerclesMultiples)
         ReDim PinceauxChoroPost(nVarEnCerclesMultiples)
         Dim n As Long = 0

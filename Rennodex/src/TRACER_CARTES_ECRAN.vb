@@ -210,11 +210,7 @@ Partial Module TRACER_CARTES_ECRAN
         CouleurContours = CouleurContoursGdiToAI(Pen1.Color)
         ReDim GammeDeCouleur(0, 0)
         Call SelectionnerGammeCouleur(GammeDeCouleur)
-        If PinceauxChoro IsNot Nothing Then
-            For Each AncienPinceau In PinceauxChoro
-                If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
-            Next
-        End If
+        LibererPinceauxChoro()
         ReDim PinceauxChoro(Nclas)
         ReDim PinceauxChoroPost(Nclas)
         ' Class 0 takes row 0 of the colour range.

@@ -204,11 +204,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         ' Each array holds index 0 plus one entry per class, because class numbers run from 1 to
         ' NombreClasses.
-        If PinceauxChoro IsNot Nothing Then
-            For Each AncienPinceau In PinceauxChoro
-                If AncienPinceau IsNot Nothing Then AncienPinceau.Dispose()
-            Next
-        End If
+        TRACER_CARTES_ECRAN.LibererPinceauxChoro()
         ReDim PinceauxChoro(NombreClasses)
         ReDim PinceauxChoroPost(NombreClasses)
 
