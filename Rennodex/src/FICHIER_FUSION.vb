@@ -700,9 +700,8 @@ ProchaineVariable:
         '###################################################################################################################################
         Try
             ' HDR=Yes makes the first row the column names, and IMEX=1 makes the ACE provider read
-            ' mixed-type columns as text. "Excel 8.0" reads the old binary .xls format, "Excel 12.0
-            ' Xml" the .xlsx and .xlsm formats.
-            OleConnex1 = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FusionFichierStat & ";Extended Properties=""" & If(UCase(IO.Path.GetExtension(FusionFichierStat)) = ".XLS", "Excel 8.0", "Excel 12.0 Xml") & ";HDR=Yes;IMEX=1""")
+            ' mixed-type columns as text.
+            OleConnex1 = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FusionFichierStat & ";Extended Properties=""" & FICHIER_LIRE_EXCEL.VersionExcel(FusionFichierStat) & ";HDR=Yes;IMEX=1""")
             OleConnex1.Open()
         Catch ex As Exception
             ErreurOuvertureFichierFinRennodex(ex.Message, FusionFichierStat)

@@ -2,6 +2,11 @@ Imports System.Data.OleDb
 
 Module FICHIER_LIRE_EXCEL
 
+    ' "Excel 8.0" reads the old binary .xls format, "Excel 12.0 Xml" the .xlsx and .xlsm formats.
+    Friend Function VersionExcel(ByVal Fichier As String) As String
+        Return If(UCase(IO.Path.GetExtension(Fichier)) = ".XLS", "Excel 8.0", "Excel 12.0 Xml")
+    End Function
+
     '****************************************************************************************************************
     Public Sub StatLireFichierExcel(ByVal FichierStat As String)
         '****************************************************************************************************************
@@ -20,8 +25,7 @@ Module FICHIER_LIRE_EXCEL
 
         '===OUVERTURE FICHIER =============================================================================================
 
-        ' "Excel 8.0" reads the old binary .xls format, "Excel 12.0 Xml" the .xlsx and .xlsm formats.
-        MyConnect = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FichierStat & ";Extended Properties=""" & If(UCase(IO.Path.GetExtension(FichierStat)) = ".XLS", "Excel 8.0", "Excel 12.0 Xml") & ";HDR=Yes;IMEX=1""")
+        MyConnect = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FichierStat & ";Extended Properties=""" & VersionExcel(FichierStat) & ";HDR=Yes;IMEX=1""")
 
         Try
             '===ATTENTION ERREUR CI-DESSOUS SI LE TABLEUR EST OUVERT DANS EXCEL =============================================
