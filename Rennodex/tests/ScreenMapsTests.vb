@@ -1106,23 +1106,12 @@ Public Class ScreenMapsTests
         Assert.NotEqual(Color.White.ToArgb(), CarteBitmap.GetPixel(CInt(Plus.CoordCercleEcran.X), CInt(Plus.CoordCercleEcran.Y)).ToArgb())
     End Sub
 
-    <Fact>
-    Public Sub CouleursDesModalites_LuesDansLeClasseurChoisi()
-        OuvrirGrille3x3()
-        Dim Classeur As New NPOI.HSSF.UserModel.HSSFWorkbook()
-        Dim Feuille = Classeur.CreateSheet("Couleurs")
-        For Each Ligne In {({"TYPE", "ROUGE", "VERT", "BLEU"}), ({"rural", "0", "128", "0"}), ({"urbain", "128", "0", "128"})}
-            Dim Rangee = Feuille.CreateRow(Feuille.PhysicalNumberOfRows)
-            For c = 0 To 3
-                If c > 0 And Ligne(0) <> "TYPE" Then Rangee.CreateCell(c).SetCellValue(CDbl(Ligne(c))) Else Rangee.CreateCell(c).SetCellValue(Ligne(c))
-            Next
-        Next
+    ' Writes the workbook and gives it to the open dialog that RadioButton67 shows.
+    Private Sub ChoisirClasseurDeCouleurs(Classeur As NPOI.HSSF.UserModel.HSSFWorkbook)
         Dim Chemin = Path.Combine(Dossier, "couleurs.xls")
         Using Flux As New FileStream(Chemin, FileMode.Create)
             Classeur.Write(Flux)
         End Using
-        Tracer("Choro_VariableNominale", "TYPE", "")
-        ' The open dialog that RadioButton67 shows is given the workbook.
         Dim Reponse As New Timer With {.Interval = 100}
         AddHandler Reponse.Tick, Sub()
                                      For Each Dialogue In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.AcceptButton IsNot Nothing).ToList()
@@ -1140,6 +1129,21 @@ Public Class ScreenMapsTests
 
         Fform1.RadioButton67.PerformClick()
         Reponse.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub CouleursDesModalites_LuesDansLeClasseurChoisi()
+        OuvrirGrille3x3()
+        Dim Classeur As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim Feuille = Classeur.CreateSheet("Couleurs")
+        For Each Ligne In {({"TYPE", "ROUGE", "VERT", "BLEU"}), ({"rural", "0", "128", "0"}), ({"urbain", "128", "0", "128"})}
+            Dim Rangee = Feuille.CreateRow(Feuille.PhysicalNumberOfRows)
+            For c = 0 To 3
+                If c > 0 And Ligne(0) <> "TYPE" Then Rangee.CreateCell(c).SetCellValue(CDbl(Ligne(c))) Else Rangee.CreateCell(c).SetCellValue(Ligne(c))
+            Next
+        Next
+        Tracer("Choro_VariableNominale", "TYPE", "")
+        ChoisirClasseurDeCouleurs(Classeur)
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         For Each Couleur In {Tuple.Create("U1", Color.FromArgb(0, 128, 0)), Tuple.Create("U9", Color.FromArgb(128, 0, 128))}
@@ -1163,28 +1167,8 @@ Public Class ScreenMapsTests
         Rural.CreateCell(1).SetCellValue(0.0)   ' no green, no blue
         Urbain.CreateCell(0).SetCellValue("urbain")
         For c = 1 To 3 : Urbain.CreateCell(c).SetCellValue({0, 128.0, 0, 128}(c)) : Next
-        Dim Chemin = Path.Combine(Dossier, "couleurs.xls")
-        Using Flux As New FileStream(Chemin, FileMode.Create)
-            Classeur.Write(Flux)
-        End Using
         Tracer("Choro_VariableNominale", "TYPE", "")
-        Dim Reponse As New Timer With {.Interval = 100}
-        AddHandler Reponse.Tick, Sub()
-                                     For Each Dialogue In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.AcceptButton IsNot Nothing).ToList()
-                                         Reponse.Stop()
-                                         Dim Champs = New Stack(Of Control)(Dialogue.Controls.Cast(Of Control))
-                                         Do While Champs.Count > 0
-                                             Dim c = Champs.Pop()
-                                             If c.GetType() Is GetType(ComboBox) AndAlso c.Text = "" Then c.Text = Chemin
-                                             For Each e As Control In c.Controls : Champs.Push(e) : Next
-                                         Loop
-                                         Dialogue.AcceptButton.PerformClick()
-                                     Next
-                                 End Sub
-        Reponse.Start()
-
-        Fform1.RadioButton67.PerformClick()
-        Reponse.Stop()
+        ChoisirClasseurDeCouleurs(Classeur)
         Fform1.RadioButton68.PerformClick()
 
         ' The row with empty cells gets no colour; the next row is still read.
