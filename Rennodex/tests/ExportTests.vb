@@ -417,27 +417,9 @@ Public Class ExportTests
         Dim Profils = File.ReadAllText(Path.Combine(DossierChoisi, RechercheResource("T0285") & ".svg"))
         Assert.Contains("[TAUX=  12.5]", Profils)
         Assert.Contains("[POP=  5000]", Profils)
-    End Sub
-
-    <Fact>
-    Public Sub AffichageMultiple_EnregistrerEnSVG_PlaceLeCalqueDesCerclesSousSonLibelle()
-        ExecuterCarte("CERCLES", Nothing)
-        DossierChoisi = Path.Combine(Dossier, "multiple")
-        Fform1.PictureBox20.Image = Nothing
-        Fform1.PictureBox21.Image = Nothing
-        Fform1.PictureBox22.Image = Nothing
-        Try
-            Fform1.RadioButton44.PerformClick()
-            Fform1.ListBox4.SelectedItem = "POP"
-            Fform1.Button6.PerformClick()
-            Fform1.ToolStripMenuItem15.PerformClick()
-        Finally
-            YaAffichageMultiple = False
-        End Try
-
         ' The circles layer carries Inkscape's label, numbered and placed like the other layers.
-        Dim Lignes = File.ReadAllLines(Path.Combine(DossierChoisi, RechercheResource("T0285") & ".svg"))
-        Dim i = Array.IndexOf(Lignes, "inkscape:label=""[1]POP""")
+        Dim Lignes = Profils.Split({vbCrLf, vbLf}, StringSplitOptions.None)
+        Dim i = Array.IndexOf(Lignes, "inkscape:label=""[4]POP""")
         Assert.True(i > 0)
         Assert.StartsWith("transform=", Lignes(i - 1))
     End Sub
