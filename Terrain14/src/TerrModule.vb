@@ -1592,8 +1592,6 @@ EG:
     ''' </summary>
     Sub Wait(ByRef secs As Double)
 
-        Dim finish As Double 'variable to store the duration: finish of the for loop
-        finish = VB.DateAndTime.Timer
         Dim sw As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
 
         Do While sw.Elapsed.TotalSeconds < secs
