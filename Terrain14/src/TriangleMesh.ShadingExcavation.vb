@@ -187,7 +187,7 @@ Partial Public Class TriangleMesh
 
                 RGBCol = Tr(i).color
                 If RGBCol = Device.backcolor Then
-                    a = Me.FillColor
+                    RGBCol = Me.FillColor
                 End If
 
                 pBx = InitBox3D
@@ -277,6 +277,7 @@ Partial Public Class TriangleMesh
 
         'Find the bounds of color, between -1 and 1.
         minV = 255
+        maxV = -255
         For a = 1 To TriangleCount
             GetTriangleNormal(a, ptoNormale.x, ptoNormale.y, ptoNormale.z)
             dtp = ptoNormale.x * X + ptoNormale.y * Y + ptoNormale.z * z
@@ -618,13 +619,13 @@ Partial Public Class TriangleMesh
                                 Dim D2Dist As Double = cdist(Path2(i), Path2(i + 1))
                                 Dim DAB2Dist As Double = cdist(Path2(i), nodo1)
                                 ' Ya is the rise, on the segment's slope, over the plan distance
-                                ' from Path2(i). It is added to the lower end's z. Example:
+                                ' from Path2(i). It is applied to Path2(i).z toward Path2(i + 1).z. Example:
                                 ' segment (0,0,0) to (3,0,4) gives A3Dist 5 and D2Dist 3; a point
                                 ' 1.5 along gives XL 2.5, Ya = Sqrt(|2.25 - 6.25|) = 2 and z 2.
                                 XL = DAB2Dist * A3Dist / D2Dist
                                 Ya = Math.Sqrt(Math.Abs(DAB2Dist * DAB2Dist - XL * XL))
 
-                                Path1(q).z = Min(Path2(i).z, Path2(i + 1).z) + Ya
+                                Path1(q).z = Path2(i).z + Sign(Path2(i + 1).z - Path2(i).z) * Ya
                                 Exit For
                             End If
                         Next i

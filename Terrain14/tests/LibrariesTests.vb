@@ -169,6 +169,27 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Excavation_bottom_follows_the_path_down_and_up()
+        ' Mode 2: the bottom takes the path's heights, 20 at x = 5 and 8 at x = 35, along y = 5
+        ' (going down) and along y = 35 (going up). The ground there is flat at 0.
+        Dim path As New PointList
+        path.Model = Triangulator.cEnumModel.tdPolygon
+        For Each c In {({5, 5, 20}), ({35, 5, 8}), ({35, 35, 8}), ({5, 35, 20}), ({5, 5, 20})}
+            path.AddVertex(c(0), c(1), c(2))
+        Next
+        Dim ex = Triangulate(SpikePoints()).Excavation(path, 0, Nothing, 2)
+        Dim x, y, z As Double, n As Integer
+        For i = 1 To ex.PointCount
+            ex.GetPoint(i, x, y, z)
+            If z <> 0 And (Math.Abs(y - 5) < 0.000001 Or Math.Abs(y - 35) < 0.000001) Then
+                Assert.Equal(20 - 0.4 * (x - 5), z, 6)
+                n += 1
+            End If
+        Next
+        Assert.Equal(14, n)
+    End Sub
+
+    <Fact>
     Public Sub MultiPass_adds_a_centre_per_triangle()
         Dim m = Triangulate(SpikePoints())
         ' As the program calls it, with no constraints.
