@@ -10,6 +10,7 @@ Partial Public Class TriangleMesh
     ''' 1-based: slot 0 is never filled, and the upper bound equals the number of lines.
     ''' </summary>
     Public Function GetImageMapRampColor(ByVal Width As Integer, ByVal Height As Integer, ByVal mzMin As Double, ByVal mzMax As Double, ByVal cl() As Integer, ByVal mode As Integer) As sTLine()
+        Dim sBx As Box3 = Me.Bx
         Try
 
             Const MaxColorLengths% = 256
@@ -47,19 +48,18 @@ Partial Public Class TriangleMesh
 
             W = Width
             H = Height
-            Dim sBx As Box3 = Me.Bx
 
             ' The mesh's own z range is replaced by the caller's mzMin..mzMax so the colours
-            ' spread over that range. The saved box is put back before a normal return.
+            ' spread over that range. The saved box is put back before returning or rethrowing.
             Bx.Min.z = mzMin
             Bx.Max.z = mzMax
 
             dZvar = Bx.Max.z - Bx.Min.z
 
             'What color accuracy will we have?
-            numColor = Ubi
-            ' One band per entry in cl(). Example: mzMin 0, mzMax 100 and five colours give dZ =
-            ' 20.
+            numColor = Ubi - 1
+            ' One band per pair of neighbouring entries in cl(). Example: mzMin 0, mzMax 100 and
+            ' five colours give dZ = 25.
             dZ = dZvar / numColor
 
             L = numColor
@@ -148,9 +148,9 @@ Partial Public Class TriangleMesh
 
                             Try
                                 Zt = Bx.Max.z - Px
-                                ' Zt is the distance below the top of the range. Example: dZ 20,
-                                ' five colours, z 70 gives Zt 30, Zt/dZ 1.5, and Xi = Int(5 - 1.5)
-                                ' = 3.
+                                ' Zt is the distance below the top of the range. Example: dZ 25,
+                                ' five colours (four bands), z 70 gives Zt 30, Zt/dZ 1.2, and
+                                ' Xi = Int(4 - 1.2) = 2.
                                 Xi = CInt(Int((L - Div(Zt, dZ))))
 
                                 ' Mode 0 always uses the middle column, so a band has one flat
@@ -165,7 +165,7 @@ Partial Public Class TriangleMesh
                                 End If
                                 If Yi >= MaxColorLengths Then Yi = MaxColorLengths
                                 If Yi <= 0 Then Yi = 0
-                                If Xi > Ubi Then Xi = Ubi
+                                If Xi > Ubi - 2 Then Xi = Ubi - 2
                                 If Xi < 0 Then Xi = 0
 
                                 LineColor = ColorMatrix(Xi, Yi)
@@ -230,6 +230,7 @@ Partial Public Class TriangleMesh
             ReDim Preserve resArr(resArrCount)
             Return resArr
         Catch exc As Exception
+            Me.Bx = sBx
             Throw exc
         End Try
     End Function
@@ -594,9 +595,9 @@ Partial Public Class TriangleMesh
         Dim vIdx(3) As Integer
 
         If autocenter Then
-            C.x = (Bx.Max.x - Bx.Min.x) * 0.5
-            C.y = (Bx.Max.y - Bx.Min.y) * 0.5
-            C.z = (Bx.Max.z - Bx.Min.z) * 0.5
+            C.x = (Bx.Max.x + Bx.Min.x) * 0.5
+            C.y = (Bx.Max.y + Bx.Min.y) * 0.5
+            C.z = (Bx.Max.z + Bx.Min.z) * 0.5
         End If
 
         f = FreeFile()
@@ -632,8 +633,8 @@ Partial Public Class TriangleMesh
             ' The height goes on the VRML y axis and the plan y goes on negated z. Values are
             ' rounded to two decimals.
             x = (Vert(ii).x - C.x) * scala
-            Y = (Vert(ii).z - C.y) * scala
-            v = (Vert(ii).y - C.z) * scala
+            Y = (Vert(ii).z - C.z) * scala
+            v = (Vert(ii).y - C.y) * scala
 
             s = Str(Math.Round(x, 2)) & " " & Str(Math.Round(Y, 2)) & " " & Str(Math.Round(-v, 2)) & ","
             PrintLine(f, s)

@@ -231,6 +231,47 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Colour_ramp_paints_the_top_band()
+        ' Three colours over 0..100 make two bands; the spike reaches into the top one.
+        Dim m = Triangulate(SpikePoints())
+        Dim r = m.GetImageMapRampColor(50, 50, 0, 100, {&HFF, &HFF00, &HFF0000}, 0)
+        Assert.True(r.Length > 1)
+        For i = 1 To r.Length - 1
+            Assert.NotEqual(0, r(i).Color)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Vrml_export_centres_the_model_on_its_box()
+        ' Plan 100..120 by 200..240, heights 10..30: the centre is (110, 220, 20).
+        Dim pl As New PointList
+        For Each p In {({100, 200, 10}), ({120, 200, 10}), ({120, 240, 30}), ({100, 240, 30})}
+            pl.AddVertex(p(0), p(1), p(2))
+        Next
+        Dim m = Triangulate(pl)
+        ' A ramp image build that fails part way (its progress listener throws) keeps the box.
+        Dim st As New Status
+        AddHandler st.Progress, Sub(pc) Throw New InvalidOperationException()
+        st.Listen()
+        Try
+            Assert.Throws(Of InvalidOperationException)(Function() m.GetImageMapRampColor(50, 50, 0, 1000, {&HFF, &HFF00}, 0))
+        Finally
+            Call New Status().Listen()
+        End Try
+        Dim f = Path.GetTempFileName()
+        Try
+            m.SaveToWRL(f, True)
+            ' VRML x, height, minus plan y.
+            Dim got = File.ReadAllLines(f).Where(Function(l) l.EndsWith(",")).
+                Select(Function(l) String.Join(" ", l.TrimEnd(","c).Split({" "c}, StringSplitOptions.RemoveEmptyEntries))).
+                OrderBy(Function(l) l, StringComparer.Ordinal)
+            Assert.Equal({"-10 -10 20", "-10 10 -20", "10 -10 20", "10 10 -20"}, got)
+        Finally
+            File.Delete(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Convex_hull_of_points_that_share_a_y()
         Dim pl As New PointList
         For Each p In {({0, 0}), ({10, 0}), ({10, 10}), ({0, 10}), ({5, 5})}
