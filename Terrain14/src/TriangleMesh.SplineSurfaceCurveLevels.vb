@@ -650,8 +650,8 @@ NextCell:
         End Try
     End Sub
     Private Sub EliminaCC(ByVal indice As Integer)
-        ' The only remaining chain is never removed, even when it has fewer than two points.
-        If CCCount <= 1 Then Exit Sub
+        ' With no chains left there is nothing to remove.
+        If CCCount < 1 Then Exit Sub
         ' Removing the last chain needs no shifting, only a shorter count.
         If CCCount = indice Then
             CCCount -= 1

@@ -138,6 +138,17 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub No_contour_of_one_point_from_a_pit_a_hair_below_the_level()
+        ' Every segment of level 0 shrinks to the point (10, 10), so no line is left to draw.
+        Dim pl As New PointList
+        For Each c In {({0, 0}), ({20, 0}), ({0, 20}), ({20, 20})}
+            pl.AddVertex(c(0), c(1), 1)
+        Next
+        pl.AddVertex(10, 10, -1.0E-20)
+        Assert.Empty(Triangulate(pl).InterpolateCurveLevel(1.5, 0))
+    End Sub
+
+    <Fact>
     Public Sub Kriging_returns_the_data_at_data_points()
         Dim pl = PlanPoints()
         pl.KrigeSet(Triangulator.cKrigingConstants.KG_DEFAULT, Triangulator.cKrigingConstants.KG_Spherical)
