@@ -218,6 +218,7 @@ Partial Public Class TriangleMesh
 
         Dim Q(2) As Double
         Dim x1, y1, x2, y2 As Double
+        Dim Aretes As New HashSet(Of Tuple(Of Double, Double, Double, Double))
         Try
 
             'Imposto la tabella delle intersezioni del triangolo con un piano
@@ -378,8 +379,14 @@ Partial Public Class TriangleMesh
 
                     End Select
 
-                    ' Only codes 2 to 9 are stored.
-                    If n > 1 And n < 10 Then
+                    ' An edge lying in the plane (codes 1 to 3) is met by the triangles on both
+                    ' sides of it, and is stored once.
+                    If n > 0 And n < 4 Then
+                        If Not Aretes.Add(If(x1 < x2 Or (x1 = x2 And y1 < y2), Tuple.Create(x1, y1, x2, y2), Tuple.Create(x2, y2, x1, y1))) Then n = 0
+                    End If
+
+                    ' Only codes 1 to 9 are stored.
+                    If n > 0 And n < 10 Then
                         NumPNT += 1
                         CheckRRL(NumPNT)
                         With RR(RRCount).L(NumPNT)

@@ -138,6 +138,29 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Contour_along_mesh_edges_is_traced_whatever_the_corner_order()
+        ' On z = 20 - x, level 20 runs along the edge x = 0, met only by triangles whose third
+        ' corner is below and whose tied corners come first. Level 10 runs along inner edges, met
+        ' from both sides, and is traced once like the other two.
+        Dim pl As New PointList
+        For j = 0 To 2
+            For i = 0 To 2
+                pl.AddVertex(i * 10, j * 10, 20 - i * 10)
+            Next
+        Next
+        Dim lv = Triangulate(pl).InterpolateCurveLevel(10, 0, 1, TriangleMesh.clCurveMode.CL_PLAIN)
+        Assert.Equal({0.0, 10.0, 20.0}, lv.Cast(Of PointList).Select(Function(p) p.Elevation))
+        Dim x, y, z As Double
+        For Each p As PointList In lv
+            Assert.Equal(lv(1).Count, p.Count)
+            For i = 1 To p.Count
+                p.GetPoint(i, x, y, z)
+                Assert.Equal(20 - p.Elevation, x, 6)
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub No_contour_of_one_point_from_a_pit_a_hair_below_the_level()
         ' Every segment of level 0 shrinks to the point (10, 10), so no line is left to draw.
         Dim pl As New PointList
