@@ -257,147 +257,151 @@ Public Class Triangulator
         Dim PL As PointList = New PointList
         Dim FINALMESH As TriangleMesh = New TriangleMesh
 
-        Path = WRLFile
-        F1 = FreeFile()
-        FileOpen(F1, Path, OpenMode.Input)
-        Do While Not EOF(F1) And GetFirstWord(dummy, dummy, " ") <> "#tx"
-            dummy = LineInput(F1)
-        Loop
-        If Len(dummy) Then
-            tx = CDbl(dummy)
-        End If
-        Do While Not EOF(F1) And GetFirstWord(dummy, dummy, " ") <> "#ty"
-            dummy = LineInput(F1)
-        Loop
-        If Len(dummy) Then
-            ty = CDbl(dummy)
-        End If
+        Try
+            Path = WRLFile
+            F1 = FreeFile()
+            FileOpen(F1, Path, OpenMode.Input)
+            Do While Not EOF(F1) And GetFirstWord(dummy, dummy, " ") <> "#tx"
+                dummy = LineInput(F1)
+            Loop
+            If Len(dummy) Then
+                tx = CDbl(dummy)
+            End If
+            Do While Not EOF(F1) And GetFirstWord(dummy, dummy, " ") <> "#ty"
+                dummy = LineInput(F1)
+            Loop
+            If Len(dummy) Then
+                ty = CDbl(dummy)
+            End If
 
-        FileClose(F1)
+            FileClose(F1)
 
-        'HERE I GET ALL POINTS FROM wrlFile
-        'in this case the order is important
-        F1 = FreeFile()
-        FileOpen(F1, Path, OpenMode.Input)
-        Do While Not EOF(F1) And finded = False
-            If InStr(1, dummy, "IndexedFaceSet") > 0 Then
-                finded = True
-            Else
+            'HERE I GET ALL POINTS FROM wrlFile
+            'in this case the order is important
+            F1 = FreeFile()
+            FileOpen(F1, Path, OpenMode.Input)
+            Do While Not EOF(F1) And finded = False
+                If InStr(1, dummy, "IndexedFaceSet") > 0 Then
+                    finded = True
+                Else
+                    dummy = LineInput(F1)
+                End If
+            Loop
+            finded = False
+            ' Without an IndexedFaceSet or Coordinate node the function returns Nothing.
+            If EOF(F1) Then GoTo Termine
+            Do While Not EOF(F1) And finded = False
+                If InStr(1, dummy, "Coordinate") > 0 Then
+                    finded = True
+                Else
+                    dummy = LineInput(F1)
+                End If
+            Loop
+            finded = False
+            If EOF(F1) Then GoTo Termine
+            Do While Not EOF(F1) And finded = False
+                If InStr(1, dummy, "point") > 0 Then
+                    finded = True
+                Else
+                    dummy = LineInput(F1)
+                End If
+            Loop
+            finded = False
+            Do While Not EOF(F1) And finded = False
+                If InStr(1, dummy, "[") > 0 Then
+                    finded = True
+                Else
+                    dummy = LineInput(F1)
+                End If
+            Loop
+            finded = False
+            GetFirstWord(dummy, dummy, "[")
+            k = 1
+            Do While Not EOF(F1) And Not v2tmp = "]"
+                v2tmp = GetFirstWord(dummy, dummy, " ")
+                If Not v2tmp = "]" Then
+                    ' Each point is expected as "x y z," on the line, with x and y separated by spaces
+                    ' and z ending at the comma.
+                    Do While v2tmp <> "," And Len(dummy) <> 0
+                        p(1) = Val(v2tmp)
+                        p(2) = Val(GetFirstWord(dummy, dummy, " "))
+                        p(3) = Val(GetFirstWord(dummy, dummy, ","))
+                        v2tmp = GetFirstWord(dummy, dummy, " ")
+                        ' VRML y points up. A point "1 2 3" is stored as (1, -3, 2).
+                        PL.AddVertex(p(1), -p(3), p(2), 0)
+                        k = k + 1
+                    Loop
+                End If
                 dummy = LineInput(F1)
-            End If
-        Loop
-        finded = False
-        ' Without an IndexedFaceSet or Coordinate node the function returns Nothing.
-        If EOF(F1) Then GoTo Termine
-        Do While Not EOF(F1) And finded = False
-            If InStr(1, dummy, "Coordinate") > 0 Then
-                finded = True
-            Else
-                dummy = LineInput(F1)
-            End If
-        Loop
-        finded = False
-        If EOF(F1) Then GoTo Termine
-        Do While Not EOF(F1) And finded = False
-            If InStr(1, dummy, "point") > 0 Then
-                finded = True
-            Else
-                dummy = LineInput(F1)
-            End If
-        Loop
-        finded = False
-        Do While Not EOF(F1) And finded = False
-            If InStr(1, dummy, "[") > 0 Then
-                finded = True
-            Else
-                dummy = LineInput(F1)
-            End If
-        Loop
-        finded = False
-        GetFirstWord(dummy, dummy, "[")
-        k = 1
-        Do While Not EOF(F1) And Not v2tmp = "]"
-            v2tmp = GetFirstWord(dummy, dummy, " ")
-            If Not v2tmp = "]" Then
-                ' Each point is expected as "x y z," on the line, with x and y separated by spaces
-                ' and z ending at the comma.
-                Do While v2tmp <> "," And Len(dummy) <> 0
-                    p(1) = Val(v2tmp)
-                    p(2) = Val(GetFirstWord(dummy, dummy, " "))
-                    p(3) = Val(GetFirstWord(dummy, dummy, ","))
-                    v2tmp = GetFirstWord(dummy, dummy, " ")
-                    ' VRML y points up. A point "1 2 3" is stored as (1, -3, 2).
-                    PL.AddVertex(p(1), -p(3), p(2), 0)
-                    k = k + 1
-                Loop
-            End If
-            dummy = LineInput(F1)
-        Loop
-        FileClose(F1)
+            Loop
+            FileClose(F1)
 
-        'HERE I GET INDEX POINT FOR TRIANGLES
-        F1 = FreeFile()
-        FileOpen(F1, Path, OpenMode.Input)
-        Do While Not EOF(F1) And Not finded
-            If InStr(1, dummy, "IndexedFaceSet") > 0 Then
-                finded = True
-            Else
+            'HERE I GET INDEX POINT FOR TRIANGLES
+            F1 = FreeFile()
+            FileOpen(F1, Path, OpenMode.Input)
+            Do While Not EOF(F1) And Not finded
+                If InStr(1, dummy, "IndexedFaceSet") > 0 Then
+                    finded = True
+                Else
+                    dummy = LineInput(F1)
+                End If
+            Loop
+            finded = False
+            Do While Not EOF(F1) And finded = False
+                If InStr(1, dummy, "coordIndex") > 0 Then
+                    finded = True
+                Else
+                    dummy = LineInput(F1)
+                End If
+            Loop
+            finded = False
+            Do While Not EOF(F1) And finded = False
+                If InStr(1, dummy, "[") > 0 Then
+                    finded = True
+                Else
+                    dummy = LineInput(F1)
+                End If
+            Loop
+            finded = False
+            v2tmp = GetFirstWord(dummy, dummy, "[")
+            Do While Not EOF(F1) And Not v2tmp = "]"
+                v2tmp = GetFirstWord(dummy, dummy, ",")
+                If Not v2tmp = "]" Then
+                    Do While Len(dummy)
+                        ' coordIndex is 0-based and PointList is 1-based. Example: "0, 1, 2, -1,"
+                        ' gives vertices 1, 2, 3.
+                        v(1) = Val(v2tmp) + 1
+                        v(2) = Val(GetFirstWord(dummy, dummy, ",")) + 1
+                        v(3) = Val(GetFirstWord(dummy, dummy, ",")) + 1
+                        v(4) = v(1)
+                        PL.GetPoint(v(1), a(1), q(1), t(1), 0)
+                        PL.GetPoint(v(2), a(2), q(2), t(2), 0)
+                        PL.GetPoint(v(3), a(3), q(3), t(3), 0)
+                        FINALMESH.AddTriangle(a(1), q(1), t(1), v(1), a(2), q(2), t(2), v(2), a(3), q(3), t(3), v(3))
+                        ' Skips the -1 face terminator, so only triangular faces are read correctly.
+                        GetFirstWord(dummy, dummy, ",")
+                        v2tmp = GetFirstWord(dummy, dummy, ",")
+                    Loop
+                End If
                 dummy = LineInput(F1)
-            End If
-        Loop
-        finded = False
-        Do While Not EOF(F1) And finded = False
-            If InStr(1, dummy, "coordIndex") > 0 Then
-                finded = True
-            Else
-                dummy = LineInput(F1)
-            End If
-        Loop
-        finded = False
-        Do While Not EOF(F1) And finded = False
-            If InStr(1, dummy, "[") > 0 Then
-                finded = True
-            Else
-                dummy = LineInput(F1)
-            End If
-        Loop
-        finded = False
-        v2tmp = GetFirstWord(dummy, dummy, "[")
-        Do While Not EOF(F1) And Not v2tmp = "]"
-            v2tmp = GetFirstWord(dummy, dummy, ",")
-            If Not v2tmp = "]" Then
-                Do While Len(dummy)
-                    ' coordIndex is 0-based and PointList is 1-based. Example: "0, 1, 2, -1,"
-                    ' gives vertices 1, 2, 3.
-                    v(1) = Val(v2tmp) + 1
-                    v(2) = Val(GetFirstWord(dummy, dummy, ",")) + 1
-                    v(3) = Val(GetFirstWord(dummy, dummy, ",")) + 1
-                    v(4) = v(1)
-                    PL.GetPoint(v(1), a(1), q(1), t(1), 0)
-                    PL.GetPoint(v(2), a(2), q(2), t(2), 0)
-                    PL.GetPoint(v(3), a(3), q(3), t(3), 0)
-                    FINALMESH.AddTriangle(a(1), q(1), t(1), v(1), a(2), q(2), t(2), v(2), a(3), q(3), t(3), v(3))
-                    ' Skips the -1 face terminator, so only triangular faces are read correctly.
-                    GetFirstWord(dummy, dummy, ",")
-                    v2tmp = GetFirstWord(dummy, dummy, ",")
-                Loop
-            End If
-            dummy = LineInput(F1)
-        Loop
-        ' Points are added after the triangles, and Reindex runs last.
-        For i = 1 To PL.Count
-            PL.GetPoint(i, aa, bb, cc, 0)
-            FINALMESH.AddPoint(aa, bb, cc, 0)
-        Next
+            Loop
+            ' Points are added after the triangles, and Reindex runs last.
+            For i = 1 To PL.Count
+                PL.GetPoint(i, aa, bb, cc, 0)
+                FINALMESH.AddPoint(aa, bb, cc, 0)
+            Next
 
-        FileClose(F1)
-        FINALMESH.Reindex()
-        LoadFromWRL = FINALMESH
+            FileClose(F1)
+            FINALMESH.Reindex()
+            LoadFromWRL = FINALMESH
 
-        PL = Nothing
-        FINALMESH = Nothing
+            PL = Nothing
+            FINALMESH = Nothing
 Termine:
 
+        Finally
+            If F1 > 0 Then FileClose(F1)
+        End Try
     End Function
 #End Region
     Private Sub Encroach(ByRef i As Integer)
@@ -1814,10 +1818,10 @@ Ciclinfinito4:
             Next
 
 
-            ' New triangles first reuse the slots of the removed ones. Any slot left unused
-            ' afterwards makes the result -1.
-            triangola_vincolo(VertDaTriangolare, AreaNumVertici, v, TriangleInter, jj, punti, Vas, totV2)
-            triangola_vincolo(AreaDaTriangolare, totv, v, TriangleInter, jj, punti, Vas, totV2)
+            ' New triangles first reuse the slots of the removed ones, then go after the mesh's
+            ' last one. Any slot left unused afterwards makes the result -1.
+            triangola_vincolo(VertDaTriangolare, AreaNumVertici, v, TriangleInter, jj, punti, Vas, totV2, ntri_i)
+            triangola_vincolo(AreaDaTriangolare, totv, v, TriangleInter, jj, punti, Vas, totV2, ntri_i)
             For kk = 1 To jj
                 If TriangleInter(kk) <> 0 Then sistema_vincolo = -1 : Exit For
             Next
@@ -1826,7 +1830,7 @@ Ciclinfinito4:
     End Function
 
 
-    Private Sub triangola_vincolo(ByRef pti() As Integer, ByRef Num As Integer, ByRef v() As triangleint, ByRef tri_elim() As Integer, ByRef num_tri As Object, ByRef punti() As Coord3, ByRef vertici() As XY, ByRef nv As Integer)
+    Private Sub triangola_vincolo(ByRef pti() As Integer, ByRef Num As Integer, ByRef v() As triangleint, ByRef tri_elim() As Integer, ByRef num_tri As Object, ByRef punti() As Coord3, ByRef vertici() As XY, ByRef nv As Integer, ByRef ntri_i As Integer)
         Dim MN As Short
         Dim Dist2 As Double
         Dim PtA As XY
@@ -1936,13 +1940,14 @@ Ciclinfinito4:
                                 GoTo Salto1
                             End If
                         Next l
-                        j1 = CInt(num_tri + 1)
+                        j1 = ntri_i + 1
                         If j1 >= v.Length - 1 Then
                             ReDim Preserve v(2 * j1)
                         End If
                         v(j1).p1 = pti(i)
                         v(j1).p2 = pti(j)
                         v(j1).P3 = pti(k)
+                        ntri_i = j1
 Salto1:
                         c1 = c1 + 1
                         ' At most two triangles can share the edge (i, j), so the search for that

@@ -51,6 +51,41 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Constraint_across_a_grid_leaves_no_hole()
+        ' The path (0,0)-(40,30) crosses nine triangles of the 5 x 5 grid; their refill must still
+        ' cover the 40 x 40 square.
+        Dim c As New PointList
+        c.Model = Triangulator.cEnumModel.csPath
+        c.AddVertex(0, 0, 0)
+        c.AddVertex(40, 30, 0)
+        Dim t As New Triangulator
+        t.Initialise(PlanPoints(5), New Collection From {c})
+        Dim m = t.GetTriangleMesh()
+        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3 As Double, area As Double
+        For i = 1 To m.TriangleCount
+            m.GetTriangle(i, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+            area += Math.Abs((x2 - x1) * (y3 - y1) - (x3 - x1) * (y2 - y1)) / 2
+        Next
+        Assert.Equal(1600.0, area, 6)
+    End Sub
+
+    <Fact>
+    Public Sub Wrl_file_is_closed_when_loading_stops()
+        Dim f = IO.Path.GetTempFileName()
+        Try
+            ' No IndexedFaceSet: Nothing comes back. A bad #tx number: the load throws.
+            IO.File.WriteAllText(f, "#tx 0" & vbLf & "#ty 0" & vbLf & "Shape {}" & vbLf)
+            Assert.Null(New Triangulator().LoadFromWRL(f))
+            IO.File.Open(f, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None).Close()
+            IO.File.WriteAllText(f, "#tx abc" & vbLf)
+            Assert.ThrowsAny(Of Exception)(Function() New Triangulator().LoadFromWRL(f))
+            IO.File.Open(f, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None).Close()
+        Finally
+            IO.File.Delete(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Second_extrusion_builds_its_own_faces()
         Dim sm As New SolidMesh
         For Each x0 In {0.0, 100.0}
