@@ -481,7 +481,7 @@ prosNext:
         nv = Pt.Count
         ReDim Vert(nv)
         For i = 1 To nv
-            Pt.GetPoint(i, Vert(i).X, Vert(i).Y, Vert(i).Z, 0)
+            Pt.GetPoint(i, Vert(i).X, Vert(i).Y, Vert(i).Z, Vert(i).t)
         Next i
 
     End Sub

@@ -275,7 +275,7 @@ Partial Public Class TriangleMesh
         redim Vert(0 to PointCount)
         For i = 1 To PointCount
 
-            tPointMove.GetPoint(i, Vert(i).x, Vert(i).y, Vert(i).z, 0)
+            tPointMove.GetPoint(i, Vert(i).x, Vert(i).y, Vert(i).z, Vert(i).t)
             Vert(i).x = Vert(i).x + bx.Min.x
             vert(i).y = vert(i).y + bx.Min.y
             vert(i).z = vert(i).z + bx.Min.z
@@ -342,7 +342,7 @@ Dim smGauss As New mSmoothGauss
         PointCount = tmpPointsList.Count
         redim Vert(0 to PointCount)
         For i = 1 To PointCount
-            tmpPointsList.GetPoint(i, Vert(i).x, Vert(i).y, Vert(i).z, 0)
+            tmpPointsList.GetPoint(i, Vert(i).x, Vert(i).y, Vert(i).z, Vert(i).t)
         Next
         ' Each triangle corner takes its smoothed point, found by its point index t.
         For i = 1 To TriangleCount

@@ -35,7 +35,7 @@ Class mSmoothGauss
         nv = Pt.Count
         ReDim Vert(nv)
         For i = 1 To nv
-            Pt.GetPoint(i, Vert(i).x, Vert(i).y, Vert(i).z, 0.0)
+            Pt.GetPoint(i, Vert(i).x, Vert(i).y, Vert(i).z, Vert(i).t)
         Next i
     End Sub
 

@@ -238,6 +238,23 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Smoothing_and_subdivision_keep_the_point_tags()
+        ' t of a mesh point is the number of the input point it came from.
+        Dim Tags = Function(m As TriangleMesh) Enumerable.Range(1, 25).Select(Function(i)
+                                                                                 Dim x, y, z, t As Double
+                                                                                 m.GetPoint(i, x, y, z, t)
+                                                                                 Return t
+                                                                             End Function).ToList()
+        Dim m1 = Triangulate(SpikePoints())
+        Dim before = Tags(m1)
+        m1.SmoothGauss(1)
+        Assert.Equal(before, Tags(m1))
+        Dim m2 = Triangulate(SpikePoints())
+        m2.ButterflySubdivision(1)
+        Assert.Equal(before, Tags(m2))
+    End Sub
+
+    <Fact>
     Public Sub Excavation_bottom_follows_the_path_down_and_up()
         ' Mode 2: the bottom takes the path's heights, 20 at x = 5 and 8 at x = 35, along y = 5
         ' (going down) and along y = 35 (going up). The ground there is flat at 0.
