@@ -681,9 +681,7 @@ Module modGeometria
 		dist2 = xa * (x2) + yb * (y2) + zc * (z2) + dn
 
 		If (dist1 > 0.0# And dist2 > 0.0#) Or (dist1 < 0.0# And dist2 < 0.0#) Then
-			dist1 = Math.Abs(dist1)
-			dist2 = Math.Abs(dist2)
-			If dist1 < dist2 Then
+			If Math.Abs(dist1) < Math.Abs(dist2) Then
 				xls = x1
 				yls = y1
 				zls = z1
@@ -692,13 +690,13 @@ Module modGeometria
 				yp = yls - (yb * dist1)
 				zp = zls - (zc * dist1)
 
-				dist = dist1
+				dist = Math.Abs(dist1)
 			Else
 
 				xls = x2
 				yls = y2
 				zls = z2
-				dist = dist2
+				dist = Math.Abs(dist2)
 
 
 				xp = xls - (xa * dist2)
