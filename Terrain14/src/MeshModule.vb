@@ -489,14 +489,14 @@ End Class
                     If Me.AnisotropicVertex = 0 Then
                         OCT.Initialise(PolygonList, ColList)
                         ChildT = OCT.GetTriangleMesh()
-                        If OCT.LastErrorCode <> 0 Then
+                        If OCT.LastErrorCode <> Triangulator.cExitCodes.ecNoErrors Then
                             LastErrorCode = OCT.LastErrorCode
                             GoTo nextIdx
                         End If
                     Else
                         TAngle = New AnisotropicTriangulator
                         ChildT = TAngle.GetTriangleMesh(PolygonList, ColList, False, (Faces(nIdx).Indexes.Count * 5), 30, True)
-                        If TAngle.LastErrorCode <> 0 Then
+                        If TAngle.LastErrorCode <> Triangulator.cExitCodes.ecNoErrors Then
                             LastErrorCode = TAngle.LastErrorCode
                             ' A failed face is skipped and its error kept in LastErrorCode, while
                             ' the other faces are still meshed.

@@ -148,10 +148,10 @@ Partial Public Class TriangleMesh
         ' pCon is assigned only when both initialisation and triangulation return code 0. On
         ' failure the result is the empty mesh created at the start; only a wrong path model
         ' returns Nothing.
-        If LastErrorCode = 0 Then
+        If LastErrorCode = Triangulator.cExitCodes.ecNoErrors Then
             mR = PTRI.GetTriangleMesh()
             LastErrorCode = PTRI.LastErrorCode
-            If LastErrorCode = 0 Then pCon = Cp
+            If LastErrorCode = Triangulator.cExitCodes.ecNoErrors Then pCon = Cp
         End If
 
         Pg = Nothing
@@ -534,7 +534,7 @@ Partial Public Class TriangleMesh
 
         ' On failure this returns Nothing and copies the solid's error code. On success
         ' LastErrorCode is left as it was.
-        If smI.LastErrorCode <> 0 Then
+        If smI.LastErrorCode <> Triangulator.cExitCodes.ecNoErrors Then
             LastErrorCode = smI.LastErrorCode
             Return Nothing
         End If

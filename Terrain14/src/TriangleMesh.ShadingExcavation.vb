@@ -579,12 +579,12 @@ Partial Public Class TriangleMesh
         ' which is then either empty or the unmerged triangulation.
         Tri.Initialise(Vlist, ArrCally)
         LastErrorCode = Tri.LastErrorCode
-        If LastErrorCode = 0 Then
+        If LastErrorCode = Triangulator.cExitCodes.ecNoErrors Then
 
             ' triangola
             work = Tri.GetTriangleMesh
             LastErrorCode = Tri.LastErrorCode
-            If LastErrorCode = 0 Then
+            If LastErrorCode = Triangulator.cExitCodes.ecNoErrors Then
 
                 ' cicla tutte le intersezioni e forza in quota
                 ReDim Path1(0 To Splines.Count)

@@ -348,7 +348,7 @@ Friend Class cCubicSurface
         ReDim P(ni + 1, nj + 1)
         Dim qq(ni + 3 + 1), vv(nj + 3 + 1) As Integer
         ReDim S(Resolutionx, Resolutiony)
-        LastErrorCode = 0
+        LastErrorCode = cExitCodes.ecNoErrors
 
         indx = 0
         For i = 0 To ni 'increasing I (X)
@@ -372,7 +372,7 @@ Friend Class cCubicSurface
         ' written only after the 75 check.
         Teller.SendEvents(1, True)
         If AbortProc Then
-            AbortProc = False : LastErrorCode = 1
+            AbortProc = False : LastErrorCode = cExitCodes.ecInterruptByUser
             Exit Sub
         End If
 
@@ -400,7 +400,7 @@ Friend Class cCubicSurface
         Next ks
         Teller.SendEvents(25, True)
         If AbortProc Then
-            AbortProc = False : LastErrorCode = 1
+            AbortProc = False : LastErrorCode = cExitCodes.ecInterruptByUser
             Exit Sub
         End If
 
@@ -428,7 +428,7 @@ Friend Class cCubicSurface
         yv = 0
         Teller.SendEvents(50, True)
         If AbortProc Then
-            AbortProc = False : LastErrorCode = 1
+            AbortProc = False : LastErrorCode = cExitCodes.ecInterruptByUser
             Exit Sub
         End If
         ' This mirrors the right edge: the bottom edge uses control row ni weighted by bJ
@@ -450,7 +450,7 @@ Friend Class cCubicSurface
         '75=check
         Teller.SendEvents(75, True)
         If AbortProc Then
-            AbortProc = False : LastErrorCode = 1
+            AbortProc = False : LastErrorCode = cExitCodes.ecInterruptByUser
             Exit Sub
         End If
         For ks = 0 To Resolutionx - 1
