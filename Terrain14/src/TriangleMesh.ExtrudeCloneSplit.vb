@@ -261,7 +261,6 @@ Partial Public Class TriangleMesh
     End Sub
 
     Private Function CopyMeshToMemory() As Byte()
-        Dim mB As Byte()
         With MeshMemory
             .TriangleCount = TriangleCount
             If Not Tr Is Nothing Then
@@ -332,8 +331,7 @@ Partial Public Class TriangleMesh
             ' The byte array is MeshMemory serialized, the form LoadFromBinary reads back.
             Dim ms As New System.IO.MemoryStream
             Call New BinaryFormatter().Serialize(ms, MeshMemory)
-            mB = ms.ToArray()
-            Return mB
+            Return ms.ToArray()
         End With
     End Function
 
