@@ -11,12 +11,10 @@ namespace Terrain5
         private System.Runtime.InteropServices.ComTypes.IConnectionPoint m_ConnectionPoint;
         private void Init()
         {
-            System.Runtime.InteropServices.ComTypes.IConnectionPoint pOutCP = null;
             System.Guid _uuid = new Guid(new byte[] { 0x95, 0xa3, 0x13, 0xb4, 0x58, 0x33, 0x4f, 0x4b, 0x8f, 0xb1, 0x1e, 0xa2, 0x7a, 0xec, 0x6e, 0x59 });
             // Init runs only while m_ConnectionPoint is null, on the first add or after the last
             // remove, and always starts a new helper list.
-            this.m_ConnectionPointContainer.FindConnectionPoint(ref _uuid, out pOutCP);
-            this.m_ConnectionPoint = pOutCP;
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref _uuid, out this.m_ConnectionPoint);
             this.m_aEventSinkHelpers = new ArrayList();
         }
 
@@ -32,11 +30,9 @@ namespace Terrain5
 
                 __Status_SinkHelper helper = new __Status_SinkHelper();
 
-                int cookie = 0;
                 // Each handler gets its own sink and Advise call. The returned cookie is stored so
                 // Unadvise can detach exactly that sink.
-                this.m_ConnectionPoint.Advise(helper, out cookie);
-                helper.m_dwCookie = cookie;
+                this.m_ConnectionPoint.Advise(helper, out helper.m_dwCookie);
                 helper.m_ProgressDelegate = handler;
                 this.m_aEventSinkHelpers.Add(helper);
             }
@@ -89,9 +85,7 @@ namespace Terrain5
 
                 __Status_SinkHelper helper = new __Status_SinkHelper();
 
-                int cookie = 0;
-                this.m_ConnectionPoint.Advise(helper, out cookie);
-                helper.m_dwCookie = cookie;
+                this.m_ConnectionPoint.Advise(helper, out helper.m_dwCookie);
                 helper.m_EscKeyPressedDelegate = handler;
                 this.m_aEventSinkHelpers.Add(helper);
             }
