@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The main window. Every module reaches it through Fform1; each handler hands on to the routine of
-''' the module that does the job.
+''' the module that does the work.
 ''' </summary>
 Public Class Form1
 
@@ -9,7 +9,7 @@ Public Class Form1
         DossierDemarrageRennodex = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location)
         LireTraduction()
         InitialiserDonnées()
-        ' The documents folder the jobs write into (MacroGo.txt, aliases, temporary maps), as
+        ' The documents folder the program writes into (MacroGo.txt, aliases, temporary maps), as
         ' ChoixFichiers makes it.
         RepertoireMesDocumentsRennodex()
         ToolStripMenuItem10.Text = RechercheResource("MenuItem10")
