@@ -167,8 +167,7 @@ Partial Public Class FormMGO
         ' element 0 of that array is never set here.
         ListBox1.Items.Add(RechercheResource("R334"))
         For n As Long = 1 To NumVarStat
-            Dim Nom As String = TypeStat(n)
-            If Nom = "TypeNominal" Then
+            If TypeStat(n) = "TypeNominal" Then
                 ListBox1.Items.Add(NomVarStatSansType(n))
                 k += 1 : ReDim Preserve RangVariablesColoriageMGO(k) : RangVariablesColoriageMGO(k) = n
             End If
