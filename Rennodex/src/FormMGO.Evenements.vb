@@ -181,7 +181,7 @@ Partial Public Class FormMGO
                 Matrice(Ligne, Colonne) = HauteurCarreMGO(Ligne, Colonne)
             Next
         Next
-        ACPPROG_MGO(IdenVariablesMGO, IdenMGO, Matrice, New Double(CInt(NumLignesMGO)) {}, New Double(CInt(NumVarMGO)) {}, NumLignesMGO, NumVarMGO, NnomsMGO, ErreurACP)
+        ACPPROG_MGO(IdenVariablesMGO, IdenMGO, Matrice, New Double(NumLignesMGO) {}, New Double(NumVarMGO) {}, NumLignesMGO, NumVarMGO, NnomsMGO, ErreurACP)
         If ErreurACP Then Exit Sub
         TexteJournal &= "PreOrdonner" & vbCrLf & vbCrLf
         PreOrdonnerLignesMGO()
