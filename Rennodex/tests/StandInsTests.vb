@@ -1,7 +1,7 @@
-' The jobs that rest on the stand-ins of stubs/ (Excel through OleDb, SQL through ADOX/ADODB/OleDb, GeoJSON through ogr2ogr), run through the program's own routines.
+' What the program does through the stand-ins of stubs/ (Excel through OleDb, SQL through ADOX/ADODB/OleDb, GeoJSON through ogr2ogr), run through the program's own routines.
 Imports NPOI.SS.UserModel
 
-Public Class StandInJobsTests
+Public Class StandInsTests
     Inherits EssaiProgramme
 
     ' Answers the DBF field dialog (Form7) as the user does: the identifier field is chosen and
@@ -102,7 +102,7 @@ Public Class StandInJobsTests
         Dim OutilPose As Boolean = Not File.Exists(Outil)
         If OutilPose Then
             Directory.CreateDirectory(Path.GetDirectoryName(Outil))
-            Dim DossierTests As String = Path.GetDirectoryName(New Uri(GetType(StandInJobsTests).Assembly.CodeBase).LocalPath)
+            Dim DossierTests As String = Path.GetDirectoryName(New Uri(GetType(StandInsTests).Assembly.CodeBase).LocalPath)
             File.Copy(Path.Combine(DossierTests, "ogr2ogr", "ogr2ogr.exe"), Outil)
         End If
         Try
