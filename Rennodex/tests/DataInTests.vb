@@ -140,7 +140,7 @@ Public Class DataInTests
         Return FondAI(Calque).DataCalque.Skip(1).First(Function(u) u.Iden = Iden)
     End Function
 
-    ' --- one test a job ---
+    ' --- each way data comes in ---
 
     <Fact>
     Public Sub ImporterFichierSHP_EcritLeFondAIEtLeTableauDesDonnees()
@@ -315,7 +315,7 @@ Public Class DataInTests
         Assert.True(File.Exists(CheminMesDocumentsRennodex & "MacroGo.txt"))
     End Sub
 
-    ' --- rules and branches the jobs rest on ---
+    ' --- rules and branches they rest on ---
 
     <Fact>
     Public Sub ImporterFichierSHP_ProjetteEnMercatorUnFondEnLongitudesLatitudes()

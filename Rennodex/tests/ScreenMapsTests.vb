@@ -54,7 +54,7 @@ Public Class ScreenMapsTests
                                   "L2" & vbTab & "10" & vbTab & "3" & vbTab & "rural" & vbTab & "6" & vbTab & "1"})
     End Sub
 
-    ' Base map and table opened as a macro's FOND and STATIS lines open them (the open dialogs' job
+    ' Base map and table opened as a macro's FOND and STATIS lines open them (what the open dialogs do,
     ' without dialogs), into fond.ai and stat.txt.
     Private Sub OuvrirFondEtTableau(Ai As List(Of String), Stat As IEnumerable(Of String))
         ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("stat.txt", Stat.ToArray()))
@@ -86,7 +86,7 @@ Public Class ScreenMapsTests
         DistribuerCartes("Ecran", 1)
     End Sub
 
-    ' --- maps on screen: each job started from its control with the window's defaults ---
+    ' --- maps on screen: each map started from its control with the window's defaults ---
 
     <Fact>
     Public Sub Lissages_Button40_TracentMaillesEnClassesIsolignesEtLegende()
