@@ -406,7 +406,7 @@ FenetresReafficher:
                         For NumVar = 1 To NumVarStat
                             Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
                             If decocher = Statut Then
-                                NomColStr = CStr(TabloStat(NumLigne).ValeurStat(NumVar))
+                                NomColStr = TabloStat(NumLigne).ValeurStat(NumVar)
                                 ' A cell holding only X is written as -999999.
                                 If Trim(NomColStr) = "X" Then NomColStr = "-999999"
                                 NomColStr = Replace(NomColStr, "-1E+99", "-999999")

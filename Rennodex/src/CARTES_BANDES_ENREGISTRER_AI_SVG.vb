@@ -241,7 +241,6 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                             For k As Long = 1 To MembresBandesLignes + 1
 
                                 BandeCoordX = FileReaderIn.ReadInt32
-                                BandeCoordX = CLng(BandeCoordX)
 
                                 BandeCoordY = FileReaderIn.ReadInt32
                                 ' Y is flipped around the map width for the AI output, whose Y
@@ -256,7 +255,6 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                                 ' height. The outline runs (X,Y), (Largeur,Y), (Largeur,Hauteur),
                                 ' (X,Hauteur) and back.
                                 BandeLargeur = FileReaderIn.ReadInt32
-                                BandeLargeur = CLng(BandeLargeur)
 
                                 BandeHauteur = FileReaderIn.ReadInt32
                                 BandeHauteur = BandeHauteur * (-1) + LargeurCarte
@@ -330,9 +328,7 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                             ' 92 bytes.
                             Octets = FileReaderIn.ReadBytes(32)
                             CarteCoordX = CLng(FileReaderIn.ReadInt32)
-                            CarteCoordX = CDbl(CarteCoordX)
                             CarteCoordY = CLng(FileReaderIn.ReadInt32)
-                            CarteCoordY = CDbl(CarteCoordY)
 
                             CarteCoordY = CarteCoordY * (-1) + LargeurCarte
 
@@ -466,7 +462,6 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                             'lire le NOMBRE DE POINTS puis les points
                             For k As Long = 1 To FileReaderIn.ReadInt32
                                 BandeCoordX = FileReaderIn.ReadInt16
-                                BandeCoordX = CLng(BandeCoordX)
 
                                 CoordXMUBFloat = BandeCoordX
                                 ' For example, a stored X of 100 with a scale of 0.5 gives 50, and
@@ -476,7 +471,6 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                                 CoordXMUBFloat = CoordXMUBFloat * FactorXMUB
 
                                 BandeCoordY = FileReaderIn.ReadInt16
-                                BandeCoordY = CLng(BandeCoordY)
 
                                 CoordYMUBFloat = BandeCoordY
                                 CoordYMUBFloat = CoordYMUBFloat * FactorXMUB
@@ -562,18 +556,15 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
                             Dim BandeNumero As Long = FileReaderIn.ReadInt32
 
                             BandeCoordX = FileReaderIn.ReadInt16
-                            BandeCoordX = CLng(BandeCoordX)
                             CoordXMUBFloat = BandeCoordX
                             CoordXMUBFloat = CoordXMUBFloat * FactorXMUB
 
                             BandeCoordY = FileReaderIn.ReadInt16
-                            BandeCoordY = CLng(BandeCoordY)
                             CoordYMUBFloat = BandeCoordY
                             CoordYMUBFloat = CoordYMUBFloat * FactorXMUB
                             CoordYMUBFloat = CoordYMUBFloat * -1 + LargeurCarte
 
                             BandeLargeur = FileReaderIn.ReadInt16
-                            BandeLargeur = CLng(BandeLargeur)
                             BandeLongitudeDifference = BandeLargeur
                             BandeLongitudeDifference = BandeLongitudeDifference * FactorXMUB
 

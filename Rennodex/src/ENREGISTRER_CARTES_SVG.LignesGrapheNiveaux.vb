@@ -442,7 +442,7 @@ Partial Module ENREGISTRER_CARTES_SVG
             Next i
 
             PlumeClasse.Dispose()
-            PlumeClasse = New Pen(Drawing.Color.FromArgb(CInt(CouleurLissage_R(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_G(CompteCouleur, IndexLissageAvant)), CInt(CouleurLissage_B(CompteCouleur, IndexLissageAvant))))
+            PlumeClasse = New Pen(Drawing.Color.FromArgb(CouleurLissage_R(CompteCouleur, IndexLissageAvant), CouleurLissage_G(CompteCouleur, IndexLissageAvant), CouleurLissage_B(CompteCouleur, IndexLissageAvant)))
 
             ' The arrays run from 0 to NbPoints. Element 0 receives the header value, and list
             ' entries past NbPoints are ignored.

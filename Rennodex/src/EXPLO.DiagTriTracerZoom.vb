@@ -476,7 +476,7 @@ Partial Module EXPLO
                 If RegionSelection.IsVisible(PointCarreCouleurIndiv) = True Then
 
                     NomCouleur = DiagTriRenvoyerRangCouleursExploPartition(Couleur)
-                    MettreAJourVariableExplo(CStr(IdenDiagTri(i)), NomCouleur)
+                    MettreAJourVariableExplo(IdenDiagTri(i), NomCouleur)
                 End If
             End If
 

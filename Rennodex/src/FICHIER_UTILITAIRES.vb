@@ -882,7 +882,7 @@ Module FICHIER_UTILITAIRES
             .Dispose()
         End With
         CType(Couleur, IDisposable).Dispose()
-        Fform1.PictureBox5.Image = CType(NewBMP, Image)
+        Fform1.PictureBox5.Image = NewBMP
         Fform1.Cursor = Cursors.Arrow
         Application.DoEvents()
     End Sub
