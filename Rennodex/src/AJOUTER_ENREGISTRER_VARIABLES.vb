@@ -215,8 +215,8 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                 ' Item i-1 of ListView2 stands for variable i, because ListerVariableAEnregistrer
                 ' adds one item per variable in index order. Statut is always True, so only
                 ' checked variables are written.
-                Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(i - 1)).Checked
-                If decocher = Statut Then
+                Dim Cochee As Boolean = Fform1.ListView2.Items.Item(CInt(i - 1)).Checked
+                If Cochee = Statut Then
                     extension = ""
                     Select Case TypeStat(i)
                         Case "TypeQuantité" : extension = "_Q_"
@@ -241,8 +241,8 @@ Module AJOUTER_ENREGISTRER_VARIABLES
                     If okVariableNom = True Then LigneSortieStat = LigneSortieStat & vbTab & .Nom
                     Dim ValeurStatStr As String
                     For i = 1 To NumColonnes
-                        Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(i - 1)).Checked
-                        If decocher = Statut Then
+                        Dim Cochee As Boolean = Fform1.ListView2.Items.Item(CInt(i - 1)).Checked
+                        If Cochee = Statut Then
                             ValeurStatStr = .ValeurStat(i)
                             If ValeurStatStr = StringManquant Then ValeurStatStr = "X"
                             LigneSortieStat = LigneSortieStat & vbTab & ValeurStatStr
@@ -320,8 +320,8 @@ FenetresReafficher:
                 Case "TypeRapport" : extension = "_R_"
                 Case "TypeNominal" : extension = "_N_"
             End Select
-            Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
-            If decocher = Statut Then
+            Dim Cochee As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
+            If Cochee = Statut Then
                 NomColStr = NomVarStatSansType(NumVar) & extension
                 NomColStr = SQL.NettoyerNomVar(NomColStr)
                 NomColStr = Replace(NomColStr, "[", "")
@@ -404,8 +404,8 @@ FenetresReafficher:
                         ' RechercheVariableNom allows it, then each checked variable by rising
                         ' index. A change to either loop must be made in both.
                         For NumVar = 1 To NumVarStat
-                            Dim decocher As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
-                            If decocher = Statut Then
+                            Dim Cochee As Boolean = Fform1.ListView2.Items.Item(CInt(NumVar - 1)).Checked
+                            If Cochee = Statut Then
                                 NomColStr = TabloStat(NumLigne).ValeurStat(NumVar)
                                 ' A cell holding only X is written as -999999.
                                 If Trim(NomColStr) = "X" Then NomColStr = "-999999"
