@@ -773,10 +773,10 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
 
         Dim Texte As String
 
-        Dim BandeCoordXSingle As String = BandeCoordX.ToString
-        Dim BandeCoordYSingle As String = BandeCoordY.ToString
+        Dim BandeCoordXTexte As String = BandeCoordX.ToString
+        Dim BandeCoordYTexte As String = BandeCoordY.ToString
 
-        Texte = BandeCoordXSingle & " " & BandeCoordYSingle & " " & TypeCoord
+        Texte = BandeCoordXTexte & " " & BandeCoordYTexte & " " & TypeCoord
 
         Texte = Replace(Texte, "  ", " ")
 
@@ -796,9 +796,9 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
 
             BandeCoordX = BandeCoordX + 6
 
-            Dim BandeCoordXSingle As String = BandeCoordX.ToString
-            Dim BandeCoordYSingle As String = BandeCoordY.ToString
-            Dim Coord As String = BandeCoordXSingle & " " & BandeCoordYSingle & "  0 Tp"
+            Dim BandeCoordXTexte As String = BandeCoordX.ToString
+            Dim BandeCoordYTexte As String = BandeCoordY.ToString
+            Dim Coord As String = BandeCoordXTexte & " " & BandeCoordYTexte & "  0 Tp"
             Coord = Replace(Coord, "  ", " ")
             Texte = Texte & "0 1 -1 0  " & Coord & vbNewLine
             Texte = Texte & "TP" & vbNewLine & "0 Tr" & vbNewLine & "0 0 0 Xa" & vbNewLine & "0.20 w" & vbNewLine & "/_ArialNarrow 8 Tf" & vbNewLine
@@ -808,9 +808,9 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
             ' plain labels.
             TexteLegende = Replace(TexteLegende, "(", "")
             TexteLegende = Replace(TexteLegende, ")", "")
-            Dim BandeCoordXSingle As String = BandeCoordX.ToString
-            Dim BandeCoordYSingle As String = BandeCoordY.ToString
-            Dim Coord As String = BandeCoordXSingle & " " & BandeCoordYSingle & "  0 Tp"
+            Dim BandeCoordXTexte As String = BandeCoordX.ToString
+            Dim BandeCoordYTexte As String = BandeCoordY.ToString
+            Dim Coord As String = BandeCoordXTexte & " " & BandeCoordYTexte & "  0 Tp"
             Coord = Replace(Coord, "  ", " ")
             Texte = Texte & "1 0 0 1  " & Coord & vbNewLine
             Texte = Texte & "TP" & vbNewLine & "0 Tr" & vbNewLine & "0 0 0 Xa" & vbNewLine & "0.25 w" & vbNewLine & "/_ArialNarrow 10 Tf" & vbNewLine
@@ -982,11 +982,11 @@ Module CARTES_BANDES_ENREGISTRER_AI_SVG
 
         Dim Texte As String
 
-        Dim BandeCoordXSingle As String = BandeCoordX.ToString
-        BandeCoordXSingle = Replace(BandeCoordXSingle, ",", ".")
-        Dim BandeCoordYSingle As String = BandeCoordY.ToString
-        BandeCoordYSingle = Replace(BandeCoordYSingle, ",", ".")
-        Texte = TypeCoord & " " & BandeCoordXSingle & ", " & BandeCoordYSingle & " "
+        Dim BandeCoordXTexte As String = BandeCoordX.ToString
+        BandeCoordXTexte = Replace(BandeCoordXTexte, ",", ".")
+        Dim BandeCoordYTexte As String = BandeCoordY.ToString
+        BandeCoordYTexte = Replace(BandeCoordYTexte, ",", ".")
+        Texte = TypeCoord & " " & BandeCoordXTexte & ", " & BandeCoordYTexte & " "
         FileStreamOut.Write(Texte)
     End Sub
     ''' <summary>
