@@ -400,7 +400,7 @@ Partial Module ENREGISTRER_CARTES_AI
         End If
 
 
-        Dim TexteDecode As String = ""
+        Dim TexteRecode As String = ""
         Dim s As String
         Dim c As Integer
         For i As Long = 1 To LngTexte
@@ -409,13 +409,13 @@ Partial Module ENREGISTRER_CARTES_AI
             ' Codes up to 128 pass unchanged. Higher codes become a backslash and the octal code,
             ' e.g. é (233) becomes "\351".
             If c < 129 Then
-                TexteDecode &= s
+                TexteRecode &= s
             Else
-                TexteDecode &= "\" & Oct(c)
+                TexteRecode &= "\" & Oct(c)
             End If
         Next
 
-        RecoderTexteAI = TexteDecode
+        RecoderTexteAI = TexteRecode
 
     End Function
 
