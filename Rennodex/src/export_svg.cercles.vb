@@ -73,15 +73,15 @@ Partial Module ENREGISTRER_CARTES_SVG
                     ' which SVG numbers require.
                     chaine = "<circle cx=" & Chr(34) & Str(.CoordCercleAI.X) & Chr(34) & " cy=" & Chr(34) & Str(RetournerCoordYSVG(.CoordCercleAI.Y)) & Chr(34) & " r=" & Chr(34) & Str(.RayonCercleAI) & Chr(34) & " fill=" & Chr(34) & CouleurSurface & Chr(34) & " stroke=" & Chr(34) & CouleurCircon & Chr(34) & " stroke-width=" & Chr(34) & WidthCercle & "px" & Chr(34) & " style=" & Chr(34) & "stroke:#" & CouleurCircon & ";stroke-opacity:1;fill:#" & CouleurSurface & ";fill-opacity:1" & Chr(34) & " "
 
-                    Dim zz As Double = .ValeurStatCercleSignee 'pas .ValeurStatCercleAbs pour avoir les négatifs
+                    Dim ValeurCercle As Double = .ValeurStatCercleSignee 'pas .ValeurStatCercleAbs pour avoir les négatifs
                     Dim info As String = ""
                     ' -1.0E+99 marks a missing value. It is compared exactly, so only that stored
                     ' value counts as missing.
-                    If zz = -1.0E+99 Then
+                    If ValeurCercle = -1.0E+99 Then
                         info = .IdenCercle & " " & .NomCercle & " " & RechercheResource("T0302")
                     Else
                         ' The value is rounded to 4 decimals, so 3.14159265 becomes 3.1416.
-                        info = .IdenCercle & " " & .NomCercle & " [" & nomchamp & "= " & Str(Math.Round(zz, 4)) & "]"
+                        info = .IdenCercle & " " & .NomCercle & " [" & nomchamp & "= " & Str(Math.Round(ValeurCercle, 4)) & "]"
                     End If
 
                     info = "    " & info
@@ -430,25 +430,25 @@ suivant:
                 End Select
 
                 'enregistrement des attributs .id
-                Dim zz As Double = .ValeurStatCercleSignee
+                Dim ValeurCercle As Double = .ValeurStatCercleSignee
                 Dim info As String = ""
-                If zz = -1.0E+99 Then
+                If ValeurCercle = -1.0E+99 Then
                     ' Unlike the plain circle map, a missing value here keeps the field name and
                     ' shows the T0283 text.
                     info = .IdenCercle & " " & .NomCercle & " [" & nomchamp & "= " & Manquant & "]"
                 Else
-                    info = .IdenCercle & " " & .NomCercle & " [" & nomchamp & "= " & Str(Math.Round(zz, 4)) & "]"
+                    info = .IdenCercle & " " & .NomCercle & " [" & nomchamp & "= " & Str(Math.Round(ValeurCercle, 4)) & "]"
                 End If
 
                 'ajout couleur
-                Dim wzz As String = .ValeurStatCouleur
-                wzz = wzz
+                Dim ValeurCouleur As String = .ValeurStatCouleur
+                ValeurCouleur = ValeurCouleur
 
                 ' StringManquant marks a missing colour value.
-                If wzz = StringManquant Then
+                If ValeurCouleur = StringManquant Then
                     info = info & "  [" & nomchampCouleur & "= " & Manquant & "]"
                 Else
-                    info = info & " [" & nomchampCouleur & "= " & wzz & "]"
+                    info = info & " [" & nomchampCouleur & "= " & ValeurCouleur & "]"
                 End If
 
                 info = "    " & info
