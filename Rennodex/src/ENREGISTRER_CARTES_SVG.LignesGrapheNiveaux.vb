@@ -554,9 +554,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                             XPourCalculCarnet = ListArrayY(J_Niveau).Get(0)
 
-                            Dim zzz As Double
-                            zzz = Math.Round(XPourCalculCarnet, 2)
-                            Orientation = zzz.ToString
+                            Orientation = Math.Round(XPourCalculCarnet, 2).ToString
 
                             Orientation = "( " + Orientation + " )"
 
@@ -579,9 +577,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                     XPourCalculCarnet = ListArrayY(J_Niveau).Get(0)
 
-                    Dim zzz As Double
-                    zzz = Math.Round(XPourCalculCarnet, 2)
-                    Orientation = zzz.ToString
+                    Orientation = Math.Round(XPourCalculCarnet, 2).ToString
 
                     Orientation = "( " + Orientation + " )"
 
@@ -624,9 +620,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
                 XPourCalculCarnet = ListArrayY(J_Niveau).Get(0)
 
-                Dim zzz As Double
-                zzz = Math.Round(XPourCalculCarnet, 2)
-                Orientation = zzz.ToString
+                Orientation = Math.Round(XPourCalculCarnet, 2).ToString
 
                 Orientation = "( " + Orientation + " )"
 
