@@ -597,11 +597,11 @@ FenetresReafficher:
             Dim LigneDeb As String = ""
             Dim RequeteSQL As String = ""
             Dim NumLigneStat As Long = UBound(CarteEnCercles)
-            Dim cocscoid As ADODB.Connection = Nothing
+            Dim cnexportiden As ADODB.Connection = Nothing
             Try
-                cocscoid = New ADODB.Connection
-                cocscoid.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Extended Properties=Excel 8.0;Data Source=" & CheminIden & ";"
-                cocscoid.Open()
+                cnexportiden = New ADODB.Connection
+                cnexportiden.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Extended Properties=Excel 8.0;Data Source=" & CheminIden & ";"
+                cnexportiden.Open()
                 LigneDeb = ""
                 RequeteSQL = ""
                 NumLigneStat = UBound(CarteEnCercles)
@@ -636,17 +636,17 @@ FenetresReafficher:
                             LigneDeb = LigneDeb & ");"
 
                             RequeteSQL = "INSERT INTO Iden " & LigneDeb
-                            cocscoid.Execute(RequeteSQL)
+                            cnexportiden.Execute(RequeteSQL)
                         End If
                     End With
                 Next NumLigne
 
                 'Fermer Connection
-                cocscoid.Close()
-                cocscoid = Nothing
+                cnexportiden.Close()
+                cnexportiden = Nothing
 
             Catch ex As Exception
-                If cocscoid IsNot Nothing AndAlso (cocscoid.State And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then cocscoid.Close()
+                If cnexportiden IsNot Nothing AndAlso (cnexportiden.State And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then cnexportiden.Close()
                 TexteErreur = RechercheResource("T0548") & Str(NumLigne)
                 MsgBox(ex.Message & vbCrLf & vbCrLf & TexteErreur & "  Colonne n°" & Str(NumCol), MsgBoxStyle.ApplicationModal, "Rennodex")
                 MsgBox(RequeteSQL, MsgBoxStyle.ApplicationModal, "Rennodex")
