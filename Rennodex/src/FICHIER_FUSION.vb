@@ -185,7 +185,7 @@ Ici:
         Dim v As Long, l As Long
         Dim VarName, VarNameMAJ As String
         Dim a, b, c As Long
-        Dim azw As String
+        Dim Caractere As String
         Dim las12 As Object
         Dim NouvelleVariable2 As Long
         '############################################################################################
@@ -223,8 +223,8 @@ Ici:
                     ' c is reused here as the character index, so its InStr result is lost; it is
                     ' not read again for this variable.
                     For c = 1 To Len(VarName)
-                        azw = Mid(VarName, c, 1)
-                        Select Case azw
+                        Caractere = Mid(VarName, c, 1)
+                        Select Case Caractere
                             ' Continue For inside this Select Case moves on to the next character
                             ' of the cell, not to the next row.
                             Case "0" : Continue For
