@@ -87,8 +87,8 @@ Public Class Form1
         ENREGISTRER_CARTES_KML.AfficherCarteDansGoogleEarthPro()
     End Sub
 
-    ' The calculator (resource "MenuItem8", the title Form2.2 gives its box); ReAfficherFenetreCarte
-    ' hides it again and lists the new variables.
+    ' The calculator (resource "MenuItem8", the title Form2.CalculerIndices.vb gives its box);
+    ' ReAfficherFenetreCarte hides it again and lists the new variables.
     Private Sub ToolStripMenuItem8_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem8.Click
         CALCULATEUR.InitialiserCalculateur()
         Fform2.Show()
