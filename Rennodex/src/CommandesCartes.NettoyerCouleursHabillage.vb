@@ -95,10 +95,8 @@ Partial Module CommandesCartes
         End If
     End Function
     Public Function LireLigneMacro(ByVal FileStreamReader As StreamReader) As String
-        Dim Ligne As String
         ' ReadLine returns Nothing at the end of the stream, so callers must test for it.
-        Ligne = FileStreamReader.ReadLine
-        Return Ligne
+        Return FileStreamReader.ReadLine
     End Function
 
 

@@ -343,11 +343,9 @@ ChoixStatistiques:
     ''' </summary>
     Public Function AppPath() As String
         'Donne le chemin d'accès au programme
-        Dim chemin As String
         Dim exeName As String = Reflection.Assembly.GetExecutingAssembly().Location
         Dim iPos1 As Long = InStr(1, exeName, "\bin")
-        chemin = Mid(exeName, 1, CInt(iPos1))
-        Return chemin
+        Return Mid(exeName, 1, CInt(iPos1))
     End Function
 
     ''' <summary>

@@ -85,11 +85,9 @@ Partial Module TraceCarte
 
     Private Function RacineCubique(ByVal Valeur As Double) As Double
 
-        Dim retour As Double
         ' Log(0) is negative infinity, so zero returns 0, and a negative input returns NaN. Both
         ' callers pass Abs values. Example: 27 gives Exp(Log(27) / 3) = 3.
-        retour = System.Math.Exp(System.Math.Log(Valeur) / 3)
-        Return retour
+        Return System.Math.Exp(System.Math.Log(Valeur) / 3)
     End Function
 
 
