@@ -287,7 +287,7 @@ Module ModuleMGO_ACP
                 ErreurTraitement = True
                 Exit Sub
             End If
-            Tempo = CDbl(Math.Abs(Math.Sqrt(z))) * Cacafah * -1
+            Tempo = Math.Abs(Math.Sqrt(z)) * Cacafah * -1
             AcpWork2(l) = s * Tempo
             z = z - f * Tempo
             AcpZed(l, k) = f - Tempo

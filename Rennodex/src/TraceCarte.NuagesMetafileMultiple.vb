@@ -434,7 +434,7 @@ Partial Module TraceCarte
                             '[Façade atlantique=-1e+99]
                             If TempVariant = -1.0E+99 Then
                                 '[Front de Loire=-1e+99] Modif affichage grain fin
-                                NomChoro &= CStr(RechercheResource("R215") & "]")
+                                NomChoro &= RechercheResource("R215") & "]"
                             Else
                                 ' Str always uses a dot and prefixes non-negative numbers with a
                                 ' space, so 3.14 reads " 3.14".
@@ -453,7 +453,7 @@ Partial Module TraceCarte
                                             '[Forêts=-1e+99]
                                             If TempVariant = -1.0E+99 Then
                                                 '[Forêts=-1e+99] Modif affichage grain fin
-                                                NomChoro &= CStr(RechercheResource("R215") & "]")
+                                                NomChoro &= RechercheResource("R215") & "]"
                                             Else
                                                 NomChoro &= Str(TempVariant) & "]"
                                             End If
@@ -462,7 +462,7 @@ Partial Module TraceCarte
                                         Case "TypeNominal"
                                             Dim TempStrVariant As String = .ValeurModalChoro
                                             If TempStrVariant = StringManquant Then
-                                                NomChoro &= CStr(RechercheResource("R215") & "]")
+                                                NomChoro &= RechercheResource("R215") & "]"
                                             Else
                                                 NomChoro &= CStr(TempStrVariant & "]")
                                             End If
