@@ -172,11 +172,11 @@ Partial Module TRACER_CARTES_ECRAN
             YposiLegende += Ye
             Select Case i
                 Case 1
-                    AffichageCarte.FillRectangle(PinceauxChoro(1), New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(LargeurCarre), CInt(HauteurCarre)))
+                    AffichageCarte.FillRectangle(PinceauxChoro(1), New Rectangle(XPosiLegende, YposiLegende, CInt(LargeurCarre), CInt(HauteurCarre)))
                 Case 2
-                    AffichageCarte.FillRectangle(PinceauxChoro(2), New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(LargeurCarre), CInt(HauteurCarre)))
+                    AffichageCarte.FillRectangle(PinceauxChoro(2), New Rectangle(XPosiLegende, YposiLegende, CInt(LargeurCarre), CInt(HauteurCarre)))
             End Select
-            AffichageCarte.DrawRectangle(Pens.Black, New Rectangle(CInt(XPosiLegende), CInt(YposiLegende), CInt(LargeurCarre), CInt(HauteurCarre)))
+            AffichageCarte.DrawRectangle(Pens.Black, New Rectangle(XPosiLegende, YposiLegende, CInt(LargeurCarre), CInt(HauteurCarre)))
             YposiLegende += Mi
         Next
         PoliceCarte.Dispose()

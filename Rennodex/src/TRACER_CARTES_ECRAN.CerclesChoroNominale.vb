@@ -1164,7 +1164,7 @@ lachevauchementresolu:
             topBarre = CInt(130 / EtendueTotale * (Born(i) - Born(0)))
             leftBarre = leftBarre + 2
             LargeurBarre = topBarre - leftBarre + 2
-            leftBarre = CInt(leftBarre + LegendeLastXEcran)
+            leftBarre = leftBarre + LegendeLastXEcran
             If Effectifs(i) > 0 Then
                 ' The densest class is 60 px high. Any class with a count keeps at least 1 px so
                 ' it stays visible.

@@ -108,7 +108,7 @@ Partial Module TRACER_CARTES_ECRAN
                         End If
                         ' AnglesCercles keeps cumulative slice bounds, starting from
                         ' AnglesCercles(0) = 0.
-                        .AnglesCercles(v) = CDbl(.AnglesCercles(v - 1) + Angle)
+                        .AnglesCercles(v) = .AnglesCercles(v - 1) + Angle
                         If Angle <> 0 Then
                             Try
                                 If DiametreCercle > 0 Then
