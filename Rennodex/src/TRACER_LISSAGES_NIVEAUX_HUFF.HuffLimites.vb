@@ -452,7 +452,7 @@ L25:                    ' On part du centre
         Next Controle
         LimiteMax = UBound(Limites)
         Dim PointAA As New PointF
-        If CBool(YaRegionHabillage And (Fform1.CheckBox11.CheckState = CheckState.Checked)) = True Then
+        If (YaRegionHabillage And (Fform1.CheckBox11.CheckState = CheckState.Checked)) = True Then
             For NumLimite = 1 To LimiteMax
                 Select Case Limites(NumLimite)
                     Case 2, 3
