@@ -871,9 +871,9 @@ fichierok:
             TexteMacro = CMDversTexteMacro("")
         End If
         TexteMacro = CMDversTexteMacro(RechercheResource("T0704"))
-        ChaineTitre = RechercheResource("T0633") & Fform1.TextBox2.Text.ToString & RechercheResource("T0705")
+        ChaineTitre = RechercheResource("T0633") & Fform1.TextBox2.Text & RechercheResource("T0705")
         TexteMacro = CMDversTexteMacro(ChaineTitre)
-        ChaineTitre = RechercheResource("T0634") & Fform1.TextBox1.Text.ToString & RechercheResource("T0706")
+        ChaineTitre = RechercheResource("T0634") & Fform1.TextBox1.Text & RechercheResource("T0706")
         TexteMacro = CMDversTexteMacro(ChaineTitre)
         ChaineTitre = RechercheResource("T0635") & Fform1.NumericUpDown4.Value.ToString & RechercheResource("T0707")
         TexteMacro = CMDversTexteMacro(ChaineTitre)

@@ -648,7 +648,7 @@ Module _INITIALISATIONS
 
         InitialiserCheckCerclesLegende()
 
-        FrameworkEnCours = (Runtime.InteropServices.RuntimeInformation.FrameworkDescription.ToString)
+        FrameworkEnCours = (Runtime.InteropServices.RuntimeInformation.FrameworkDescription)
         ' ".NET 8.0.1" or ".NET Core 3.1" is the modern runtime; ".NET Framework 4.8" and Mono, which
         ' runs the framework's assemblies, are the framework.
         If InStr(1, FrameworkEnCours, ".NET", CompareMethod.Binary) = 1 And InStr(1, FrameworkEnCours, ".NET Framework", CompareMethod.Binary) = 0 Then FrameworkEnCours = ".NET" Else FrameworkEnCours = "Framework"
