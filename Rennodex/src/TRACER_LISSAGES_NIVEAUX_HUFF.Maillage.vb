@@ -77,9 +77,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
     Public Function C8m_LissagesCalculMaillePost_X(XX As Double) As Double
 
         ' Example: XX = 115 with Facteur = 2 gives (115 - 15) / 2 + 50 = 100.
-        Dim Coordonnees_X As Double = (XX - 15) / Facteur + 50
-
-        Return Coordonnees_X
+        Return (XX - 15) / Facteur + 50
 
     End Function
 
@@ -87,9 +85,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         ' The Y axis is flipped. Example: CentrageY = 0, YmaxTousCalques = 100, Facteur = 2 and YY
         ' = 150 give (150 - 200) * -1 / 2 = 25.
-        Dim Coordonnees_Y As Double = (YY - CentrageY - YmaxTousCalques * Facteur) * (-1) / Facteur
-
-        Return Coordonnees_Y
+        Return (YY - CentrageY - YmaxTousCalques * Facteur) * (-1) / Facteur
 
     End Function
 
