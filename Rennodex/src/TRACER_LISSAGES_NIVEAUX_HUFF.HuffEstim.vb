@@ -312,10 +312,9 @@ FinTestTypeDonnees:
         NumLignesFichierStat = NumElementsTotal
 
         For i = 1 To NumElementsEnCours
-            Dim IdenEnCours = TabloIdentifiantsEnCours(i)
             ' Values are rounded to 4 decimals, so 0.123456 becomes 0.1235.
             TabloValeurs(i) = Math.Round(TabloValeurs(i), 4)
-            MettreAJourVariableEstimHuff(IdenEnCours, TabloValeurs(i))
+            MettreAJourVariableEstimHuff(TabloIdentifiantsEnCours(i), TabloValeurs(i))
         Next i
 
         Fform1.CheckBox33.CheckState = CheckState.Unchecked
