@@ -236,7 +236,7 @@ Module GESTION_DIALOGUES
     Public Sub DialoguesEffacerTout()
         Fform1.GroupBox38.Enabled = False
         Fform1.Panel65.Show()
-        Fform1.ToolStripMenuItem20.Enabled = 0
+        Fform1.ToolStripMenuItem20.Enabled = False
         Fform1.CheckedListBox3.Items.Clear()
         Fform1.GroupBox1.Hide()
         Fform1.GroupBox4.Hide()

@@ -50,8 +50,8 @@ Module KOROSCKOP
 
                 If NomObjet = "CheckBox" Then
 
-                    ' CheckState 1 is Checked, so an Indeterminate box counts as unticked.
-                    If Objet.CheckState = 1 Then
+                    ' An Indeterminate box counts as unticked.
+                    If Objet.CheckState = CheckState.Checked Then
 
                         'Les propriétés tag sont de la forme : L:12C:888
                         'où L:12 est le n° de la ligne et C:888 le code de la couleur
