@@ -216,7 +216,7 @@ Partial Module TRACER_CARTES_ECRAN
 
                             IdCercle = IdCercle + " [" + NomVar + "="
 
-                            ValeurStat = Round(CDbl(.ValeurStatCercleSignee), 2)
+                            ValeurStat = Round(.ValeurStatCercleSignee, 2)
                             If ValeurStat = -1.0E+99 Then
                                 IdCercle = IdCercle + RechercheResource("T0283") + "]"
                             Else
@@ -287,7 +287,7 @@ Partial Module TRACER_CARTES_ECRAN
                                             Try
                                                 ' As in the other branches, the raw value is re-read
                                                 ' so Exp is applied before rounding.
-                                                ValeurStat = CDbl(Val(.ValeurStatCercleSignee))
+                                                ValeurStat = Val(.ValeurStatCercleSignee)
                                                 ValeurStat = Exp(ValeurStat)
                                                 ValeurStat = Round(ValeurStat, 2)
                                             Catch ex As Exception
