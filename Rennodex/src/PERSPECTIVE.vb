@@ -37,7 +37,7 @@ Partial Module PERSPECTIVE
 
     Public Sub NewDraw1()
         'Dessine le tableau de données 3D
-        m3PProject(Projector, 0, EyeR, EyePhi, EyeTheta, 0, 0, 0, 0, 1, 0) 'projection classique
+        m3PProject(Projector, m3Parallel, EyeR, EyePhi, EyeTheta, FocusX, FocusY, FocusZ, 0, 1, 0) 'projection classique
         ' Projector was just rebuilt from the current Eye values, so changes to EyeR, EyePhi or
         ' EyeTheta appear on this draw.
         DrawData()
@@ -54,7 +54,7 @@ Partial Module PERSPECTIVE
         EyePhi = 1.0367255756846308 '0 à 2Pi
         ' Type 0 gives a parallel view with no perspective term, the target at the origin and up
         ' along +Y. This must run before DrawData, which reads Projector.
-        m3PProject(Projector, 0, EyeR, EyePhi, EyeTheta, 0, 0, 0, 0, 1, 0) 'projection classique
+        m3PProject(Projector, m3Parallel, EyeR, EyePhi, EyeTheta, FocusX, FocusY, FocusZ, 0, 1, 0) 'projection classique
         DrawData()
     End Sub
 
@@ -303,7 +303,7 @@ Partial Module PERSPECTIVE
         'Perspective matric creation:
         'A perspective call stored in variable NPerspective the view distance, which is the length of the view vector (angrar = The Table Distance.)
 
-        If ptype = 1 And VDISTANCE <> Nothing Then
+        If ptype = m3Perspective And VDISTANCE <> Nothing Then
             m3PerspectiveXZ(MatricePerspective, VDISTANCE)
         Else
             m3Identity(MatricePerspective)
@@ -316,7 +316,7 @@ Partial Module PERSPECTIVE
         m3MatMultiply(RotationVectoriel, MatriceDePhaseFinale, RotationSommeGauDrTra)
 
         'if ( ptype == 1 )  The presence of perspective adjust our numeric values to distorsions, they present to us a reality where objects closest to the observer seem magnified in size.
-        If ptype = 1 Then
+        If ptype = m3Perspective Then
             ' The full product is required to keep the (3, 4) perspective term, which
             ' m3MatMultiply would overwrite with 0. Without perspective, MatricePerspective is the
             ' identity, so the affine product gives the same result.
