@@ -5,7 +5,6 @@ Partial Module MULTIV_MGO
 
 
     Private Function NomCouleurModalitesDansListeMGO(ByVal Index As Long) As String
-        Dim NomCouleur As String
         ' An out-of-range index falls back to the last entry, White_Blanc. Each entry is the
         ' English colour name, "_", then the French label.
         If Index > 138 Or Index < 0 Then Index = 138
@@ -16,8 +15,7 @@ Partial Module MULTIV_MGO
             "PaleGoldenrod_Lingot d'or clair", "Beige_Beige", "Indigo_Indigo", "SlateBlue_Bleu ardoise", "Purple_Violet", "DarkMagenta_Magenta foncé", "DarkViolet_Violet foncé", "BlueViolet_Violet bleu", "MediumPurple_Violet moyen", "Plum_Prune", "Lavender_Lavande", "MediumOrchid_Orchidée moyen", "Violet_Violet rose", "Magenta_Magenta", "MediumVioletRed_Violet-rouge moyen", "PaleVioletRed_Violet-rouge pâle", "DeepPink_Rose profond", "Pink_Rose", "Thistle_Rose chardon", "LavenderBlush_Lavande clair",
             "SeaShell_Coquille", "DarkRed_Rouge foncé", "FireBrick_Rouge brique", "SaddleBrown_Brun selle", "Sienna_Sienne", "IndianRed_Rouge indien", "Chocolate_Chocolat", "DarkGoldenrod_Lingot d'or foncé", "Goldenrod_Lingot d'or", "Wheat_Blé", "BurlyWood_Bois clair", "Tan_Bronze", "RosyBrown_Brun-rose", "Coral_Corail", "DarkOrange_Orange foncé", "Orange_Orange", "Crimson_Cramoisi", "OrangeRed_Orange-rouge", "LightCoral_Corail léger", "DarkSalmon_Saumon foncé", "Salmon_Saumon",
             "LightSalmon_Saumon clair", "PeachPuff_Peau de pêche", "NavajoWhite_Blanc navaro", "Bisque_Bisque", "BlanchedAlmond_Amande blanche", "PapayaWhip_Papaye", "AntiqueWhite_Blanc antique", "Linen_Lin", "OldLace_Vieille dentelle", "LemonChiffon_Citron clair", "Cornsilk_Cocon de maïs", "LightYellow_Jaune clair", "Ivory_Ivoire clair", "FloralWhite_Blanc floral", "Snow_Neige", "LightGoldenrodYellow_Jaune lingot clair", "White_Blanc"}
-        NomCouleur = Tableau(Index)
-        Return NomCouleur
+        Return Tableau(Index)
     End Function
     Public Sub PostOrdonnerLignesParCouleursMGO()
 
