@@ -223,9 +223,8 @@ DejaNumerote:
             n2 += 1
             TempoNumLigneDansAcp(n2) = Ligneplusproche
 
-            ' Sorting the whole arrays also moves slot 0 and any unfilled slots, which hold 0,
-            ' ahead of the real distances, because distances are never negative.
-            Array.Sort(DDI, DDDI)
+            ' Only the filled slots 1 to DDDDI are sorted.
+            Array.Sort(DDI, DDDI, 1, CInt(DDDDI))
             ReDim Preserve DDI(DDDDI), DDDI(DDDDI)
             For j = 1 To DDDDI
                 ' Besides the single nearest row, every remaining row closer than 500 to the last
@@ -317,7 +316,7 @@ DejaNumerote:
             n2 += 1
             TempoNumColonneDansAcp(n2) = Colonneplusproche
 
-            Array.Sort(DDI, DDDI)
+            Array.Sort(DDI, DDDI, 1, CInt(DDDDI))
             ReDim Preserve DDI(DDDDI), DDDI(DDDDI)
             For j = 1 To DDDDI
                 If DDI(j) < 500.0 And DDI(j) <> 0 Then

@@ -108,6 +108,20 @@ Public Class AnalysesTests
     End Sub
 
     <Fact>
+    Public Sub MatriceMGO_PreordonnerAjouteLesLignesProchesDeLaDernierePlacee()
+        Table({"A", "B"}, {"TypeRapport", "TypeRapport"},
+              {New Double() {9, 14, 21, 12, 1, 21, 10}, New Double() {13, 13, 1, 11, 21, 1, 11}})
+        If Rennodex.My.MyProject.Forms.FormMGO.Created Then Rennodex.My.MyProject.Forms.FormMGO.Close()
+        Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
+        Dim F As FormMGO = Rennodex.My.MyProject.Forms.FormMGO
+        F.CheckBox1.Checked = False
+        F.Button8.PerformClick()
+        ' After U4 come its nearest, U7, then U2, also within 500 of U4 on the PCA (432; U1 is at 551).
+        Assert.Equal({"U6", "U3", "U4", "U7", "U2", "U1", "U5"}, IdenMGO.Skip(1).ToArray())
+        F.Close()
+    End Sub
+
+    <Fact>
     Public Sub MatriceMGO_ModalitesAVirguleDecimaleTrieesSansSeConfondre()
         Table({"A", "B", "T"}, {"TypeRapport", "TypeRapport", "TypeNominal"},
               {New Double() {1, 9, 2, 8}, New Double() {2, 8, 1, 9}, New Double() {0, 0, 0, 0}})
