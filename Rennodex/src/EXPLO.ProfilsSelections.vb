@@ -54,9 +54,9 @@ Partial Module EXPLO
             PositionSelection = InStr(1, Ch, VarZoneComboSelectionnee, CompareMethod.Binary)
             ' A name ends with a three-character marker when the marker is found at Len - 2.
             ' Example: "AGE_N_" has length 6 and "_N_" is found at 4.
-            PositionQ = InStr(1, Ch, "_Q_", CompareMethod.Binary) '               ' Q COMME QUALITATIVE
-            PositionR = InStr(1, Ch, "_R_", CompareMethod.Binary) '               REPONSES MULTIPLES
-            PositionN = InStr(1, Ch, "_N_", CompareMethod.Binary) '               ' N COMME NUMERIQUE
+            PositionQ = InStr(1, Ch, "_Q_", CompareMethod.Binary) '               ' Q COMME QUANTITE
+            PositionR = InStr(1, Ch, "_R_", CompareMethod.Binary) '               R COMME RAPPORT
+            PositionN = InStr(1, Ch, "_N_", CompareMethod.Binary) '               ' N COMME NOMINALE
 
             If PositionSelection = 1 OrElse PositionQ = Len(Texte) - 2 OrElse PositionR = Len(Texte) - 2 OrElse PositionN <> Len(Texte) - 2 Then
                 '------------------------------------------------------------------------------------------------------------
