@@ -1473,8 +1473,8 @@ Etiket2:
                         c = nature(t) : f = nature(t - 1)
                         If c <> f Or t = CARDI Then
                             'Substituer aux doublons le rang moyen programme
-                            If t = CARDI Then
-                                u = t
+                            If c = f Then
+                                u = t : l = l + t : s = s + 1
                             Else
                                 u = t - 1
                             End If
@@ -1483,7 +1483,7 @@ Etiket2:
                             ' 2.5.
                             r = l / s
                             For k = z To u
-                                filtre(k, 2) = r : i = i + 1
+                                filtre(k, 2) = r : i = k
                             Next
                             Exit For
                         Else

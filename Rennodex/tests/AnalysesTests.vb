@@ -178,6 +178,23 @@ Public Class AnalysesTests
     End Sub
 
     <Fact>
+    Public Sub ACP_SurLesRangs_ExAequoSuivisDuDernierOuEnFin()
+        ' With mean ranks for the ties (7,7 then 9,9 at the end; -9,-9 then -7,-7 before the last),
+        ' the ranks of Y are 6 minus those of X and Z's are uncorrelated with both: eigenvalues 2, 1, 0.
+        Table({"X", "Y", "Z"}, {"TypeRapport", "TypeRapport", "TypeRapport"},
+              {New Double() {5, 7, 7, 9, 9}, New Double() {-5, -7, -7, -9, -9}, New Double() {3, 1, 5, 2, 4}})
+        Fform1.MenuACP.PerformClick()
+        For k = 0 To 2
+            Fform1.CheckedListBox1.SetItemChecked(k, True)
+        Next
+        Fform1.CheckBox20.Checked = True
+        Fform1.BoutonLancerAnalyse.PerformClick()
+        Fform1.CheckBox20.Checked = False
+        Assert.Equal(2.0, TabloFacteursVariables(0).CoordFacVar(2)) ' two factors
+        Assert.Equal(200.0 / 3, TabloFacteursVariables(0).CoordFacQLT(1), 6)
+    End Sub
+
+    <Fact>
     Public Sub AFC_InertieTotaleEgaleAuKhiDeuxSurEffectif()
         ' Two profiles and their mirror: chi-square / N = 0.36 on a single axis.
         Table({"A", "B"}, {"TypeQuantité", "TypeQuantité"}, {New Double() {8, 2, 8, 2}, New Double() {2, 8, 2, 8}})
