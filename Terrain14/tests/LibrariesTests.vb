@@ -394,6 +394,24 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub DirectCad_load_refuses_a_type_a_save_does_not_hold()
+        ' A record whose Tag holds a framework object other than a primitive or a string.
+        Dim b As New ObjectsBuffer
+        Dim r = Record("Courbes", 1, 2)
+        r.Tag = New System.Text.StringBuilder("x")
+        b.Add(r)
+        Dim f = Path.GetTempFileName()
+        Try
+            Dim dp As New DataProvider
+            dp.SaveToFile(f, b)
+            Dim ex = Assert.Throws(Of ApplicationException)(Sub() dp.LoadFromFile(f))
+            Assert.IsType(Of Runtime.Serialization.SerializationException)(ex.InnerException)
+        Finally
+            File.Delete(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DirectCad_load_and_save_error_paths()
         Dim dp As New DataProvider
         Assert.Null(dp.LoadFromFile(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())))
