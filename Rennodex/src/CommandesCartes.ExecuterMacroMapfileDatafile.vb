@@ -203,10 +203,7 @@ suivant:
                 ' The script is reopened on every pass, so all commands run again from the top
                 ' with the next variable of the series.
                 FileStreamMacro = New System.IO.StreamReader(FichierMacro, System.Text.Encoding.Default)
-                ligne_lue = LireLigneMacro(FileStreamMacro)
-                ' The header and the line after it are both read and discarded here. The script's
-                ' second line is therefore never run in this pass.
-                ligne_lue = LireLigneMacro(FileStreamMacro)
+                ligne_lue = LireLigneMacro(FileStreamMacro) 'lecture à vide de l'en-tête de la macro
 
                 Do While FileStreamMacro.EndOfStream = False
 
