@@ -13,7 +13,7 @@ Partial Module IMPORTER_SHP
         Dim Cy As Double
         Dim i As Long
         Dim Aire As Double
-        Dim ProduitCroise As Double
+        Dim ProduitCroise, SommeCroise As Double
         Dim PPts() As System.Drawing.PointF
         Dim Agr As System.Drawing.Drawing2D.GraphicsPath
         Dim Reg As Region
@@ -38,15 +38,15 @@ Partial Module IMPORTER_SHP
             ProduitCroise = (PPts(i).X * PPts(i + 1).Y - PPts(i + 1).X * PPts(i).Y)
             Cx += (PPts(i).X + PPts(i + 1).X) * ProduitCroise
             Cy += (PPts(i).Y + PPts(i + 1).Y) * ProduitCroise
+            SommeCroise += ProduitCroise
         Next i
-        ' PolygonArea returns an absolute value, so a clockwise ring leaves both sums negated
-        ' here.
+        ' PolygonArea returns an absolute value, so a clockwise ring (negative sum of cross
+        ' products) leaves both sums negated here.
         Aire = PolygonArea(PPts, nPointsTotal)
         Cx = Cx / 6 / Aire
         Cy = Cy / 6 / Aire
-        ' Flips both signs when Cx comes out negative, which undoes the negation from a clockwise
-        ' ring.
-        If Cx < 0 Then
+        ' Flips both signs for a clockwise ring, which undoes that negation.
+        If SommeCroise < 0 Then
             Cx = -Cx
             Cy = -Cy
         End If

@@ -333,6 +333,17 @@ Public Class DataInTests
     End Sub
 
     <Fact>
+    Public Sub ImporterFichierSHP_CentreDUnTriangleALOuestDuMeridienOrigine()
+        ' Clockwise like every outer ring: its centre of gravity is the mean of its corners, (-50, 30).
+        Importer({New Forme With {.Code = "B1", .Pop = 10, .Parties = {New PointF() {New PointF(-70, 10), New PointF(-70, 70), New PointF(-10, 10), New PointF(-70, 10)}}}})
+        AI_LireFichier(FichierFond)
+        CalculerCentresGeo()
+
+        Assert.Equal(-50.0, CentresGeo(1)(1).X, 3)
+        Assert.Equal(30.0, CentresGeo(1)(1).Y, 3)
+    End Sub
+
+    <Fact>
     Public Sub AI_LireFichier_LitLesCalquesTracesEtNotesDUnFichierExporte()
         ' As ENREGISTRER_CARTES_AI writes it (Str$ spacing, octal accents, notes "Iden Nom [...]"),
         ' with Unix line ends, a compound path carrying one note, a curve and a text-only layer.
