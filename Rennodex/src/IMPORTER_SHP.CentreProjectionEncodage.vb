@@ -141,9 +141,9 @@ Partial Module IMPORTER_SHP
     Public Function ChaineEncoding(ByVal ChaineAEncoder As String, ByVal Encoding As String) As String
         Dim BytesChaine() As Byte             ' chaine d'origine
         Try
-            ' On .NET Core and later, Encoding.Default is UTF-8. The UTF-8 bytes of the text are
-            ' reread in the requested encoding.
-            BytesChaine = System.Text.Encoding.Default.GetBytes(ChaineAEncoder)
+            ' The text was read in code page 28591 (LireDBF2), one character a byte, so the same
+            ' code page gives back the file's bytes, which are reread in the requested encoding.
+            BytesChaine = System.Text.Encoding.GetEncoding(28591).GetBytes(ChaineAEncoder)
             Select Case Encoding
                 Case "DEFAULT", "Default", "default"
                     ChaineEncoding = ChaineAEncoder

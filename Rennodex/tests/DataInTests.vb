@@ -172,6 +172,13 @@ Public Class DataInTests
     End Sub
 
     <Fact>
+    Public Sub ChaineEncoding_RelitEnUTF8UnChampLuOctetParOctet()
+        ' As LireDBF2 reads a field: one character a byte (code page 28591).
+        Dim Lu = System.Text.Encoding.GetEncoding(28591).GetString(System.Text.Encoding.UTF8.GetBytes("ÉTAMPES"))
+        Assert.Equal("ÉTAMPES", ChaineEncoding(Lu, "UTF-8"))
+    End Sub
+
+    <Fact>
     Public Sub AI_LireFichier_RelitLeFondEcritParLImportation()
         Importer(TroisCommunes())
 
