@@ -350,6 +350,7 @@ Partial Module ENREGISTRER_CARTES_SVG
             'l'effectif comprend les manquant
             'preparer un caisson additionnel
             Dim CouleurClasse As String = PinceauxChoroPost(0)        'blanc pas important
+            CouleurClasse = CouleurHexaSVG(CouleurClasse)
             Dim FormatBarre As String = RechercheResource("T0289")
             C2c_ChoroNominaleLegendeCaissonSVG(XXdebut, YYdebut, FormatBarre, CouleurClasse)
         End If
