@@ -351,6 +351,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                     'Carte avec variable de stock
                     CouleurHexa = .CouleurLignePost
                     CouleurHexa = CouleurHexaSVG(CouleurHexa)
+                    EpaisseurTraitDL = Trim(Str(Math.Round(.EpaisseurLigneAI, 4)))
                     ' Negative signed values are drawn dashed 3,2 with butt ends, the others solid
                     ' with round caps and joins, so the sign stays readable without colour.
                     If .ValeurStatLigneSignee < 0.0R Then
