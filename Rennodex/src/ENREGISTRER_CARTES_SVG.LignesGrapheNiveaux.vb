@@ -485,7 +485,7 @@ Partial Module ENREGISTRER_CARTES_SVG
             iden = iden - 1
 
             ' The stroke width is 0.4 times the spin box value; for example, 5 gives 2.
-            EpaisseurTrait = CStr(0.4 * CDbl(Fform1.NumericUpDown24.Value))
+            EpaisseurTrait = Trim(Str(0.4 * CDbl(Fform1.NumericUpDown24.Value)))
 
             ' ---------------------------------------------------------------------------------------------
             'boucle de tracé

@@ -69,7 +69,7 @@ Partial Module ENREGISTRER_CARTES_SVG
             Dim widthString As String
             ' The stroke width scales with NumericUpDown24. A setting of 3 gives 0.4 × 3 = 1.2 px.
             Dim ep As Double = 0.4 * Fform1.NumericUpDown24.Value
-            widthString = ep.ToString
+            widthString = Trim(Str(ep))
             ' on prend la couleur de la courbe de niveaux
             Dim penLegende As Object
             Dim R, G, B As Byte
