@@ -7,7 +7,7 @@ Partial Module ENREGISTRER_CARTES_SVG
     ''' one per selected variable, each with its own radius. The legend follows and the file is
     ''' closed. Nothing is opened or written when no file name is obtained.
     ''' </summary>
-    Public Sub C20a_CerclesMultiplesTracerSVG()
+    Public Sub C20a_CerclesMultiplesTracerSVG(Optional ByRef FichierCarteEnregistree As String = "")
         '*****************************
         '
         '   carte 20 : tracer s.v.g.
@@ -344,6 +344,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         ' Close flushes the buffered text. The file is complete only after this, before another
         ' program opens it.
         _INITIALISATIONS.FileStreamAI.Close()
+        FichierCarteEnregistree = CheminFichierSVG
 
 9999:
 

@@ -143,7 +143,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 If FichierCarteEnregistree = "" Then Exit Sub
 
             Case "CerclesMultiples"
-                C20a_CerclesMultiplesTracerSVG()
+                C20a_CerclesMultiplesTracerSVG(FichierCarteEnregistree)
                 If FichierCarteEnregistree = "" Then Exit Sub
 
             ' As for AI: the band map goes through a temporary EMF (Metafile2AIorSVG), which
