@@ -141,6 +141,7 @@ Partial Module KML
           If Fform1.CheckBox3.Checked Then
             CouleurContour = .CouleurChoroContourPost   'Couleur du contour
             CouleurContour = CouleurHexaSVG(CouleurContour)
+            CouleurContour = Mid(CouleurContour, 5, 2) & Mid(CouleurContour, 3, 2) & Mid(CouleurContour, 1, 2)
             Exit Sub
           End If
           ' When CheckBox3 is not checked, "none" is returned in place of a colour, so the caller
