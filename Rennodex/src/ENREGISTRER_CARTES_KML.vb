@@ -242,6 +242,7 @@ Module ENREGISTRER_CARTES_KML
                     If Fform1.CheckBox3.Checked = True Then
                         CouleurContour = .CouleurChoroContourPost
                         CouleurContour = CouleurHexaSVG(CouleurContour)
+                        CouleurContour = Mid(CouleurContour, 5, 2) + Mid(CouleurContour, 3, 2) + Mid(CouleurContour, 1, 2)
                     Else
                         ' With CheckBox3 unchecked, the outline is "none".
                         CouleurContour = "none"
