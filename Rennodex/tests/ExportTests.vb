@@ -2,6 +2,7 @@
 Imports System.Drawing
 Imports System.Globalization
 Imports System.IO.Compression
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports System.Windows.Forms
 Imports System.Xml.Linq
@@ -138,6 +139,66 @@ Public Class ExportTests
         Assert.DoesNotContain(" Tx 1 0 Tk", Texte)
     End Sub
 
+    <Fact>
+    Public Sub ExecuterMacro_CarteNominaleAvecUnManquant_LaCaseDesManquantsEstEnHexadecimal()
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "CAT_N_", "A1" & vbTab & "rural", "A2" & vbTab & "urbain", "A3" & vbTab & "")
+        ' In the exploration window every category passes the filter, the missing one too.
+        YaExplo = True
+        Try
+            ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat, "CHORO", "VARCOULEURS=CAT", "ENREGISTRERCARTE=" & Path.Combine(Dossier, "cat.svg"))
+        Finally
+            YaExplo = False
+        End Try
+
+        Dim Texte = File.ReadAllText(FichierEcrit("cat.svg"))
+        Assert.Equal(1L, EffectifModalite(0))
+        Assert.Contains(RechercheResource("T0289"), Texte)
+        Assert.All(Regex.Matches(Texte, "fill:#([^;""]*)").Cast(Of Match), Sub(m) Assert.Matches("^[0-9A-Fa-f]{6}$", m.Groups(1).Value))
+    End Sub
+
+    <Fact>
+    Public Sub ExecuterMacro_CarteDesLignesEnSVG_ChaqueLigneAUneEpaisseurSelonSaValeur()
+        Dim Fond = EcrireTexte("routes.ai", "%!PS-Adobe-3.0", "%AI5_BeginLayer", "(routes.L) Ln",
+                               "1000 1000 m", "1500 1000 l", "S", "/AdobeNoteAttribute (L1) XT",
+                               "1000 1000 m", "1000 1500 l", "S", "/AdobeNoteAttribute (L2) XT", "%AI5_EndLayer--", "%%EOF")
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_", "L1" & vbTab & "40", "L2" & vbTab & "10")
+        ExecuterLignesMacro("FOND=" & Fond, "STATIS=" & Stat, "LIGNES", "VARSYMBOLES=POP", "ENREGISTRERCARTE=" & Path.Combine(Dossier, "lignes.svg"))
+
+        ' Line ids are "n°<rank> <iden> ..."; the stroke width is in their style.
+        Dim Epaisseurs = XDocument.Load(FichierEcrit("lignes.svg")).Descendants(XName.Get("path", "http://www.w3.org/2000/svg")).
+            Where(Function(p) CStr(p.Attribute("id"))?.StartsWith("n°")).
+            ToDictionary(Function(p) CStr(p.Attribute("id")).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(1),
+                         Function(p) Double.Parse(Regex.Match(CStr(p.Attribute("style")), "stroke-width:([^;]*)px").Groups(1).Value, CultureInfo.InvariantCulture))
+        Assert.True(Epaisseurs("L2") > 0)
+        Assert.True(Epaisseurs("L1") > Epaisseurs("L2"))
+    End Sub
+
+    <Fact>
+    Public Sub Lissages_EnSVGEnCultureAVirgule_LesEpaisseursDesIsolignesGardentLePoint()
+        ExecuterCarte("CHORO", Nothing)
+        Fform1.RadioButton6.Checked = True    ' by triangulation
+        Fform1.CheckBox39.Checked = False     ' the isolines and their legend, without the cells
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        Dim Temp = Path.Combine(DossierAlias, "Temp.svg")
+        Directory.CreateDirectory(DossierAlias)
+        YaInkscape = True
+        Try
+            Fform1.Button40.PerformClick()
+            Assert.NotEmpty(ListArrayX)
+            Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+            Fform1.ToolStripMenuItem15.PerformClick()
+        Finally
+            YaInkscape = False
+            Fform1.CheckBox39.Checked = True
+        End Try
+
+        Dim Texte = File.ReadAllText(Temp)
+        File.Delete(Temp)
+        ' 0.4 times the line setting (1 by default), on the map and in the legend alike.
+        Assert.True(Regex.Matches(Texte, "stroke-width:0\.4px").Count >= 2)
+        Assert.DoesNotContain("stroke-width:0,", Texte)
+    End Sub
+
     ' KML reads the units in longitude/latitude (FondCoordGeo, as a shapefile import in degrees
     ' leaves it): A1-A3 here are the squares of the base map, half a degree each, and their centres.
     Private Sub FondEnDegres()
@@ -192,6 +253,8 @@ Public Class ExportTests
         Assert.Equal(Points(0), Points(4))
         ' Colours are aabbggrr: the fill is the area's class colour, opaque.
         Assert.Matches("^FF[0-9A-F]{6}$", A3.Descendants(Kml + "PolyStyle").Single().Element(Kml + "color").Value)
+        ' The contour is the window's slate grey in the same order: its red (hex 70) comes last.
+        Assert.Matches("^FF[0-9A-F]{2}8070$", A3.Descendants(Kml + "LineStyle").Single().Element(Kml + "color").Value)
     End Sub
 
     <Fact>
@@ -292,6 +355,34 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub CerclesMultiples_EnregistrerEnSVGZ_EstCompresseEnGzip()
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_" & vbTab & "EMP_Q_", "A1" & vbTab & "1200" & vbTab & "600",
+                               "A2" & vbTab & "300" & vbTab & "100", "A3" & vbTab & "5000" & vbTab & "2500")
+        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat)
+        YaMacroEnCours = False
+        Fform1.ListBox4.SelectionMode = SelectionMode.MultiExtended
+        Fform1.ListBox4.ClearSelected()
+        Fform1.ListBox4.SelectedItems.Add("POP")
+        Fform1.ListBox4.SelectedItems.Add("EMP")
+        NumVarSelectCercle = Array.IndexOf(NomVarStatSansType, "POP")
+        TypeCarteEnCours = "CerclesMultiples"
+        ' Half circles (two variables), the one multiple-circles map the SVG menu saves.
+        Fform1.CheckBox31.Checked = True
+        Try
+            DistribuerCartes("Ecran", 1)
+            FichierDemande = Path.Combine(Dossier, "multiples.svgz")
+            Fform1.ToolStripMenuItem15.PerformClick()
+        Finally
+            Fform1.CheckBox31.Checked = False
+        End Try
+
+        Using Flux As New GZipStream(File.OpenRead(FichierDemande), CompressionMode.Decompress)
+            Assert.Contains("</svg>", New StreamReader(Flux).ReadToEnd())
+        End Using
+        Assert.False(File.Exists(Path.Combine(Dossier, "multiples.svg")))
+    End Sub
+
+    <Fact>
     Public Sub CarteDesNuages_ChaquePointExporteTombeDansSonUnite()
         ExecuterCarte("NUAGES", Nothing)
 
@@ -355,10 +446,22 @@ Public Class ExportTests
     End Sub
 
     Private DossierChoisi As String
+    Private FichierDemande As String
 
     ' Mono's folder dialog is a CommonDialog form: the folder is chosen, then OK.
     Protected Overrides Function Repondre(Fenetre As Form) As Boolean
         Dim Champ = Fenetre.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        ' A save dialog takes FichierDemande in its file box, then Save.
+        If FichierDemande IsNot Nothing AndAlso TypeOf Champ?.GetValue(Fenetre) Is SaveFileDialog Then
+            Dim Boites = New Stack(Of Control)(Fenetre.Controls.Cast(Of Control))
+            Do While Boites.Count > 0
+                Dim c = Boites.Pop()
+                If c.GetType() Is GetType(ComboBox) AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then c.Text = FichierDemande
+                For Each e As Control In c.Controls : Boites.Push(e) : Next
+            Loop
+            Fenetre.AcceptButton.PerformClick()
+            Return True
+        End If
         Dim Dialogue = TryCast(Champ?.GetValue(Fenetre), FolderBrowserDialog)
         If Dialogue Is Nothing Then Return False
         Dialogue.SelectedPath = DossierChoisi
