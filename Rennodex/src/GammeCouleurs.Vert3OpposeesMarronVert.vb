@@ -199,7 +199,7 @@ Partial Module GAMMES_COULEURS
 		Dim VertR(,), VertG(,), VertB(,) As Integer
 		ReDim VertR(10, 10), VertG(10, 10), VertB(10, 10)
 		VertR(Classes, 0) = 255 : VertG(Classes, 0) = 255 : VertB(Classes, 0) = 255
-		' Green palette. Row n runs from pale at entry 1 to dark at entry n. Rows 2 to 9 repeat
+		' Green palette. Row n runs from pale at entry 1 to dark at entry n. Rows 2 to 10 repeat
 		' the values used by CouleurVert3.
 		Select Case Nclassesmax
 			Case 9
@@ -257,7 +257,16 @@ Partial Module GAMMES_COULEURS
 			Case 1
 				VertR(1, 1) = 115 : VertG(1, 1) = 195 : VertB(1, 1) = 119
 			Case 10
-
+				VertR(10, 1) = 247 : VertG(10, 1) = 251 : VertB(10, 1) = 245
+				VertR(10, 2) = 228 : VertG(10, 2) = 245 : VertB(10, 2) = 224
+				VertR(10, 3) = 198 : VertG(10, 3) = 233 : VertB(10, 3) = 192
+				VertR(10, 4) = 161 : VertG(10, 4) = 216 : VertB(10, 4) = 155
+				VertR(10, 5) = 116 : VertG(10, 5) = 195 : VertB(10, 5) = 118
+				VertR(10, 6) = 65 : VertG(10, 6) = 172 : VertB(10, 6) = 93
+				VertR(10, 7) = 35 : VertG(10, 7) = 140 : VertB(10, 7) = 69
+				VertR(10, 8) = 0 : VertG(10, 8) = 108 : VertB(10, 8) = 44
+				VertR(10, 9) = 0 : VertG(10, 9) = 67 : VertB(10, 9) = 27
+				VertR(10, 10) = 9 : VertG(10, 10) = 43 : VertB(10, 10) = 27
 		End Select
 		' Entry 0 of the result row is always white, whatever the split.
 		CouleurLissage_R(Classes, 0) = 255
