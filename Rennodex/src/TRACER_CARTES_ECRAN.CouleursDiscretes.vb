@@ -211,7 +211,7 @@ nouvelleouverture:
         ' HDR=Yes makes the first row the column names used below. IMEX=1 makes the provider read
         ' mixed-type columns as text.
         Dim chaine = "Provider=Microsoft.ACE.OLEDB.12.0;data source=" + _INITIALISATIONS.FichierCouleursDiscretes +
-          ";Extended Properties=""Excel 8.0;HDR=Yes;IMEX=1"""
+          ";Extended Properties=""" + FICHIER_LIRE_EXCEL.VersionExcel(_INITIALISATIONS.FichierCouleursDiscretes) + ";HDR=Yes;IMEX=1"""
 
         ClasseBaseDeDonnees = New OleDbConnection(chaine)
         Try
