@@ -329,8 +329,6 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 ListYPtsFlot(Ind) = Convert.ToSingle(indexPtY)
             Next
 
-            Ind -= 1
-
             ' Each segment joins NumPt-1 to NumPt, so starting at 2 makes index 1 the first vertex
             ' and keeps the header out.
             For NumPt = 2 To Ind
