@@ -235,8 +235,8 @@ Partial Module TRACER_CARTES_ECRAN
                                          System.Drawing.Drawing2D.PathGradientBrush( _
                                          pGraphicsPath)
 
-                                        CenterPoint.X = lCercleGauche
-                                        CenterPoint.Y = lCercleHaut
+                                        CenterPoint.X = lCercleGauche + ldiam / 2
+                                        CenterPoint.Y = lCercleHaut + ldiam / 2
 
                                         'centre blanc, pourtour de la couleur du cercle
                                         pthGrBrush1.CenterPoint = CenterPoint
@@ -264,8 +264,8 @@ Partial Module TRACER_CARTES_ECRAN
                                          System.Drawing.Drawing2D.PathGradientBrush( _
                                          pGraphicsPath)
 
-                                        CenterPoint.X = lCercleGauche
-                                        CenterPoint.Y = lCercleHaut
+                                        CenterPoint.X = lCercleGauche + ldiam / 2
+                                        CenterPoint.Y = lCercleHaut + ldiam / 2
 
                                         'centre blanc, pourtour de la couleur du cercle
                                         pthGrBrush1.CenterPoint = CenterPoint
@@ -294,8 +294,8 @@ Partial Module TRACER_CARTES_ECRAN
                                        System.Drawing.Drawing2D.PathGradientBrush( _
                                        pGraphicsPath)
 
-                                    CenterPoint.X = lCercleGauche
-                                    CenterPoint.Y = lCercleHaut
+                                    CenterPoint.X = lCercleGauche + ldiam / 2
+                                    CenterPoint.Y = lCercleHaut + ldiam / 2
 
                                     'centre blanc, pourtour de la couleur du cercle
                                     pthGrBrush1.CenterPoint = CenterPoint

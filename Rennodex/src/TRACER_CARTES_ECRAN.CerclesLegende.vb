@@ -347,8 +347,8 @@ Partial Module TRACER_CARTES_ECRAN
 
                                 ' afinement de la couleur du losange
                                 pathgradientbrush = New System.Drawing.Drawing2D.PathGradientBrush(graph_path2)
-                                centerpoint.X = GaucheCercle
-                                centerpoint.Y = HautCercle
+                                centerpoint.X = GaucheCercle + DiametreCercle / 2
+                                centerpoint.Y = HautCercle + DiametreCercle / 2
                                 pathgradientbrush.CenterPoint = centerpoint
                                 pathgradientbrush.CenterColor = Color.White
                                 pos(0) = pencontourcercles.Color
@@ -391,8 +391,8 @@ Partial Module TRACER_CARTES_ECRAN
                             ' afinement de la couleur du losange
                             If _INITIALISATIONS.LegendeCarteCercle(I).ValeurStatCercleSignee >= 0 Then
                                 pathgradientbrush = New System.Drawing.Drawing2D.PathGradientBrush(graph_path2)
-                                centerpoint.X = GaucheCercle
-                                centerpoint.Y = HautCercle
+                                centerpoint.X = GaucheCercle + DiametreCercle / 2
+                                centerpoint.Y = HautCercle + DiametreCercle / 2
                                 pathgradientbrush.CenterPoint = centerpoint
                                 pathgradientbrush.CenterColor = Color.White
                                 pos(0) = rouge.Color
@@ -400,8 +400,8 @@ Partial Module TRACER_CARTES_ECRAN
 
                             Else
                                 pathgradientbrush = New System.Drawing.Drawing2D.PathGradientBrush(graph_path2)
-                                centerpoint.X = GaucheCercle
-                                centerpoint.Y = HautCercle
+                                centerpoint.X = GaucheCercle + DiametreCercle / 2
+                                centerpoint.Y = HautCercle + DiametreCercle / 2
                                 pathgradientbrush.CenterPoint = centerpoint
                                 pathgradientbrush.CenterColor = Color.White
                                 pos(0) = bleu.Color
