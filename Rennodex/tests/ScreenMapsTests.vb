@@ -436,6 +436,19 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Cercles_EnDegrade_OntLeCentreBlanc()
+        OuvrirFondEtStatistiques()
+        Fform1.RadioButton52.Checked = True   ' shaded circles
+
+        Tracer("Cercles", "", "POP")
+        Fform1.RadioButton52.Checked = False
+
+        Dim A3 = CarteEnCercles.Skip(1).Single(Function(c) c.IdenCercle = "A3")
+        Dim Centre = CarteBitmap.GetPixel(CInt(A3.CoordCercleEcran.X), CInt(A3.CoordCercleEcran.Y))
+        Assert.True(Centre.R > 240 And Centre.G > 240 And Centre.B > 240, Centre.ToString())
+    End Sub
+
+    <Fact>
     Public Sub ChoroplethPlusCercles_TraceLesDeuxCouches()
         OuvrirFondEtStatistiques()
         Nclas = 3
@@ -573,6 +586,24 @@ Public Class ScreenMapsTests
         Dim Classe = MaillageElementClasse(Dessinees(Dessinees.Count \ 2))
         Assert.Equal(PinceauxChoro(CInt(Classe)).Color.ToArgb(), CarteBitmap.GetPixel(Cellule.X + Cellule.Width \ 2, Cellule.Y + Cellule.Height \ 2).ToArgb())
         Assert.Equal(Color.FromArgb(CouleurLissage_R(4, 1), CouleurLissage_G(4, 1), CouleurLissage_B(4, 1)).ToArgb(), PinceauxChoro(1).Color.ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub Isolignes_TracentAussiLeDernierSegmentDeChaqueCourbe()
+        OuvrirFondEtStatistiques()
+        Fform1.NumericUpDown5.Value = 4
+        Tracer("Lissages", "TAUX", "")
+        ' One curve of three points (index 0 holds the point count and the level), on a blank map.
+        ListArrayX.Clear() : ListArrayY.Clear()
+        ListArrayX.Add(New Double() {3, 20, 200, 200})
+        ListArrayY.Add(New Double() {Born(1), 20, 20, 200})
+        AffichageCarte.Clear(Color.White)
+        Fform1.CheckBox8.Checked = False
+
+        GetType(TRACER_LISSAGES_NIVEAUX_HUFF).GetMethod("C8_CourbesNiveaux", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+
+        Assert.NotEqual(Color.White.ToArgb(), CarteBitmap.GetPixel(110, 20).ToArgb())
+        Assert.NotEqual(Color.White.ToArgb(), CarteBitmap.GetPixel(200, 110).ToArgb())
     End Sub
 
     <Fact>
@@ -853,6 +884,22 @@ Public Class ScreenMapsTests
             Fform1.GroupBox38.Enabled = Avant.Item1
             Fform1.NumericUpDown5.Value = Avant.Item2
             NclassesFroides = Avant.Item3
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GammeMarronVert_DixClassesToutesFroidesVontDuVertFonceAuVertPale()
+        Dim Avant = (Fform1.NumericUpDown5.Value, NclassesFroides)
+        Fform1.NumericUpDown5.Value = 10
+        NclassesFroides = 10
+        Try
+            CouleurLissagesOpposeesMarronVert()
+
+            Assert.Equal({9, 43, 27}, {CouleurLissage_R(10, 1), CouleurLissage_G(10, 1), CouleurLissage_B(10, 1)})
+            Assert.Equal({247, 251, 245}, {CouleurLissage_R(10, 10), CouleurLissage_G(10, 10), CouleurLissage_B(10, 10)})
+        Finally
+            Fform1.NumericUpDown5.Value = Avant.Item1
+            NclassesFroides = Avant.Item2
         End Try
     End Sub
 
