@@ -480,10 +480,6 @@ Partial Module ENREGISTRER_CARTES_SVG
                 CarnetY(iden) = CSng(Yprovis)
             Next Y_Coordonnees_Lissage
 
-            ' iden ends as the last index filled. After this decrement, the final stored point is
-            ' not drawn by either loop.
-            iden = iden - 1
-
             ' The stroke width is 0.4 times the spin box value; for example, 5 gives 2.
             EpaisseurTrait = Trim(Str(0.4 * CDbl(Fform1.NumericUpDown24.Value)))
 

@@ -185,6 +185,10 @@ Public Class ExportTests
         Try
             Fform1.Button40.PerformClick()
             Assert.NotEmpty(ListArrayX)
+            ' One isoline of three points (index 0 holds the point count and the level).
+            ListArrayX.Clear() : ListArrayY.Clear()
+            ListArrayX.Add(New Double() {3, 1100, 1300, 1300})
+            ListArrayY.Add(New Double() {Born(1), 1100, 1100, 1300})
             Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
             Fform1.ToolStripMenuItem15.PerformClick()
         Finally
@@ -197,6 +201,7 @@ Public Class ExportTests
         ' 0.4 times the line setting (1 by default), on the map and in the legend alike.
         Assert.True(Regex.Matches(Texte, "stroke-width:0\.4px").Count >= 2)
         Assert.DoesNotContain("stroke-width:0,", Texte)
+        Assert.Matches("d=""M [^""]+L [^""]+L ", Texte)   ' the isoline's last segment too
     End Sub
 
     ' KML reads the units in longitude/latitude (FondCoordGeo, as a shapefile import in degrees
