@@ -424,7 +424,7 @@ Module GESTION_DIALOGUES
                     P.Reset()
                     P.AddEllipse(testCentreX, testCentreX, widthCircle * 2, widthCircle * 2) ' top, left , largeur, hauteur)
                     pthGrBrush = New System.Drawing.Drawing2D.PathGradientBrush(P)
-                    c.X = testCentreX : c.Y = testCentreX : pthGrBrush.CenterPoint = c : pthGrBrush.CenterColor = Color.White
+                    c.X = testCentreX + widthCircle : c.Y = testCentreX + widthCircle : pthGrBrush.CenterPoint = c : pthGrBrush.CenterColor = Color.White
                     ' Modes 2 and 3 always draw a blue disc with a white outline, whatever colour
                     ' is picked.
                     Select Case Negatif_Positif_Cercles 'true, 2, 3
