@@ -8,7 +8,7 @@ Partial Module MACRO_EXECUTER
         Try
             ' HDR=Yes makes the first sheet row the column names; IMEX=1 reads mixed-type columns
             ' as text.
-            ADOcn = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FichierCouleursDiscretes & ";Extended Properties=""Excel 8.0;HDR=Yes;IMEX=1""")
+            ADOcn = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FichierCouleursDiscretes & ";Extended Properties=""" & FICHIER_LIRE_EXCEL.VersionExcel(FichierCouleursDiscretes) & ";HDR=Yes;IMEX=1""")
             Try
                 ADOcn.Open()
             Catch ex As Exception
