@@ -176,19 +176,19 @@ Partial Module GAMMES_COULEURS
             CouleurLissagesOpposeesBleuRouge()
         ElseIf Fform1.RadioButton27.Checked Then
             ' NclassesFroides is only updated when some bounds are below the limit; otherwise it
-            ' keeps its previous value.
+            ' keeps its previous value. Nclas + 1 bounds all below the limit make Nclas cold classes.
             If NclasNegatives <> 0 Then
-                NclassesFroides = NclasNegatives
+                NclassesFroides = NclasNegatives - ToutesNegatives
             End If
             CouleurLissagesOpposeesVertRouge()
         ElseIf Fform1.RadioButton30.Checked Then
             If NclasNegatives <> 0 Then
-                NclassesFroides = NclasNegatives
+                NclassesFroides = NclasNegatives - ToutesNegatives
             End If
             CouleurLissagesOpposeesBleuRouge()
         ElseIf Fform1.RadioButton64.Checked Then
             If NclasNegatives <> 0 Then
-                NclassesFroides = NclasNegatives
+                NclassesFroides = NclasNegatives - ToutesNegatives
             End If
             CouleurLissagesOpposeesMarronVert()
         ElseIf Fform1.RadioButton28.Checked Then

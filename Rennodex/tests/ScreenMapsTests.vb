@@ -903,6 +903,30 @@ Public Class ScreenMapsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub GammeMarronVert_BorneAuDessusDeToutesLesBornes_DixClassesFroides()
+        OuvrirFondEtStatistiques()
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        TypeCarteEnCours = "Choro_VariableRapport"
+        Nclas = 10
+        ReDim Born(10)
+        For k = 0 To 10 : Born(k) = k : Next
+        Fform1.CheckBox2.Checked = True
+        Fform1.TextBox6.Text = "100"           ' every bound below it
+        Fform1.RadioButton64.Checked = True   ' range 20
+        Dim Gamme(0, 0) As Integer
+        Try
+            SelectionnerGammeCouleur(Gamme)
+        Finally
+            Fform1.TextBox6.Text = ""
+            Fform1.RadioButton35.Checked = True
+        End Try
+
+        ' All ten classes are cold: greens, from the palest to the darkest once inverted.
+        Assert.Equal({247, 251, 245}, {Gamme(1, 1), Gamme(1, 2), Gamme(1, 3)})
+        Assert.Equal({9, 43, 27}, {Gamme(10, 1), Gamme(10, 2), Gamme(10, 3)})
+    End Sub
+
     ' Borne de divergence: CheckBox2 with its bound in TextBox6, applied by Button77 (Appliquer).
     <Fact>
     Public Sub BorneDivergence_AppliquerSansVariableDeCouleurNeFaitRien()
