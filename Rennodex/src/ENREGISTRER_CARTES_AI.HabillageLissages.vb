@@ -10,13 +10,12 @@ Partial Module ENREGISTRER_CARTES_AI
     Private Sub CarteHabillageLissagesAI()
         'on remplace le fond de carte par le choix utilisateur
         Dim numcalquehabillage As Integer
-        ' Declared outside the loop, so a value set for one layer ("S" or "b") carries into every
-        ' later ticked layer.
         Dim TypeCoupure As String = "s",
         EpaisseurTrait As String = ""
         For Each objet1 In Fform1.Panel4.Controls
             ' Indeterminate boxes count as ticked too.
             If objet1.checkstate <> CheckState.Unchecked Then
+                TypeCoupure = "s"
                 If Fform1.CheckBox3.Checked = True Then
                     EpaisseurTrait = "0.6 w"
                 Else

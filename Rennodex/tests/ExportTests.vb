@@ -296,6 +296,55 @@ Public Class ExportTests
         Assert.EndsWith("%%EOF", Texte.TrimEnd())
     End Sub
 
+    ' A smoothing map (Button40, by triangulation) of TAUX over four squares, their towns, a road
+    ' layer and a frame, all layers listed and ticked; after Avant, Fichier > Enregistrer en AI
+    ' through its dialog.
+    Private Function EnregistrerLissagesAI(Fichier As String, Optional Avant As Action = Nothing) As String
+        Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(communes.S) Ln"}
+        Dim Stat As New List(Of String) From {"Iden" & vbTab & "TAUX_R_"}
+        For Each c In {Tuple.Create("A1", 1000, 1000, 1), Tuple.Create("A2", 1500, 1000, 3), Tuple.Create("A3", 1000, 1500, 6), Tuple.Create("A4", 1500, 1500, 10)}
+            Ai.AddRange({$"{c.Item2} {c.Item3} m", $"{c.Item2} {c.Item3 + 500} L", $"{c.Item2 + 500} {c.Item3 + 500} L", $"{c.Item2 + 500} {c.Item3} L", "f", $"/AdobeNoteAttribute ({c.Item1}) XT"})
+            Stat.Add(c.Item1 & vbTab & c.Item4)
+        Next
+        Ai.AddRange({"%AI5_EndLayer--", "%AI5_BeginLayer", "(villes.P) Ln"})
+        For Each v In {"A1 1250 1250", "A2 1750 1250", "A3 1250 1750", "A4 1750 1750"}.Select(Function(t) t.Split(" "c))
+            Ai.AddRange({$"{v(1)} {v(2)} m", $"/AdobeNoteAttribute ({v(0)}) XT"})
+        Next
+        Ai.AddRange({"%AI5_EndLayer--", "%AI5_BeginLayer", "(routes.L) Ln", "1100 1100 m", "1900 1900 L", "S", "/AdobeNoteAttribute (R1) XT", "%AI5_EndLayer--"})
+        Ai.AddRange({"%AI5_BeginLayer", "(cadre.S) Ln", "900 900 m", "900 2100 L", "2100 2100 L", "2100 900 L", "f", "/AdobeNoteAttribute (C1) XT", "%AI5_EndLayer--"})
+        ExecuterLignesMacro("FOND=" & EcrireTexte("fond.ai", Ai.ToArray()), "STATIS=" & EcrireTexte("stat.txt", Stat.ToArray()))
+        YaMacroEnCours = False
+        AfficherTypesCartes()
+        HabillageListerCalques()
+        Fform1.RadioButton6.Checked = True
+        Fform1.ListBox1.SelectedItem = "TAUX"
+        Fform1.Button40.PerformClick()
+        For Each Coche As CheckBox In Fform1.Panel4.Controls
+            Coche.Checked = True
+        Next
+        Avant?.Invoke()
+        FichierChoisi = Path.Combine(Dossier, Fichier)
+        Fform1.ToolStripMenuItem5.PerformClick()
+        Return File.ReadAllText(FichierChoisi)
+    End Function
+
+    ' The lines of the layer named Nom, from its name to its end.
+    Private Shared Function Calque(Texte As String, Nom As String) As String()
+        Dim Lignes = Texte.Split({vbCrLf, vbLf}, StringSplitOptions.None)
+        Return Lignes.SkipWhile(Function(l) Not (l.EndsWith(" Ln") AndAlso l.Contains(Nom))).TakeWhile(Function(l) l <> "%AI5_EndLayer--").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub LissagesEnAI_UnCalqueDeSurfacesApresUnCalqueDeLignesFermeSesContours()
+        ' Panel4 lists routes.L before cadre.S: the frame still closes its outline with "s".
+        Dim Texte = EnregistrerLissagesAI("habillage.ai")
+
+        Assert.Contains("S", Calque(Texte, "routes.L"))
+        Dim Cadre = Calque(Texte, "cadre.S")
+        Assert.Contains("s", Cadre)
+        Assert.DoesNotContain("S", Cadre)
+    End Sub
+
     <Fact>
     Public Sub ConvertKmlToKmz_RangeLeKmlSousDocKml()
         Dim Kml = EcrireTexte("carte.kml", "<kml/>")
@@ -375,13 +424,13 @@ Public Class ExportTests
         Fform1.CheckBox31.Checked = True
         Try
             DistribuerCartes("Ecran", 1)
-            FichierDemande = Path.Combine(Dossier, "multiples.svgz")
+            FichierChoisi = Path.Combine(Dossier, "multiples.svgz")
             Fform1.ToolStripMenuItem15.PerformClick()
         Finally
             Fform1.CheckBox31.Checked = False
         End Try
 
-        Using Flux As New GZipStream(File.OpenRead(FichierDemande), CompressionMode.Decompress)
+        Using Flux As New GZipStream(File.OpenRead(FichierChoisi), CompressionMode.Decompress)
             Assert.Contains("</svg>", New StreamReader(Flux).ReadToEnd())
         End Using
         Assert.False(File.Exists(Path.Combine(Dossier, "multiples.svg")))
@@ -451,19 +500,15 @@ Public Class ExportTests
     End Sub
 
     Private DossierChoisi As String
-    Private FichierDemande As String
+    Private FichierChoisi As String
 
-    ' Mono's folder dialog is a CommonDialog form: the folder is chosen, then OK.
+    ' Mono's folder dialog is a CommonDialog form: the folder is chosen, then OK. Its save dialog
+    ' takes FichierChoisi in the name box.
     Protected Overrides Function Repondre(Fenetre As Form) As Boolean
         Dim Champ = Fenetre.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        ' A save dialog takes FichierDemande in its file box, then Save.
-        If FichierDemande IsNot Nothing AndAlso TypeOf Champ?.GetValue(Fenetre) Is SaveFileDialog Then
-            Dim Boites = New Stack(Of Control)(Fenetre.Controls.Cast(Of Control))
-            Do While Boites.Count > 0
-                Dim c = Boites.Pop()
-                If c.GetType() Is GetType(ComboBox) AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then c.Text = FichierDemande
-                For Each e As Control In c.Controls : Boites.Push(e) : Next
-            Loop
+        Dim Sauver = TryCast(Champ?.GetValue(Fenetre), SaveFileDialog)
+        If FichierChoisi IsNot Nothing AndAlso Sauver IsNot Nothing Then
+            CType(GetType(FileDialog).GetField("fileNameComboBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Sauver), ComboBox).Text = FichierChoisi
             Fenetre.AcceptButton.PerformClick()
             Return True
         End If
