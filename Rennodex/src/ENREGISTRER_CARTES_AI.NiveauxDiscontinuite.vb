@@ -310,14 +310,9 @@ Partial Module ENREGISTRER_CARTES_AI
         YYdebut -= 20
         'trace des lignes de niveaux
         Dim offset As Integer
-        ' The class count comes from NumericUpDown22 when several variables are in play, and from
-        ' NumericUpDown5 otherwise. It must match the count used for the colours of the drawn
-        ' contours.
-        If Fform1.GroupBox38.Enabled = True Then 'Il y a plusieurs variables en jeu: on calcule les couleurs en fonction du schéma
-            offset = CInt(Fform1.NumericUpDown22.Value)
-        Else
-            offset = CInt(Fform1.NumericUpDown5.Value)
-        End If
+        ' The class count is NumericUpDown5, as for the bounds in Born and the colours of the
+        ' drawn contours.
+        offset = CInt(Fform1.NumericUpDown5.Value)
         ' Classes are listed from the highest down. Each entry sits 20 units below the previous
         ' one, and the first sits 20 below the title.
         For t As Long = (offset - 1) To 1 Step -1

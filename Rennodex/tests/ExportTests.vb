@@ -335,6 +335,27 @@ Public Class ExportTests
     End Function
 
     <Fact>
+    Public Sub LissagesEnAI_LaLegendeDesIsolignesPrendLesClassesEtCouleursDesIsolignes()
+        ' The contours and Born follow NumericUpDown5; a schema count set aside must not change the legend.
+        Fform1.CheckBox39.Checked = False
+        Dim Texte As String
+        Try
+            Texte = EnregistrerLissagesAI("lissages.ai", Sub()
+                                                             Fform1.GroupBox38.Enabled = True
+                                                             Fform1.NumericUpDown22.Value = Fform1.NumericUpDown5.Value - 2
+                                                         End Sub)
+        Finally
+            Fform1.GroupBox38.Enabled = False
+            Fform1.NumericUpDown22.Value = Fform1.NumericUpDown5.Value
+            Fform1.CheckBox39.Checked = True
+        End Try
+
+        Dim n = CInt(Fform1.NumericUpDown5.Value)
+        Dim Attendues = Enumerable.Range(1, n - 1).Reverse().Select(Function(t) ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(Color.FromArgb(CouleurLissage_R(n, t), CouleurLissage_G(n, t), CouleurLissage_B(n, t))))
+        Assert.Equal(Attendues, Calque(Texte, RecoderTexteAI(RechercheResource("T0974"))).Where(Function(l) l.EndsWith(" XA")))
+    End Sub
+
+    <Fact>
     Public Sub LissagesEnAI_UnCalqueDeSurfacesApresUnCalqueDeLignesFermeSesContours()
         ' Panel4 lists routes.L before cadre.S: the frame still closes its outline with "s".
         Dim Texte = EnregistrerLissagesAI("habillage.ai")
