@@ -332,13 +332,11 @@ Suivant:
                 Dim BorneTexte As String = ""
                 If VieuxPostscript = False Then
                     NoteTexte = "/AdobeNoteAttribute (" + Fform1.ListBox4.SelectedItems(boucle - 1) + ") XT"
-                    BorneTexte = CStr(Fform1.ListBox4.SelectedItems(boucle - 1))
                     NoteTexte = RecoderTexteAI(NoteTexte)
-                    C2c_ChoroNominaleLegendeCaissonAI(XX - 20, YY, BorneTexte, NoteTexte)
-                    ' In old PostScript mode no box is drawn and YY stays put; only the brush and
-                    ' stroke lines are written.
-                    YY -= 13
                 End If
+                BorneTexte = CStr(Fform1.ListBox4.SelectedItems(boucle - 1))
+                C2c_ChoroNominaleLegendeCaissonAI(XX - 20, YY, BorneTexte, NoteTexte)
+                YY -= 13
 
             Next
         End With

@@ -367,6 +367,34 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub CerclesMultiplesEnAncienPostscript_LaLegendeNommeLesDeuxVariables()
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_" & vbTab & "EMP_Q_", "A1" & vbTab & "1200" & vbTab & "600",
+                               "A2" & vbTab & "300" & vbTab & "100", "A3" & vbTab & "5000" & vbTab & "2500")
+        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat)
+        YaMacroEnCours = False
+        Fform1.ListBox4.SelectionMode = SelectionMode.MultiExtended
+        Fform1.ListBox4.ClearSelected()
+        Fform1.ListBox4.SelectedItems.Add("POP")
+        Fform1.ListBox4.SelectedItems.Add("EMP")
+        NumVarSelectCercle = Variable("POP")
+        ' Two variables in bi-proportional half circles (CheckBox31), saved under a name ending
+        ' in 6 (the .a6 filter): an .ai file in the old PostScript form.
+        Fform1.CheckBox31.Checked = True
+        FichierChoisi = Path.Combine(Dossier, "cercles.a6")
+        Try
+            Fform1.Button45.PerformClick()
+            Fform1.ToolStripMenuItem5.PerformClick()
+        Finally
+            Fform1.CheckBox31.Checked = False
+            VieuxPostscript = False
+        End Try
+
+        Dim Legende = Calque(File.ReadAllText(Path.Combine(Dossier, "cercles.ai")), RecoderTexteAI(RechercheResource("T0303")))
+        Assert.Contains(Legende, Function(l) l.StartsWith("(POP) Tx"))
+        Assert.Contains(Legende, Function(l) l.StartsWith("(EMP) Tx"))
+    End Sub
+
+    <Fact>
     Public Sub ConvertKmlToKmz_RangeLeKmlSousDocKml()
         Dim Kml = EcrireTexte("carte.kml", "<kml/>")
         Dim Kmz = Path.Combine(Dossier, "carte.kmz")
