@@ -297,7 +297,7 @@ Public Class ExportTests
     End Sub
 
     ' A smoothing map (Button40, by triangulation) of TAUX over four squares, their towns, a road
-    ' layer and a frame, all layers listed and ticked; after Avant, Fichier > Enregistrer en AI
+    ' layer and a frame, their layers listed in Panel4; after Avant, Fichier > Enregistrer en AI
     ' through its dialog.
     Private Function EnregistrerLissagesAI(Fichier As String, Optional Avant As Action = Nothing) As String
         Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(communes.S) Ln"}
@@ -319,9 +319,6 @@ Public Class ExportTests
         Fform1.RadioButton6.Checked = True
         Fform1.ListBox1.SelectedItem = "TAUX"
         Fform1.Button40.PerformClick()
-        For Each Coche As CheckBox In Fform1.Panel4.Controls
-            Coche.Checked = True
-        Next
         Avant?.Invoke()
         FichierChoisi = Path.Combine(Dossier, Fichier)
         Fform1.ToolStripMenuItem5.PerformClick()
@@ -345,6 +342,7 @@ Public Class ExportTests
                                                              Fform1.NumericUpDown22.Value = Fform1.NumericUpDown5.Value - 2
                                                          End Sub)
         Finally
+            Fform1.Panel4.Controls.Clear()
             Fform1.GroupBox38.Enabled = False
             Fform1.NumericUpDown22.Value = Fform1.NumericUpDown5.Value
             Fform1.CheckBox39.Checked = True
@@ -357,8 +355,19 @@ Public Class ExportTests
 
     <Fact>
     Public Sub LissagesEnAI_UnCalqueDeSurfacesApresUnCalqueDeLignesFermeSesContours()
-        ' Panel4 lists routes.L before cadre.S: the frame still closes its outline with "s".
-        Dim Texte = EnregistrerLissagesAI("habillage.ai")
+        ' Panel4 lists routes.L before cadre.S, all ticked: the frame still closes its outline with "s".
+        Dim Texte As String
+        Try
+            Texte = EnregistrerLissagesAI("habillage.ai", Sub()
+                                                              For Each Coche As CheckBox In Fform1.Panel4.Controls
+                                                                  Coche.Checked = True
+                                                              Next
+                                                          End Sub)
+        Finally
+            ' Ticking a layer locks Panel4 until its colour is chosen.
+            Fform1.Panel4.Controls.Clear()
+            Fform1.Panel4.Enabled = True
+        End Try
 
         Assert.Contains("S", Calque(Texte, "routes.L"))
         Dim Cadre = Calque(Texte, "cadre.S")
