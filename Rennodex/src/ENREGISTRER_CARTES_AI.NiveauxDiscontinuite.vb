@@ -82,7 +82,9 @@ Partial Module ENREGISTRER_CARTES_AI
         'ListArrayY La liste de tableaux contenant les coordonnées y pour chaque isoligne
         'ListArrayX La liste de tableaux contenant les coordonnées x pour chaque isoligne
 
-        NombreLissages = CInt(Fform1.NumericUpDown5.Value)
+        ' The same class count as the bounds in Born and the legend: NumericUpDown22 while
+        ' GroupBox38 is enabled, NumericUpDown5 otherwise.
+        If Fform1.GroupBox38.Enabled = True Then NombreLissages = CInt(Fform1.NumericUpDown22.Value) Else NombreLissages = CInt(Fform1.NumericUpDown5.Value)
 
         'premier point
         For FondDepart = 0 To ListArrayX.Count - 1
@@ -136,7 +138,6 @@ Partial Module ENREGISTRER_CARTES_AI
                 TableauY2(i) = CSng(Landy)
 
             Next
-            i = i - 1
 
             'Epaisseur de la ligne
             Epaisseur = 0.4 * CDbl(Fform1.NumericUpDown24.Value)
@@ -310,9 +311,13 @@ Partial Module ENREGISTRER_CARTES_AI
         YYdebut -= 20
         'trace des lignes de niveaux
         Dim offset As Integer
-        ' The class count is NumericUpDown5, as for the bounds in Born and the colours of the
-        ' drawn contours.
-        offset = CInt(Fform1.NumericUpDown5.Value)
+        ' The class count comes from NumericUpDown22 when several variables are in play, and from
+        ' NumericUpDown5 otherwise, as for the colours of the drawn contours.
+        If Fform1.GroupBox38.Enabled = True Then 'Il y a plusieurs variables en jeu: on calcule les couleurs en fonction du schéma
+            offset = CInt(Fform1.NumericUpDown22.Value)
+        Else
+            offset = CInt(Fform1.NumericUpDown5.Value)
+        End If
         ' Classes are listed from the highest down. Each entry sits 20 units below the previous
         ' one, and the first sits 20 below the title.
         For t As Long = (offset - 1) To 1 Step -1

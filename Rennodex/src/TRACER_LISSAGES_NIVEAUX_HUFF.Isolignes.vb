@@ -278,7 +278,9 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
             End If
         Next
 
-        NombreClasses = Convert.ToInt32(Fform1.NumericUpDown5.Value)
+        ' The same class count as the bounds in Born and the legend: NumericUpDown22 while
+        ' GroupBox38 is enabled, NumericUpDown5 otherwise.
+        If Fform1.GroupBox38.Enabled = True Then NombreClasses = Convert.ToInt32(Fform1.NumericUpDown22.Value) Else NombreClasses = Convert.ToInt32(Fform1.NumericUpDown5.Value)
 
         For icourb As Long = 0 To ListArrayX.Count() - 1
 
@@ -297,7 +299,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
                 End If
             Next
 
-            ' The colour tables are indexed by the number of classes (NumericUpDown5) and then by
+            ' The colour tables are indexed by the number of classes (NombreClasses) and then by
             ' the class index.
             PinceauContourLegende.Dispose()
             PinceauContourLegende = New Pen(Color.FromArgb(CouleurLissage_R(NombreClasses, IndiceNivInitial), CouleurLissage_G(NombreClasses, IndiceNivInitial), CouleurLissage_B(NombreClasses, IndiceNivInitial)))

@@ -332,25 +332,33 @@ Public Class ExportTests
     End Function
 
     <Fact>
-    Public Sub LissagesEnAI_LaLegendeDesIsolignesPrendLesClassesEtCouleursDesIsolignes()
-        ' The contours and Born follow NumericUpDown5; a schema count set aside must not change the legend.
+    Public Sub LissagesEnAI_LesIsolignesPrennentLesClassesDuSchemaEtTousLeursSegments()
+        ' Bounds typed for a schema of three classes (GroupBox38, Panel64), the map drawn again,
+        ' then one isoline of three points in the top class.
         Fform1.CheckBox39.Checked = False
         Dim Texte As String
         Try
             Texte = EnregistrerLissagesAI("lissages.ai", Sub()
                                                              Fform1.GroupBox38.Enabled = True
-                                                             Fform1.NumericUpDown22.Value = Fform1.NumericUpDown5.Value - 2
+                                                             Fform1.NumericUpDown22.Value = 3
+                                                             For Each b In {"1", "4", "7", "10"} : Fform1.Panel64.Controls.Add(New TextBox With {.Text = b}) : Next
+                                                             Fform1.Button40.PerformClick()
+                                                             ListArrayX.Clear() : ListArrayY.Clear()
+                                                             ListArrayX.Add(New Double() {3, 1100, 1300, 1300})
+                                                             ListArrayY.Add(New Double() {9, 1100, 1100, 1300})
                                                          End Sub)
         Finally
             Fform1.Panel4.Controls.Clear()
+            Fform1.Panel64.Controls.Clear()
             Fform1.GroupBox38.Enabled = False
-            Fform1.NumericUpDown22.Value = Fform1.NumericUpDown5.Value
+            Fform1.NumericUpDown22.Value = 5
             Fform1.CheckBox39.Checked = True
         End Try
 
-        Dim n = CInt(Fform1.NumericUpDown5.Value)
-        Dim Attendues = Enumerable.Range(1, n - 1).Reverse().Select(Function(t) ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(Color.FromArgb(CouleurLissage_R(n, t), CouleurLissage_G(n, t), CouleurLissage_B(n, t))))
-        Assert.Equal(Attendues, Calque(Texte, RecoderTexteAI(RechercheResource("T0974"))).Where(Function(l) l.EndsWith(" XA")))
+        Dim Isoligne = Calque(Texte, RecoderTexteAI(RechercheResource("T0976")))
+        Assert.Equal(2, Isoligne.Count(Function(l) l.EndsWith(" l")))
+        Dim Attendue = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(Color.FromArgb(CouleurLissage_R(3, 3), CouleurLissage_G(3, 3), CouleurLissage_B(3, 3)))
+        Assert.All(Isoligne.Where(Function(l) l.EndsWith(" XA")), Sub(l) Assert.Equal(Attendue, l))
     End Sub
 
     <Fact>
