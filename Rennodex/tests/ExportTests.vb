@@ -297,9 +297,9 @@ Public Class ExportTests
     End Sub
 
     ' A smoothing map (Button40, by triangulation) of TAUX over four squares, their towns, a road
-    ' layer and a frame, their layers listed in Panel4; after Avant, Fichier > Enregistrer en AI
-    ' through its dialog.
-    Private Function EnregistrerLissagesAI(Fichier As String, Optional Avant As Action = Nothing) As String
+    ' layer and a frame, their layers listed in Panel4; after AvantTrace the map, after Avant,
+    ' Fichier > Enregistrer en AI through its dialog.
+    Private Function EnregistrerLissagesAI(Fichier As String, Optional Avant As Action = Nothing, Optional AvantTrace As Action = Nothing) As String
         Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(communes.S) Ln"}
         Dim Stat As New List(Of String) From {"Iden" & vbTab & "TAUX_R_"}
         For Each c In {Tuple.Create("A1", 1000, 1000, 1), Tuple.Create("A2", 1500, 1000, 3), Tuple.Create("A3", 1000, 1500, 6), Tuple.Create("A4", 1500, 1500, 10)}
@@ -318,6 +318,7 @@ Public Class ExportTests
         HabillageListerCalques()
         Fform1.RadioButton6.Checked = True
         Fform1.ListBox1.SelectedItem = "TAUX"
+        AvantTrace?.Invoke()
         Fform1.Button40.PerformClick()
         Avant?.Invoke()
         FichierChoisi = Path.Combine(Dossier, Fichier)
@@ -339,19 +340,20 @@ Public Class ExportTests
         Dim Texte As String
         Try
             Texte = EnregistrerLissagesAI("lissages.ai", Sub()
-                                                             Fform1.GroupBox38.Enabled = True
-                                                             Fform1.NumericUpDown22.Value = 3
-                                                             For Each b In {"1", "4", "7", "10"} : Fform1.Panel64.Controls.Add(New TextBox With {.Text = b}) : Next
-                                                             Fform1.Button40.PerformClick()
                                                              ListArrayX.Clear() : ListArrayY.Clear()
                                                              ListArrayX.Add(New Double() {3, 1100, 1300, 1300})
                                                              ListArrayY.Add(New Double() {9, 1100, 1100, 1300})
-                                                         End Sub)
+                                                         End Sub, Sub()
+                                                                      Fform1.GroupBox38.Enabled = True
+                                                                      Fform1.NumericUpDown22.Value = 3
+                                                                      For Each b In {"1", "4", "7", "10"} : Fform1.Panel64.Controls.Add(New TextBox With {.Text = b}) : Next
+                                                                  End Sub)
         Finally
             Fform1.Panel4.Controls.Clear()
             Fform1.Panel64.Controls.Clear()
             Fform1.GroupBox38.Enabled = False
             Fform1.NumericUpDown22.Value = 5
+            Fform1.Button40.PerformClick()       ' the map again without the schema
             Fform1.CheckBox39.Checked = True
         End Try
 

@@ -920,6 +920,7 @@ Public Class ScreenMapsTests
         Finally
             Fform1.TextBox6.Text = ""
             Fform1.RadioButton35.Checked = True
+            Fform1.NumericUpDown5.Value = 5       ' set to Nclas by the count
         End Try
 
         ' All ten classes are cold: greens, from the palest to the darkest once inverted.
