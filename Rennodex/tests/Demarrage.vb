@@ -31,6 +31,8 @@ Public MustInherit Class EssaiProgramme
         FichierFond = ""
         FichierStat = ""
         CheminMesDocumentsRennodex = Dossier & Path.DirectorySeparatorChar
+        ' The smoothing bounds that C8b leaves in their boxes, emptied as at the start.
+        Fform1.TextBox3.Text = "" : Fform1.TextBox4.Text = "" : Fform1.TextBox5.Text = ""
         Minuteur.Start()
     End Sub
 

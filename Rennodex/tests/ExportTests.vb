@@ -332,6 +332,25 @@ Public Class ExportTests
     End Function
 
     <Fact>
+    Public Sub LissagesEnAI_LesIsolignesGardentTousLeursSegments()
+        ' One isoline of three points (index 0 holds the point count and the level).
+        Fform1.CheckBox39.Checked = False
+        Dim Texte As String
+        Try
+            Texte = EnregistrerLissagesAI("lissages.ai", Sub()
+                                                             ListArrayX.Clear() : ListArrayY.Clear()
+                                                             ListArrayX.Add(New Double() {3, 1100, 1300, 1300})
+                                                             ListArrayY.Add(New Double() {9, 1100, 1100, 1300})
+                                                         End Sub)
+        Finally
+            Fform1.Panel4.Controls.Clear()
+            Fform1.CheckBox39.Checked = True
+        End Try
+
+        Assert.Equal(2, Calque(Texte, RecoderTexteAI(RechercheResource("T0976"))).Count(Function(l) l.EndsWith(" l")))
+    End Sub
+
+    <Fact>
     Public Sub LissagesEnAI_UnCalqueDeSurfacesApresUnCalqueDeLignesFermeSesContours()
         ' Panel4 lists routes.L before cadre.S, all ticked: the frame still closes its outline with "s".
         Dim Texte As String
