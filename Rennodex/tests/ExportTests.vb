@@ -297,9 +297,9 @@ Public Class ExportTests
     End Sub
 
     ' A smoothing map (Button40, by triangulation) of TAUX over four squares, their towns, a road
-    ' layer and a frame, their layers listed in Panel4; after Avant, Fichier > Enregistrer en AI
-    ' through its dialog.
-    Private Function EnregistrerLissagesAI(Fichier As String, Optional Avant As Action = Nothing) As String
+    ' layer and a frame, their layers listed in Panel4; after AvantTrace the map, after Avant,
+    ' Fichier > Enregistrer en AI through its dialog.
+    Private Function EnregistrerLissagesAI(Fichier As String, Optional Avant As Action = Nothing, Optional AvantTrace As Action = Nothing) As String
         Dim Ai As New List(Of String) From {"%!PS-Adobe-3.0", "%AI5_BeginLayer", "(communes.S) Ln"}
         Dim Stat As New List(Of String) From {"Iden" & vbTab & "TAUX_R_"}
         For Each c In {Tuple.Create("A1", 1000, 1000, 1), Tuple.Create("A2", 1500, 1000, 3), Tuple.Create("A3", 1000, 1500, 6), Tuple.Create("A4", 1500, 1500, 10)}
@@ -318,6 +318,7 @@ Public Class ExportTests
         HabillageListerCalques()
         Fform1.RadioButton6.Checked = True
         Fform1.ListBox1.SelectedItem = "TAUX"
+        AvantTrace?.Invoke()
         Fform1.Button40.PerformClick()
         Avant?.Invoke()
         FichierChoisi = Path.Combine(Dossier, Fichier)
@@ -332,8 +333,9 @@ Public Class ExportTests
     End Function
 
     <Fact>
-    Public Sub LissagesEnAI_LesIsolignesGardentTousLeursSegments()
-        ' One isoline of three points (index 0 holds the point count and the level).
+    Public Sub LissagesEnAI_LesIsolignesPrennentLesClassesDuSchemaEtTousLeursSegments()
+        ' Bounds typed for a schema of three classes (GroupBox38, Panel64), the map drawn again,
+        ' then one isoline of three points in the top class.
         Fform1.CheckBox39.Checked = False
         Dim Texte As String
         Try
@@ -341,13 +343,23 @@ Public Class ExportTests
                                                              ListArrayX.Clear() : ListArrayY.Clear()
                                                              ListArrayX.Add(New Double() {3, 1100, 1300, 1300})
                                                              ListArrayY.Add(New Double() {9, 1100, 1100, 1300})
-                                                         End Sub)
+                                                         End Sub, Sub()
+                                                                      Fform1.GroupBox38.Enabled = True
+                                                                      Fform1.NumericUpDown22.Value = 3
+                                                                      For Each b In {"1", "4", "7", "10"} : Fform1.Panel64.Controls.Add(New TextBox With {.Text = b}) : Next
+                                                                  End Sub)
         Finally
             Fform1.Panel4.Controls.Clear()
+            Fform1.Panel64.Controls.Clear()
+            Fform1.GroupBox38.Enabled = False
+            Fform1.NumericUpDown22.Value = 5
             Fform1.CheckBox39.Checked = True
         End Try
 
-        Assert.Equal(2, Calque(Texte, RecoderTexteAI(RechercheResource("T0976"))).Count(Function(l) l.EndsWith(" l")))
+        Dim Isoligne = Calque(Texte, RecoderTexteAI(RechercheResource("T0976")))
+        Assert.Equal(2, Isoligne.Count(Function(l) l.EndsWith(" l")))
+        Dim Attendue = ENREGISTRER_CARTES_AI.CouleurContoursGdiToAI(Color.FromArgb(CouleurLissage_R(3, 3), CouleurLissage_G(3, 3), CouleurLissage_B(3, 3)))
+        Assert.All(Isoligne.Where(Function(l) l.EndsWith(" XA")), Sub(l) Assert.Equal(Attendue, l))
     End Sub
 
     <Fact>
