@@ -384,8 +384,8 @@ Public Class ExportTests
         Assert.DoesNotContain("S", Cadre)
     End Sub
 
-    <Fact>
-    Public Sub CerclesMultiplesEnAncienPostscript_LaLegendeNommeLesDeuxVariables()
+    ' The base map and a table of two counts, POP and EMP, both selected for circles (ListBox4).
+    Private Sub OuvrirDeuxVariablesDeCercles()
         Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_" & vbTab & "EMP_Q_", "A1" & vbTab & "1200" & vbTab & "600",
                                "A2" & vbTab & "300" & vbTab & "100", "A3" & vbTab & "5000" & vbTab & "2500")
         ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat)
@@ -395,6 +395,11 @@ Public Class ExportTests
         Fform1.ListBox4.SelectedItems.Add("POP")
         Fform1.ListBox4.SelectedItems.Add("EMP")
         NumVarSelectCercle = Variable("POP")
+    End Sub
+
+    <Fact>
+    Public Sub CerclesMultiplesEnAncienPostscript_LaLegendeNommeLesDeuxVariables()
+        OuvrirDeuxVariablesDeCercles()
         ' Two variables in bi-proportional half circles (CheckBox31), saved under a name ending
         ' in 6 (the .a6 filter): an .ai file in the old PostScript form.
         Fform1.CheckBox31.Checked = True
@@ -477,15 +482,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub CerclesMultiples_EnregistrerEnSVGZ_EstCompresseEnGzip()
-        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_" & vbTab & "EMP_Q_", "A1" & vbTab & "1200" & vbTab & "600",
-                               "A2" & vbTab & "300" & vbTab & "100", "A3" & vbTab & "5000" & vbTab & "2500")
-        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat)
-        YaMacroEnCours = False
-        Fform1.ListBox4.SelectionMode = SelectionMode.MultiExtended
-        Fform1.ListBox4.ClearSelected()
-        Fform1.ListBox4.SelectedItems.Add("POP")
-        Fform1.ListBox4.SelectedItems.Add("EMP")
-        NumVarSelectCercle = Array.IndexOf(NomVarStatSansType, "POP")
+        OuvrirDeuxVariablesDeCercles()
         TypeCarteEnCours = "CerclesMultiples"
         ' Half circles (two variables), the one multiple-circles map the SVG menu saves.
         Fform1.CheckBox31.Checked = True
