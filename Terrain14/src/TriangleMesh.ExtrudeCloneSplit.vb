@@ -98,12 +98,13 @@ Partial Public Class TriangleMesh
                                 Dim Dt As Double = cdist3(tmp(j), tmp(j + 1))
                                 Dim Db As Double = cdist(tmp(j), tmp(j + 1))
                                 Dim d As Double = cdist(tmp(j), P1)
-                                ' Worked example with tmp(j) as the lower end: tmp(j)=(0,0,0),
+                                ' Rt is the rise over the plan distance from tmp(j), applied to
+                                ' tmp(j).z toward tmp(j+1).z. Example: tmp(j)=(0,0,0),
                                 ' tmp(j+1)=(4,0,3), P1=(2,0). Then Dt=5, Db=4, d=2, x=2.5 and
                                 ' Rt=sqrt(|4-6.25|)=1.5, so z=0+1.5=1.5.
                                 Dim x As Double = d * Dt / Db
                                 Dim Rt As Double = Math.Sqrt(Math.Abs((d * d) - (x * x)))
-                                Dim mz As Double = Min(tmp(j).z, tmp(j + 1).z) + Rt
+                                Dim mz As Double = tmp(j).z + Math.Sign(tmp(j + 1).z - tmp(j).z) * Rt
                                 V(i).z = mz
                                 Exit For
 

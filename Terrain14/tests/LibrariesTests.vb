@@ -273,6 +273,18 @@ Public Class LibrariesTests
             End If
         Next
         Assert.Equal(14, n)
+        ' The second excavation routine takes the same path to the same bottom.
+        Dim ex2 As TriangleMesh = GetType(TriangleMesh).GetMethod("Excavation2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(Triangulate(SpikePoints()), {path, 0.0, Nothing, 2, 0.0})
+        n = 0
+        For i = 1 To ex2.PointCount
+            ex2.GetPoint(i, x, y, z)
+            If z <> 0 And (Math.Abs(y - 5) < 0.000001 Or Math.Abs(y - 35) < 0.000001) Then
+                Assert.Equal(20 - 0.4 * (x - 5), z, 6)
+                n += 1
+            End If
+        Next
+        Assert.True(n > 4)
     End Sub
 
     <Fact>
