@@ -48,22 +48,16 @@ Partial Public Class TriangleMesh
         P1(5) = Tr(T2).b
         P1(6) = Tr(T2).C
         With Tr(T1)
-            ' Corners are matched in plan with a 0.001 tolerance; when both edge ends match, the b
-            ' end wins because it is tested last.
-            If Abs(.A.x - a.x) < 0.001 And Abs(.A.y - a.y) < 0.001 Then I1 = 1
-            If Abs(.b.x - a.x) < 0.001 And Abs(.b.y - a.y) < 0.001 Then I1 = 2
-            If Abs(.C.x - a.x) < 0.001 And Abs(.C.y - a.y) < 0.001 Then I1 = 3
-            If Abs(.A.x - b.x) < 0.001 And Abs(.A.y - b.y) < 0.001 Then I1 = 1
-            If Abs(.b.x - b.x) < 0.001 And Abs(.b.y - b.y) < 0.001 Then I1 = 2
-            If Abs(.C.x - b.x) < 0.001 And Abs(.C.y - b.y) < 0.001 Then I1 = 3
+            ' Corners are matched in plan with a 0.001 tolerance; I1 and I2 are the corners that
+            ' match neither edge end.
+            If Not (Abs(.A.x - a.x) < 0.001 And Abs(.A.y - a.y) < 0.001) And Not (Abs(.A.x - b.x) < 0.001 And Abs(.A.y - b.y) < 0.001) Then I1 = 1
+            If Not (Abs(.b.x - a.x) < 0.001 And Abs(.b.y - a.y) < 0.001) And Not (Abs(.b.x - b.x) < 0.001 And Abs(.b.y - b.y) < 0.001) Then I1 = 2
+            If Not (Abs(.C.x - a.x) < 0.001 And Abs(.C.y - a.y) < 0.001) And Not (Abs(.C.x - b.x) < 0.001 And Abs(.C.y - b.y) < 0.001) Then I1 = 3
         End With
         With Tr(T2)
-            If Abs(.A.x - a.x) < 0.001 And Abs(.A.y - a.y) < 0.001 Then I2 = 4
-            If Abs(.b.x - a.x) < 0.001 And Abs(.b.y - a.y) < 0.001 Then I2 = 5
-            If Abs(.C.x - a.x) < 0.001 And Abs(.C.y - a.y) < 0.001 Then I2 = 6
-            If Abs(.A.x - b.x) < 0.001 And Abs(.A.y - b.y) < 0.001 Then I2 = 4
-            If Abs(.b.x - b.x) < 0.001 And Abs(.b.y - b.y) < 0.001 Then I2 = 5
-            If Abs(.C.x - b.x) < 0.001 And Abs(.C.y - b.y) < 0.001 Then I2 = 6
+            If Not (Abs(.A.x - a.x) < 0.001 And Abs(.A.y - a.y) < 0.001) And Not (Abs(.A.x - b.x) < 0.001 And Abs(.A.y - b.y) < 0.001) Then I2 = 4
+            If Not (Abs(.b.x - a.x) < 0.001 And Abs(.b.y - a.y) < 0.001) And Not (Abs(.b.x - b.x) < 0.001 And Abs(.b.y - b.y) < 0.001) Then I2 = 5
+            If Not (Abs(.C.x - a.x) < 0.001 And Abs(.C.y - a.y) < 0.001) And Not (Abs(.C.x - b.x) < 0.001 And Abs(.C.y - b.y) < 0.001) Then I2 = 6
         End With
         P2(1) = P1(I1)
         Select Case I1
@@ -71,8 +65,8 @@ Partial Public Class TriangleMesh
                 P2(2) = P1(2)
                 P2(3) = P1(3)
             Case 2
-                P2(2) = P1(1)
-                P2(3) = P1(3)
+                P2(2) = P1(3)
+                P2(3) = P1(1)
             Case 3
                 P2(2) = P1(1)
                 P2(3) = P1(2)
@@ -89,9 +83,14 @@ Partial Public Class TriangleMesh
                 P2(5) = P1(4)
                 P2(6) = P1(5)
         End Select
+        ' The edge ends follow each off-edge corner in the triangle's own turn, so the new
+        ' diagonal joins P2(1) and P2(4) and both triangles keep their winding.
         Tr(T1).A = P2(1)
         Tr(T1).b = P2(2)
-        Tr(T1).C = P2(1)
+        Tr(T1).C = P2(4)
+        Tr(T2).A = P2(4)
+        Tr(T2).b = P2(3)
+        Tr(T2).C = P2(1)
     End Sub
     ''' <summary>
     ''' Returns the u,v pair of each corner of triangle Index, computed against the whole-mesh box
@@ -182,7 +181,7 @@ Partial Public Class TriangleMesh
         If Bq.Min.x > Bo.Max.x Or Bq.Max.x < Bo.Min.x Then Exit Sub
         If Bq.Min.y > Bo.Max.y Or Bq.Max.y < Bo.Min.y Then Exit Sub
         k = 0
-        Do While k <= 3
+        Do While k <= 2
             J = 0
             Do While J <= 3
                 If TerrModule.Equal(P(k), Q(J), False) Then
@@ -195,7 +194,7 @@ Partial Public Class TriangleMesh
         Loop
         If i = 3 Then
             k = 0
-            Do While k <= 2
+            Do While k <= 1
                 R1 = P(k)
                 R2 = P(k + 1)
                 c.Add(SegmentPath(R1, R2))

@@ -466,6 +466,65 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Swapping_an_edge_turns_the_diagonal_of_its_two_triangles()
+        Dim m As TriangleMesh = Triangulate(PlanPoints())
+        m.GenerateEdgeList()
+        Dim ta, tb, v1, v2, n As Integer, a(2), b(2), t(8) As Double
+        Dim Signed = Function(k As Integer)
+                         m.GetTriangle(k, t(0), t(1), t(2), t(3), t(4), t(5), t(6), t(7), t(8))
+                         Return ((t(3) - t(0)) * (t(7) - t(1)) - (t(6) - t(0)) * (t(4) - t(1))) / 2
+                     End Function
+        ' Each cell diagonal in turn, on a fresh mesh: its ends differ in x and in y, so its two
+        ' triangles make a square.
+        For e = 1 To m.EdgeCount
+            m = Triangulate(PlanPoints())
+            m.GenerateEdgeList()
+            m.GetEdge(e, ta, tb, v1, v2)
+            m.GetPoint(v1, a(0), a(1), a(2))
+            m.GetPoint(v2, b(0), b(1), b(2))
+            If tb = 0 Or a(0) = b(0) Or a(1) = b(1) Then Continue For
+            n += 1
+            Dim turn = Math.Sign(Signed(ta))
+            GetType(TriangleMesh).GetMethod("SwapEdge", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m, {e})
+            For Each k In {ta, tb}
+                ' Each new triangle is half the square, keeps the mesh's winding, and has one end
+                ' of the old diagonal.
+                Assert.Equal(turn * 50.0, Signed(k), 6)
+                Dim ends = 0
+                For c = 0 To 6 Step 3
+                    If (t(c) = a(0) And t(c + 1) = a(1)) Or (t(c) = b(0) And t(c + 1) = b(1)) Then ends += 1
+                Next
+                Assert.Equal(1, ends)
+            Next
+        Next
+        ' Four diagonals, each listed once from either triangle.
+        Assert.Equal(8, n)
+    End Sub
+
+    <Fact>
+    Public Sub Plan_overlap_with_a_triangle_that_shares_corners()
+        Dim m = Triangulate(PlanPoints())
+        Dim p(8) As Double
+        m.GetTriangle(1, p(0), p(1), p(2), p(3), p(4), p(5), p(6), p(7), p(8))
+        ' The same triangle: its three sides.
+        Dim r As New Collection
+        m.TriangleIntersectTriangle2D(1, p(0), p(1), p(2), p(3), p(4), p(5), p(6), p(7), p(8), r)
+        Assert.Equal(3, r.Count)
+        ' Two shared corners and the centre: no side of the overlap reaches the third corner.
+        Dim cx = (p(0) + p(3) + p(6)) / 3, cy = (p(1) + p(4) + p(7)) / 3
+        r = New Collection
+        m.TriangleIntersectTriangle2D(1, p(0), p(1), p(2), p(3), p(4), p(5), cx, cy, 0, r)
+        Assert.True(r.Count > 0)
+        Dim x, y, z As Double
+        For Each s As PointList In r
+            For i = 1 To s.Count
+                s.GetPoint(i, x, y, z)
+                Assert.False(Math.Abs(x - p(6)) < 0.001 And Math.Abs(y - p(7)) < 0.001)
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Triangle_intersection_stays_behind_the_licence()
         Dim t As New Triangulator
         Dim x1, y1, z1, x2, y2, z2 As Double
