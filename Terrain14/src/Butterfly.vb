@@ -428,7 +428,7 @@ prosNext:
 
         Next i
 
-        ' The new corners carry only v; n, P, o, m and the flags are left at their defaults.
+        ' The new corners carry v, n, P and f; o, m and divide are left at their defaults.
         vCornersCount = myCount
         ReDim vCorners(myCount)
         For i = 1 To myCount
@@ -440,13 +440,18 @@ prosNext:
     End Sub
     ''' <summary>
     ''' Each call copies the array, so building k corners costs about k²/2 element copies. A c of 0
-    ''' means a midpoint was never assigned, and Stop breaks into the debugger.
+    ''' means a midpoint was never assigned, and Stop breaks into the debugger. Corners come in
+    ''' threes, so n and P cycle within the new corner's triangle as DoButterfly sets them, and f
+    ''' marks it for the next pass.
     ''' </summary>
     Private Function myAddC(ByRef vNewCorners As wLink(), ByVal n As Integer, ByVal c As Integer) As Integer
         If c = 0 Then Stop
         n = n + 1
         ReDim Preserve vNewCorners(n)
         vNewCorners(n).v = c
+        vNewCorners(n).n = If(n Mod 3 = 0, n - 2, n + 1)
+        vNewCorners(n).P = If(n Mod 3 = 1, n + 2, n - 1)
+        vNewCorners(n).f = True
         Return n
     End Function
 
@@ -575,9 +580,10 @@ prosNext:
             mV.Y = ((Vert(n).Y + Vert(p).Y) / 2) + (((Vert(i).Y + Vert(cc).Y) / 2) - ((Vert(lPoint).Y + Vert(rPoint).Y + Vert(loPoint).Y + Vert(roPoint).Y) / 4)) / 4
             mV.Z = ((Vert(n).Z + Vert(p).Z) / 2) + (((Vert(i).Z + Vert(cc).Z) / 2) - ((Vert(lPoint).Z + Vert(rPoint).Z + Vert(loPoint).Z + Vert(roPoint).Z) / 4)) / 4
 
-            ' Only this corner gets the midpoint. The opposite corner computes its own when the
-            ' loop reaches it.
+            ' The opposite corner gets the same midpoint, so the two triangles sharing the edge
+            ' split it at one vertex and the next pass still finds them joined.
             vCorners(c).m = AddNewVertex(mV)
+            vCorners(vCorners(c).o).m = vCorners(c).m
 
 
 prosNext:
