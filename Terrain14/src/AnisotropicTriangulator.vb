@@ -858,16 +858,19 @@ Imports DirectCadDataProvider
     Private Function NewEdge() As Integer
         edgeNum = edgeNum + 1
         ReDim Preserve edgeArray(edgeNum)
+        edgeArray(edgeNum).Initialize()
         NewEdge = edgeNum
     End Function
     Private Function NewSegment() As Integer
         segmentNum = segmentNum + 1
         ReDim Preserve segmentArray(segmentNum)
+        segmentArray(segmentNum).Initialize()
         NewSegment = segmentNum
     End Function
     Private Function NewTriangle() As Integer
         triangleNum = triangleNum + 1
         ReDim Preserve triangleArray(triangleNum)
+        triangleArray(triangleNum).Initialize()
         NewTriangle = triangleNum
     End Function
     ''' <summary>
@@ -949,8 +952,11 @@ Imports DirectCadDataProvider
         For i = 1 To vertexNum
             SvVertexArray(i) = vertexArray(i)
         Next i
+        ' The index arrays are copied too, so later splits and flips leave the saved triangles as
+        ' they were.
         For i = 1 To triangleNum
             SvTriangleArray(i) = triangleArray(i)
+            SvTriangleArray(i).vertex_Renamed = triangleArray(i).vertex_Renamed.Clone()
         Next i
     End Sub
     Private Sub SetHole(ByRef s As Integer, ByRef X As Double, ByRef Y As Double)
