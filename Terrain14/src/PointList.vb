@@ -315,7 +315,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
     Public Function GetPointByPropertyName(ByRef name As String) As Integer
         Dim I As Integer, j As Integer
         If ngrp >= I Then
-            For I = 1 To Count
+            For I = 1 To Math.Min(Count, ngrp)
                 For j = 1 To grp(I).np
                     If LCase(grp(I).prop(j).key) = "name" And grp(I).prop(j).value = name Then
                         GetPointByPropertyName = I
