@@ -534,4 +534,47 @@ Public Class LibrariesTests
         Assert.Equal(0, r)
     End Sub
 
+    <Fact>
+    Public Sub Two_butterfly_passes_split_each_triangle_into_sixteen()
+        Dim m = Triangulate(SpikePoints())
+        m.ButterflySubdivision(2)
+        Assert.Equal(16 * 32, m.TriangleCount)
+        ' Two triangles that share an edge share its midpoint: 5 x 5 points become 17 x 17.
+        Assert.Equal(17 * 17, m.PointCount)
+    End Sub
+
+    <Fact>
+    Public Sub Anisotropic_triangulation_of_a_grid_in_a_hull()
+        ' The 5 x 5 points and their square hull, on the plane z = x + 2y + 5.
+        Dim pl As New PointList, hull As New PointList
+        For j = 0 To 4
+            For i = 0 To 4
+                pl.AddVertex(i * 10, j * 10, i * 10 + 2 * j * 10 + 5)
+            Next
+        Next
+        hull.Model = Triangulator.cEnumModel.csHull
+        For Each c In {({0, 0}), ({40, 0}), ({40, 40}), ({0, 40}), ({0, 0})}
+            hull.AddVertex(c(0), c(1), c(0) + 2 * c(1) + 5)
+        Next
+        Dim cons As New Collection
+        cons.Add(hull)
+        Dim m = New AnisotropicTriangulator().GetTriangleMesh(pl, cons)
+        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3, area As Double
+        For i = 1 To m.TriangleCount
+            m.GetTriangle(i, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+            area += Math.Abs((x2 - x1) * (y3 - y1) - (x3 - x1) * (y2 - y1)) / 2
+        Next
+        Assert.Equal(1600, area, 6)
+        Assert.True(m.PointCount > 25)
+    End Sub
+
+    <Fact>
+    Public Sub Point_by_name_with_fewer_property_groups_than_points()
+        Dim pl = PlanPoints()
+        Assert.Equal(0, pl.GetPointByPropertyName("a"))
+        pl(2, "name") = "a"
+        Assert.Equal(2, pl.GetPointByPropertyName("a"))
+        Assert.Equal(0, pl.GetPointByPropertyName("b"))
+    End Sub
+
 End Class
