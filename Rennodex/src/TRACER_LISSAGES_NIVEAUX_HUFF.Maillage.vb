@@ -212,6 +212,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         ' Class 0 is always white. The palette fills classes 1 to NombreClasses.
         PinceauxChoro(0) = New System.Drawing.SolidBrush(Color.White)
         PinceauxChoroPost(0) = CouleurSurfacesGdiToAI(PinceauxChoro(0).Color)
+        Pinceaux(0) = New System.Drawing.Pen(PinceauxChoro(0).Color)
 
 
         For j As Long = 1 To NombreClasses
@@ -331,7 +332,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
         Call TransfererGraphicsVersPictureBox(CarteBitmap)
 
-        For j As Long = 1 To NombreClasses
+        For j As Long = 0 To NombreClasses
             Pinceaux(j).Dispose()
         Next
 
