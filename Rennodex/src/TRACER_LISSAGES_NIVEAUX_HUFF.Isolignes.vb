@@ -81,7 +81,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
                 If XDepart > XArrivee Then
                     Dim indexX As Double
-                    For indexX = XArrivee To XDepart Step PasIntermedNegatif
+                    For indexX = XDepart To XArrivee Step PasIntermedNegatif
                         XIntermed = XIntermed + PasIntermedNegatif
                         If XIntermed < XDepart And XIntermed > XArrivee Then
                             NumPoint = NumPoint + 1
@@ -110,7 +110,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
                 If YDepart > YArrivee Then
                     Dim indexY As Double
-                    For indexY = YArrivee To YDepart Step -0.05
+                    For indexY = YDepart To YArrivee Step -0.05
                         YIntermed = YIntermed + PasIntermedNegatif
                         If YIntermed < YDepart And YIntermed > YArrivee Then
                             NumPoint = NumPoint + 1
@@ -171,7 +171,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
                 If XDepart > XArrivee Then
                     Dim indexX As Double
-                    For indexX = XArrivee To XDepart Step PasIntermedNegatif
+                    For indexX = XDepart To XArrivee Step PasIntermedNegatif
 
                         XIntermed = XIntermed + PasIntermedNegatif
 

@@ -607,6 +607,28 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Isolignes_UneCourbeVersLesXEtLesYDecroissantsGardeSesPointsIntermediaires()
+        ' One level curve going back on both axes: a diagonal (300,300)-(200,200), then a
+        ' horizontal segment to (20,200) and a vertical one to (20,20), with a point every 10.
+        Dim Xs = {300.0, 200.0, 20.0, 20.0}, Ys = {300.0, 200.0, 200.0, 20.0}
+        Dim Courbe As New Terrain14.PointList With {.Elevation = 1}
+        For k = 0 To 3
+            Courbe.AddVertex(Xs(k), Ys(k), 0.0)
+        Next
+        Dim Niveaux As New Collection
+        Niveaux.Add(Courbe)
+        ListArrayX.Clear() : ListArrayY.Clear()
+
+        GetType(TRACER_LISSAGES_NIVEAUX_HUFF).GetMethod("NiveauxPointsIntermediaires", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {1, Niveaux, ListArrayX, ListArrayY, 10.0})
+
+        Dim X As Double() = ListArrayX(0), Y As Double() = ListArrayY(0)
+        Dim Points = Enumerable.Range(1, CInt(X(0))).Select(Function(k) New PointF(X(k), Y(k))).ToList()
+        Assert.Contains(New PointF(250, 250), Points)
+        Assert.Contains(New PointF(110, 200), Points)
+        Assert.Contains(New PointF(20, 110), Points)
+    End Sub
+
+    <Fact>
     Public Sub Huff_AjouteLaVariableEstimeeDesZonesDInfluence_QuUnNouveauTraceReprend()
         OuvrirFondEtStatistiques()
         ' The Huff panel: no hierarchy level (first entry), then the variables; exponent 2.
