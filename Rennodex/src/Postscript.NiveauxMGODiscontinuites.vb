@@ -82,7 +82,7 @@ ExitLissage0:
             Next
 ExitLissage1:
             'indique la taille de la premiere repartition
-            x = x - 1
+            x = X1
             'forcer la largeur de la ligne  c8EditPen
             Dim DeltaMM As Double
             DeltaMM = 0.4 * Fform1.NumericUpDown24.Value

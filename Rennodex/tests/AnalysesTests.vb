@@ -676,4 +676,32 @@ Public Class AnalysesTests
         End If
     End Sub
 
+    <Fact>
+    Public Sub IsolignesEnPostscript_TracentAussiLeDernierSegmentDeChaqueCourbe()
+        Table({"TAUX"}, {"TypeRapport"}, {New Double() {1, 9}})
+        NumVarSelectCouleur = 1
+        Dim BornAvant = Born
+        Born = {0.0, 5.0, 10.0}
+        ' One curve of three points (index 0 holds the point count and the level).
+        ListArrayX.Clear() : ListArrayY.Clear()
+        ListArrayX.Add(New Double() {3, 20, 200, 200})
+        ListArrayY.Add(New Double() {7, 20, 20, 200})
+        Dim Fichier = IO.Path.Combine(Dossier, "isolignes.ai")
+        Dim FluxAvant = FileStreamAI
+        FileStreamAI = New IO.StreamWriter(Fichier)
+        Try
+            GetType(Postscript).GetMethod("C8_CourbesNiveauxPost", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        Finally
+            FileStreamAI.Close()
+            FileStreamAI = FluxAvant
+            Born = BornAvant
+            ListArrayX.Clear() : ListArrayY.Clear()
+        End Try
+
+        ' A path opened at the first point, then one segment to each of the two others.
+        Dim Lignes = IO.File.ReadAllLines(Fichier)
+        Assert.Single(Lignes, Function(l) l.EndsWith(" m"))
+        Assert.Equal(2, Lignes.Count(Function(l) l.EndsWith(" l")))
+    End Sub
+
 End Class
