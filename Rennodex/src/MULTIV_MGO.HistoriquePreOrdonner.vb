@@ -279,6 +279,8 @@ TrouveEltdeLAcp:
         Dim iij, jij, ColonneEncoursACP1 As Long
         Dim DDI() As Double, DDDI() As Long
 
+        ' A single column has no other to be ordered against.
+        If NumVarMGO < 2 Then Exit Sub
         ReDim TempoNumColonneDansAcp(NumVarMGO)
         n2 = 0
         DDC2 = 1.0E+99

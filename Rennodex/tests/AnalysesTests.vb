@@ -704,4 +704,19 @@ Public Class AnalysesTests
         Assert.Equal(2, Lignes.Count(Function(l) l.EndsWith(" l")))
     End Sub
 
+    <Fact>
+    Public Sub MatriceMGO_PreordonnerUneSeuleColonneGardeLaColonne()
+        Table({"A", "B"}, {"TypeRapport", "TypeRapport"}, {New Double() {9, 1, 6, 2}, New Double() {5, 5, 5, 5}})
+        If Rennodex.My.MyProject.Forms.FormMGO.Created Then Rennodex.My.MyProject.Forms.FormMGO.Close()
+        ' B is constant, so the analysis leaves it out and the matrix has the one column A.
+        Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
+        Dim F As FormMGO = Rennodex.My.MyProject.Forms.FormMGO
+        F.CheckBox1.Checked = False
+        Assert.Equal(1L, NumVarMGO)
+        F.Button8.PerformClick()
+        Assert.Equal("A", IdenVariablesMGO(1))
+        Assert.Equal({1.0, 2.0, 6.0, 9.0}, Enumerable.Range(1, 4).Select(Function(i) MatInitialeMGO(i, 1)).OrderBy(Function(v) v).ToArray())
+        F.Close()
+    End Sub
+
 End Class
