@@ -34,6 +34,7 @@ Partial Module ENREGISTRER_CARTES_SVG
 
         For Each X In Fform1.Panel4.Controls
             CalquePoly += 1
+            Codage = ""
             Select Case TypeCarteEnCours
                 Case "Cercles", "CerclesColores", "Lignes", "LignesColorees", "CerclesMultiples"
                     ' The surface layer is always exported for circle maps, even when its box is
