@@ -393,7 +393,7 @@ Module ENREGISTRER_CARTES_KML
         ' ListBox1 must have a selected item, otherwise ToString fails on Nothing.
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0833") + Chr(34) + ">" + Fform1.ListBox1.SelectedItem.ToString + "</Data>"
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0832") + Chr(34) + ">" + IdenCarteKML + "</Data>"
-        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0043") + Chr(34) + ">" + NomKML + "</Data>"
+        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0043") + Chr(34) + ">" + System.Security.SecurityElement.Escape(NomKML) + "</Data>"
 
         ' Nominal variables show only the modality. Quantitative ones show the value and class and
         ' leave the modality empty. Every Data name is still written so that no placeholder in the
@@ -401,7 +401,7 @@ Module ENREGISTRER_CARTES_KML
         If TypeStat(NumVarSelectCouleur) = "TypeNominal" Then
             ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0827") + Chr(34) + "></Data>"
             ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0826") + Chr(34) + "></Data>"
-            ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0828") + Chr(34) + ">" + ModaliteKML + "</Data>"
+            ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0828") + Chr(34) + ">" + System.Security.SecurityElement.Escape(ModaliteKML) + "</Data>"
         Else
             ' Variable quantitative
             ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0827") + Chr(34) + ">" + ValeurKML + "</Data>"
@@ -492,7 +492,7 @@ Module ENREGISTRER_CARTES_KML
         ' ListBox4 must have a selected item, otherwise ToString fails on Nothing.
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0833") + Chr(34) + ">" + Fform1.ListBox4.SelectedItem.ToString + "</Data>"
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0832") + Chr(34) + ">" + IdenCarteKML + "</Data>"
-        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0043") + Chr(34) + ">" + NomKML + "</Data>"
+        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0043") + Chr(34) + ">" + System.Security.SecurityElement.Escape(NomKML) + "</Data>"
 
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T1118") + Chr(34) + ">" + ValeurKML + "</Data>"
 
@@ -501,7 +501,7 @@ Module ENREGISTRER_CARTES_KML
         Else
             ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0826") + Chr(34) + "></Data>"
         End If
-        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T1117") + Chr(34) + ">" + ModaliteKML + "</Data>"
+        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T1117") + Chr(34) + ">" + System.Security.SecurityElement.Escape(ModaliteKML) + "</Data>"
         Dim Laportion As String = Date.Now.ToString
         Dim pos As Int64 = InStr(1, Laportion, " ")
         If pos > 0 Then
@@ -707,7 +707,7 @@ Module ENREGISTRER_CARTES_KML
                     RechercherCouleurChoroKML(.Iden, CouleurSurface, CouleurContour, IdenCarteKML, NomKML, ValeurKML, ClasseKML, ModaliteKML)
                     ' An area that is not on the map has no entry in CarteChoro.
                     If IdenCarteKML = "" Then Continue For
-                    FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + NomKML + "</name>" + vbCrLf)
+                    FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + System.Security.SecurityElement.Escape(NomKML) + "</name>" + vbCrLf)
                     EcrireValeursBulleChoroKML(FileStreamAI, IdenCarteKML, NomKML, ValeurKML, ClasseKML, ModaliteKML)
                     ' "none" means the areas are drawn without outline.
                     If CouleurContour = "none" Then
@@ -811,7 +811,7 @@ Module ENREGISTRER_CARTES_KML
                 CouleurContour = Mid(CouleurContour, 5, 2) + Mid(CouleurContour, 3, 2) + Mid(CouleurContour, 1, 2)
 
                 ValeurKML = Math.Round(.ValeurStatCercleSignee, 3).ToString
-                FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + .NomCercle + "</name>" + vbCrLf)
+                FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + System.Security.SecurityElement.Escape(.NomCercle) + "</name>" + vbCrLf)
                 EcrireValeursBulleCerclesKML(FileStreamAI, .IdenCercle, .NomCercle, ValeurKML, .ClasseStatCouleur.ToString, .ValeurStatCouleur)
                 EcrireStylePolygoneKML(FileStreamAI, TransparenceKMLSurface() + CouleurSurface, "FF" + CouleurContour, .Disque, TracerContours)
                 EcrirePolygoneKML(FileStreamAI, Contour, nCotes, Tessellate)

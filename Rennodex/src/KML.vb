@@ -273,7 +273,7 @@ Partial Module KML
     ' ListBox1 must have a selected item, or ToString fails on Nothing.
     t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R852") & Chr(34) & ">" & Fform1.ListBox1.SelectedItem.ToString & "</Data>"
     t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R851") & Chr(34) & ">" & IdenCarteKML & "</Data>"
-    t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R017") & Chr(34) & ">" & NomKML & "</Data>"
+    t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R017") & Chr(34) & ">" & System.Security.SecurityElement.Escape(NomKML) & "</Data>"
     Select Case TypeCarteEnCours
       Case "Choro_VariableRapport"
         t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R846") & Chr(34) & ">" & ValeurKML & "</Data>"
@@ -296,7 +296,7 @@ Partial Module KML
         t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R846") & Chr(34) & "></Data>"
 
         t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R845") & Chr(34) & "></Data>"
-        t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R847") & Chr(34) & ">" & ModaliteKML & "</Data>"
+        t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R847") & Chr(34) & ">" & System.Security.SecurityElement.Escape(ModaliteKML) & "</Data>"
     End Select
 
     ' The date is the text before the first space of the current culture's date-time string, with
