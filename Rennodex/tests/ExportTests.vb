@@ -671,4 +671,53 @@ Public Class ExportTests
         Assert.True(File.Exists(Temp))
         File.Delete(Temp)
     End Sub
+    <Fact>
+    Public Sub LignesEnSVG_LeCalqueDeSurfacesApresUnCalqueDeLignesFermeSesContours()
+        ' Panel4 lists routes.L, then zones.S, the ticked layer with the most units; the outlines
+        ' (CheckBox3) are on, as the window starts.
+        Dim Fond = EcrireTexte("routes.ai", "%!PS-Adobe-3.0", "%AI5_BeginLayer", "(routes.L) Ln",
+                               "1000 1000 m", "1500 1000 l", "S", "/AdobeNoteAttribute (L1) XT",
+                               "1000 1000 m", "1000 1500 l", "S", "/AdobeNoteAttribute (L2) XT", "%AI5_EndLayer--",
+                               "%AI5_BeginLayer", "(zones.S) Ln",
+                               "900 900 m", "900 1200 l", "1200 1200 l", "s", "/AdobeNoteAttribute (Z1) XT",
+                               "1200 900 m", "1200 1200 l", "1600 1200 l", "s", "/AdobeNoteAttribute (Z2) XT",
+                               "900 1200 m", "900 1600 l", "1200 1600 l", "s", "/AdobeNoteAttribute (Z3) XT", "%AI5_EndLayer--", "%%EOF")
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "POP_Q_", "L1" & vbTab & "40", "L2" & vbTab & "10")
+        Try
+            ExecuterLignesMacro("FOND=" & Fond, "STATIS=" & Stat, "LIGNES", "VARSYMBOLES=POP")
+            YaMacroEnCours = False
+            HabillageListerCalques()
+            For Each Coche As CheckBox In Fform1.Panel4.Controls
+                Coche.Checked = True
+            Next
+            DistribuerCartes("Ecran", 1)
+            EnregistrerPar(Fform1.ToolStripMenuItem15, "lignes.svg")
+        Finally
+            ' Ticking a layer locks Panel4 until its colour is chosen.
+            Fform1.Panel4.Controls.Clear()
+            Fform1.Panel4.Enabled = True
+        End Try
+
+        ' The roads stay open lines; the zones after them close their outlines (z).
+        Dim Svg As XNamespace = "http://www.w3.org/2000/svg"
+        Dim Calques = XDocument.Load(Path.Combine(Dossier, "lignes.svg")).Descendants(Svg + "g").
+            Where(Function(g) g.Attribute("id") IsNot Nothing).ToDictionary(Function(g) CStr(g.Attribute("id")))
+        Assert.All(Calques("routes.L").Elements(Svg + "path"), Sub(r) Assert.DoesNotContain("z", CStr(r.Attribute("d"))))
+        Dim Zones = Calques("zones.S").Elements(Svg + "path").ToList()
+        Assert.Equal(3, Zones.Count)
+        Assert.All(Zones, Sub(z) Assert.EndsWith("z", CStr(z.Attribute("d")).TrimEnd()))
+    End Sub
+    <Fact>
+    Public Sub EnregistrerCarteKML_UnNomOuUneModaliteAvecChevronOuEsperluetteResteDuXmlBienForme()
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "NOM" & vbTab & "CAT_N_", "A1" & vbTab & "Bourg <Nord>" & vbTab & "prés & bois",
+                               "A2" & vbTab & "Val" & vbTab & "rural", "A3" & vbTab & "Port" & vbTab & "rural")
+        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat, "CHORO", "VARCOULEURS=CAT")
+        FondEnDegres()
+
+        ' The name is the placemark's and the third balloon datum, the category the sixth.
+        Dim A1 = EnregistrerKML().Descendants(Kml + "Placemark").First()
+        Assert.Equal("Bourg <Nord>", A1.Element(Kml + "name").Value)
+        Assert.Equal("Bourg <Nord>", A1.Descendants(Kml + "Data").ElementAt(2).Value)
+        Assert.Equal("prés & bois", A1.Descendants(Kml + "Data").ElementAt(5).Value)
+    End Sub
 End Class
