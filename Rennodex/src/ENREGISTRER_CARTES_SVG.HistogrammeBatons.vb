@@ -366,7 +366,7 @@ Partial Module ENREGISTRER_CARTES_SVG
         Dim TitreLigne2 As String = RechercheResource("T0298")
         Dim TitreLigne3 As String = RechercheResource("T0299")
         Dim LigneTit5 As String = " '" & NomVar & "'"
-        Dim Ligne6 As String = RechercheResource("T0219") & Str(ValMax) & " " & RechercheResource("T0297") & " '" & Modalites(ClasseMax) & "'"
+        Dim Ligne6 As String = RechercheResource("T0219") & Str(ValMax) & " " & RechercheResource("T0297") & " '" & System.Security.SecurityElement.Escape(Modalites(ClasseMax)) & "'"
         Dim XLegende As Double = LegendeLastXPost + 20
         Dim YYmin As Double = LegendeLastYPost - 60
 

@@ -337,7 +337,7 @@ Partial Module ENREGISTRER_CARTES_SVG
                 ' C2c writes the colour as given, so it must already be converted here. C1c
                 ' converts for itself instead.
                 CouleurClasse = CouleurHexaSVG(CouleurClasse)
-                Dim FormatBarre As String = Modalites(i) & " N=" & Str(Effectifs(i))
+                Dim FormatBarre As String = System.Security.SecurityElement.Escape(Modalites(i)) & " N=" & Str(Effectifs(i))
                 C2c_ChoroNominaleLegendeCaissonSVG(XXdebut, YYdebut, FormatBarre, CouleurClasse)
                 YYdebut = YYdebut - 13
             End If

@@ -157,6 +157,17 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ExecuterMacro_CarteNominaleEnSVG_UneModaliteAvecEsperluetteResteDuXmlBienForme()
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "CAT_N_", "A1" & vbTab & "prés & bois", "A2" & vbTab & "prés & bois", "A3" & vbTab & "rural")
+        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat, "CHORO", "VARCOULEURS=CAT", "ENREGISTRERCARTE=" & Path.Combine(Dossier, "cat.svg"))
+
+        ' The category is a legend box's text and the bar chart's most frequent one.
+        Dim Textes = XDocument.Load(FichierEcrit("cat.svg")).Descendants(XName.Get("tspan", "http://www.w3.org/2000/svg")).Select(Function(t) t.Value).ToList()
+        Assert.Contains(Textes, Function(t) t.StartsWith("prés & bois N="))
+        Assert.Contains(Textes, Function(t) t.EndsWith("'prés & bois'"))
+    End Sub
+
+    <Fact>
     Public Sub ExecuterMacro_CarteDesLignesEnSVG_ChaqueLigneAUneEpaisseurSelonSaValeur()
         Dim Fond = EcrireTexte("routes.ai", "%!PS-Adobe-3.0", "%AI5_BeginLayer", "(routes.L) Ln",
                                "1000 1000 m", "1500 1000 l", "S", "/AdobeNoteAttribute (L1) XT",
