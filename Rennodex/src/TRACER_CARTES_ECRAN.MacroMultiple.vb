@@ -156,9 +156,6 @@ Partial Module TRACER_CARTES_ECRAN
                     TexteMacro = TexteMacro & Lire & vbNewLine
                 End While
                 TexteMacro = TexteMacro & RechercheResource("T0843") & "1" & vbNewLine
-                'TITRE
-                Lire = RechercheResource("T0841") & "=1" & vbNewLine
-                TexteMacro = TexteMacro & Lire & vbNewLine
                 ' This is set only after the whole file has been read, so if an earlier file
                 ' fails, the next one supplies the header.
                 EcritureEnCours = True

@@ -47,9 +47,6 @@ Partial Module TraceCarte
                 End While
                 'enregistrer l'action
                 Ecriture = Ecriture & RechercheResource("R862") & "1" & vbCrLf
-                ' retablir la premiere carte En cours 
-                CHAINE = RechercheResource("R860") & "=1" & vbCrLf
-                Ecriture = Ecriture & CHAINE & vbCrLf
                 ' From here on, later maps skip the header and get a selection line before their
                 ' body instead.
                 ecrit = True

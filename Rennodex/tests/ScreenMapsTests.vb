@@ -1289,4 +1289,32 @@ Public Class ScreenMapsTests
         Assert.Equal(PinceauxChoro(CInt(U9.ClasseStatCouleur)).Color.ToArgb(), Apres)
     End Sub
 
+    ' The multiple display of frames Cadres(0) and Cadres(1), drawn by a macro, then saved in its
+    ' macro (Rennodex.pmc) as the multiple save does, the frame drawn last being marked; the
+    ' macro's path.
+    Private Function EnregistrerMacroDeDeuxCadres(ParamArray Cadres As String()) As String
+        OuvrirFondEtStatistiques()
+        For Each Cadre In {Fform1.PictureBox19, Fform1.PictureBox20, Fform1.PictureBox21, Fform1.PictureBox22}
+            Cadre.Image = Nothing
+        Next
+        Try
+            ExecuterLignesMacro("FOND=" & Path.Combine(Dossier, "fond.ai"), "STATIS=" & Path.Combine(Dossier, "stat.txt"), "DISCRET=5",
+                                "CADRE=" & Cadres(0), "CHORO", "VARCOULEURS=TAUX", "ENREGISTRERCARTE=0",
+                                "CADRE=" & Cadres(1), "CHORO", "VARCOULEURS=DENS", "ENREGISTRERCARTE=0")
+            DerniereFenetreMultiple = 18 + CInt(Cadres(1))
+            EnregistrerMacroMultiple(Dossier)
+        Finally
+            YaAffichageMultiple = False
+        End Try
+        Return Path.Combine(Dossier, RechercheResource("T0135") & ".pmc")
+    End Function
+
+    <Fact>
+    Public Sub AffichageMultiple_LaMacroEnregistreeNommeChaqueCadreUneFoisAvantSonBloc()
+        Dim Macro = EnregistrerMacroDeDeuxCadres("1", "2")
+
+        Dim Lignes = File.ReadAllLines(Macro).Where(Function(l) l.StartsWith("CADRE") OrElse l.StartsWith("*****D") OrElse l.StartsWith("*****F"))
+        Assert.Equal({"CADRE=1", "*****DebutCadre1", "*****FinCadre1", "CADRE=2", "*****DebutCadre2", "*****FinCadre2"}, Lignes)
+    End Sub
+
 End Class
