@@ -177,11 +177,8 @@ Partial Module TRACER_CARTES_ECRAN
                 Next
                 'TITRE
                 Lire = RechercheResource("T0841") & "=2" & vbNewLine
-                ' A title goes before the block only when an earlier window was already written.
-                ' For the first window written, it goes after.
-                If EcritureEnCours = True Then
-                    TexteMacro = TexteMacro & Lire & vbNewLine
-                End If
+                ' The title goes before the block, so the frame is chosen before its map is drawn.
+                TexteMacro = TexteMacro & Lire & vbNewLine
                 'GRAPHISMES
                 TexteMacro = TexteMacro & RechercheResource("T0842") & "2" & vbNewLine
                 While (Not FileStreamMacro.EndOfStream)
@@ -189,11 +186,6 @@ Partial Module TRACER_CARTES_ECRAN
                     TexteMacro = TexteMacro & Lire & vbNewLine
                 End While
                 TexteMacro = TexteMacro & RechercheResource("T0843") & "2" & vbNewLine
-                'TITRE
-                Lire = RechercheResource("T0841") & "=2" & vbNewLine
-                If EcritureEnCours = False Then
-                    TexteMacro = TexteMacro & Lire & vbNewLine
-                End If
                 EcritureEnCours = True
                 FileStreamMacro.Dispose()
             Catch
@@ -214,9 +206,7 @@ Partial Module TRACER_CARTES_ECRAN
                 Next
                 'TITRE
                 Lire = RechercheResource("T0841") & "=3" & vbNewLine
-                If EcritureEnCours = True Then
-                    TexteMacro = TexteMacro & Lire & vbNewLine
-                End If
+                TexteMacro = TexteMacro & Lire & vbNewLine
                 'GRAPHISMES
                 TexteMacro = TexteMacro & RechercheResource("T0842") & "3" & vbNewLine
                 While (Not FileStreamMacro.EndOfStream)
@@ -224,11 +214,6 @@ Partial Module TRACER_CARTES_ECRAN
                     TexteMacro = TexteMacro & Lire & vbNewLine
                 End While
                 TexteMacro = TexteMacro & RechercheResource("T0843") & "3" & vbNewLine
-                'TITRE
-                Lire = RechercheResource("T0841") & "=3" & vbNewLine
-                If EcritureEnCours = False Then
-                    TexteMacro = TexteMacro & Lire & vbNewLine
-                End If
                 EcritureEnCours = True
                 FileStreamMacro.Dispose()
             Catch
@@ -248,9 +233,7 @@ Partial Module TRACER_CARTES_ECRAN
                 Next
                 'TITRE
                 Lire = RechercheResource("T0841") & "=4" & vbNewLine
-                If EcritureEnCours = True Then
-                    TexteMacro = TexteMacro & Lire & vbNewLine
-                End If
+                TexteMacro = TexteMacro & Lire & vbNewLine
                 'GRAPHISMES
                 TexteMacro = TexteMacro & RechercheResource("T0842") & "4" & vbNewLine
                 While (Not FileStreamMacro.EndOfStream)
@@ -258,11 +241,6 @@ Partial Module TRACER_CARTES_ECRAN
                     TexteMacro = TexteMacro & Lire & vbNewLine
                 End While
                 TexteMacro = TexteMacro & RechercheResource("T0843") & "4" & vbNewLine
-                'TITRE
-                Lire = RechercheResource("T0841") & "=4" & vbNewLine
-                If EcritureEnCours = False Then
-                    TexteMacro = TexteMacro & Lire & vbNewLine
-                End If
                 EcritureEnCours = True
                 FileStreamMacro.Dispose()
             Catch

@@ -68,9 +68,9 @@ Partial Module TraceCarte
                 Next
                 ' ecrire que cette  carte est la carte En cours 
                 CHAINE = RechercheResource("R860") & "=2" & vbCrLf
-                ' The selection line goes before the body only when an earlier map was already
-                ' written.
-                If ecrit Then Ecriture = Ecriture & CHAINE & vbCrLf
+                ' The selection line goes before the body, so the frame is chosen before its map is
+                ' drawn.
+                Ecriture = Ecriture & CHAINE & vbCrLf
                 ' macro Qui respecte les emplacements pour cette carte
                 Ecriture = Ecriture & RechercheResource("R861") & "2" & vbCrLf
                 While Not FileStreamMacro.EndOfStream
@@ -79,11 +79,6 @@ Partial Module TraceCarte
                 End While
                 'enregistrer l'action
                 Ecriture = Ecriture & RechercheResource("R862") & "2" & vbCrLf
-                ' retablir la premiere carte En cours 
-                CHAINE = RechercheResource("R860") & "=2" & vbCrLf
-                ' When this is the first map written, the selection line goes after its body
-                ' instead.
-                If Not ecrit Then Ecriture = Ecriture & CHAINE & vbCrLf
                 ecrit = True
                 FileStreamMacro.Dispose()
             Catch
@@ -103,7 +98,7 @@ Partial Module TraceCarte
                 Next
                 ' ecrire que cette  carte est la carte En cours 
                 CHAINE = RechercheResource("R860") & "=3" & vbCrLf
-                If ecrit Then Ecriture = Ecriture & CHAINE & vbCrLf
+                Ecriture = Ecriture & CHAINE & vbCrLf
                 ' macro Qui respecte les emplacements pour cette carte
                 Ecriture = Ecriture & RechercheResource("R861") & "3" & vbCrLf
                 While Not FileStreamMacro.EndOfStream
@@ -112,9 +107,6 @@ Partial Module TraceCarte
                 End While
                 'enregistrer l'action
                 Ecriture = Ecriture & RechercheResource("R862") & "3" & vbCrLf
-                ' retablir la premiere carte En cours 
-                CHAINE = RechercheResource("R860") & "=3" & vbCrLf
-                If Not ecrit Then Ecriture = Ecriture & CHAINE & vbCrLf
                 ecrit = True
                 FileStreamMacro.Dispose()
             Catch
@@ -134,7 +126,7 @@ Partial Module TraceCarte
                 Next
                 ' ecrire que cette  carte est la carte En cours 
                 CHAINE = RechercheResource("R860") & "=4" & vbCrLf
-                If ecrit Then Ecriture = Ecriture & CHAINE & vbCrLf
+                Ecriture = Ecriture & CHAINE & vbCrLf
                 ' macro Qui respecte les emplacements pour cette carte
                 Ecriture = Ecriture & RechercheResource("R861") & "4" & vbCrLf
                 While Not FileStreamMacro.EndOfStream
@@ -143,9 +135,6 @@ Partial Module TraceCarte
                 End While
                 'enregistrer l'action
                 Ecriture = Ecriture & RechercheResource("R862") & "4" & vbCrLf
-                ' retablir la premiere carte En cours 
-                CHAINE = RechercheResource("R860") & "=4" & vbCrLf
-                If Not ecrit Then Ecriture = Ecriture & CHAINE & vbCrLf
                 ecrit = True
                 FileStreamMacro.Dispose()
             Catch

@@ -1317,4 +1317,28 @@ Public Class ScreenMapsTests
         Assert.Equal({"CADRE=1", "*****DebutCadre1", "*****FinCadre1", "CADRE=2", "*****DebutCadre2", "*****FinCadre2"}, Lignes)
     End Sub
 
+    ' Run on a fresh start, the saved macro draws each map in its frame, the first one written
+    ' included when frame 1 is empty.
+    <Fact>
+    Public Sub AffichageMultiple_LaMacroEnregistreeSansCadre1RemplitSesCadresAuDemarrage()
+        Dim Macro = EnregistrerMacroDeDeuxCadres("2", "3")
+        Fform1.PictureBox20.Image = Nothing
+        Fform1.PictureBox21.Image = Nothing
+        YaFondEtStatsOuverts = False : FichierFond = "" : FichierStat = ""
+        TypeCarteEnCours = ""
+
+        FichierMacro = Macro
+        Try
+            InclureMacro()
+            ExecuterMacro()
+        Finally
+            YaAffichageMultiple = False
+        End Try
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Null(Fform1.PictureBox19.Image)
+        Assert.NotNull(Fform1.PictureBox20.Image)
+        Assert.NotNull(Fform1.PictureBox21.Image)
+    End Sub
+
 End Class
