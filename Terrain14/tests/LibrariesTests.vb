@@ -263,28 +263,22 @@ Public Class LibrariesTests
         For Each c In {({5, 5, 20}), ({35, 5, 8}), ({35, 35, 8}), ({5, 35, 20}), ({5, 5, 20})}
             path.AddVertex(c(0), c(1), c(2))
         Next
-        Dim ex = Triangulate(SpikePoints()).Excavation(path, 0, Nothing, 2)
-        Dim x, y, z As Double, n As Integer
-        For i = 1 To ex.PointCount
-            ex.GetPoint(i, x, y, z)
-            If z <> 0 And (Math.Abs(y - 5) < 0.000001 Or Math.Abs(y - 35) < 0.000001) Then
-                Assert.Equal(20 - 0.4 * (x - 5), z, 6)
-                n += 1
-            End If
-        Next
-        Assert.Equal(14, n)
+        ' Each bottom point on the two sides checked, and counted.
+        Dim Bottom = Function(ex As TriangleMesh)
+                         Dim x, y, z As Double, n As Integer
+                         For i = 1 To ex.PointCount
+                             ex.GetPoint(i, x, y, z)
+                             If z <> 0 And (Math.Abs(y - 5) < 0.000001 Or Math.Abs(y - 35) < 0.000001) Then
+                                 Assert.Equal(20 - 0.4 * (x - 5), z, 6)
+                                 n += 1
+                             End If
+                         Next
+                         Return n
+                     End Function
+        Assert.Equal(14, Bottom(Triangulate(SpikePoints()).Excavation(path, 0, Nothing, 2)))
         ' The second excavation routine takes the same path to the same bottom.
-        Dim ex2 As TriangleMesh = GetType(TriangleMesh).GetMethod("Excavation2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-            Invoke(Triangulate(SpikePoints()), {path, 0.0, Nothing, 2, 0.0})
-        n = 0
-        For i = 1 To ex2.PointCount
-            ex2.GetPoint(i, x, y, z)
-            If z <> 0 And (Math.Abs(y - 5) < 0.000001 Or Math.Abs(y - 35) < 0.000001) Then
-                Assert.Equal(20 - 0.4 * (x - 5), z, 6)
-                n += 1
-            End If
-        Next
-        Assert.True(n > 4)
+        Assert.True(Bottom(GetType(TriangleMesh).GetMethod("Excavation2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(Triangulate(SpikePoints()), {path, 0.0, Nothing, 2, 0.0})) > 4)
     End Sub
 
     <Fact>
