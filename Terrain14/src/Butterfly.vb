@@ -236,6 +236,13 @@ Module Butterfly
             mV.X = ((Vert(n).X + Vert(p).X) / 2) + (((Vert(c).X + Vert(cc).X) / 2) - ((Vert(lPoint).X + Vert(rPoint).X + Vert(loPoint).X + Vert(roPoint).X) / 4)) / 4
             mV.Y = ((Vert(n).Y + Vert(p).Y) / 2) + (((Vert(c).Y + Vert(cc).Y) / 2) - ((Vert(lPoint).Y + Vert(rPoint).Y + Vert(loPoint).Y + Vert(roPoint).Y) / 4)) / 4
             mV.Z = ((Vert(n).Z + Vert(p).Z) / 2) + (((Vert(c).Z + Vert(cc).Z) / 2) - ((Vert(lPoint).Z + Vert(rPoint).Z + Vert(loPoint).Z + Vert(roPoint).Z) / 4)) / 4
+            ' As in mFindM, an edge on or next to the border takes its straight midpoint, so it is
+            ' not split.
+            If cc = 0 Or lPoint = 0 Or rPoint = 0 Or loPoint = 0 Or roPoint = 0 Then
+                mV.X = (Vert(n).X + Vert(p).X) / 2
+                mV.Y = (Vert(n).Y + Vert(p).Y) / 2
+                mV.Z = (Vert(n).Z + Vert(p).Z) / 2
+            End If
 
             v1.X = ((Vert(n).X + Vert(p).X) / 2)
             v1.Y = ((Vert(n).Y + Vert(p).Y) / 2)
@@ -580,6 +587,14 @@ prosNext:
             mV.Y = ((Vert(n).Y + Vert(p).Y) / 2) + (((Vert(i).Y + Vert(cc).Y) / 2) - ((Vert(lPoint).Y + Vert(rPoint).Y + Vert(loPoint).Y + Vert(roPoint).Y) / 4)) / 4
             mV.Z = ((Vert(n).Z + Vert(p).Z) / 2) + (((Vert(i).Z + Vert(cc).Z) / 2) - ((Vert(lPoint).Z + Vert(rPoint).Z + Vert(loPoint).Z + Vert(roPoint).Z) / 4)) / 4
 
+            ' A border edge has no opposite corner, and an edge next to the border lacks a wing:
+            ' the missing link is 0, which holds no vertex, so such an edge takes its straight
+            ' midpoint.
+            If cc = 0 Or lPoint = 0 Or rPoint = 0 Or loPoint = 0 Or roPoint = 0 Then
+                mV.X = (Vert(n).X + Vert(p).X) / 2
+                mV.Y = (Vert(n).Y + Vert(p).Y) / 2
+                mV.Z = (Vert(n).Z + Vert(p).Z) / 2
+            End If
             ' The opposite corner gets the same midpoint, so the two triangles sharing the edge
             ' split it at one vertex and the next pass still finds them joined.
             vCorners(c).m = AddNewVertex(mV)
