@@ -238,14 +238,14 @@ Partial Public Class TriangleMesh
             End If
 
             If Not .iSez Is Nothing Then
-                ReDim iSez(.iSez.Length)
+                iSez = .iSez
                 nSez = .nSez
             End If
             LastErrorCode = .LastErrorCode
             CurveMode = .CurveMode
 
             If Not .Edges Is Nothing Then
-                ReDim Edges(.Edges.Length)
+                Edges = .Edges
                 EdgeCount = .EdgeCount
             End If
             If Not .cProp Is Nothing Then
@@ -310,14 +310,14 @@ Partial Public Class TriangleMesh
             End If
 
             If Not iSez Is Nothing Then
-                ReDim .iSez(iSez.Length)
+                .iSez = iSez
                 .nSez = nSez
             End If
             .LastErrorCode = LastErrorCode
             .CurveMode = CurveMode
 
             If Not Edges Is Nothing Then
-                ReDim .Edges(Edges.Length)
+                .Edges = Edges
                 .EdgeCount = EdgeCount
             End If
             If Not cProp Is Nothing Then

@@ -295,6 +295,8 @@ Public Class LibrariesTests
         Dim m = Triangulate(SpikePoints())
         ' With contour levels traced: the saved mesh holds them as PointLists.
         Assert.NotNull(m.InterpolateCurveLevel(10, 0))
+        ' And with its edge list.
+        m.GenerateEdgeList()
         Dim f = Path.GetTempFileName()
         Try
             m.SaveToBinary(f)
@@ -306,6 +308,12 @@ Public Class LibrariesTests
                 m.GetTriangle(i, a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8))
                 m2.GetTriangle(i, b(0), b(1), b(2), b(3), b(4), b(5), b(6), b(7), b(8))
                 Assert.Equal(a, b)
+            Next
+            Dim e1(3), e2(3) As Integer
+            For i = 1 To m.EdgeCount
+                m.GetEdge(i, e1(0), e1(1), e1(2), e1(3))
+                m2.GetEdge(i, e2(0), e2(1), e2(2), e2(3))
+                Assert.Equal(e1, e2)
             Next
         Finally
             File.Delete(f)
