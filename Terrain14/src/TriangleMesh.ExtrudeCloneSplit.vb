@@ -516,8 +516,9 @@ Partial Public Class TriangleMesh
         ind2 = ind1 + 1
         dd = 0
         Fc = New cFace
-        ' Only consecutive perimeter points get a side quad, and nothing joins the last point back
-        ' to the first. No top or bottom cap is built either.
+        ' Consecutive perimeter points get a side quad, and unless the perimeter ends where it
+        ' starts, a last quad joins the last points of both rings back to the first ones, as in
+        ' Extrude. No top or bottom cap is built.
         For i = 1 To ind1 - 1
             Fc.Indexes.Add(i)
             Fc.Indexes.Add(ind2 + dd)
@@ -527,6 +528,16 @@ Partial Public Class TriangleMesh
             smI.Faces.Add(Fc)
             Fc = New cFace
         Next
+        Dim P2 As Coord3
+        ExtPerimeter.GetPoint(1, P1.x, P1.y, P1.z, 0)
+        ExtPerimeter.GetPoint(ind1, P2.x, P2.y, P2.z, 0)
+        If Math.Abs(P1.x - P2.x) > 0.001 Or Math.Abs(P1.y - P2.y) > 0.001 Then
+            Fc.Indexes.Add(i)
+            Fc.Indexes.Add(ind2 + dd)
+            Fc.Indexes.Add(ind2)
+            Fc.Indexes.Add(1)
+            smI.Faces.Add(Fc)
+        End If
 
         Dim tm As TriangleMesh = New TriangleMesh
         tm = smI.GetTriangleMesh()

@@ -553,6 +553,14 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Extrusion_onto_a_lower_mesh_walls_the_whole_hull()
+        Dim top = Triangulate(PlanPoints()), down = Triangulate(PlanPoints())
+        down.Translate(0, 0, -10)
+        ' With no perimeter given, the hull is the perimeter: two wall triangles a side.
+        Assert.Equal(2 * top.GetPointList().GetConvexHull().Count, top.ExtrudeOnMesh(5, down, Nothing).TriangleCount)
+    End Sub
+
+    <Fact>
     Public Sub Anisotropic_triangulation_of_a_grid_in_a_hull()
         ' The 5 x 5 points and their square hull, on the plane z = x + 2y + 5.
         Dim pl As New PointList, hull As New PointList
