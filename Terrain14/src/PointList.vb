@@ -1005,8 +1005,8 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         End If
     End Sub
     ''' <summary>
-    ''' Rotations are applied in the order Z, Y, X, and a zero angle skips its step. Extents are
-    ''' rebuilt afterwards.
+    ''' Rotations about the origin given are applied in the order Z, Y, X, and a zero angle skips its
+    ''' step. Extents are rebuilt afterwards.
     ''' </summary>
     Public Function Rotate(ByRef OriginX As Double, ByRef OriginY As Double, ByRef OriginZ As Double, ByRef RotAngleX As Single, ByRef RotAngleY As Single, ByRef RotAngleZ As Single) As Boolean
         Dim CoordRotate As DataProvider.Coord3
@@ -1014,29 +1014,39 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 
         For I = 1 To Count
             CoordRotate = Vert(I)
+            ' Ruota turns x and y about 0 and returns no z: each step lays its two axes in x and
+            ' y about the origin and puts them back.
             If RotAngleZ <> 0 Then
+                Temp = CoordRotate.z
                 CoordRotate.x -= OriginX
                 CoordRotate.y -= OriginY
                 CoordRotate = Ruota(CoordRotate, RotAngleZ)
+                CoordRotate.x += OriginX
+                CoordRotate.y += OriginY
+                CoordRotate.z = Temp
             End If
             If RotAngleY <> 0 Then
                 CoordRotate.x -= OriginX
                 Temp = CoordRotate.y
-                CoordRotate.z -= OriginZ
+                CoordRotate.y = CoordRotate.z - OriginZ
                 CoordRotate = Ruota(CoordRotate, RotAngleY)
-                CoordRotate.z = CoordRotate.y
+                CoordRotate.x += OriginX
+                CoordRotate.z = CoordRotate.y + OriginZ
                 CoordRotate.y = Temp
             End If
             If RotAngleX <> 0 Then
                 Temp = CoordRotate.x
                 CoordRotate.x = CoordRotate.y - OriginY
-                CoordRotate.z -= OriginZ
+                CoordRotate.y = CoordRotate.z - OriginZ
                 CoordRotate = Ruota(CoordRotate, RotAngleX)
-                CoordRotate.z = CoordRotate.y
-                CoordRotate.y = CoordRotate.x
+                CoordRotate.z = CoordRotate.y + OriginZ
+                CoordRotate.y = CoordRotate.x + OriginY
                 CoordRotate.x = Temp
             End If
-            Vert(I) = CoordRotate
+            ' Only the coordinates change; each vertex keeps its t and name.
+            Vert(I).x = CoordRotate.x
+            Vert(I).y = CoordRotate.y
+            Vert(I).z = CoordRotate.z
         Next
 
         UpdateBounds()

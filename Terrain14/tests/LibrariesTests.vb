@@ -594,4 +594,18 @@ Public Class LibrariesTests
         Assert.Equal(0, pl.GetPointByPropertyName("b"))
     End Sub
 
+    <Fact>
+    Public Sub Rotation_about_an_origin_keeps_the_other_coordinates()
+        Dim pl As New PointList
+        pl.AddVertex(20, 0, 5)
+        Dim x, y, z, t As Double
+        ' A quarter turn about the vertical through (10, 0), then about the y axis through it.
+        pl.Rotate(10, 0, 0, 0, 0, 90)
+        pl.GetPoint(1, x, y, z, t)
+        Assert.Equal({10.0, 10, 5, 1}, {Math.Round(x, 4), Math.Round(y, 4), z, t})
+        pl.Rotate(10, 0, 0, 0, 90, 0)
+        pl.GetPoint(1, x, y, z)
+        Assert.Equal({5.0, 10, 0}, {Math.Round(x, 4), Math.Round(y, 4), Math.Round(z, 4)})
+    End Sub
+
 End Class
