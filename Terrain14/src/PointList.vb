@@ -991,8 +991,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                 Xly = Xly + Xl
                 ' Example: segments 3, 4, 5 with size 6. At I = 2 the running total is 7, so the
                 ' third vertex is placed 4 - (7 - 6) = 3 from the second and the list ends there.
-                ' The first segment is never cut by this test, because it requires I > 1.
-                If Xly > Math.Abs(size) And I > 1 Then
+                If Xly > Math.Abs(size) Then
                     Vert(I + 1) = ResizeLine(Vert(I), Vert(I + 1), Xl - (Xly - Math.Abs(size)), 0)
                     Count = I + 1
                     ReDim Preserve Vert(Count)

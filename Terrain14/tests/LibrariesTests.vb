@@ -608,4 +608,16 @@ Public Class LibrariesTests
         Assert.Equal({5.0, 10, 0}, {Math.Round(x, 4), Math.Round(y, 4), Math.Round(z, 4)})
     End Sub
 
+    <Fact>
+    Public Sub Polyline_resized_within_its_first_segment()
+        Dim pl As New PointList
+        pl.Model = Triangulator.cEnumModel.tdPolyLine
+        For Each c In {({0, 0}), ({10, 0}), ({10, 4})}
+            pl.AddVertex(c(0), c(1), 0)
+        Next
+        pl.ResizePolyLine(3)
+        Assert.Equal(2, pl.Count)
+        Assert.Equal(3, pl.Length(), 6)
+    End Sub
+
 End Class
