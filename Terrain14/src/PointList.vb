@@ -592,7 +592,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
     ''' Adds (X, Y, zMean) to a line. A point left of every vertex in x goes first, and one right of
     ''' every vertex goes last; Y plays no part in those two cases. Otherwise the point goes after
     ''' the segment whose perpendicular foot is nearest, within MinRadius. If no segment qualifies,
-    ''' returns False and sets ecGeneralFailure.
+    ''' returns False and sets ecGeneralFailure. Extents are rebuilt after an insertion.
     ''' </summary>
     Public Function InsertVertex(ByRef X As Double, ByRef Y As Double, Optional ByRef MinRadius As Double = 1.0E+30, Optional ByRef zMean As Double = 0) As Boolean
         Dim Vmin As DataProvider.Coord3
@@ -689,6 +689,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 
             End If
         End If
+        If InsertVertex Then UpdateBounds()
 
     End Function
     ''' <summary>
@@ -918,7 +919,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                         End If
                         ' Groups are flagged rather than removed so indexes stay valid during the
                         ' scan. UpdateBounds at the end removes them.
-                        If ngrp > 0 Then
+                        If ngrp >= j Then
                             grp(j).deleted = True
                         End If
                     Else
@@ -930,7 +931,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                                 AverageVertex.y += Vert(j).y
                                 AverageVertex.z += Vert(j).z
                             End If
-                            If ngrp > 0 Then
+                            If ngrp >= j Then
                                 grp(j).deleted = True
                             End If
 
@@ -1136,8 +1137,8 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         Return Cw >= CCW
     End Function
     ''' <summary>
-    ''' Copies vertices with their t, Model, and both property stores. The properties pass through a
-    ''' temporary file that is deleted afterwards. Tag, Color, Elevation and Selected are not
+    ''' Copies vertices with their t and name, Model, and both property stores. The properties pass
+    ''' through a temporary file that is deleted afterwards. Tag, Color, Elevation and Selected are not
     ''' copied, and the clone gets its own GUID. Errors are ignored and the clone is returned
     ''' regardless.
     ''' </summary>
@@ -1148,6 +1149,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
         Pl = New PointList
         For I = 1 To Count
             Pl.AddVertex(Vert(I).x, Vert(I).y, Vert(I).z, Vert(I).t)
+            Pl.Vert(I).m = Vert(I).m
         Next
         File = GetTempDir() & "ptSwap.ttt"
         Pl.Model = Model
@@ -1459,7 +1461,7 @@ HullFailed:
                             ' and their property groups are flagged.
                             If Math.Abs(Vert(I).x - Vert(j).x) < xTol And Math.Abs(Vert(I).y - Vert(j).y) < yTol Then
                                 Vert(j).t = -1
-                                If ngrp > 0 Then
+                                If ngrp >= j Then
                                     grp(j).deleted = True
                                 End If
                             End If

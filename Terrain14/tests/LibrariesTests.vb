@@ -620,4 +620,19 @@ Public Class LibrariesTests
         Assert.Equal(3, pl.Length(), 6)
     End Sub
 
+    <Fact>
+    Public Sub Decimate_reduce_clone_and_insert_with_a_named_point()
+        ' One named point: the other points have no property group.
+        Dim pl = PlanPoints()
+        pl(2, "name") = "a"
+        Assert.Equal("a", pl.Clone()(2, "name"))
+        Assert.Equal(5, pl.Decimate(15))
+        pl = PlanPoints()
+        pl(1, "name") = "a"
+        pl.Reduce(1, 15, 15, 0)
+        Assert.Equal(4, pl.Count)
+        pl.InsertVertex(30, 5)
+        Assert.Equal(30, pl.GetExtents().Max.x)
+    End Sub
+
 End Class
