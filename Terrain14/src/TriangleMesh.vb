@@ -572,9 +572,8 @@ Dim dBase as double
     Gradiente_2D(X, Y, Z, xCells, yCells, Gx)
     For i = 1 To xCells
         For j = 1 To yCells
-            ' Cells where either gradient component is exactly 0 get no arrow, including slopes
-            ' that run along a single axis.
-            If Gx(i, j).Dx <> 0.0# And Gx(i, j).Dy <> 0.0# Then
+            ' Only cells where both gradient components are exactly 0 (flat) get no arrow.
+            If Gx(i, j).Dx <> 0.0# Or Gx(i, j).Dy <> 0.0# Then
                 pL = New PointList
                 With pL
                     .Model = cEnumModel.tdPolyLine
@@ -623,7 +622,7 @@ Dim pTag as Coord3
 Dim pRef as Coord3
 Dim pL as PointList
 Dim dBase as double
-Dim ptG(0 To 2) as Coord3
+Dim ptG(0 To 3) as Coord3
     Col = New Collection
     pL = New PointList
     ReDim X(0 To xCells)
@@ -649,7 +648,7 @@ Dim ptG(0 To 2) as Coord3
     Gradiente_2D(X, Y, Z, xCells, yCells, Gx)
     For i = 1 To xCells
         For j = 1 To yCells
-            If Gx(i, j).Dx <> 0.0# And Gx(i, j).Dy <> 0.0# Then
+            If Gx(i, j).Dx <> 0.0# Or Gx(i, j).Dy <> 0.0# Then
                 p1.x = X(i) + Gx(i, j).Dx
                 p1.y = Y(j) + Gx(i, j).Dy
                 p2.x = X(i)
@@ -676,11 +675,13 @@ Dim ptG(0 To 2) as Coord3
                         q = q + 1
                         LINE_INTERSECTION(Tr(triIdx).A.x, Tr(triIdx).A.y, Tr(triIdx).C.x, Tr(triIdx).C.y, pTag.x, pTag.y, pRef.x, pRef.y, ptG(q).x, ptG(q).y)
                     End If
-                    ' A segment is kept only when the line crosses exactly two edges of the
-                    ' containing triangle, and it runs between those two crossings.
-                    If q = 2 Then
+                    ' A segment is kept when the line crosses two edges of the containing
+                    ' triangle, and it runs between the two crossings. A line through a corner
+                    ' crosses the two edges that meet there at one point, and the third edge too.
+                    If q >= 2 Then
                         p1 = ptG(1)
                         p2 = ptG(2)
+                        If q = 3 And ComparePoint2D(p1, p2) Then p2 = ptG(3)
                         pL = New PointList
                         With pL
                             .Model = cEnumModel.tdPolyLine

@@ -635,4 +635,27 @@ Public Class LibrariesTests
         Assert.Equal(30, pl.GetExtents().Max.x)
     End Sub
 
+    <Fact>
+    Public Sub Vector_map_and_flow_lines_follow_the_slope()
+        ' On z = x every arrow runs along x; on z = x + 2y the sample lines pass through corners.
+        Dim pl As New PointList
+        For j = 0 To 4
+            For i = 0 To 4
+                pl.AddVertex(i * 10, j * 10, i * 10)
+            Next
+        Next
+        Assert.Equal(16, Triangulate(pl).GetVectorMap(4, 4, 5).Count)
+        Dim flows = Triangulate(PlanPoints(5)).GetFlowLines(4, 4)
+        Assert.Equal(16, flows.Count)
+        ' Each line runs along (1, 2); eight cross their triangle, the others only touch a corner.
+        Dim x1, y1, x2, y2, z As Double, n = 0
+        For Each f As PointList In flows
+            f.GetPoint(1, x1, y1, z)
+            f.GetPoint(2, x2, y2, z)
+            Assert.Equal(0, (x2 - x1) * 2 - (y2 - y1), 6)
+            If x1 <> x2 Or y1 <> y2 Then n += 1
+        Next
+        Assert.Equal(8, n)
+    End Sub
+
 End Class
