@@ -337,6 +337,7 @@ Friend Class cCubicSurface
         Dim P(,) As Coord3
         Dim S(,) As Coord3
         Dim xI, yI, bI, bJ As Double
+        Dim ti, tj As Integer
 
         ni = SPS_NI
         nj = SPS_NJ
@@ -357,15 +358,19 @@ Friend Class cCubicSurface
                 P(i, j) = kCT(indx)
             Next j
         Next i
-        ' The parameter runs from 0 to the last knot, ni - 1, in Resolution - 1 steps. For
+        ' The basis is quadratic (order 3) where there are three knots or more a way; a way with
+        ' two knots takes order 2, a straight blend, as order 3 would give it an all-zero basis.
+        ti = Math.Min(3, ni + 1)
+        tj = Math.Min(3, nj + 1)
+        ' The parameter runs from 0 to the last knot, ni - ti + 2, in Resolution - 1 steps. For
         ' example, ni = 4 and Resolutionx = 7 give a step of 0.5. A resolution below 2 divides
         ' by zero.
-        xI = (ni - 3 + 2) / (Resolutionx - 1)
-        yI = (nj - 3 + 2) / (Resolutiony - 1)
+        xI = (ni - ti + 2) / (Resolutionx - 1)
+        yI = (nj - tj + 2) / (Resolutiony - 1)
 
         'knot vectors for quadratic basis functions
-        SpLineKnots(qq, ni, 3)
-        SpLineKnots(vv, nj, 3)
+        SpLineKnots(qq, ni, ti)
+        SpLineKnots(vv, nj, tj)
 
         ' Progress is reported at 1, 25, 50, 75 and 100. An abort at any check clears
         ' AbortProc, sets LastErrorCode to 1 and leaves Table untouched, because Table is
@@ -387,8 +392,8 @@ Friend Class cCubicSurface
                 S(ks, kt).z = 0
                 For i = 0 To ni
                     For j = 0 To nj
-                        bI = SPLineBlend(i, 3, qq, xv)
-                        bJ = SPLineBlend(j, 3, vv, yv)
+                        bI = SPLineBlend(i, ti, qq, xv)
+                        bJ = SPLineBlend(j, tj, vv, yv)
                         S(ks, kt).X = S(ks, kt).X + (P(i, j).X * bI * bJ)
                         S(ks, kt).y = S(ks, kt).y + (P(i, j).y * bI * bJ)
                         S(ks, kt).z = S(ks, kt).z + (P(i, j).z * bI * bJ)
@@ -413,7 +418,7 @@ Friend Class cCubicSurface
             S(ks, Resolutiony - 1).y = 0
             S(ks, Resolutiony - 1).z = 0
             For i = 0 To ni
-                bI = SPLineBlend(i, 3, qq, xv)
+                bI = SPLineBlend(i, ti, qq, xv)
                 S(ks, Resolutiony - 1).X = S(ks, Resolutiony - 1).X + P(i, nj).X * bI
                 S(ks, Resolutiony - 1).y = S(ks, Resolutiony - 1).y + P(i, nj).y * bI
                 S(ks, Resolutiony - 1).z = S(ks, Resolutiony - 1).z + P(i, nj).z * bI
@@ -438,7 +443,7 @@ Friend Class cCubicSurface
             S(Resolutionx - 1, kt).y = 0
             S(Resolutionx - 1, kt).z = 0
             For j = 0 To nj
-                bJ = SPLineBlend(j, 3, vv, yv)
+                bJ = SPLineBlend(j, tj, vv, yv)
                 S(Resolutionx - 1, kt).X = S(Resolutionx - 1, kt).X + P(ni, j).X * bJ
                 S(Resolutionx - 1, kt).y = S(Resolutionx - 1, kt).y + P(ni, j).y * bJ
                 S(Resolutionx - 1, kt).z = S(Resolutionx - 1, kt).z + P(ni, j).z * bJ

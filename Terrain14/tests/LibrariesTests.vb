@@ -658,4 +658,18 @@ Public Class LibrariesTests
         Assert.Equal(8, n)
     End Sub
 
+    <Fact>
+    Public Sub Spline_surface_with_two_knot_columns_keeps_its_nodes()
+        ' Accuracy 6 lays the knots in 2 columns and 4 rows over the 40 x 40 plane z = x + 2y.
+        Dim b = Triangulate(PlanPoints(5)).BSPSurface(10, 6)
+        Assert.Equal(25, b.PointCount)
+        Dim x, y, z, xMax As Double
+        For i = 1 To b.PointCount
+            b.GetPoint(i, x, y, z)
+            Assert.Equal(x + 2 * y, z, 6)
+            xMax = Math.Max(xMax, x)
+        Next
+        Assert.Equal(40, xMax, 6)
+    End Sub
+
 End Class
