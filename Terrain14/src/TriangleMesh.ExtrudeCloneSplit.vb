@@ -671,10 +671,11 @@ Partial Public Class TriangleMesh
     End Sub
 
     Public Sub GetTriDegrees(ByRef i As Integer, ByRef Angle1 As Single, ByRef Angle2 As Single, ByRef Angle3 As Single)
-        ' i is not range-checked and must lie between 1 and TriangleCount.
-        Angle1 = (360 - CAngolo(Tr(i).A, Tr(i).B, Tr(i).C))
-        Angle2 = (360 - CAngolo(Tr(i).B, Tr(i).C, Tr(i).A))
-        Angle3 = (360 - CAngolo(Tr(i).C, Tr(i).A, Tr(i).B))
+        ' i is not range-checked and must lie between 1 and TriangleCount. CAngolo may nudge its
+        ' second point, so it gets a copy and the mesh's own corner stays where it is.
+        Angle1 = (360 - CAngolo(Tr(i).A, (Tr(i).B), Tr(i).C))
+        Angle2 = (360 - CAngolo(Tr(i).B, (Tr(i).C), Tr(i).A))
+        Angle3 = (360 - CAngolo(Tr(i).C, (Tr(i).A), Tr(i).B))
     End Sub
 
     Public Sub HorizontalSplit(ByRef Elevation As Double, ByRef LowerTriangleMesh As TriangleMesh, ByRef UpperTriangleMesh As TriangleMesh, Optional ByRef Constrains As Collection = Nothing)

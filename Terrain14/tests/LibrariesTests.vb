@@ -561,6 +561,18 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Triangle_angles_leave_the_mesh_as_it_was()
+        Dim m = Triangulate(PlanPoints())
+        Dim a(8), b(8) As Double, a1, a2, a3 As Single
+        For i = 1 To m.TriangleCount
+            m.GetTriangle(i, a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8))
+            m.GetTriDegrees(i, a1, a2, a3)
+            m.GetTriangle(i, b(0), b(1), b(2), b(3), b(4), b(5), b(6), b(7), b(8))
+            Assert.Equal(a, b)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Anisotropic_triangulation_of_a_grid_in_a_hull()
         ' The 5 x 5 points and their square hull, on the plane z = x + 2y + 5.
         Dim pl As New PointList, hull As New PointList
