@@ -137,8 +137,8 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                     ML(TML).v2 = P2
                 End If
             Else
-                ' With both ends outside, a segment is kept only if it meets the polygon, and then
-                ' it runs from the first to the second crossing in polygon edge order.
+                ' With both ends outside, a segment is kept only if it meets the polygon twice, and
+                ' then it runs from the first to the second crossing in polygon edge order.
                 Dim P3 As DataProvider.Coord3
                 If PLPolygon.GetIntersectingPoint(P1.x, P1.y, P2.x, P2.y, P3.x, P3.y) Then
                     TML += 1
@@ -147,7 +147,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                     If PLPolygon.GetIntersectingPoint(P1.x, P1.y, P2.x, P2.y, P3.x, P3.y, , 0, 0, 2) Then
                         ML(TML).v2 = P3
                     Else
-                        Stop
+                        TML -= 1
                     End If
                 End If
             End If
@@ -190,7 +190,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
                     If GetIntersectingPoint(P1.x, P1.y, P2.x, P2.y, P3.x, P3.y, , 0, 0, 2) Then
                         ML(TML).v2 = P3
                     Else
-                        Stop
+                        TML -= 1
                     End If
                 End If
             End If

@@ -684,4 +684,17 @@ Public Class LibrariesTests
         Assert.Equal(40, xMax, 6)
     End Sub
 
+    <Fact>
+    Public Sub Line_across_an_open_polygon_ring()
+        ' The ring has no closing edge, so the line meets only its edge at x = 10: no part is kept.
+        Dim ring As New PointList, line As New PointList
+        For Each c In {({0, 0}), ({10, 0}), ({10, 10}), ({0, 10})}
+            ring.AddVertex(c(0), c(1), 0)
+        Next
+        line.AddVertex(-5, 5, 0)
+        line.AddVertex(15, 5, 0)
+        Assert.Null(line.BooleanXOR(ring))
+        Assert.Null(ring.BooleanXOR(line))
+    End Sub
+
 End Class
