@@ -1482,6 +1482,7 @@ HullFailed:
                     For I = 1 To lm
                         Vert(I) = Temp(I)
                     Next
+                    UpdateBounds()
                 End If
 
 
@@ -1577,6 +1578,7 @@ HullFailed:
                         For j = I To Count - 1
                             Vert(j) = Vert(j + 1)
                         Next
+                        RemoveProperty(I)
                         Count -= 1
                         I -= 1
                     End If
@@ -1589,6 +1591,7 @@ HullFailed:
 
                     Reduce = Delete
                 End If
+                UpdateBounds()
                 Teller.SendEvents(100, False)
 
         End Select

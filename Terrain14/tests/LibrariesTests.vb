@@ -645,6 +645,18 @@ Public Class LibrariesTests
         Assert.Equal(4, pl.Count)
         pl.InsertVertex(30, 5)
         Assert.Equal(30, pl.GetExtents().Max.x)
+        ' Reduce keeps a property with its point and shrinks the extents to the points kept.
+        pl = PlanPoints()
+        pl(7, "k") = "a"
+        pl.Reduce(1, 25, 15, 0)
+        Assert.Equal({0.0, "a"}, {pl.GetExtents().Max.x, pl(2, "k")})
+        pl = New PointList
+        For Each c In {({0, 0}), ({10, 0}), ({11, 0}), ({0, 10})}
+            pl.AddVertex(c(0), c(1), 0)
+        Next
+        pl(4, "k") = "a"
+        Assert.Equal(1, pl.Reduce(2, 0, 0, 5))
+        Assert.Equal({10.0, "a"}, {pl.GetExtents().Max.x, pl(3, "k")})
     End Sub
 
     <Fact>
