@@ -156,7 +156,8 @@ Partial Public Class TriangleMesh
                 For j = 1 To pT(i).n
                     k = pT(i).idx(j).X
                     ' eShared stays 0 for boundary edges. Triangles are numbered from 1, so 0
-                    ' never names a neighbour and these edges give no Voronoi segment.
+                    ' never names a neighbour and these edges give no Voronoi segment. A point
+                    ' with such an edge lies on the boundary, and its open cell gives no polygon.
                     If Vo(k).eShared > 0 Then
                         mLineCount = mLineCount + 1
                         ReDim Preserve mLine(mLineCount)
@@ -166,7 +167,7 @@ Partial Public Class TriangleMesh
                 Next
 
                 'ordina ed isola i poligoni
-                If mLineCount > 1 Then
+                If mLineCount > 1 And mLineCount = pT(i).n Then
                     PL = New PointList
                     PL.Model = ReturnAs
                     PL.Tag = i

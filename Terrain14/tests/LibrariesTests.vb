@@ -709,4 +709,13 @@ Public Class LibrariesTests
         Assert.Null(ring.BooleanXOR(line))
     End Sub
 
+    <Fact>
+    Public Sub Voronoi_polygons_only_for_interior_points()
+        ' On the 3 x 3 grid only the centre point is interior; its cell is the square of side 10.
+        Dim cells = Triangulate(PlanPoints()).VoronoiDiagram()
+        Assert.Equal(1, cells.Count)
+        Dim cell As PointList = cells(1)
+        Assert.Equal(10, cell.GetExtents().Max.x - cell.GetExtents().Min.x, 6)
+    End Sub
+
 End Class
