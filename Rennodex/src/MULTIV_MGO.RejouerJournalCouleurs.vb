@@ -106,7 +106,8 @@ SelectFichier:
                 TEXTESTAT = UCase(st.readline)
                 ' Keywords are matched after UCase, so the "ColorSelect" written by
                 ' RadioButtonCouleursMGO matches "COLORSELECT". Value lines read afterwards are
-                ' not uppercased and are compared exactly.
+                ' not uppercased and are compared exactly, but for the "oui" / "non" of
+                ' PERMLIGPARCOULEURS.
                 TexteJournal = TEXTESTAT + " "
 
                 Select Case TEXTESTAT
@@ -144,7 +145,7 @@ SelectFichier:
                         TexteJournal += TEXTESTAT
                         Dim PermuterParCouleurs As String = TEXTESTAT
 
-                        If PermuterParCouleurs = "OUI" Then
+                        If UCase(PermuterParCouleurs) = "OUI" Then
                             FormMGO.CheckBox3.Checked = True
                         Else
                             FormMGO.CheckBox3.Checked = False
@@ -326,7 +327,12 @@ SortieJournal:
             FormMGO.CheckBox1.Checked = SonActive
 
         Catch ex As Exception
-            ' Parsing errors such as CInt on text, or an out-of-range list index, end up here.
+            ' Parsing errors such as CInt on text, or an out-of-range list index, end up here; the
+            ' replay is ended as at the exit label, so the window and its undo steps come back.
+            YaJournalEnCours = False
+            st.close()
+            MasquerPatienterMGO()
+            FormMGO.CheckBox1.Checked = SonActive
             TEXTESTAT = RechercheResource("R822") + vbCrLf & vbCrLf 'Echec du traitement
             TEXTESTAT += "Message envoyé par le système :" & vbCrLf & ex.Message
             MsgBox(TEXTESTAT, MsgBoxStyle.Exclamation, "Rennodex")

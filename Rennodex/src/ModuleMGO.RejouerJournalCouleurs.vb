@@ -125,8 +125,8 @@ Partial Module ModuleMGO
                     TexteAction = Fich.ReadLine
                     AncienTexteAction = AncienTexteAction & TexteAction
                     Arg1 = TexteAction
-                    ' The argument line is not uppercased, so only "OUI" exactly sets CheckBox3.
-                    If Arg1 = "OUI" Then
+                    ' The window writes "oui" or "non", so the argument line is uppercased here.
+                    If UCase(Arg1) = "OUI" Then
                         FormMGO.CheckBox3.Checked = True
                     Else
                         FormMGO.CheckBox3.Checked = False
