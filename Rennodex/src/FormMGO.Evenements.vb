@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 
 Partial Public Class FormMGO
     Inherits System.Windows.Forms.Form
@@ -7,8 +7,9 @@ Partial Public Class FormMGO
         Dim DateMgo As String
         Dim d As Object
 
-        ' A save folder is asked for only once per session; later saves reuse it. Cancelling the
-        ' dialog warns and aborts before anything is created or written.
+        ' A save folder is asked for only once per session; later saves reuse it, until one cannot
+        ' make its subfolder there. Cancelling the dialog warns and aborts before anything is
+        ' created or written.
         If DossierEnregistrerMGO = "" Then
             Dim f1 As New FolderBrowserDialog
             f1.ShowNewFolderButton = True
@@ -56,9 +57,14 @@ Partial Public Class FormMGO
         Catch ex As Exception
         End Try
 
+        ' Without its subfolder nothing can be saved: the error is shown and the next save asks for
+        ' a folder again.
         Try
             Directory.CreateDirectory(DossierElementsMGO)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Rennodex")
+            DossierEnregistrerMGO = ""
+            Exit Sub
         End Try
 
         ' Each export step has its own Try, so one failing step does not stop the later ones.

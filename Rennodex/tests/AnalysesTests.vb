@@ -719,4 +719,21 @@ Public Class AnalysesTests
         F.Close()
     End Sub
 
+    <Fact>
+    Public Sub MatriceMGO_EnregistrerDansUnDossierImpossible_LeDitEtRedemandeLeDossier()
+        Table({"A", "B"}, {"TypeRapport", "TypeRapport"}, {New Double() {10, 20, 30, 40}, New Double() {40, 30, 20, 10}})
+        If Rennodex.My.MyProject.Forms.FormMGO.Created Then Rennodex.My.MyProject.Forms.FormMGO.Close()
+        Analyser(Fform1.ToolStripMenuItem13, {"A", "B"})
+        Dim F As FormMGO = Rennodex.My.MyProject.Forms.FormMGO
+        F.CheckBox1.Checked = False
+        ' The folder chosen is a file, so no save folder can be made in it.
+        DossierEnregistrerMGO = EcrireTexte("fichier", "x")
+        F.Button13.PerformClick()
+        Application.DoEvents()
+        ' The failure is told once, and the next save asks for a folder again.
+        Assert.Single(Messages)
+        Assert.Equal("", DossierEnregistrerMGO)
+        F.Close()
+    End Sub
+
 End Class
