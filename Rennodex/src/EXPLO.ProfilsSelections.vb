@@ -219,12 +219,14 @@ Partial Module EXPLO
             If ValCroise <> -1.0E+99 Then
                 NumClasse = CLng(ValCroise)
                 For I = 1 To NumVarModalitesCarto
-                    ' Every row that has a class is counted for every variable, whether or not
-                    ' that variable's own value is missing.
-                    Eff(I, 0) = Eff(I, 0) + 1.0  'EFFECTIF TOTAL
-                    ' Rows of class 0 count only in the all-rows column.
-                    If NumClasse > 0 Then
-                        Eff(I, NumClasse) = Eff(I, NumClasse) + 1.0  'EFFECTIF DE LA CLASSE
+                    ' A row that has a class counts for a variable only where that variable's own
+                    ' value is present, as in the sums that these counts divide.
+                    If ValeursCroisees(J, I) <> -1.0E+99 Then
+                        Eff(I, 0) = Eff(I, 0) + 1.0  'EFFECTIF TOTAL
+                        ' Rows of class 0 count only in the all-rows column.
+                        If NumClasse > 0 Then
+                            Eff(I, NumClasse) = Eff(I, NumClasse) + 1.0  'EFFECTIF DE LA CLASSE
+                        End If
                     End If
                 Next I
             End If

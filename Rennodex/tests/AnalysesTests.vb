@@ -736,4 +736,16 @@ Public Class AnalysesTests
         F.Close()
     End Sub
 
+    <Fact>
+    Public Sub ProfilsSelections_ValeurManquanteHorsDesEffectifs()
+        Table({"A", "C"}, {"TypeQuantité", "TypeNominal"}, {New Double() {10, 0, 20, 30}, New Double() {1, 1, 2, 2}})
+        TabloStat(2).ValeurStat(1) = StringManquant
+        StatListerVariables()
+        Fform1.ListBox1.SelectedItem = "C"
+        Dim Arguments As Object() = {""}
+        GetType(EXPLO).GetMethod("ExploProfilsSelections", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Arguments)
+        ' A in class 1 is 10 alone, against 20 over the three values given (deviation 10 / sqrt(2/3)).
+        Assert.Equal(-Math.Sqrt(1.5), ProfilsClasses(0, 1, 1), 9)
+    End Sub
+
 End Class
