@@ -134,8 +134,8 @@ Partial Public Class DataProvider
                 Box.Min.x > Max.x Or Box.Min.y > Max.y Then Return 0
 
                 'se l'oggetto ? dentro chiamo direttamente punto in poligono
-                If Box.Max.x < Max.x And Box.Max.y > Max.y And
-                Box.Min.x > Min.x Or Box.Min.y > Min.y Then Return 1
+                If Box.Max.x < Max.x And Box.Max.y < Max.y And
+                Box.Min.x > Min.x And Box.Min.y > Min.y Then Return 1
 
             Else
 

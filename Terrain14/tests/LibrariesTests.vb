@@ -433,6 +433,17 @@ Public Class LibrariesTests
     End Sub
 
     <Fact>
+    Public Sub Inverted_box_compare_tells_a_box_inside_from_one_that_sticks_out()
+        Dim Cadre, Dedans, Debord As DirectCadDataProvider.DataProvider.Box
+        Cadre.Max.x = 10 : Cadre.Max.y = 10
+        Dedans.Min.x = 2 : Dedans.Min.y = 2 : Dedans.Max.x = 8 : Dedans.Max.y = 8
+        Debord = Dedans : Debord.Max.y = 20
+        ' 1 inside, 2 overlapping, as without invert.
+        Assert.Equal(1S, Cadre.Compare(Dedans, True))
+        Assert.Equal(2S, Cadre.Compare(Debord, True))
+    End Sub
+
+    <Fact>
     Public Sub Clear_by_source_then_add_again()
         Dim b As New ObjectsBuffer
         b.Add(Record("A", 1, 1))
