@@ -649,9 +649,8 @@ ProchaineVariable:
         Dim scan As Long
         Dim a As Long
 
-        ' The new size comes from the base TabloStat, not from the merged file: with 250 base rows
-        ' the array is grown to 10250 entries.
-        a = UBound(TabloStat) + 10000
+        ' The merged rows grow by one block of 10000 past their own bound: 0 gives 10000, then 20000.
+        a = UBound(FusionTabloStat) + 10000
 
         ReDim Preserve FusionTabloStat(a)
         ' ValeurStat is sized to FusionNumVarStat + 1 slots for every entry from the current row

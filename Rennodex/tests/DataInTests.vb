@@ -495,4 +495,16 @@ Public Class DataInTests
         Assert.Equal(34, Frontieres.Count)
         Assert.All(Frontieres, Sub(f) Assert.True(Touchent(f), String.Join("§", f)))
     End Sub
+
+    <Fact>
+    Public Sub FusionStatAllouerMemoire_GranditLesLignesFusionneesAuDelaDuPremierBloc()
+        ' A one-row table is loaded; the merged table being read has filled its first block of rows.
+        ReDim TabloStat(1)
+        ReDim FusionTabloStat(10001)
+        FusionNumLignesFichierStat = 10002
+        GetType(FICHIER_FUSION).GetMethod("FusionStatAllouerMemoire", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+
+        Assert.True(UBound(FusionTabloStat) >= 10002)
+        Assert.NotNull(FusionTabloStat(10002).ValeurStat)
+    End Sub
 End Class
