@@ -647,7 +647,7 @@ Module ENREGISTRER_CARTES_KML
             If Not IO.File.Exists(path) Then
                 MsgBox(RechercheResource("T1028") +
                 vbCrLf + vbCrLf + path + vbCrLf + vbCrLf + RechercheResource("T1029"), MsgBoxStyle.Critical, "Rennodex")
-                YaInkscape = False
+                YaGoogleEarthPro = False
                 Application.DoEvents()
                 Exit Sub
             End If
@@ -665,13 +665,13 @@ Module ENREGISTRER_CARTES_KML
             'Ouvrir kmz dans GEPro
             Dim fich As String = """" + pathkmz + """"
             System.Diagnostics.Process.Start(pathGEPro, fich)
-            ' The flag is reset so that later exports ask for a file name again.
-            YaGoogleEarthPro = False
         Catch ex As Exception
             ' Gestion des erreurs lorsque la commande "start" échoue
             MsgBox(RechercheResource("T1122") +
                            vbCrLf + vbCrLf + RechercheResource("T1106") + vbCrLf + ex.Message, MsgBoxStyle.Exclamation, "Rennodex")
         End Try
+        ' The flag is reset, after a failure too, so that later exports ask for a file name again.
+        YaGoogleEarthPro = False
 
 
         Application.DoEvents()
