@@ -110,7 +110,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
 
                 If YDepart > YArrivee Then
                     Dim indexY As Double
-                    For indexY = YDepart To YArrivee Step -0.05
+                    For indexY = YDepart To YArrivee Step PasIntermedNegatif
                         YIntermed = YIntermed + PasIntermedNegatif
                         If YIntermed < YDepart And YIntermed > YArrivee Then
                             NumPoint = NumPoint + 1

@@ -626,6 +626,13 @@ Public Class ScreenMapsTests
         Assert.Contains(New PointF(250, 250), Points)
         Assert.Contains(New PointF(110, 200), Points)
         Assert.Contains(New PointF(20, 110), Points)
+
+        ' A step under 0.05 too: (20,21)-(20,20) every 1/32 keeps its points down to 20.125.
+        Dim Court As New Terrain14.PointList With {.Elevation = 1}
+        Court.AddVertex(20.0, 21.0, 0.0) : Court.AddVertex(20.0, 20.0, 0.0)
+        Niveaux.Add(Court)
+        GetType(TRACER_LISSAGES_NIVEAUX_HUFF).GetMethod("NiveauxPointsIntermediaires", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {2, Niveaux, ListArrayX, ListArrayY, 1 / 32})
+        Assert.Contains(20.125, DirectCast(ListArrayY(1), Double()))
     End Sub
 
     <Fact>
