@@ -137,8 +137,7 @@ Partial Module TRACER_LISSAGES_NIVEAUX_HUFF
         Next i
 FinTestTypeDonnees:
 
-        ' Three-character codes "000" to "030" are kept as text so their leading zeros survive.
-        ' Str would turn "007" into "7".
+        ' Three-character codes "000" to "030" count as text, so they are listed in text order.
         For i = 1 To NombreValeursPresentes
 
             Dim Chaine = ValString(i)
@@ -155,16 +154,13 @@ FinTestTypeDonnees:
 
         If TypeDonnees <> "Alphanumérique" Then
 
-            ' Numeric values are rewritten from the sorted numbers so the boxes follow numeric
-            ' order, giving 2 before 10. Str puts a leading space before positive numbers, which
-            ' is trimmed here.
+            ' Numeric values are put in numeric order, giving 2 before 10, each keeping its own
+            ' text ("01", "1,5"), which is what C9b_HuffDefinir compares with the table.
             If TypeDonnees = "Numérique" Then
                 For i = 1 To NombreValeursPresentes
-                    Dim Chaine = Str(ValNumerique(i))
-                    Chaine = RTrim(Chaine)
-                    Chaine = LTrim(Chaine)
-                    ValString(i) = Chaine
+                    ValNumerique(i) = Val(ValString(i))
                 Next i
+                Array.Sort(ValNumerique, ValString, 1, CInt(NombreValeursPresentes))
             End If
 
         End If

@@ -3032,14 +3032,13 @@ AntiNuméro:
         'Vérifie le cas échéant si les variables sont des entiers
         If stringnumDefinit = "Alphanumérique" Then
         ElseIf stringnumDefinit = "Numérique" Then
-            '..Remplace les valeurs initiales par les variables réelles
+            '..Range les valeurs par nombre, sans réécrire leur texte
+            ' Numeric lists are put in number order, each value keeping its own text ("01",
+            ' "1,5") for C9b_HuffDefinir to compare. Example: text order "10", "9" becomes 9, 10.
             For j = 1 To k
-                ' Numeric lists are replaced by the number-sorted values. Example: text order
-                ' "10", "9" becomes 9, 10.
-                LesVariablesPossibles(j) = Str(LesProba(j))
-                LesVariablesPossibles(j) = RTrim(LesVariablesPossibles(j))
-                LesVariablesPossibles(j) = LTrim(LesVariablesPossibles(j))
+                LesProba(j) = Val(LesVariablesPossibles(j))
             Next
+            System.Array.Sort(LesProba, LesVariablesPossibles, 1, CInt(k))
 
         End If
 

@@ -636,6 +636,27 @@ Public Class ScreenMapsTests
     End Sub
 
     <Fact>
+    Public Sub Huff_UnNiveauEnChiffresGardeSonTexte_EtSesCentres()
+        ' Levels written "01" and "02", both ticked: the boxes read as the table does, and every
+        ' town stays a centre of the map.
+        OuvrirFondEtStatistiques()
+        YaFondEtStatsOuverts = False : FichierFond = "" : FichierStat = ""
+        OuvrirFondEtTableau(File.ReadAllLines(Path.Combine(Dossier, "fond.ai")).ToList(),
+                            {"Iden" & vbTab & "POP_Q_" & vbTab & "RANG_N_", "A1" & vbTab & "100" & vbTab & "01", "A2" & vbTab & "300" & vbTab & "02", "A3" & vbTab & "200" & vbTab & "01", "A4" & vbTab & "400" & vbTab & "02"})
+        Fform1.ListBox4.SelectedItem = "POP"
+        Fform1.Button50.PerformClick()
+
+        Fform1.ComboBox3.SelectedItem = "RANG"
+        Tracer("Huff", "", "POP")
+        Dim Cases = Fform1.Panel30.Controls.Cast(Of Control)().Select(Function(c) c.Text).ToList()
+        Fform1.ComboBox3.SelectedIndex = 0
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal({"01", "02"}, Cases)
+        Assert.Equal(4, UBound(CarteEnCercles))
+    End Sub
+
+    <Fact>
     Public Sub Huff_AjouteLaVariableEstimeeDesZonesDInfluence_QuUnNouveauTraceReprend()
         OuvrirFondEtStatistiques()
         ' The Huff panel: no hierarchy level (first entry), then the variables; exponent 2.
