@@ -25,8 +25,8 @@ Module FICHIER_FUSION
         'Récupérer le nom de fichier des données statistiques
         '#################################################################
         FusionChoixFichier(FusionFichierStat)
-        ' An empty name means the dialog was cancelled; the parameter starts as "" and
-        ' FusionChoixFichier only sets it on OK.
+        ' An empty name means the dialog was cancelled; FusionChoixFichier empties it then, also
+        ' after a refused file.
         If Not (FusionFichierStat = "") Then
             ' Upper-casing makes the extension test case-insensitive, so ".Xlsx" is read as Excel.
             ext_ = UCase(IO.Path.GetExtension(FusionFichierStat))
@@ -134,6 +134,7 @@ Ici:
             If .ShowDialog = DialogResult.OK Then
                 FusionFichierStat = .FileName
             Else
+                FusionFichierStat = ""
                 MsgBox(ext2, 48, "Rennodex")
                 Exit Sub
             End If

@@ -507,4 +507,19 @@ Public Class DataInTests
         Assert.True(UBound(FusionTabloStat) >= 10002)
         Assert.NotNull(FusionTabloStat(10002).ValeurStat)
     End Sub
+
+    <Fact>
+    Public Sub FusionnerStatistiques_ExtensionRefuseePuisAnnuler_NeFusionneRienDePlus()
+        OuvrirEtTracer(Fform1.MenuOuvrir, "TAUX", GrilleAI(3, 3, "U"), Tableau("t.txt", "TAUX_R_", "U", "1", "2", "3", "4", "5", "6", "7", "8", "9"))
+        Array.ForEach({Tableau("part.txt", "PART_R_", "U", "9", "1", "8", "2", "7", "3", "6", "4", "5"), EcrireTexte("part.xyz", "")}, AddressOf Fichiers.Enqueue)
+        ' The open dialog that comes back after the .xyz is refused is cancelled.
+        Dim Annuler As New Timer With {.Interval = 100}
+        AddHandler Annuler.Tick, Sub() If Fichiers.Count = 0 Then Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm")?.Close()
+        Annuler.Start()
+        Fform1.MenuFusionner.PerformClick()
+        Fform1.MenuFusionner.PerformClick()
+        Annuler.Stop()
+
+        Assert.Equal({"TAUX", "PART"}, NomVarStatSansType.Skip(1))
+    End Sub
 End Class
