@@ -479,7 +479,7 @@ Partial Module TRACER_CARTES_ECRAN
             End If
 
             ' carte de type uniquement cercle colores
-            If _INITIALISATIONS.TypeCarteEnCours = "CerclesColores" Then
+            If _INITIALISATIONS.TypeCarteEnCours = "CerclesColores" And c.checkstate = CheckState.Checked Then
 
                 If CarteEnCercles(PosCercle).Disque = True Then
 

@@ -1369,4 +1369,23 @@ Public Class ScreenMapsTests
         Assert.NotNull(Fform1.PictureBox21.Image)
     End Sub
 
+    ' A legend row unchecked on the colour circles map draws nothing: the row above keeps its ring.
+    <Fact>
+    Public Sub CerclesColores_UneLigneDecocheeDeLaLegendeNeRetraceRien()
+        OuvrirFondEtStatistiques()
+        Fform1.RadioButton33.Checked = True
+        Tracer("CerclesColores", "TAUX", "POP")
+        Fform1.TextBox12.Text = "1000"   ' A3 (first row) and A1 become rings, A2 and A4 stay discs
+        For Ligne = 1 To 5
+            CType(Fform1.Panel7.Controls(3 * Ligne), CheckBox).Checked = False
+        Next
+
+        Dim R = CarteEnCercles(UBound(CarteEnCercles)).RayonCercleEcran
+        Dim Centre = CarteBitmap.GetPixel(CInt(LegendeLastXEcran + R), CInt(LegendeLastYEcran + 16 + R / 3 + R))
+        For Ligne = 1 To 5
+            CType(Fform1.Panel7.Controls(3 * Ligne), CheckBox).Checked = True
+        Next
+        Assert.Equal(0, Centre.ToArgb())   ' nothing painted inside the ring
+    End Sub
+
 End Class
