@@ -325,15 +325,15 @@ nouvelleouverture:
         Dim NumLigneFeuille As Long = 0
         Dim Rouge As Integer, Vert As Integer, Bleu As Integer, NbRGB As Integer, NumColonne As Long
         _INITIALISATIONS.nbNouvellesCouleursDiscretes = 0
-        ' NumLigneFeuille counts every data row, including rows skipped for an empty identifier, so
-        ' a colour's index in TabloCouleursDiscretes follows its row position in the sheet, not the
-        ' number of colours read.
+        ' NumLigneFeuille is the slot after the colours read so far, so a row skipped for an empty
+        ' identifier or without a colour leaves no gap: the colours fill slots 1 to
+        ' nbNouvellesCouleursDiscretes, where the legend looks for them.
         For Each dr As DataRow In Dt.Rows
             Rouge = 0
             Vert = 0
             Bleu = 0
             NbRGB = 0
-            NumLigneFeuille += 1
+            NumLigneFeuille = _INITIALISATIONS.nbNouvellesCouleursDiscretes + 1
             NumColonne = 0
             For Each dc As DataColumn In Dt.Columns
                 NumColonne = NumColonne + 1

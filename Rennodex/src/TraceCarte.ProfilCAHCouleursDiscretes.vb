@@ -261,9 +261,9 @@ Partial Module TraceCarte
             vert = 0
             bleu = 0
             ok = 0
-            ' The row counter advances even for skipped rows, so entry n of TabloCouleursDiscretes
-            ' matches data row n.
-            icol0 = icol0 + 1
+            ' The entry is the one after the colours read so far, so a skipped row leaves no gap in
+            ' TabloCouleursDiscretes.
+            icol0 = nbNouvellesCouleursDiscretes + 1
             nbcoulcom = 0
             For Each dccd In dt.Columns
                 nbcoulcom = nbcoulcom + 1

@@ -1293,9 +1293,9 @@ Public Class ScreenMapsTests
         ChoisirClasseurDeCouleurs(Classeur)
         Fform1.RadioButton68.PerformClick()
 
-        ' The row with empty cells gets no colour; the next row is still read.
+        ' The row with empty cells gets no colour; the next row is still read, into the first slot.
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
-        Assert.Equal(Color.FromArgb(128, 0, 128).ToArgb(), TabloCouleursDiscretes(2).RGBCouleurDiscrete.ToArgb())
+        Assert.Equal(Color.FromArgb(128, 0, 128).ToArgb(), TabloCouleursDiscretes(1).RGBCouleurDiscrete.ToArgb())
     End Sub
 
     <Fact>
