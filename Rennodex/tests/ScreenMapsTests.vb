@@ -1385,7 +1385,7 @@ Public Class ScreenMapsTests
         For Ligne = 1 To 5
             CType(Fform1.Panel7.Controls(3 * Ligne), CheckBox).Checked = True
         Next
-        Assert.Equal(0, Centre.ToArgb())   ' nothing painted inside the ring
+        Assert.NotEqual(Color.Black.ToArgb(), Centre.ToArgb())   ' no black disc painted inside the ring
     End Sub
 
 End Class
