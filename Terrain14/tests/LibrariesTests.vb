@@ -43,6 +43,15 @@ Public Class LibrariesTests
         Return r
     End Function
 
+    ' The summed plan area of the mesh's triangles.
+    Private Function PlanArea(m As TriangleMesh) As Double
+        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3 As Double
+        For i = 1 To m.TriangleCount
+            m.GetTriangle(i, x1, y1, z1, x2, y2, z2, x3, y3, z3)
+            PlanArea += Math.Abs((x2 - x1) * (y3 - y1) - (x3 - x1) * (y2 - y1)) / 2
+        Next
+    End Function
+
     <Fact>
     Public Sub Triangulates_a_point_grid()
         Dim m = Triangulate(PlanPoints())
@@ -61,12 +70,7 @@ Public Class LibrariesTests
         Dim t As New Triangulator
         t.Initialise(PlanPoints(5), New Collection From {c})
         Dim m = t.GetTriangleMesh()
-        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3 As Double, area As Double
-        For i = 1 To m.TriangleCount
-            m.GetTriangle(i, x1, y1, z1, x2, y2, z2, x3, y3, z3)
-            area += Math.Abs((x2 - x1) * (y3 - y1) - (x3 - x1) * (y2 - y1)) / 2
-        Next
-        Assert.Equal(1600.0, area, 6)
+        Assert.Equal(1600.0, PlanArea(m), 6)
     End Sub
 
     <Fact>
@@ -555,12 +559,7 @@ Public Class LibrariesTests
         ' Two triangles that share an edge share its midpoint: 5 x 5 points become 17 x 17.
         Assert.Equal(17 * 17, m.PointCount)
         ' Border edges split at their midpoints, so the outline stays the 40 x 40 square.
-        Dim x1, y1, z1, x2, y2, z2, x3, y3, z3 As Double, area As Double
-        For i = 1 To m.TriangleCount
-            m.GetTriangle(i, x1, y1, z1, x2, y2, z2, x3, y3, z3)
-            area += Math.Abs((x2 - x1) * (y3 - y1) - (x3 - x1) * (y2 - y1)) / 2
-        Next
-        Assert.Equal(1600.0, area, 6)
+        Assert.Equal(1600.0, PlanArea(m), 6)
     End Sub
 
     <Fact>
