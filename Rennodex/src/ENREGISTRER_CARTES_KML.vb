@@ -391,8 +391,8 @@ Module ENREGISTRER_CARTES_KML
         ChaineKML = "      <styleUrl>#style</styleUrl>"
         ChaineKML = ChaineKML + vbCrLf + "      <ExtendedData>"
         ' ListBox1 must have a selected item, otherwise ToString fails on Nothing.
-        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0833") + Chr(34) + ">" + Fform1.ListBox1.SelectedItem.ToString + "</Data>"
-        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0832") + Chr(34) + ">" + IdenCarteKML + "</Data>"
+        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0833") + Chr(34) + ">" + System.Security.SecurityElement.Escape(Fform1.ListBox1.SelectedItem.ToString) + "</Data>"
+        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0832") + Chr(34) + ">" + System.Security.SecurityElement.Escape(IdenCarteKML) + "</Data>"
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0043") + Chr(34) + ">" + System.Security.SecurityElement.Escape(NomKML) + "</Data>"
 
         ' Nominal variables show only the modality. Quantitative ones show the value and class and
@@ -490,8 +490,8 @@ Module ENREGISTRER_CARTES_KML
         ChaineKML = "      <styleUrl>#style</styleUrl>"
         ChaineKML = ChaineKML + vbCrLf + "      <ExtendedData>"
         ' ListBox4 must have a selected item, otherwise ToString fails on Nothing.
-        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0833") + Chr(34) + ">" + Fform1.ListBox4.SelectedItem.ToString + "</Data>"
-        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0832") + Chr(34) + ">" + IdenCarteKML + "</Data>"
+        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0833") + Chr(34) + ">" + System.Security.SecurityElement.Escape(Fform1.ListBox4.SelectedItem.ToString) + "</Data>"
+        ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0832") + Chr(34) + ">" + System.Security.SecurityElement.Escape(IdenCarteKML) + "</Data>"
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T0043") + Chr(34) + ">" + System.Security.SecurityElement.Escape(NomKML) + "</Data>"
 
         ChaineKML = ChaineKML + vbCrLf + "           <Data name = " + Chr(34) + RechercheResource("T1118") + Chr(34) + ">" + ValeurKML + "</Data>"
@@ -697,7 +697,7 @@ Module ENREGISTRER_CARTES_KML
         If PositionCalque = 0 Then Exit Sub
 
         NomDossier = FondCoordGeo(PositionCalque).NomCalque
-        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + NomDossier + "</name>" + vbCrLf)
+        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + System.Security.SecurityElement.Escape(NomDossier) + "</name>" + vbCrLf)
 
         For p As Long = 1 To FondCoordGeo(PositionCalque).nPolygones
             With FondCoordGeo(PositionCalque).FondPolygone(p)
@@ -716,7 +716,7 @@ Module ENREGISTRER_CARTES_KML
                         EcrireStylePolygoneKML(FileStreamAI, TransparenceKMLSurface() + CouleurSurface, "FF" + CouleurContour, True, TracerContours)
                     End If
                 Else
-                    FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + .Iden + "</name>" + vbCrLf)
+                    FileStreamAI.Write("  <Placemark>" + vbCrLf + "      <name>" + System.Security.SecurityElement.Escape(.Iden) + "</name>" + vbCrLf)
                     EcrireStylePolygoneKML(FileStreamAI, RgbHabillage, RgbHabillage, False, TracerContours)
                 End If
                 EcrirePolygoneKML(FileStreamAI, .Coord, .nPointsPoly, Tessellate)
@@ -774,7 +774,7 @@ Module ENREGISTRER_CARTES_KML
         DegresParUnite = 0
         If YmaxTousCalques > YminTousCalques And LatMax > LatMin Then DegresParUnite = (LatMax - LatMin) / (YmaxTousCalques - YminTousCalques)
 
-        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + FondCoordGeo(PositionCalque).NomCalque + "</name>" + vbCrLf)
+        FileStreamAI.Write("<Folder>" + vbCrLf + "  <name>" + System.Security.SecurityElement.Escape(FondCoordGeo(PositionCalque).NomCalque) + "</name>" + vbCrLf)
 
         For i As Long = 1 To UBound(CarteEnCercles)
             With CarteEnCercles(i)

@@ -271,8 +271,8 @@ Partial Module KML
     t = "      <styleUrl>#style</styleUrl>"
     t = t & vbCrLf & "      <ExtendedData>"
     ' ListBox1 must have a selected item, or ToString fails on Nothing.
-    t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R852") & Chr(34) & ">" & Fform1.ListBox1.SelectedItem.ToString & "</Data>"
-    t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R851") & Chr(34) & ">" & IdenCarteKML & "</Data>"
+    t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R852") & Chr(34) & ">" & System.Security.SecurityElement.Escape(Fform1.ListBox1.SelectedItem.ToString) & "</Data>"
+    t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R851") & Chr(34) & ">" & System.Security.SecurityElement.Escape(IdenCarteKML) & "</Data>"
     t = t & vbCrLf & "           <Data name = " & Chr(34) & RechercheResource("R017") & Chr(34) & ">" & System.Security.SecurityElement.Escape(NomKML) & "</Data>"
     Select Case TypeCarteEnCours
       Case "Choro_VariableRapport"

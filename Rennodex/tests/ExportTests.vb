@@ -720,13 +720,15 @@ Public Class ExportTests
     End Sub
     <Fact>
     Public Sub EnregistrerCarteKML_UnNomOuUneModaliteAvecChevronOuEsperluetteResteDuXmlBienForme()
-        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "NOM" & vbTab & "CAT_N_", "A1" & vbTab & "Bourg <Nord>" & vbTab & "prés & bois",
+        Dim Stat = EcrireTexte("stat.txt", "Iden" & vbTab & "NOM" & vbTab & "CAT<Z>_N_", "A1" & vbTab & "Bourg <Nord>" & vbTab & "prés & bois",
                                "A2" & vbTab & "Val" & vbTab & "rural", "A3" & vbTab & "Port" & vbTab & "rural")
-        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat, "CHORO", "VARCOULEURS=CAT")
+        ExecuterLignesMacro("FOND=" & EcrireFond(), "STATIS=" & Stat, "CHORO", "VARCOULEURS=CAT<Z>")
         FondEnDegres()
 
-        ' The name is the placemark's and the third balloon datum, the category the sixth.
+        ' The variable is the first balloon datum, the name the placemark's and the third, the category
+        ' the sixth.
         Dim A1 = EnregistrerKML().Descendants(Kml + "Placemark").First()
+        Assert.Equal("CAT<Z>", A1.Descendants(Kml + "Data").First().Value)
         Assert.Equal("Bourg <Nord>", A1.Element(Kml + "name").Value)
         Assert.Equal("Bourg <Nord>", A1.Descendants(Kml + "Data").ElementAt(2).Value)
         Assert.Equal("prés & bois", A1.Descendants(Kml + "Data").ElementAt(5).Value)
